@@ -1,0 +1,10 @@
+Imports System.Web.Mvc
+Imports System.Web.Routing
+
+''' <summary>
+''' The main route for the application
+''' </summary>
+Public Module RouteConfig
+    Public Sub RegisterRoutes(ByVal routes As RouteCollection)
+    End Sub
+End Module

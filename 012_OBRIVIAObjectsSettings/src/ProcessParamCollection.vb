@@ -1,0 +1,4 @@
+<Serializable()>
+Public Class ProcessParamCollection
+    Inherits ObjectPropertyCollection
+End Class

@@ -1,0 +1,13 @@
+Imports OBRIVIA
+Namespace Global.Host
+
+    ''' <summary>
+    ''' An unset OffsetLevel holds zero, which matches none of these members.
+    ''' </summary>
+    Friend Enum OffsetLevel As Integer
+        Negative3 = -3
+        Negative2 = -2
+        Negative1 = -1
+    End Enum
+
+End Namespace

@@ -1,0 +1,8 @@
+namespace OBRIVIA.Utilities.Cryptography
+{
+    public enum eEncryptAlgorithm
+    {
+        Des = 1,
+
+    }
+}

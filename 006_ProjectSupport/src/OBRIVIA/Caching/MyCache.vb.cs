@@ -21,7 +21,7 @@ namespace OBRIVIA.Caching
 {
     public class MyCache
     {
-        public static bool disable = Conversions.ToBoolean(Interaction.IIf(Config.AppSettings[StringTable.EncodedStrings.GetStringFour()] == null, true, Conversions.ToBoolean(Config.AppSettings[StringTable.EncodedStrings.GetStringFour()].Value)));
+        public static bool disable = Config.AppSettings[StringTable.EncodedStrings.GetStringFour()] == null ? true : Conversions.ToBoolean(Config.AppSettings[StringTable.EncodedStrings.GetStringFour()].Value);
 
         public static void AddItem(string key, object item, int MinutesToExpire = -1)
         {
@@ -115,7 +115,7 @@ namespace OBRIVIA.Caching
                 JObject settings = ((JObject)MemoryCache.Default[StringTable.EncodedStrings.GetStringFive()]);
                 if (settings[key] == null)
 				{
-					AddItem(key, value);
+					settings[key] = new JValue(value);
 				}
 				else
 				{

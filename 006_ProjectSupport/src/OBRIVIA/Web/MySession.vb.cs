@@ -17,7 +17,7 @@ namespace OBRIVIA.Web
 {
 	public class MySession : System.Web.SessionState.IRequiresSessionState
 	{
-		public static bool disable = Conversions.ToBoolean(Interaction.IIf(Config.AppSettings[StringTable.EncodedStrings.GetStringOne()] == null, true, Conversions.ToBoolean(Config.AppSettings[StringTable.EncodedStrings.GetStringOne()].Value)));
+		public static bool disable = Config.AppSettings[StringTable.EncodedStrings.GetStringOne()] == null ? true : Conversions.ToBoolean(Config.AppSettings[StringTable.EncodedStrings.GetStringOne()].Value);
 
 		public static void AddItem(string key, object item)
 		{

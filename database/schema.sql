@@ -1,0 +1,1 @@
+-- The MariaDB schema that the jobs read and write: tables, views and stored procedures, added part by part.

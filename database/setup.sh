@@ -1,0 +1,17 @@
+#!/usr/bin/env bash
+# Starts MariaDB on this machine, creates the project's database and user, and loads the schema and seed rows.
+set -euo pipefail
+cd "$(dirname "$0")"
+service mariadb start >/dev/null || (mysqld_safe >/dev/null 2>&1 &)
+for _ in $(seq 1 30); do mariadb -e "SELECT 1" >/dev/null 2>&1 && break; sleep 1; done
+mariadb <<'SQL'
+CREATE DATABASE IF NOT EXISTS backend CHARACTER SET utf8mb4 COLLATE utf8mb4_unicode_ci;
+CREATE USER IF NOT EXISTS 'backend'@'localhost' IDENTIFIED BY 'backend';
+CREATE USER IF NOT EXISTS 'backend'@'127.0.0.1' IDENTIFIED BY 'backend';
+GRANT ALL PRIVILEGES ON backend.* TO 'backend'@'localhost';
+GRANT ALL PRIVILEGES ON backend.* TO 'backend'@'127.0.0.1';
+FLUSH PRIVILEGES;
+SQL
+for f in *.sql; do
+  mariadb backend < "$f"
+done

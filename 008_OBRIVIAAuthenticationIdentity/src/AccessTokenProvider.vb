@@ -9,7 +9,7 @@ Public Class AccessTokenProvider
         context.DeserializeTicket(context.Token)
     End Sub
 
-    Public Async Function CreateAsync(ByVal context As Microsoft.Owin.Security.Infrastructure.AuthenticationTokenCreateContext) As Task
+    Public Async Function CreateAsync(ByVal context As Microsoft.Owin.Security.Infrastructure.AuthenticationTokenCreateContext) As Task Implements Microsoft.Owin.Security.Infrastructure.IAuthenticationTokenProvider.CreateAsync
         Dim token As String = Nothing
         If Config.AppSettings.Contains(My.Resources.Settings.RETURN_LATEST_TOKEN_IF_IN_TABLE) = True Then
             If CBool(Config.AppSettings(My.Resources.Settings.RETURN_LATEST_TOKEN_IF_IN_TABLE).Value) = True Then
@@ -42,7 +42,7 @@ Public Class AccessTokenProvider
         End Try
     End Function
 
-    Public Async Function ReceiveAsync(ByVal context As Microsoft.Owin.Security.Infrastructure.AuthenticationTokenReceiveContext) As Task
+    Public Async Function ReceiveAsync(ByVal context As Microsoft.Owin.Security.Infrastructure.AuthenticationTokenReceiveContext) As Task Implements Microsoft.Owin.Security.Infrastructure.IAuthenticationTokenProvider.ReceiveAsync
         context.DeserializeTicket(context.Token)
     End Function
 End Class

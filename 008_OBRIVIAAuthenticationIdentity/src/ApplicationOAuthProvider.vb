@@ -6,7 +6,7 @@ Imports Microsoft.Owin.Security.Infrastructure
 Imports Microsoft.AspNet.Identity.EntityFramework
 Imports OBRIVIA.Utilities.General
 Imports System.Configuration
-Imports System.Data.SqlClient
+Imports OBRIVIA.Utilities.SQL
 Imports System.Web.Configuration
 
 Public Class ApplicationOAuthProvider
@@ -141,8 +141,8 @@ Public Class ApplicationOAuthProvider
         Try
             Dim conn_string As ConnectionStringSettings = WebConfigurationManager.ConnectionStrings(CS_CONN_NAME)
 
-            Using conn As SqlConnection = New SqlConnection(conn_string.ConnectionString)      ' Create oSqlConnection 
-                Using cmd As SqlCommand = New SqlCommand(String.Format(user_name_obrivia_users_ctrl, Replace(uname, "'", "''")), conn) ' Creates a SqlCommand of type text 
+            Using conn = DbProvider.CreateConnection(conn_string)      ' Create oSqlConnection 
+                Using cmd = DbProvider.CreateCommand(String.Format(user_name_obrivia_users_ctrl, Replace(uname, "'", "''")), conn) ' Creates a SqlCommand of type text 
 
                     conn.Open()        ' Open the connection 
                     _valid = CBool(cmd.ExecuteScalar())
@@ -160,8 +160,8 @@ Public Class ApplicationOAuthProvider
         Try
             Dim conn_string As ConnectionStringSettings = WebConfigurationManager.ConnectionStrings(CS_CONN_NAME)
 
-            Using conn As SqlConnection = New SqlConnection(conn_string.ConnectionString)      ' Create oSqlConnection 
-                Using cmd As SqlCommand = New SqlCommand(String.Format(password_where_user_name_obrivia_users_ctrl, Replace(uname, "'", "''")), conn) ' Creates a SqlCommand of type text 
+            Using conn = DbProvider.CreateConnection(conn_string)      ' Create oSqlConnection 
+                Using cmd = DbProvider.CreateCommand(String.Format(password_where_user_name_obrivia_users_ctrl, Replace(uname, "'", "''")), conn) ' Creates a SqlCommand of type text 
                     conn.Open()        ' Open the connection 
                     If CStr(cmd.ExecuteScalar()).ToLower = pass.ToLower Then
                         _valid = True

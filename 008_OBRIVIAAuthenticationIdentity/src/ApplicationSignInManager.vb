@@ -65,7 +65,7 @@ Public Class ApplicationSignInManager
                 If lAppUser Is Nothing Then
                     lResult = SignInStatus.Failure
                 Else
-                    Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, shouldLockout)
+                    Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, False)
                     lResult = SignInStatus.Success
                 End If
             Case ApplicationSignInManager.LoginType.LDAP_Direct
@@ -74,7 +74,7 @@ Public Class ApplicationSignInManager
                     If lAppUser Is Nothing Then
                         lResult = SignInStatus.Failure
                     Else
-                        Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, shouldLockout)
+                        Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, False)
                         lResult = SignInStatus.Success
                     End If
                 Else
@@ -92,7 +92,7 @@ Public Class ApplicationSignInManager
                     If (lAppUser Is Nothing) Then
                         lResult = SignInStatus.Failure
                     Else
-                        Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, shouldLockout)
+                        Microsoft.AspNet.Identity.Owin.SignInManagerExtensions.SignIn(Of ApplicationUser, String)(Me, lAppUser, isPersistent, False)
                         lResult = SignInStatus.Success
                     End If
                 Else

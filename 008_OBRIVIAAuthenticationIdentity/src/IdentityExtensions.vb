@@ -47,7 +47,7 @@ Public Module IdentityExtensions
     End Function
 
     <Extension()>
-    Public Function GetProfileName(user As IIdentity) As Integer
+    Public Function GetProfileName(user As IIdentity) As String
         Dim MyUser As ApplicationUser = HttpContext.Current.GetOwinContext().GetUserManager(Of ApplicationUserManager)().FindById(user.GetUserId())
         If MyUser Is Nothing Then
             MyUser = HttpContext.Current.GetOwinContext().GetUserManager(Of ApplicationUserManager)().FindByName(user.Name)

@@ -43,8 +43,8 @@ Public Class AspNetUsers_Tokens
     Private Shared Function getAllTokens()
         Dim result As New List(Of AspNetUsers_Token)
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
-        Using conn As New System.Data.SqlClient.SqlConnection(connInfo.ConnectionString)
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(resAccount.AspNetUsers_Tokens_select_all, conn)
+        Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(resAccount.AspNetUsers_Tokens_select_all, conn)
                 sqlCmd.CommandType = CommandType.StoredProcedure
                 conn.Open()
                 Try
@@ -79,7 +79,7 @@ Public Class AspNetUsers_Tokens
     Public Shared Function UpdateRefreshToken(AccessToken As String, RefreshToken As String, RefreshTicket As Microsoft.Owin.Security.AuthenticationTicket) As Boolean
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
         Dim sRefreshData As String = Serialize(RefreshTicket.Identity)
-        Using conn As New System.Data.SqlClient.SqlConnection(connInfo.ConnectionString)
+        Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
             For Each o In Items
                 If o.AccessToken = AccessToken Then
                     o.RefreshData = sRefreshData
@@ -88,7 +88,7 @@ Public Class AspNetUsers_Tokens
                 End If
             Next
             conn.Open()
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.AspNetUsers_Tokens_update,
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_update,
                                                                           SqlText(RefreshToken),
                                                                           SqlText(sRefreshData),
                                                                           SqlText(AccessToken)
@@ -100,7 +100,7 @@ Public Class AspNetUsers_Tokens
     Public Shared Function RemoveTokenFromRefresh(RefreshToken As String) As System.Security.Claims.ClaimsIdentity
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
 
-        Using conn As New System.Data.SqlClient.SqlConnection(connInfo.ConnectionString)
+        Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
 
             Dim Row As AspNetUsers_Token = Nothing
             For Each o In Items
@@ -112,7 +112,7 @@ Public Class AspNetUsers_Tokens
             If Not Row Is Nothing Then
                 Items.Remove(Row)
                 conn.Open()
-                Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.AspNetUsers_Tokens_delete,
+                Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_delete,
                          SqlText(RefreshToken)
                       ), conn)
                     sqlCmd.ExecuteScalar()
@@ -124,9 +124,9 @@ Public Class AspNetUsers_Tokens
     End Function
     Public Shared Function InsertToken(AccessToken As String, UserName As String, ExpiryDate As Date, AppName As String) As Boolean
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
-        Using conn As New System.Data.SqlClient.SqlConnection(connInfo.ConnectionString)
+        Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
             Dim UserId As String
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.AspNetUsers_Tokens_getByUserName,
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_getByUserName,
                                                                           SqlText(UserName)
                                   ), conn)
                 conn.Open()
@@ -144,7 +144,7 @@ Public Class AspNetUsers_Tokens
                 .AppName = AppName
             }
             Items.Add(token)
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.insert_token,
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.insert_token,
                                                             SqlText(UserId),
                                                             SqlText(AccessToken),
                                                             ExpiryDate.ToString(resAccount.tokenDateFormat),
@@ -158,9 +158,9 @@ Public Class AspNetUsers_Tokens
     End Function
     Public Shared Function GetLatestToken(UserName As String) As String
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
-        Using conn As New System.Data.SqlClient.SqlConnection(connInfo.ConnectionString)
+        Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
             Dim UserId As String
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.AspNetUsers_Tokens_getByUserName,
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_getByUserName,
                                                                      SqlText(UserName)
                                   ), conn)
                 conn.Open()
@@ -168,7 +168,7 @@ Public Class AspNetUsers_Tokens
             End Using
 
             Dim res As String
-            Using sqlCmd As New System.Data.SqlClient.SqlCommand(String.Format(resAccount.GetLatestToken,
+            Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.GetLatestToken,
                                                                      SqlText(UserId)
                                   ), conn)
 
@@ -220,7 +220,7 @@ Public Class BasicRefreshTokenProvider
        }
         context.Ticket.Identity.AddClaim(New System.Security.Claims.Claim(resAccount.textRefreshToken, RefreshToken))
         Dim refreshTokenTicket As New Microsoft.Owin.Security.AuthenticationTicket(context.Ticket.Identity, refreshTokenProperties)
-        AspNetUsers_Tokens.UpdateRefreshToken(context.Request.Headers(resAccount.accessTokenHeaderText), RefreshToken, refreshTokenTicket)
+        AspNetUsers_Tokens.UpdateRefreshToken(context.Request.Headers(My.Resources.Settings.ACCESS_TOKEN_NAME), RefreshToken, refreshTokenTicket)
 
         context.SetToken(RefreshToken)
 

@@ -38,8 +38,8 @@ Public Class Startup
         Dim CookieName As String = elvavelAccountCodes.CookieName
         Try
             Dim _strconn As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(elvavelAccountCodes.ConnectionStringNameGlobalConfig)
-            Using _cn As New System.Data.SqlClient.SqlConnection(_strconn.ConnectionString)
-                Using _cm As New System.Data.SqlClient.SqlCommand(elvavelAccountCodes.ESETCODE_ROW, _cn)
+            Using _cn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(_strconn)
+                Using _cm = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(elvavelAccountCodes.ESETCODE_ROW, _cn)
                     _cn.Open()
                     Dim _esetcode As Object = _cm.ExecuteScalar
                     If Not _esetcode Is Nothing AndAlso _esetcode.ToString.Length > 0 Then CookieName = CookieName & elvavelAccountCodes.CookieNameSeparator & _esetcode.ToString

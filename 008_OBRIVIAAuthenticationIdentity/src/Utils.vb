@@ -4,7 +4,6 @@ Imports System.Data
 Imports System.Data.Common
 Imports System.Configuration
 Imports System.Web.Configuration
-Imports System.Data.SqlClient
 Imports System.Web
 Imports OBRIVIA.Utilities.General.Util
 Imports OBRIVIA.Caching
@@ -19,8 +18,8 @@ Public Class Utils
         Dim lResult As New Microsoft.AspNet.Identity.PasswordValidator With {.RequiredLength = 6, .RequireNonLetterOrDigit = True, .RequireDigit = True, .RequireLowercase = True, .RequireUppercase = True}
         Try
             Dim lConnectionString As ConnectionStringSettings = WebConfigurationManager.ConnectionStrings(Constants.ApplicationServices)
-            Using lSQLConnection As New SqlConnection(lConnectionString.ConnectionString)
-                Using lCommand As New SqlCommand(Constants.PasswordValidator_WebApiSelect, lSQLConnection)
+            Using lSQLConnection = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(lConnectionString)
+                Using lCommand = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(Constants.PasswordValidator_WebApiSelect, lSQLConnection)
                     lSQLConnection.Open()
                     Dim lDataTable As New DataTable()
                     Using reader As DbDataReader = lCommand.ExecuteReader()

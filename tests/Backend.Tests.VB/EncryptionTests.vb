@@ -1,6 +1,7 @@
 Imports OBRIVIA.Utilities.Cryptography
 
 Public Class EncryptionTests
+    Inherits ProgramTest
 
     <Fact>
     Public Sub EncryptThenDecryptWithTheMachineKeyGivesTheText()

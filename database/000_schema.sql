@@ -1,0 +1,2 @@
+-- The MariaDB schema that the jobs read and write: tables, views and stored procedures, one file a part,
+-- loaded in name order by setup.sh.

@@ -1,1 +1,0 @@
--- The MariaDB schema that the jobs read and write: tables, views and stored procedures, added part by part.

@@ -1,0 +1,10 @@
+''' <summary>
+''' Base of the tests. Outside ASP.NET, Mono's HttpUtility reads its encoder setting on first use through a web
+''' configuration that holds only machine.config, and the test's own configuration (connections, providers) is
+''' gone from then on; handing it the encoder first keeps the configuration the program runs with.
+''' </summary>
+Public MustInherit Class ProgramTest
+    Shared Sub New()
+        Web.Util.HttpEncoder.Current = New Web.Util.HttpEncoder()
+    End Sub
+End Class

@@ -24,7 +24,7 @@ Public Class IdentityHelper
 
         Dim userId = HttpUtility.UrlEncode(code)
         Dim applicationPath As String = ""
-        Dim lPostFix As String = "Account/ResetPassword?code=" & userId
+        Dim lPostFix As String = "/Account/ResetPassword?code=" & userId
 
         If request.ApplicationPath = "/" = False Then
             applicationPath = request.ApplicationPath
@@ -41,7 +41,7 @@ Public Class IdentityHelper
 
         Dim lCode = HttpUtility.UrlEncode(code)
         Dim lUser = HttpUtility.UrlEncode(userId)
-        Dim lPostFix As String = "Account/Confirm?code=" & lCode & "&userId=" & lUser
+        Dim lPostFix As String = "/Account/Confirm?code=" & lCode & "&userId=" & lUser
         Dim applicationPath As String = ""
 
         If IsBlank(request) = True AndAlso Config.AppSettings.Contains(OBRIVIA.Utilities.Constants.AddinServerSite) = True Then

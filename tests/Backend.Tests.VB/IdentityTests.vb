@@ -75,10 +75,18 @@ Public Class IdentityTests
                 Assert.Equal(HttpStatusCode.OK, refreshed.StatusCode)
                 Assert.False(String.IsNullOrEmpty(CStr(JObject.Parse(refreshed.Content.ReadAsStringAsync().Result)("access_token"))))
 
+                Database.Execute("UPDATE Users SET Password = 'Pass-1' WHERE UserName = @p0", user.UserName)
+                Assert.Equal(HttpStatusCode.OK, Post(client, url, "grant_type=client_credentials&silent=1&scope=read&client_id=" & user.UserName & "&client_secret=PASS-1").StatusCode)
+                Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=client_credentials&silent=1&client_id=" & user.UserName & "&client_secret=other").StatusCode)
                 Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=password&username=" & user.UserName & "&password=Wrong%231").StatusCode)
                 Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=password&username=" & unlisted.UserName & "&password=Secret%231").StatusCode)
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConfirmationLinkWithoutARequestPointsAtTheAddinSite()
+        Assert.Equal("http://127.0.0.1:8080/app/Account/Confirm?code=a%2bb&userId=u+1", IdentityHelper.GetUserConfirmationRedirectUrl("a+b", "u 1", Nothing))
     End Sub
 
     Private Shared Function Post(client As HttpClient, url As String, form As String) As HttpResponseMessage

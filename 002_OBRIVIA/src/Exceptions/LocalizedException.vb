@@ -14,6 +14,20 @@ Namespace Exceptions
             [Warning]
             Security
             [Error]
+            Additional
+            Code
+            Critic
+            Critical
+            Ealert
+            Exception
+            Exclamation
+            Fault
+            High
+            Information
+            [Private]
+            SecurityError
+            Severe
+            eError
         End Enum
 
         Public Shared Sub ThrowLocalizedException(ByVal Exception As Exception, Optional ByVal Severity As SeverityTypes = SeverityTypes.Error, Optional ByVal Title As String = Nothing)

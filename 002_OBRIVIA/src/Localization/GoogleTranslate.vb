@@ -2,6 +2,7 @@ Imports Google.Apis.Translate.v2
 Imports Google.Apis.Translate.v2.Data
 Imports Google.Apis.Services
 Imports System.Data.SqlClient
+Imports OBRIVIA.Utilities.SQL
 Imports StringTables
 
 Namespace Localization
@@ -12,6 +13,9 @@ Namespace Localization
     ''' </summary>
     Public Class GoogleTranslate
 
+        ''' <summary>The setting that points the service at another address than its own.</summary>
+        Private Const TranslateUriSetting As String = "GoogleTranslateUri"
+
         Public Shared Function TranslateText(srcText As List(Of String), toLang As String, key As String) As String
 
             Try
@@ -21,6 +25,7 @@ Namespace Localization
                 ' Auth is slower
                 'Refer to https://code.google.com/apis/console to generate your Key.
                 initializer.ApplicationName = StringTable.GetString01()
+                If Config.AppSettings.Contains(TranslateUriSetting) Then initializer.BaseUri = Config.AppSettings(TranslateUriSetting).Value
                 Dim service As New TranslateService(initializer)
                 toLang = toLang.ToLower()
                 
@@ -54,6 +59,7 @@ Namespace Localization
             ' Auth is slower
             'Refer to https://code.google.com/apis/console to generate your Key.
             initializer.ApplicationName = StringTable.GetString01()
+            If Config.AppSettings.Contains(TranslateUriSetting) Then initializer.BaseUri = Config.AppSettings(TranslateUriSetting).Value
             Dim service As New TranslateService(initializer)
             fromLang = fromLang.ToLower()
             toLang = toLang.ToLower()
@@ -164,26 +170,26 @@ Namespace Localization
 #Region " SQL Data Access "
 
         ''' <summary>
-        ''' The table goes to the stored procedure as one structured parameter. Its columns must
-        ''' match the table type the procedure declares.
+        ''' The table goes to the stored procedure as one JSON parameter (MariaDB has no table-valued
+        ''' parameters). Its columns must match the ones the procedure reads.
         ''' </summary>
         Private Shared Sub SaveStringsToDb(dt As DataTable)
 
-            Dim cn As SqlConnection = Nothing
+            Dim cn As System.Data.Common.DbConnection = Nothing
 
-            Dim cs As String = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12()).ConnectionString
+            Dim cs As System.Configuration.ConnectionStringSettings = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12())
             
             Try
 
-                cn = New SqlConnection(cs)
+                cn = DbProvider.CreateConnection(cs)
 
-                Dim cmd As SqlCommand
+                Dim cmd As System.Data.Common.DbCommand
 
-                cmd = New SqlCommand(StringTable.GetString13(), cn)
+                cmd = DbProvider.CreateCommand(StringTable.GetString13(), cn)
 
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.Parameters.Add(StringTable.GetString14(), SqlDbType.Structured).Value = dt
+                DbProvider.AddParameter(cmd, StringTable.GetString14(), Newtonsoft.Json.JsonConvert.SerializeObject(dt))
 
                 cn.Open()
 
@@ -212,19 +218,17 @@ Namespace Localization
 
             Dim dt As New DataTable
 
-            Dim cs As String = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12()).ConnectionString
+            Dim cs As System.Configuration.ConnectionStringSettings = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12())
 
-            Dim cn As New SqlConnection(cs)
+            Dim cn = DbProvider.CreateConnection(cs)
 
-            Dim adap As New SqlDataAdapter
+            Dim adap = DbProvider.CreateDataAdapter(cs)
 
-            cmd.CommandType = CommandType.Text
-
-            cmd.Connection = cn
+            Dim sql = DbProvider.CreateCommand(cmd.CommandText, cn)
 
             Try
                 cn.Open()
-                adap.SelectCommand = cmd
+                adap.SelectCommand = sql
                 adap.Fill(dt)
 
                 Return dt
@@ -251,23 +255,23 @@ Namespace Localization
         ''' </summary>
         Private Shared Sub UpdateOriginForCulture(ByVal Language As String, Optional ByVal originId As Integer = 0)
 
-            Dim cn As SqlConnection = Nothing
+            Dim cn As System.Data.Common.DbConnection = Nothing
 
-            Dim cs As String = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12()).ConnectionString
+            Dim cs As System.Configuration.ConnectionStringSettings = System.Configuration.ConfigurationManager.ConnectionStrings(StringTable.GetString12())
 
             Try
 
-                cn = New SqlConnection(cs)
+                cn = DbProvider.CreateConnection(cs)
 
-                Dim cmd As SqlCommand
+                Dim cmd As System.Data.Common.DbCommand
 
-                cmd = New SqlCommand(StringTable.GetString15(), cn)
+                cmd = DbProvider.CreateCommand(StringTable.GetString15(), cn)
 
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.Parameters.Add(StringTable.GetString16(), SqlDbType.NVarChar).Value = Language
+                DbProvider.AddParameter(cmd, StringTable.GetString16(), Language)
 
-                cmd.Parameters.Add(StringTable.GetString17(), SqlDbType.Int).Value = originId
+                DbProvider.AddParameter(cmd, StringTable.GetString17(), originId)
 
                 cn.Open()
 

@@ -4,6 +4,7 @@ Imports System.IO
 Imports System.Configuration
 Imports System.Data.SqlClient
 Imports OBRIVIA.Utilities.General
+Imports OBRIVIA.Utilities.SQL
 Imports OBRIVIA.Exceptions
 Imports System.Text.RegularExpressions
 Imports OBRIVIA.Web
@@ -49,7 +50,7 @@ Namespace Localization
 
         End Sub
 
-        Public Function Translate(aText As String, Area As eTranslation_Areas) As String
+        Public Function Translate(aText As String, Optional Area As eTranslation_Areas = eTranslation_Areas.General) As String
 
             Try
                 ' if the text is empty, no need to translate i.e. return the passed value
@@ -214,19 +215,17 @@ Namespace Localization
 
             Dim dt As New DataTable
 
-            Dim cs As String = ConfigurationManager.ConnectionStrings(StringTable.GetString12()).ConnectionString
+            Dim cs As ConnectionStringSettings = ConfigurationManager.ConnectionStrings(StringTable.GetString12())
 
-            Dim cn As New SqlConnection(cs)
+            Dim cn = DbProvider.CreateConnection(cs)
 
-            Dim adap As New SqlDataAdapter
+            Dim adap = DbProvider.CreateDataAdapter(cs)
 
-            cmd.CommandType = CommandType.Text
-
-            cmd.Connection = cn
+            Dim sql = DbProvider.CreateCommand(cmd.CommandText, cn)
 
             Try
                 cn.Open()
-                adap.SelectCommand = cmd
+                adap.SelectCommand = sql
                 adap.Fill(dt)
 
                 Return dt
@@ -261,7 +260,7 @@ Namespace Localization
                 ' If the template is empty or holds no translation marker, return the passed value
                 If TemplateStr Is Nothing OrElse Len(TemplateStr) = 0 Then
                     Return TemplateStr
-                ElseIf TemplateStr.ToLower().Contains(StringTable.GetString29()) = False Then
+                ElseIf TemplateStr.Contains(StringTable.GetString29()) = False Then
                     Return TemplateStr
                 Else
                     Dim sText As String = TemplateStr

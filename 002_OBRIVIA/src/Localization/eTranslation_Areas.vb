@@ -34,5 +34,21 @@ Public Enum eTranslation_Areas
     <StringValue("FilterNames")> FilterNames
     <StringValue("TemplateNames")> TemplateNames
     <StringValue("Timeline")> Timeline
+    <StringValue("ChildTabs")> ChildTabs
+    <StringValue("Commerce")> Commerce
+    <StringValue("Errors")> Errors
+    <StringValue("FEICustomProperty")> FEICustomProperty
+    <StringValue("Field")> Field
+    <StringValue("General")> General
+    <StringValue("LogSystem")> LogSystem
+    <StringValue("Presets")> Presets
+    <StringValue("Searches")> Searches
+    <StringValue("Security")> Security
+    <StringValue("SettingsDb")> SettingsDb
+    <StringValue("Toolbars")> Toolbars
+    <StringValue("UserInterface")> UserInterface
+    <StringValue("Web")> Web
+    <StringValue("project")> project
+    <StringValue("tArea_Depending")> tArea_Depending
 End Enum
 End Namespace

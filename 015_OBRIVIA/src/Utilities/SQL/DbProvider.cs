@@ -1,5 +1,9 @@
+using System;
+using System.Collections;
 using System.Configuration;
 using System.Data.Common;
+using System.Reflection;
+using System.Runtime.CompilerServices;
 
 namespace OBRIVIA.Utilities.SQL
 {
@@ -9,12 +13,41 @@ namespace OBRIVIA.Utilities.SQL
     /// </summary>
     public static class DbProvider
     {
+        static DbProvider()
+        {
+            UseMariaDbCharsets();
+        }
+
+        /// <summary>
+        /// MySql.Data 6.9 (the connector of the EF6 provider) reads MariaDB's metadata in MariaDB's own charset names
+        /// and knows utf8mb3 only as utf8: the name is made known to it once per process, before its first query.
+        /// </summary>
+        public static void UseMariaDbCharsets()
+        {
+            Type map = Type.GetType("MySql.Data.MySqlClient.CharSetMap, MySql.Data");
+            if (map == null)
+                return;
+            RuntimeHelpers.RunClassConstructor(map.TypeHandle);
+            var mapping = (IDictionary)map.GetField("mapping", BindingFlags.NonPublic | BindingFlags.Static)?.GetValue(null);
+            if (mapping != null && !mapping.Contains("utf8mb3") && mapping.Contains("utf8"))
+                mapping["utf8mb3"] = mapping["utf8"];
+        }
+
+        private static DbProviderFactory Factory(ConnectionStringSettings settings)
+        {
+            return DbProviderFactories.GetFactory(string.IsNullOrEmpty(settings.ProviderName) ? "System.Data.SqlClient" : settings.ProviderName);
+        }
+
         public static DbConnection CreateConnection(ConnectionStringSettings settings)
         {
-            string provider = string.IsNullOrEmpty(settings.ProviderName) ? "System.Data.SqlClient" : settings.ProviderName;
-            DbConnection connection = DbProviderFactories.GetFactory(provider).CreateConnection();
+            DbConnection connection = Factory(settings).CreateConnection();
             connection.ConnectionString = settings.ConnectionString;
             return connection;
+        }
+
+        public static DbDataAdapter CreateDataAdapter(ConnectionStringSettings settings)
+        {
+            return Factory(settings).CreateDataAdapter();
         }
 
         public static DbCommand CreateCommand(string sql, DbConnection connection)
@@ -22,6 +55,15 @@ namespace OBRIVIA.Utilities.SQL
             DbCommand command = connection.CreateCommand();
             command.CommandText = sql;
             return command;
+        }
+
+        public static DbParameter AddParameter(DbCommand command, string name, object value)
+        {
+            DbParameter parameter = command.CreateParameter();
+            parameter.ParameterName = name;
+            parameter.Value = value;
+            command.Parameters.Add(parameter);
+            return parameter;
         }
     }
 }

@@ -1,2 +1,4 @@
 -- The MariaDB schema that the jobs read and write: tables, views and stored procedures, one file a part,
 -- loaded in name order by setup.sh.
+-- Procedures that the data layer (009 DataManager) runs take as their first parameter OUT RETURN_VALUE int, set
+-- to 1 on success and 0 on failure: the return value that the data layer reads first, as from SQL Server.

@@ -7,24 +7,36 @@ Namespace Host
     Friend Class MySqlConnector
         Implements IDataManagerConnector
 
-        Public Function GetOpenQuote() As String
-            Return Resources.StringTable.GetString198()
-        End Function
+        Shared Sub New()
+            OBRIVIA.Utilities.SQL.DbProvider.UseMariaDbCharsets()
+        End Sub
 
-        Public Function GetSchemaPrefix() As String
-            Return Resources.StringTable.GetString5()
-        End Function
+        Public ReadOnly Property GetOpenQuote() As String Implements IDataManagerConnector.ParameterNamePrefix
+            Get
+                Return Resources.StringTable.GetString198()
+            End Get
+        End Property
 
-        Public Function GetCloseQuote() As String
-            Return Resources.StringTable.GetString199()
-        End Function
+        Public ReadOnly Property GetSchemaPrefix() As String Implements IDataManagerConnector.ParameterBindPrefix
+            Get
+                Return Resources.StringTable.GetString5()
+            End Get
+        End Property
+
+        Public ReadOnly Property GetCloseQuote() As String Implements IDataManagerConnector.OpenQuote
+            Get
+                Return Resources.StringTable.GetString199()
+            End Get
+        End Property
 
         ''' <summary>
         ''' This returns the same string as GetCloseQuote.
         ''' </summary>
-        Public Function GetQuoteSuffix() As String
-            Return Resources.StringTable.GetString199()
-        End Function
+        Public ReadOnly Property GetQuoteSuffix() As String Implements IDataManagerConnector.CloseQuote
+            Get
+                Return Resources.StringTable.GetString199()
+            End Get
+        End Property
 
         Public Sub DeriveParameters(pCommand As DbCommand) Implements IDataManagerConnector.DeriveParameters
             ' The cast throws if the command is not a MySqlCommand.
@@ -89,7 +101,7 @@ Namespace Host
         Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, abName As String, aTable As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
             Try
                 Dim vResult As Integer
-                vResult = CInt(pDataManager.GetValue(aTable & Resources.StringTable.GetString203(), Nothing))
+                vResult = CInt(pDataManager.GetValue(aTable & Resources.StringTable.GetString203()))
                 Return vResult
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString204() & ex.Message, ex)
@@ -99,7 +111,7 @@ Namespace Host
         Public Function GetTableDefaults(pDataManager As DataManager, pTableName As String) As DataTable Implements IDataManagerConnector.GetTableDefaults
             ' The table name is placed in the SQL text without QuoteName, so it must already be in
             ' a form the server accepts.
-            Return pDataManager.DataTable(Resources.StringTable.GetString205() & pTableName & Resources.StringTable.GetString206(), Nothing)
+            Return pDataManager.DataTable(Resources.StringTable.GetString205() & pTableName & Resources.StringTable.GetString206())
         End Function
 
         Public Function GetObjectSchema(pDataManager As DataManager, pTableName As String) As DataTable Implements IDataManagerConnector.GetObjectSchema
@@ -113,8 +125,8 @@ Namespace Host
                     prms = reader.GetSchemaTable()
                     reader.Close()
                 End Using
-                Dim primarykeys As New DataView(pDataManager.DataTable(Resources.StringTable.GetString208() & pTableName & Resources.StringTable.GetString209(), Nothing))
-                Dim indexes As New DataView(pDataManager.DataTable(Resources.StringTable.GetString208() & pTableName & Resources.StringTable.GetString210(), Nothing))
+                Dim primarykeys As New DataView(pDataManager.DataTable(Resources.StringTable.GetString208() & pTableName & Resources.StringTable.GetString209()))
+                Dim indexes As New DataView(pDataManager.DataTable(Resources.StringTable.GetString208() & pTableName & Resources.StringTable.GetString210()))
                 ' The key and index flag columns are added only when the schema table lacks them.
                 ' If the provider already supplies a column, its values are kept and the lookup is
                 ' skipped.

@@ -9,22 +9,22 @@ Namespace Host
 ''' </summary>
 Friend Class OracleConnector
     Implements IDataManagerConnector
-    Public ReadOnly Property GetParameterPrefix As String
+    Public ReadOnly Property GetParameterPrefix As String Implements IDataManagerConnector.ParameterNamePrefix
         Get
             Return Resources.StringTable.GetString5()
         End Get
     End Property
-    Public ReadOnly Property GetProviderName As String
+    Public ReadOnly Property GetProviderName As String Implements IDataManagerConnector.ParameterBindPrefix
         Get
             Return Resources.StringTable.GetString164()
         End Get
     End Property
-    Public ReadOnly Property GetOpenQuote As String
+    Public ReadOnly Property GetOpenQuote As String Implements IDataManagerConnector.OpenQuote
         Get
             Return Resources.StringTable.GetString165()
         End Get
     End Property
-    Public ReadOnly Property GetCloseQuote As String
+    Public ReadOnly Property GetCloseQuote As String Implements IDataManagerConnector.CloseQuote
         Get
             Return Resources.StringTable.GetString165()
         End Get
@@ -88,10 +88,10 @@ Friend Class OracleConnector
         Try
             DataManager.ExecuteSqlWithError(Insert)
             Dim sql As String = Resources.StringTable.GetString168() & TableName & Resources.StringTable.GetString169()
-            Dim labelid As String = CStr(DataManager.GetValue(Insert, Nothing)).Replace(Resources.StringTable.GetString170(), Resources.StringTable.GetString5())
+            Dim labelid As String = CStr(DataManager.GetValue(sql)).Replace(Resources.StringTable.GetString170(), Resources.StringTable.GetString5())
             ' The scalar is converted implicitly to Integer, so an identity beyond the 32-bit
             ' range throws and is rewrapped by the handler below.
-            Dim result As Integer = DataManager.GetValue(Resources.StringTable.GetString171() & labelid & Resources.StringTable.GetString172(), Nothing)
+            Dim result As Integer = DataManager.GetValue(Resources.StringTable.GetString171() & labelid & Resources.StringTable.GetString172())
             Return result
 
         Catch ex As Exception
@@ -99,7 +99,7 @@ Friend Class OracleConnector
         End Try
     End Function
     Public Function GetTableDefaults(DataManager As DataManager, TableName As String) As DataTable Implements IDataManagerConnector.GetTableDefaults
-        Return DataManager.DataTable(Resources.StringTable.GetString174() & TableName & Resources.StringTable.GetString175(), Nothing)
+        Return DataManager.DataTable(Resources.StringTable.GetString174() & TableName & Resources.StringTable.GetString175())
     End Function
 
     Public Function GetObjectSchema(DataManager As DataManager, ObjectName As String) As DataTable Implements IDataManagerConnector.GetObjectSchema
@@ -116,8 +116,8 @@ Friend Class OracleConnector
                 lr_result.Close()
             End Using
 
-            Dim lo_PKs As DataView = New DataView(DataManager.DataTable(Resources.StringTable.GetString178() & ObjectName & Resources.StringTable.GetString179(), Nothing))
-            Dim lo_UKs As DataView = New DataView(DataManager.DataTable(Resources.StringTable.GetString178() & ObjectName & Resources.StringTable.GetString180(), Nothing))
+            Dim lo_PKs As DataView = New DataView(DataManager.DataTable(Resources.StringTable.GetString178() & ObjectName & Resources.StringTable.GetString179()))
+            Dim lo_UKs As DataView = New DataView(DataManager.DataTable(Resources.StringTable.GetString178() & ObjectName & Resources.StringTable.GetString180()))
             ' The flag column is added only when the provider schema lacks it. When it is present,
             ' the provider's values are kept and the key list is ignored.
             If Not resultado.Columns.Contains(Resources.StringTable.GetString181()) Then
@@ -212,7 +212,7 @@ Friend Class OracleConnector
 
             sql = Resources.StringTable.GetString194()
             sql = String.Format(sql, TableName)
-            Dim ls_res As Object = DataManager.GetValue(sql, Nothing)
+            Dim ls_res As Object = DataManager.GetValue(sql)
             ' The drop runs only when the lookup yields a non-empty value, so a missing table
             ' returns True without error. The lookup gets the name as given, while the drop uses
             ' QuoteName.

@@ -6,25 +6,25 @@ Namespace Host
     Class SqlDataManagerConnector
         Implements IDataManagerConnector
 
-        Public ReadOnly Property IdentifierPrefix As String
+        Public ReadOnly Property IdentifierPrefix As String Implements IDataManagerConnector.ParameterNamePrefix
             Get
                 Return Resources.StringTable.GetString198()
             End Get
         End Property
 
-        Public ReadOnly Property EmptyString As String
+        Public ReadOnly Property EmptyString As String Implements IDataManagerConnector.ParameterBindPrefix
             Get
                 Return Resources.StringTable.GetString5()
             End Get
         End Property
 
-        Public ReadOnly Property IdentifierSuffix As String
+        Public ReadOnly Property IdentifierSuffix As String Implements IDataManagerConnector.OpenQuote
             Get
                 Return Resources.StringTable.GetString67()
             End Get
         End Property
 
-        Public ReadOnly Property ParameterMarker As String
+        Public ReadOnly Property ParameterMarker As String Implements IDataManagerConnector.CloseQuote
             Get
                 Return Resources.StringTable.GetString70()
             End Get
@@ -101,7 +101,7 @@ Namespace Host
 
             Try
 
-                Return aDataManager.GetValue(aIDField & Resources.StringTable.GetString222(), Nothing)
+                Return aDataManager.GetValue(aIDField & Resources.StringTable.GetString222())
 
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString223() & ex.Message, ex)
@@ -115,7 +115,7 @@ Namespace Host
 
         Public Function GetTableDefaults(ByVal aDataManager As DataManager, ByVal aTableName As String) As DataTable Implements IDataManagerConnector.GetTableDefaults
             Return aDataManager.DataTable( _
-                                                  Resources.StringTable.GetString224() & aTableName & Resources.StringTable.GetString206(), Nothing)
+                                                  Resources.StringTable.GetString224() & aTableName & Resources.StringTable.GetString206())
         End Function
 
         Private Function GetDbParameter() As DbParameter Implements IDataManagerConnector.GetDbParameter
@@ -154,10 +154,10 @@ Namespace Host
 
 
                 Dim aPKTable As DataView = New DataView(aDataManager.DataTable( _
-                                                                               Resources.StringTable.GetString227() & aObjectName & Resources.StringTable.GetString228(), Nothing))
+                                                                               Resources.StringTable.GetString227() & aObjectName & Resources.StringTable.GetString228()))
 
                 Dim aFKTable As DataView = New DataView(aDataManager.DataTable( _
-                                                                               Resources.StringTable.GetString227() & aObjectName & Resources.StringTable.GetString229(), Nothing))
+                                                                               Resources.StringTable.GetString227() & aObjectName & Resources.StringTable.GetString229()))
 
 
                 'PK

@@ -18,7 +18,7 @@ Partial Public Class Extends
         ''' collection from the database.
         ''' </summary>
         Public Sub Reload()
-            If Runtime.Caching.MemoryCache.Default.Contains(Resources.StringTable.GetString0(), Nothing) Then Runtime.Caching.MemoryCache.Default.Remove(Resources.StringTable.GetString0(), Nothing)
+            If Runtime.Caching.MemoryCache.Default.Contains(Resources.StringTable.GetString0(), Nothing) Then Runtime.Caching.MemoryCache.Default.Remove(Resources.StringTable.GetString0())
         End Sub
 
         Public Sub New()
@@ -80,13 +80,12 @@ Partial Public Class Extends
             End Try
         End Sub
         Private Function GetDataRelations() As DataTable
-            Dim cmd As New SqlCommand(Resources.StringTable.GetString162())
             Dim dt As New DataTable
-            Dim conStr As String = System.Configuration.ConfigurationManager.ConnectionStrings.Item(Resources.StringTable.GetString163()).ConnectionString
-            Dim conn As New SqlClient.SqlConnection(conStr)
-            Dim dataAdapt As New SqlDataAdapter
+            Dim conStr As System.Configuration.ConnectionStringSettings = System.Configuration.ConfigurationManager.ConnectionStrings.Item(Resources.StringTable.GetString163())
+            Dim conn = Utilities.SQL.DbProvider.CreateConnection(conStr)
+            Dim cmd = Utilities.SQL.DbProvider.CreateCommand(Resources.StringTable.GetString162(), conn)
+            Dim dataAdapt = Utilities.SQL.DbProvider.CreateDataAdapter(conStr)
             cmd.CommandType = CommandType.Text
-            cmd.Connection = conn
             Try
                 conn.Open()
                 dataAdapt.SelectCommand = cmd

@@ -1541,12 +1541,10 @@ Namespace OBRIVIA.Data
                         For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
                             If tmpConn.ToLower = cnnStr.Name.ToLower Then
                                 IsRegularLinkMatch = True
-                                ' The target connection string is read with
-                                ' SqlConnectionStringBuilder, so it must parse with SQL Server
-                                ' keywords even when this instance talks to MySQL or Oracle. A
-                                ' parse failure ends in the LocalizedException below.
-                                Dim cnnStrBuilder As New SqlClient.SqlConnectionStringBuilder(cnnStr.ConnectionString)
-                                Dim strCatalog As String = cnnStrBuilder.InitialCatalog
+                                ' The target connection string is read by the builder of its
+                                ' own provider. A parse failure ends in the LocalizedException
+                                ' below.
+                                Dim strCatalog As String = DbProvider.InitialCatalog(cnnStr)
 
                                 ' When the current connection's entry in Extends.LinkedServers
                                 ' lists the target, the catalog is prefixed with that related
@@ -1554,7 +1552,7 @@ Namespace OBRIVIA.Data
                                 ' catalog Sales give SRV2, GetString19, Sales.
                                 If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
                                    Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & cnnStrBuilder.InitialCatalog
+                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' With ParseLinkedServers off, linked references are recognised
@@ -1616,12 +1614,11 @@ Namespace OBRIVIA.Data
                         Dim tmpConn As String = m.Value.TrimStart("{"c).TrimEnd("}"c).TrimStart("~"c).TrimEnd("~"c)
                         For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
                             If tmpConn.ToLower = cnnStr.Name.ToLower Then
-                                Dim cnnStrBuilder As New SqlClient.SqlConnectionStringBuilder(cnnStr.ConnectionString)
-                                Dim strCatalog As String = cnnStrBuilder.InitialCatalog
+                                Dim strCatalog As String = DbProvider.InitialCatalog(cnnStr)
 
                                 If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
                                    Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & cnnStrBuilder.InitialCatalog
+                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' Every occurrence is replaced, and a reference to the current
@@ -1860,7 +1857,7 @@ Namespace OBRIVIA.Data
             Return _executeStoredResult(aStored, aList, aResult, TableNames, aSetReturnFailValues, True)
         End Function
 
-        Private Function _executeStoredResult(ByVal aStored As String, ByVal aList As Utilities.General.BaseCollection, ByRef aResult As DataSet, ByVal TableNames As String, ByVal aSetReturnFailValues As Boolean, ByVal aExists As Boolean) As Boolean
+        Private Function _executeStoredResult(ByVal aStored As String, ByVal aList As Utilities.General.BaseCollection, ByRef aResult As DataSet, ByVal TableNames As String, ByVal aSetReturnFailValues As Boolean, ByRef aExists As Boolean) As Boolean
             Dim adoComObj As Common.DbCommand = Nothing
             Try
                 adoComObj = _createStored(aStored, aExists)

@@ -3,6 +3,11 @@ Imports System.Data.Common
 Namespace OBRIVIA.Data
 Public Interface IDataManagerConnector
 
+    ReadOnly Property OpenQuote As String
+    ReadOnly Property CloseQuote As String
+    ReadOnly Property ParameterNamePrefix As String
+    ReadOnly Property ParameterBindPrefix As String
+
 #Region "Basic Transact-SQL"
     Function GetDbConnection(ByVal connectionString As String) As DbConnection
     Function GetDbCommand() As DbCommand

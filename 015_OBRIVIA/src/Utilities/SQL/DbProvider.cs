@@ -50,6 +50,14 @@ namespace OBRIVIA.Utilities.SQL
             return Factory(settings).CreateDataAdapter();
         }
 
+        /// <summary>The database that a connection string names, read by its own provider's builder.</summary>
+        public static string InitialCatalog(ConnectionStringSettings settings)
+        {
+            DbConnectionStringBuilder builder = Factory(settings).CreateConnectionStringBuilder();
+            builder.ConnectionString = settings.ConnectionString;
+            return builder.TryGetValue("Database", out object database) ? Convert.ToString(database) : null;
+        }
+
         public static DbCommand CreateCommand(string sql, DbConnection connection)
         {
             DbCommand command = connection.CreateCommand();

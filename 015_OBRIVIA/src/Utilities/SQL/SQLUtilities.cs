@@ -760,8 +760,7 @@ namespace OBRIVIA.Utilities.SQL
             List<DbParameter> clonedParams = new List<DbParameter>();
             foreach (DbParameter innerParam in originalParams)
             {
-                SqlParameter sqlParam = (SqlParameter)innerParam;
-                clonedParams.Add((DbParameter)((ICloneable)sqlParam).Clone());
+                clonedParams.Add((DbParameter)((ICloneable)innerParam).Clone());
             }
 
             return clonedParams;

@@ -14,6 +14,10 @@ CREATE USER IF NOT EXISTS 'backend'@'localhost' IDENTIFIED BY 'backend';
 CREATE USER IF NOT EXISTS 'backend'@'127.0.0.1' IDENTIFIED BY 'backend';
 GRANT ALL PRIVILEGES ON backend.* TO 'backend'@'localhost';
 GRANT ALL PRIVILEGES ON backend.* TO 'backend'@'127.0.0.1';
+-- MySql.Data derives a procedure's parameters from its body, which MariaDB shows for procedures that
+-- another user (root, here) created only to a user who may read mysql.proc.
+GRANT SELECT ON mysql.proc TO 'backend'@'localhost';
+GRANT SELECT ON mysql.proc TO 'backend'@'127.0.0.1';
 FLUSH PRIVILEGES;
 SQL
 for f in *.sql; do

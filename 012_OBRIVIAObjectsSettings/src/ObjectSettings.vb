@@ -83,6 +83,12 @@ Imports OBRIVIA.Web
         ''' Search Engine Filters
         ''' </summary>
         Filters
+
+        ''' <summary>
+        ''' The names SysController reloads the filters and the views by.
+        ''' </summary>
+        FilterSettingsOnly = Filters
+        ViewSettingsOnly = Views
     End Enum
 
     ''' <summary>

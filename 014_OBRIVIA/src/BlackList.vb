@@ -30,15 +30,8 @@ Public Class BlackList
                 ' name.
                 Dim dt As DataTable = MyCache.GetItem(StringTable.GetString206() + _tablename)
                 If dt Is Nothing Then
-                    dt = New DataTable
-                    Dim cs As String = ConfigurationManager.ConnectionStrings(StringTable.GetString1()).ConnectionString
                     Dim command As String = StringTable.GetString207() + _tablename
-                    Using cn As New SqlClient.SqlConnection(cs)
-                        cn.Open()
-                        Using da As New SqlDataAdapter(command, cn)
-                            da.Fill(dt)
-                        End Using
-                    End Using
+                    dt = New Data.DataManager(StringTable.GetString1()).DataTable(command)
                     ' Later calls use this cached table and do not query the database again.
                     MyCache.AddItem(StringTable.GetString206() + _tablename, dt, -1)
                 End If

@@ -31,19 +31,13 @@ Public Class IPLockout
                 Dim dtLockouts As DataTable = Caching.MyCache.GetItem(StringTable.GetString0())
                 If dtLockouts Is Nothing Then
                     'Data not in cache, retrieve from db
-                    dtLockouts = New DataTable()
                     Dim database As String
                     Dim procedure As String
 
-                    database = ConfigurationManager.ConnectionStrings(StringTable.GetString1()).ConnectionString
+                    database = StringTable.GetString1()
                     procedure = StringTable.GetString2()
 
-                    Using conn As New SqlConnection(database)
-                        conn.Open()
-                        Using da As New SqlDataAdapter(procedure, conn)
-                            da.Fill(dtLockouts)
-                        End Using
-                    End Using
+                    dtLockouts = New Data.DataManager(database).DataTable(procedure)
 
                     'Add to the collection
                     Caching.MyCache.AddItem(StringTable.GetString0(), dtLockouts, -1)

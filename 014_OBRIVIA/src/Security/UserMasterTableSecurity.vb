@@ -50,7 +50,7 @@ Public Class UserMasterTableSecurity
 
     Public ReadOnly Property CanPrint() As Boolean
         Get
-            CanPrint = CanPrint
+            Return _canPrint
         End Get
     End Property
 #End Region

@@ -1011,7 +1011,7 @@ Namespace Security
                 Dim lRetVal As UserMasterTableSecurity = MasterTablesSecurity.Item(TableName)
 
                 'If the view filter does not exists, returns the global configuration
-                Return lRetVal.CanView
+                Return lRetVal.CanInsert
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString89(), TableName.ToUpper)
@@ -1034,7 +1034,7 @@ Namespace Security
                 Dim lRetVal As UserMasterTableSecurity = MasterTablesSecurity.Item(TableName)
 
                 'If the view filter does not exists, returns the global configuration
-                Return lRetVal.CanView
+                Return lRetVal.CanDelete
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString90(), TableName.ToUpper)
@@ -2577,7 +2577,7 @@ Namespace Security
                 End If
 
                 'returns the data table
-                lTable = pDm.DataTable(sentence, Nothing)
+                lTable = pDm.DataTable(sentence)
 
                 'Check the values 
                 If lTable Is Nothing OrElse lTable.Rows.Count = 0 OrElse CInt(lTable.Rows(0).Item(StringTable.GetString163())) = 0 Then Return False
@@ -2700,7 +2700,7 @@ Namespace Security
 
                         Try
                             'try to execute the statement
-                            lCVar = lCMngr.GetValue(lSentence, Nothing)
+                            lCVar = lCMngr.GetValue(lSentence)
                         Catch ex As Exception
                             If Not Util.IsBlank(lCMngr.LastException) Then
                                 lCVar = lCMngr.LastException.Message

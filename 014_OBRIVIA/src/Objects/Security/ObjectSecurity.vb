@@ -47,7 +47,7 @@ End Class
     ''' Removal goes by the name the entry holds now. If _objectName changed after Add, the key no
     ''' longer matches.
     ''' </summary>
-    Public Function Remove(ByVal UserObjectSecurity As UserObjectSecurity) As Boolean
+    Public Overloads Function Remove(ByVal UserObjectSecurity As UserObjectSecurity) As Boolean
         Try
             MyBase.Remove(UserObjectSecurity._objectName)
             Return True

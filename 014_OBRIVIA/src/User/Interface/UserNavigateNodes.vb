@@ -312,7 +312,7 @@ Namespace User.Interface
                     If TypeOfSentencerow Is Nothing Then
                         ' The sentence runs without parameters. Values were already substituted as
                         ' text by ParseSQL.
-                        subNodesDataView = New DataView(uiDataManager.DataTable(aNavigateNode.SQLSentence, Nothing))
+                        subNodesDataView = New DataView(uiDataManager.DataTable(aNavigateNode.SQLSentence))
                         ' Both columns must be present for the result to count as a tree. Missing
                         ' either one makes every row flat.
                         If Not subNodesDataView Is Nothing AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString137()) AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString257()) Then
@@ -466,9 +466,9 @@ Namespace User.Interface
                             If isAutoMergeObjects AndAlso Not aUserSecurityConfig.IsAdministrator Then Return False
                             ' Process rights are keyed by the pair ObjectName and ProcessName, not
                             ' by process name alone.
-                            If aUserSecurityConfig.GetProcessSecurity().Contains(aNavigationNode.ObjectName, aNavigationNode.ProcessName) Then Return aUserSecurityConfig.GetProcessSecurity().GetProcess(aNavigationNode.ObjectName, aNavigationNode.ProcessName)._Visible
+                            If aUserSecurityConfig.GetProcessSecurity().Contains(aNavigationNode.ObjectName, aNavigationNode.ProcessName) Then Return aUserSecurityConfig.GetProcessSecurity().GetProcess(aNavigationNode.ObjectName, aNavigationNode.ProcessName)._isAllowed
                         Case eNodeType.ReportLink
-                            If aUserSecurityConfig.GetReportSecurity().Contains(aNavigationNode.ReportName) Then Return aUserSecurityConfig.GetReportSecurity().GetReport(aNavigationNode.ReportName)._Visible
+                            If aUserSecurityConfig.GetReportSecurity().Contains(aNavigationNode.ReportName) Then Return aUserSecurityConfig.GetReportSecurity().GetReport(aNavigationNode.ReportName)._isVisible
                         Case eNodeType.MasterTable
                             If aUserSecurityConfig.MasterTablesSecurity.Contains(aNavigationNode.TableName) Then Return aUserSecurityConfig.MasterTablesSecurity(aNavigationNode.TableName)._canView
                         Case eNodeType.HelpLink
@@ -634,7 +634,7 @@ Namespace User.Interface
                     ' the same node works on the already substituted sentence.
                     If Node.SQLEnabled.Contains(StringTable.GetString60()) Then Node.SQLEnabled = aUserSecurityConfig.ParseDefaultVars(Node.SQLEnabled)
 
-                    Dim Resultvalue As Object = nodeDataManager.GetValue(Node.SQLEnabled, Nothing)
+                    Dim Resultvalue As Object = nodeDataManager.GetValue(Node.SQLEnabled)
 
                     If Not Util.IsBlank(Resultvalue) AndAlso Resultvalue.ToString = StringTable.GetString314() Then
                         Return False
@@ -812,7 +812,7 @@ Namespace User.Interface
 
         ''' <summary>
         ''' The StringValue texts are what the type column is parsed from. Members have implicit
-        ''' values 0 to 12, and nodes are Serializable. Inserting or reordering members changes what
+        ''' values 0 to 16, and nodes are Serializable. Inserting or reordering members changes what
         ''' the Type of an already serialized node reads back as.
         ''' </summary>
         Public Enum eNodeType
@@ -829,10 +829,15 @@ Namespace User.Interface
             <StringValue("wc")> WebComponent
             <StringValue("help")> HelpLink
             <StringValue("separator")> Separator
+            <StringValue("object_process")> Process
+            <StringValue("static_process")> StaticProcess
+            <StringValue("dynamic_process")> DynamicProcess
+            <StringValue("parent")> Parent
         End Enum
         Public Enum ePluginType
             js
             css
+            Script = js
         End Enum
         <Serializable()>
         Public Class plugin

@@ -1,0 +1,121 @@
+Imports OBRIVIA
+Imports OBRIVIA.Data
+Imports OBRIVIA.Objects.Settings
+Imports OBRIVIA.Security
+
+Public Class SecurityTests
+    Inherits ProgramTest
+
+    ''' <summary>The settings of an object on a table, as 012's ObjectSettings hands them to the checks.</summary>
+    Private Class TableObject
+        Implements IObjectSettings
+        Public Property ObjectName As String Implements IObjectSettings.ObjectName
+        Public Property TableName As String Implements IObjectSettings.TableName
+        Public ReadOnly Property IsCollection As Boolean = False Implements IObjectSettings.IsCollection
+        Public ReadOnly Property Where As String = "" Implements IObjectSettings.Where
+        Public ReadOnly Property Schema As String = "" Implements IObjectSettings.Schema
+        Public ReadOnly Property ConnStringId As String = "ApplicationServices" Implements IObjectSettings.ConnStringId
+        Public ReadOnly Property CanView As Boolean = True Implements IObjectSettings.CanView
+    End Class
+
+    ''' <summary>A user of the test's own in a role of its own, with the profile the program seeds.</summary>
+    Private Shared Function NewUser(ByRef roleId As String) As String
+        Dim id As String = Guid.NewGuid().ToString()
+        roleId = Guid.NewGuid().ToString()
+        Dim name As String = "s" & id.Substring(0, 8)
+        Database.Execute("INSERT INTO AspNetRoles (Id, Name) VALUES (@p0, @p1)", roleId, "r" & roleId.Substring(0, 8))
+        Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, RoleId, ProfileName, SecurityStamp) VALUES (@p0, @p1, @p2, @p3, 'Default', 'x')", id, name, name & "@example.org", roleId)
+        Return name
+    End Function
+
+    Private Shared Function Load(userName As String) As UserSecurityConfig
+        Return New UserSecurityConfig(New UserConnectionCollection("ApplicationServices", "DataConnectionString"), userName)
+    End Function
+
+    <Fact>
+    Public Sub PermissionsComeFromUserRoleAndSystemRows()
+        Dim roleId As String = Nothing
+        Dim name As String = NewUser(roleId)
+        Dim tag As String = name
+        Database.Execute("INSERT INTO SecurityPages VALUES ('Role', @p0, @p1, 0)", roleId, "PageA" & tag)
+        Database.Execute("INSERT INTO SecurityReports VALUES ('System', '', @p0, 0)", "Rep" & tag)
+        Database.Execute("INSERT INTO SecurityMasterTables VALUES ('Role', @p0, @p1, 1, 0, 1, 1, 1)", roleId, "Countries" & tag)
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView, ViewFilter) VALUES ('Role', @p0, @p1, 1, 'UserName = ''I{currentUserLogin}I''')", roleId, "Users" & tag)
+        Database.Execute("INSERT INTO SecurityProcesses VALUES ('Role', @p0, @p1, 'Reset', 0, NULL)", roleId, "Users" & tag)
+        Dim user As UserSecurityConfig = Load(name)
+        Assert.Equal(roleId, user.RoleId)
+        Assert.False(user.CanViewPage("PageA" & tag))
+        Assert.True(user.CanViewPage("PageB" & tag))
+        Assert.False(user.CanPrintReport("Rep" & tag))
+        Assert.True(user.CanViewMasterTable("Countries" & tag))
+        Assert.False(user.CanInsertMasterTable("Countries" & tag))
+        Assert.True(user.CanDeleteMasterTable("Countries" & tag))
+        Assert.True(user.CanPrintMasterTable("Countries" & tag))
+        Dim users As New TableObject With {.ObjectName = "Users" & tag, .TableName = "AspNetUsers"}
+        Assert.True(user.CanViewObject(users, "UserName = '" & name & "'", Nothing))
+        Assert.False(user.CanViewObject(users, "UserName = 'admin'", Nothing))
+        Assert.False(user.CanRunProcess(users, "Reset"))
+        Assert.True(user.CanRunProcess(users, "Other"))
+    End Sub
+
+    <Fact>
+    Public Sub AnAdministratorSetsAPermission()
+        Dim admin As UserSecurityConfig = Load("admin")
+        Assert.True(admin.IsAdministrator)
+        Dim page As String = "Page" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Assert.True(admin.SetSecurity("Page", page, "", "CanView", "False", admin.RoleId, ""))
+        Assert.Equal(0, CInt(Database.Scalar("SELECT CanView FROM SecurityPages WHERE PageName = @p0 AND PrincipalId = @p1", page, admin.RoleId)))
+        Dim roleId As String = Nothing
+        Dim plain As UserSecurityConfig = Load(NewUser(roleId))
+        Assert.Throws(Of Exceptions.LocalizedException)(Function() plain.SetSecurity("Page", page, "", "CanView", "True", roleId, ""))
+    End Sub
+
+    <Fact>
+    Public Sub ContextVariablesFillSqlAndTexts()
+        Dim roleId As String = Nothing
+        Dim name As String = NewUser(roleId)
+        Dim var As String = "v" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO ContextVars (VarName, Sentence, ConnStringId) VALUES (@p0, 'SELECT CONCAT(''ACME-'', ''I{currentUserLogin}I'')', 'DataConnectionString')", var)
+        Dim user As UserSecurityConfig = Load(name)
+        Assert.Equal("ACME-" & name, user(var))
+        Assert.Equal("login " & name, user.ParseDefaultVars("login I{currentUserLogin}I"))
+        Assert.Equal("x = '" & roleId & "'", user.ReplaceVars("x = 'I{currentRoleId}I'"))
+    End Sub
+
+    <Fact>
+    Public Sub ProfileGivesTheInterfaceAndItsMenu()
+        Dim roleId As String = Nothing
+        Dim name As String = NewUser(roleId)
+        Dim user As UserSecurityConfig = Load(name)
+        Dim web = user.Profile.WebInterface
+        Assert.Equal("Default", web.InterfaceName)
+        Dim group As String = "g" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO NavigationNodes (NodeId, ParentNodeId, NodeOrder, Title, NodeType) VALUES (@p0, 'main', 0, 'Group', 'group'), (@p1, @p0, 0, 'Child', 'text'), (@p2, @p0, 1, 'Hidden', 'text')", group, group & "c", group & "h")
+        Database.Execute("INSERT INTO SecurityNodes VALUES ('Role', @p0, @p1, 0)", roleId, group & "h")
+        Dim nodes = web.GetNodes(group, Load(name), True, False)
+        Dim titles As New List(Of String)
+        For Each node In nodes.Values
+            titles.Add(node.Title)
+            For Each child In node.ChildNodes.Values
+                titles.Add(child.Title)
+            Next
+        Next
+        Assert.Equal({"Group", "Child"}, titles.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub BlackListRefusesWhatItListsAndIpLockoutHoldsUntilExpiry()
+        Database.Execute("INSERT INTO BlackListBasic (MethodName, ParamName, ExcludeList, ExcludeRegEx) VALUES ('Login', 'UserName', 'drop|exec', NULL), (NULL, 'Comment', NULL, '<script')")
+        Dim list As New BlackList("BlackListBasic")
+        Assert.False(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "x; drop table"}}))
+        Assert.Contains("drop", list.LastError)
+        Assert.True(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "dropper"}}))
+        Assert.False(list.Check("Other", New Dictionary(Of String, Object) From {{"Comment", "hi <script>"}}))
+        Database.Execute("INSERT INTO IPLockout (IPAddress, LockoutStart, LockoutExpiry) VALUES ('10.9.0.1', NOW() - INTERVAL 1 HOUR, NULL), ('10.9.0.2', NOW() - INTERVAL 2 HOUR, NOW() - INTERVAL 1 HOUR), ('10.9.0.3', NOW() + INTERVAL 1 HOUR, NULL)")
+        Assert.True(IPLockout.IsIPBlocked("10.9.0.1"))
+        Assert.False(IPLockout.IsIPBlocked("10.9.0.2"))
+        Assert.False(IPLockout.IsIPBlocked("10.9.0.3"))
+        Assert.False(IPLockout.IsIPBlocked("10.9.0.4"))
+    End Sub
+
+End Class

@@ -104,6 +104,13 @@ Public Class SecurityTests
     End Sub
 
     <Fact>
+    Public Sub ImpersonationStaysOffThroughItsSetting()
+        Dim impersonation As New Impersonate()
+        Assert.True(impersonation.startImpersonation())
+        Assert.Equal(Environment.UserName, Global.System.Security.Principal.WindowsIdentity.GetCurrent().Name.Split("\"c).Last())
+    End Sub
+
+    <Fact>
     Public Sub BlackListRefusesWhatItListsAndIpLockoutHoldsUntilExpiry()
         Database.Execute("INSERT INTO BlackListBasic (MethodName, ParamName, ExcludeList, ExcludeRegEx) VALUES ('Login', 'UserName', 'drop|exec', NULL), (NULL, 'Comment', NULL, '<script')")
         Dim list As New BlackList("BlackListBasic")

@@ -63,7 +63,7 @@ Public Class Skins
                     s._descrip = r(TextResources.CachedText61()).ToString()
                     s._cssOverrides = r(TextResources.CachedText218()).ToString()
                     s._scriptOverrides = r(TextResources.CachedText153()).ToString()
-                    s._skinName = confConnstr
+                    s._skinName = s._descrip
                     s._dbType = confDbType
                     Add(s)
                 Next

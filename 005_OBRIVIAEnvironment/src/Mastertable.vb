@@ -216,7 +216,7 @@ Public Class MasterTable
     Public Function GetConnStringId() As String
         Dim dmConfig As New DataManager(_userSecurity.ConnectionStrings.ConfConnString, _userSecurity.ConnectionStrings.ConfConnDbType, 0)
         Try
-            Return dmConfig.GetValue(String.Format(My.Resources.Queries.GetConnectionroBeUsedToManageTable, _TableName), Nothing).ToString
+            Return dmConfig.GetValue(String.Format(My.Resources.Queries.GetConnectionroBeUsedToManageTable, _TableName)).ToString
         Catch ex As Exception
             Throw New LocalizedException(ex, eFwErrorMessages.GetConnStringForMastertableFailed, _TableName)
         Finally
@@ -238,7 +238,7 @@ Public Class MasterTable
         Dim dt As DataTable
         Dim dm As New DataManager(_strConnStringId, False, Nothing)
         Try
-            dt = dm.DataTable(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName, Nothing)
+            dt = dm.DataTable(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName)
             If dt.Columns.Contains(My.Resources.AUTOMANAGED_FIELD_ID) Then
                 dt.Columns.Remove(My.Resources.AUTOMANAGED_FIELD_ID)
             End If
@@ -298,7 +298,7 @@ Public Class MasterTable
         Dim dt As DataTable
         Dim dm As New DataManager(_strConnStringId, False, Nothing)
         Try
-            dt = dm.DataTable(SQLUtilities.AddWhere(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName, Where, True), Nothing)
+            dt = dm.DataTable(SQLUtilities.AddWhere(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName, Where, True))
             If dt.Columns.Contains(My.Resources.AUTOMANAGED_FIELD_ID) Then
                 dt.Columns.Remove(My.Resources.AUTOMANAGED_FIELD_ID)
             End If
@@ -338,7 +338,7 @@ Public Class MasterTable
             If HasAutoincrement Then
 
                 Dim result As Object
-                Using dr As DbDataReader = dm.DataReader(strSql & My.Resources.TSQL_LAST_AUTOINCREMENT, Nothing)
+                Using dr As DbDataReader = dm.DataReader(strSql & My.Resources.TSQL_LAST_AUTOINCREMENT)
                     If dr Is Nothing Then
                         Throw New LocalizedException(eFwErrorMessages.FailedInsertingMastertable, _TableName, dm.LastException.Message, strSql)
                     End If
@@ -483,7 +483,7 @@ Public Class MasterTable
         dataDev.FillSchema = True
 
         Try
-            Dim dt As DataTable = dataDev.DataTable(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName & My.Resources.LIMIT_0, Nothing)
+            Dim dt As DataTable = dataDev.DataTable(My.Resources.Queries.MASTERTABLE_SELECT_RECORDS & _TableName & My.Resources.LIMIT_0)
             Dim dtExtendedProps As DataTable = dataDev.DataTableColumnsExtendedProperties(_TableName, My.Resources.Queries.ColumnDescription)
             For Each dc As DataColumn In dt.Columns
                 Dim atfield As New MasterTableField(dc)
@@ -606,11 +606,11 @@ Public Class MasterTable
         Dim dm As New DataManager(My.Resources.Queries.MASTERTABLE_SELECT_LIST_POSIBLEVALUES, False, Nothing)
 
         Try
-            Dim result As DataTable = dm.DataTable(String.Format(My.Resources.Queries.MASTERTABLE_SELECT_LIST_POSIBLEDESCRIP, _TableName, Field.ColumnName), Nothing)
+            Dim result As DataTable = dm.DataTable(String.Format(My.Resources.Queries.MASTERTABLE_SELECT_LIST_POSIBLEDESCRIP, _TableName, Field.ColumnName))
 
             If result IsNot Nothing AndAlso result.Rows.Count > 0 Then
                 dm = New DataManager(result.Rows(0)(My.Resources.VALUE_DATASET).ToString, False, Nothing)
-                result = dm.DataTable(_userSecurity.ParseDefaultVars(result.Rows(0)(My.Resources.COMMAND_TEXT).ToString), Nothing)
+                result = dm.DataTable(_userSecurity.ParseDefaultVars(result.Rows(0)(My.Resources.COMMAND_TEXT).ToString))
 
                 For Each dr As DataRow In result.Rows
                     Dim dicValues As New Dictionary(Of String, Object)

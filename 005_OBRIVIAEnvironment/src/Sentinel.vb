@@ -10,6 +10,12 @@ Partial Public Class Sentinel
         Low = 0
         High = 1
         Critical = 2
+        Minor = Low
+        Medium = High
+        [Error] = High
+        eError = High
+        eInfo = Low
+        eWarning = Low
     End Enum
 
     ''' <summary>

@@ -63,7 +63,7 @@ Public Class Skin
             Dim sbSQL As New StringBuilder
             ' The skin is matched by Skin_Id through its VT_Timestamp, not by a direct key on
             ' SK_SkinVariable.
-            Dim sSQLGen As String = "UPDATE SK_SkinVariable SET Variable_Value = '{0}' WHERE VariableName = '{1}' AND Skin_VTS =(SELECT VT_Timestamp FROM SK_Skin WHERE Skin_Id = '{2}')"
+            Dim sSQLGen As String = "UPDATE SK_SkinVariable SET Variable_Value = '{0}' WHERE VariableName = '{1}' AND Skin_VTS =(SELECT VT_Timestamp FROM SK_Skin WHERE Skin_Id = '{2}');"
             For Each oUserSkinVariable As LessVariable In Variables.Values
                 ' Nothing becomes an empty string, and each single quote is doubled so the value
                 ' stays inside its literal. For example, O'Brien becomes O''Brien.

@@ -107,7 +107,7 @@ Public Class SecurityTests
     Public Sub ImpersonationStaysOffThroughItsSetting()
         Dim impersonation As New Impersonate()
         Assert.True(impersonation.startImpersonation())
-        Assert.Equal(Environment.UserName, Global.System.Security.Principal.WindowsIdentity.GetCurrent().Name.Split("\"c).Last())
+        Assert.Equal(System.Environment.UserName, Global.System.Security.Principal.WindowsIdentity.GetCurrent().Name.Split("\"c).Last())
     End Sub
 
     <Fact>

@@ -11,7 +11,11 @@ namespace OBRIVIA.Utilities.SQL
         PROCESS    = 4,     // A PROCESS email or message notification of PROCESS.
         CONTROLLER = 5,     // A CONTROLLER subSystem like Motor control , Image Control , Video etc..
         INTERF     = 6,     // A INTERFACE SERVER TO SERVER .
-        SECURITY   = 7      // The SECURITY category is designed to log information such as breached security
+        SECURITY   = 7,     // The SECURITY category is designed to log information such as breached security
+        Controller_Level  = CONTROLLER,  // The levels that 005's Sentinel logs at.
+        Controllers_Level = CONTROLLER,
+        Objects_Level     = ENTITY,
+        Processes_Level   = PROCESS,
 
     }
 }

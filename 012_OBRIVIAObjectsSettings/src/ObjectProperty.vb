@@ -2144,7 +2144,7 @@ Public Class ObjectProperty
                 End If
 
                 'Transform to Listvalus
-                Me._DropDownValues = SQLUtilities.DataTableToList(dtbData)
+                Me._DropDownValues = SQLUtilities.DataTableToList(dtbData, aconftoken)
 
             End If
 

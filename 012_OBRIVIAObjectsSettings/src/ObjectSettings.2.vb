@@ -274,9 +274,9 @@ Public Class SystemObjectSettings
                 Case Is = Constants.ProcessName, Is = Constants.ConfProcTemp, Is = Constants.ConfProcRTemp, Is = Constants.ConfProcCTemp
                     Reload(ObjectName, ObjectSettings.eReloadType.Processes)
                 Case Is = Constants.ConfViews, Is = Constants.ConfViewTemp, Is = Constants.ConfViewProps
-                    Reload(ObjectName, ObjectSettings.eReloadType.Processes)
+                    Reload(ObjectName, ObjectSettings.eReloadType.Views)
                 Case Is = Constants.ConfReports
-                    Reload(ObjectName, ObjectSettings.eReloadType.RelatedObjects)
+                    Reload(ObjectName, ObjectSettings.eReloadType.Reports)
                 Case Is = Constants.ConfObjectViews
                     Reload(ObjectName, ObjectSettings.eReloadType.Views)
                 Case Is = Constants.ConfPropertyTemp
@@ -298,15 +298,16 @@ Public Class SystemObjectSettings
                 Case ObjectSettings.eReloadType.Properties
                     _ObjectSettingsCollection(ObjectName)._PropertiesLoaded = False
                 Case ObjectSettings.eReloadType.Filters
-                    ' A filter resets the flag on its ParentName. Any other object resets the
-                    ' flag on the collection it is the default child of. In both cases the
+                    ' The search settings of a collection and of its entity are the same rows,
+                    ' kept by each. A collection resets the flag on its DefaultChild, an entity
+                    ' on its ParentName, which must therefore be loaded. In both cases the
                     ' object's own flag is then reset too.
-                    If _ObjectSettingsCollection(ObjectName)._IsFilter Then
-                        _ObjectSettingsCollection(_ObjectSettingsCollection(ObjectName)._ParentName)._FiltersLoaded = False
+                    If _ObjectSettingsCollection(ObjectName)._isCollection Then
+                        _ObjectSettingsCollection(_ObjectSettingsCollection(ObjectName)._defaultChild)._searchSettingsLoaded = False
                     Else
-                        _ObjectSettingsCollection(_ObjectSettingsCollection(ObjectName)._ParentCollectionName)._FiltersLoaded = False
+                        _ObjectSettingsCollection(_ObjectSettingsCollection(ObjectName)._parentName)._searchSettingsLoaded = False
                     End If
-                    _ObjectSettingsCollection(ObjectName)._FiltersLoaded = False
+                    _ObjectSettingsCollection(ObjectName)._searchSettingsLoaded = False
                 Case ObjectSettings.eReloadType.Reports
                     _ObjectSettingsCollection(ObjectName)._ReportsLoaded = False
                 Case ObjectSettings.eReloadType.Processes
@@ -314,13 +315,13 @@ Public Class SystemObjectSettings
                 Case ObjectSettings.eReloadType.Views
                     _ObjectSettingsCollection(ObjectName)._ViewsLoaded = False
                 Case ObjectSettings.eReloadType.Templates
-                    ' Templates are tracked by a list rather than a flag, so the list is
-                    ' emptied instead.
-                    _ObjectSettingsCollection(ObjectName)._LoadedTemplateProps.Clear()
+                    ' Templates are kept per culture rather than under a flag, so the cultures
+                    ' loaded are dropped instead.
+                    _ObjectSettingsCollection(ObjectName)._templates.Clear()
                 Case ObjectSettings.eReloadType.RelatedObjects
                     ' Related objects and child relationships are reset together.
                     _ObjectSettingsCollection(ObjectName)._RelatedObjectsLoaded = False
-                    _ObjectSettingsCollection(ObjectName)._ChildRelationshipLoaded = False
+                    _ObjectSettingsCollection(ObjectName)._relatedFromLoaded = False
                 Case Else
                     ' Any other ReloadType falls back to a full reload.
                     Me.Reload()
@@ -355,126 +356,80 @@ Public Class SystemObjectSettings
 
 
             ' A False result becomes a DataException carrying db.LastException as its inner
-            ' exception.
-            If db.ExecuteStoredResult(Constants.staConfObjects, coll, dsResult, Constants.ConfTables.ConfigObjects.ToString) Then
+            ' exception. The procedure returns two result sets, which take the names of the
+            ' list in order: the objects, then their additional tables.
+            If db.ExecuteStoredResult(Constants.staConfObjects, coll, dsResult, Constants.ConfTables.ConfigObjects.ToString & "," & Constants.ConfTables.ConfigObjectsTemplatesProperties.ToString) Then
                 For Each row In dsResult.Tables(Constants.ConfigObjects).Rows
                     _ObjectSettings = New ObjectSettings
                     With _ObjectSettings
                         ._ObjectName = row.Item(Constants.ObjName).ToString
                         ' CBool and CInt throw on DBNull. Every required Boolean and integer
                         ' column must be non-null for every row.
-                        ._IsFilter = CBool(row.Item(Constants.Filter))
                         ._ParentName = row.Item(Constants.ConfigObjectsColumns.ParentName.ToString).ToString.Trim
-                        ._CollectionName = row.Item(Constants.ConfigObjectsColumns.CollectionName.ToString).ToString.Trim
-                        ._ModifyBy = row.Item(Constants.ConfigObjectsColumns.ModifyBy.ToString).ToString
+                        ._defaultChild = row.Item(Constants.ConfigObjectsColumns.DefaultChild.ToString).ToString.Trim
                         ._ShowInDefaultMenu = CBool(row.Item(Constants.ShowInDefMenu))
-                        ._IsTSTable = row.Item(Constants.IsTSTable).ToString.Trim
-                        ._LastEntryStamp = row.Item(Constants.LastEntr).ToString
-                        ._CreationStamp = row.Item(Constants.CreatStamp).ToString
-                        ._FromClause = row.Item(Constants.FroCll).ToString.Trim
-                        ._SelectCommand = row.Item(Constants.ConfigObjectsColumns.SelectCommand.ToString).ToString.Trim
-                        ._WhereClause = row.Item(Constants.WhereCll).ToString.Trim
-                        ._Visible = CBool(row.Item(Constants.Visib))
-                        ._Identifier = CInt(row.Item(Constants.Id))
-                        ._Label = row.Item(Constants.SingLbl).ToString
-                        ._ChildCount = CInt(row.Item(Constants.ChildCount))
+                        ._tableName = row.Item(Constants.TableName).ToString.Trim
+                        ._connStringId = row.Item(Constants.ConnStringId).ToString.Trim
+                        ._fieldsToLoad = row.Item(Constants.KeyFld).ToString.Trim
+                        ._where = row.Item(Constants.WhereCll).ToString.Trim
                         ._IsCollection = CBool(row.Item(Constants.IsColl))
-                        ._IsNotSys = CBool(row.Item(Constants.IsNotSys))
-                        ._IsTypeFilter = CBool(row.Item(Constants.IsTypeFilter))
-                        ._IsTypeHide = CBool(row.Item(Constants.IsTypeHi))
-                        ._IsLog = CBool(row.Item(Constants.IsLog))
-                        ._IsView = CBool(row.Item(Constants.IsView))
-                        ' CType from String to an enum goes through the enum's underlying
-                        ' integer type, not its member names. The column must therefore hold
-                        ' numeric text such as "1", or the conversion throws.
-                        ._MainUpdateType = CType(row.Item(Constants.CfgUpdTp).ToString, ObjectSettings.eUpdateType)
-                        ._MainDeletedType = CType(row.Item(Constants.CfgDelTp).ToString, ObjectSettings.eUpdateType)
-                        ._DeletedType = CType(row.Item(Constants.DelTp).ToString, ObjectSettings.eUpdateType)
-                        ._KeyIdType = row.Item(Constants.KeyIdType).ToString
-                        ._ConfKeyIdType = row.Item(Constants.ConfKeyIdType).ToString()
-                        ._KeyField = row.Item(Constants.KeyFld).ToString
+                        ._iconName = row.Item(Constants.IconName).ToString
+                        ._iconClass = row.Item(Constants.IconClass).ToString
+                        ._imagePath = row.Item(Constants.ImagePath).ToString
+                        ._helpId = row.Item(Constants.HelpId).ToString
+                        ._navigateNodeId = row.Item(Constants.NavigateNodeId).ToString
+                        ._canView = CBool(row.Item(Constants.CanView))
+                        ._canInsert = CBool(row.Item(Constants.CanInsert))
+                        ._canUpdate = CBool(row.Item(Constants.CanUpdate))
+                        ._canDelete = CBool(row.Item(Constants.CanDelete))
+                        ._canPrint = CBool(row.Item(Constants.CanPrint))
+                        ._canClone = CBool(row.Item(Constants.CanClone))
+                        ._webAPICanView = CBool(row.Item(Constants.WebAPICanView))
+                        ._webAPICanViewCollection = CBool(row.Item(Constants.WebAPICanViewCollection))
+                        ._webAPICanInsert = CBool(row.Item(Constants.WebAPICanInsert))
+                        ._webAPICanEdit = CBool(row.Item(Constants.WebAPICanEdit))
+                        ._webAPICanDelete = CBool(row.Item(Constants.WebAPICanDelete))
+                        ._webAPICanPrint = CBool(row.Item(Constants.WebAPICanPrint))
+                        ' Any text converts to eUpdateType. It equals one of the shared values
+                        ' (Standard, StoredProcedure...) only when its text matches that value's
+                        ' text, ignoring case.
+                        ._insertType = CType(row.Item(Constants.InsertType).ToString, ObjectSettings.eUpdateType)
+                        ._updateType = CType(row.Item(Constants.UpdateType).ToString, ObjectSettings.eUpdateType)
+                        ._deleteType = CType(row.Item(Constants.DeleteType).ToString, ObjectSettings.eUpdateType)
+                        ._insertProcessName = row.Item(Constants.InsertProcessName).ToString
+                        ._updateProcessName = row.Item(Constants.UpdateProcessName).ToString
+                        ._deleteProcessName = row.Item(Constants.DeleteProcessName).ToString
+                        ._beforeInsert = row.Item(Constants.BeforeInsert).ToString
+                        ._afterInsert = row.Item(Constants.AfterInsert).ToString
+                        ._beforeUpdate = row.Item(Constants.BeforeUpdate).ToString
+                        ._afterUpdate = row.Item(Constants.AfterUpdate).ToString
+                        ._beforeDelete = row.Item(Constants.BeforeDelete).ToString
+                        ._afterDelete = row.Item(Constants.AfterDelete).ToString
+                        ._loadProcessName = row.Item(Constants.LoadProcessName).ToString
+                        ._insertFlowText = row.Item(Constants.InsertFlowText).ToString
+                        ._updateFlowText = row.Item(Constants.UpdateFlowText).ToString
+                        ._deleteFlowText = row.Item(Constants.DeleteFlowText).ToString
+                        ._defaultPageSize = CInt(row.Item(Constants.PrmPS))
+                        ._uniqueIdentifier = row.Item(Constants.UniqueIdentifier).ToString
+                        ._auditable = CInt(row.Item(Constants.Auditable))
+                        ._active = CBool(row.Item(Constants.Active))
+                        ._configuration = CBool(row.Item(Constants.Configuration))
+                        ._defaultTransactionOn = CBool(row.Item(Constants.DefaultTransactionOn))
+                        ._parsedDescription = row.Item(Constants.ParsedDescription).ToString
+                        ._overrideObjectName = row.Item(Constants.OverrideObjectName).ToString
+                        ._overrideObjectWhere = row.Item(Constants.OverrideObjectWhere).ToString
+                        ._offline = CBool(row.Item(Constants.Offline))
+                        ._ignoreDBRequired = CBool(row.Item(Constants.IgnoreDBRequired))
+                        ._confirmOkText = CBool(row.Item(Constants.ConfirmOkText))
 
                         ' Columns guarded by Columns.Contains are optional, and their fields
                         ' keep their defaults when the column is absent. Columns read without
                         ' this check are required, and a missing one makes row.Item throw.
                         If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.SortExpression) Then
-                            ._DefaultSortExpression = row.Item(Constants.SortExpression).ToString
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ConfigObjectsColumns.EntityType.ToString) Then
-                            ._sEntityType = row.Item(Constants.ConfigObjectsColumns.EntityType.ToString).ToString
-                        End If
-
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ConfigObjectsColumns.KeyIdentifierType.ToString) Then
-                            ._KeyIdentifierType = row.Item(Constants.ConfigObjectsColumns.KeyIdentifierType.ToString).ToString
-                        End If
-
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.CollName) Then
-                            ._CollectionSingularLabel = row.Item(Constants.CollName).ToString
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.CollPluLbl) Then
-                            ._CollectionPluralLabel = row.Item(Constants.CollPluLbl).ToString
+                            ._orderBy = row.Item(Constants.SortExpression).ToString
                         End If
                         If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ObjDescrip) Then
                             ._Description = row.Item(Constants.ObjDescrip).ToString
-                        End If
-
-                        ._ListSelCmd = row.Item(Constants.ListSelCmd).ToString
-                        ._ListfromCl = row.Item(Constants.ListFroCll).ToString
-                        ._PS = row.Item(Constants.PrmPS).ToString
-                        ._KeyWordSrch = row.Item(Constants.KeyWordSrch).ToString
-
-                        If Not Util.IsBlank(row.Item(Constants.FtsConfigTableName)) Then
-                            ._FtsConfigTable = row.Item(Constants.FtsConfigTableName).ToString
-                        End If
-
-
-                        .__PlugIn = CBool(row.Item(Constants.PlugIn))
-                        ._DefaultChildSelCmd = row.Item(Constants.dfcldCmd).ToString
-                        ._IsPlugInAplicable = CBool(row.Item(Constants.IsPlgAppl))
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.InsertTemplates) Then
-                            ._InsertTemplates = CBool(row.Item(Constants.InsertTemplates))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ConfigObjectsColumns.PropertiesLoad.ToString) Then
-                            ._PropertyLoad = CBool(row.Item(Constants.ConfigObjectsColumns.PropertiesLoad.ToString))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.FiltersLoad) Then
-                            ._FiltersLoad = CBool(row.Item(Constants.FiltersLoad))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ProcLoad) Then
-                            ._ProcessesLoad = CBool(row.Item(Constants.ProcLoad))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ReportsLoad) Then
-                            ._ReportsLoad = CBool(row.Item(Constants.ReportsLoad))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ConfigObjectsColumns.ViewsLoad.ToString) Then
-                            ._ViewsLoad = CBool(row.Item(Constants.ConfigObjectsColumns.ViewsLoad.ToString))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.RelatedObjects) Then
-                            ._RelatedObjectsLoad = CBool(row.Item(Constants.RelatedObjects))
-                        End If
-                        If dsResult.Tables(Constants.ConfigObjects).Columns.Contains(Constants.ChildrenRel) Then
-                            ._ChildRelatedshipLoad = CBool(row.Item(Constants.ChildrenRel))
-                        End If
-
-                        ' Filters are never logged and must have a ParentName. A filter
-                        ' without one aborts the whole load.
-                        If ._IsFilter Then
-                            ._IsLog = False
-                            If Util.IsBlank(._ParentName) Then
-                                Throw New LocalizedException(Constants.FilterWithoutParent, New String() {._ObjectName})
-                            End If
-                        End If
-
-                        ' An empty FieldValue column is filled from ShowInDefaultMenu: menu
-                        ' objects get CollectionFieldValue, others DefaultFieldValue.
-                        If Util.IsBlank(row.Item(Constants.FieldValue)) Then
-                            If ._ShowInDefaultMenu Then
-                                ._FieldValue = Constants.CollectionFieldValue
-                            Else
-                                ._FieldValue = Constants.DefaultFieldValue
-                            End If
-                        Else
-                            ._FieldValue = row.Item(Constants.FieldValue).ToString
                         End If
 
                     End With
@@ -485,23 +440,25 @@ Public Class SystemObjectSettings
                 For Each row In dsResult.Tables(Constants.ConfigObjectsTemplatesProperties).Rows
                     Dim newTemplateInfo As New ObjectAditionalTableSettings
                     With newTemplateInfo
-                        .TemplateTableName = row.Item(Constants.ObjName).ToString.Trim
-                        .TemplateViewName = row.Item(Constants.ConfigObjectsColumns.CollectionName.ToString).ToString.Trim
-                        .TemplateAlias = row.Item(Constants.AliasName).ToString.Trim
-                        .TemplateMainKeyField = row.Item(Constants.LastEntr).ToString
-                        .TemplateTemporaryUpdateType = CType(row.Item(Constants.CfgUpdTp).ToString, ObjectSettings.eUpdateType)
-                        .TemplateTemporaryDeletedType = CType(row.Item(Constants.CfgDelTp).ToString, ObjectSettings.eUpdateType)
-                        .TemplateDeletedType = CType(row.Item(Constants.DelTp).ToString, ObjectSettings.eUpdateType)
-                        .TemplateLastEntryStamp = row.Item(Constants.KeyIdType).ToString
-                        .TemplateCreationStamp = row.Item(Constants.ConfKeyIdType).ToString
-                        .TemplateKeyVal = row.Item(Constants.KeyFld).ToString
-                        If Not Util.IsBlank(row.Item(Constants.ViewFieldName)) Then
-                            .TemplateViewFieldName = row.Item(Constants.ViewFieldName).ToString
-                        End If
-                        ' Each template row is attached to its owning object by ObjName. That
-                        ' object must already be in the collection, either from the first
-                        ' table of this result or from an earlier load.
-                        _ObjectSettingsCollection.Item(row.Item(Constants.ObjName).ToString).TemplatePropsLoad.Add(newTemplateInfo)
+                        ._Parent = row.Item(Constants.ObjName).ToString.Trim
+                        ._tablename = row.Item(Constants.TableName).ToString.Trim
+                        ._description = row.Item(Constants.ObjDescrip).ToString
+                        ._connstringId = row.Item(Constants.ConnStringId).ToString.Trim
+                        ._KeyMap = row.Item(Constants.KeyMap).ToString.Trim
+                        ._InsertType = CType(row.Item(Constants.InsertType).ToString, ObjectSettings.eUpdateType)
+                        ._UpdateType = CType(row.Item(Constants.UpdateType).ToString, ObjectSettings.eUpdateType)
+                        ._DeleteType = CType(row.Item(Constants.DeleteType).ToString, ObjectSettings.eUpdateType)
+                        ._insertprocessname = row.Item(Constants.InsertProcessName).ToString
+                        ._updateprocessname = row.Item(Constants.UpdateProcessName).ToString
+                        ._deleteprocessname = row.Item(Constants.DeleteProcessName).ToString
+                    End With
+                    ' Each additional table is attached to its owning object by ObjName, which
+                    ' then counts as having additional tables. That object must already be in
+                    ' the collection, either from the first table of this result or from an
+                    ' earlier load.
+                    With _ObjectSettingsCollection.Item(row.Item(Constants.ObjName).ToString)
+                        ._additionalTables.Add(newTemplateInfo)
+                        ._additionalOn = True
                     End With
                 Next
             Else
@@ -512,10 +469,13 @@ Public Class SystemObjectSettings
 
             ' This pass runs over every collection in memory, not only the rows just read. A
             ' load of a single object can therefore fail because some other collection's
-            ' DefaultChild is missing.
+            ' DefaultChild is missing. A default child without a ParentName takes the
+            ' collection's name as its parent.
             Try
                 For Each TempObjSettings In Me.Collections.Values
-                    Me.Objects(TempObjSettings.DefaultChild)._ParentCollectionName = TempObjSettings.ObjectName
+                    With Me.Objects(TempObjSettings.DefaultChild)
+                        If Util.IsBlank(._parentName) Then ._parentName = TempObjSettings.ObjectName
+                    End With
                 Next
             Catch ex As System.Exception
                 Throw New LocalizedException(ex, Constants.CantAssignDefaultChild, New String() {TempObjSettings.DefaultChild})
@@ -534,9 +494,9 @@ Public Class SystemObjectSettings
             Throw New LocalizedException(ex, Constants.CantLoadObjects, LocalizedException.SeverityTypes.Additional, Nothing)
         Finally
             ' The DataSet is disposed and the connection closed on every path, including
-            ' failures.
+            ' failures; db is still Nothing when the DataManager itself could not be made.
             dsResult.Dispose()
-            db.Close()
+            If db IsNot Nothing Then db.Close()
         End Try
     End Sub
 
@@ -701,7 +661,7 @@ Public Class SystemObjectSettings
             Dim ObjPk As String = Constants.CheckRelatedTableSql
             ' The first column of the first row is read as a Boolean. A DBNull there raises,
             ' and that error is wrapped as CantDoSelect.
-            Using dr As System.Data.Common.DbDataReader = db.DataReader(String.Format(ObjPk, ObjectName, RelatedObjName), Nothing)
+            Using dr As System.Data.Common.DbDataReader = db.DataReader(String.Format(ObjPk, ObjectName, RelatedObjName))
                 If dr.Read() Then
                     Dim Result As Boolean = CBool(dr.Item(0))
                     dr.Close()

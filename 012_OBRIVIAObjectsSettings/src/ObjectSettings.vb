@@ -303,6 +303,7 @@ Imports OBRIVIA.Web
         _isCollection = info.GetBoolean(Megadesk.SerializationConsts.IsCollection)
         _defaultChild = info.GetString(Megadesk.SerializationConsts.DefaultChild)
         _tableName = info.GetString(Megadesk.SerializationConsts.TableName)
+        _where = info.GetString(Megadesk.SerializationConsts.Where)
         _configuration = info.GetBoolean(Megadesk.SerializationConsts.Configuration)
         _orderBy = info.GetString(Megadesk.StandardColumn.Order)
         _description = info.GetString(Megadesk.SerializationConsts.Description)
@@ -421,6 +422,9 @@ Imports OBRIVIA.Web
         info.AddValue(Megadesk.SerializationConsts.BeforeDelete, _beforeDelete)
         info.AddValue(Megadesk.SerializationConsts.AfterDelete, _afterDelete)
         info.AddValue(Megadesk.SerializationConsts.LoadProcessName, _loadProcessName)
+        info.AddValue(Megadesk.SerializationConsts.InsertFlowText, _insertFlowText)
+        info.AddValue(Megadesk.SerializationConsts.UpdateFlowText, _updateFlowText)
+        info.AddValue(Megadesk.SerializationConsts.DeleteFlowText, _deleteFlowText)
         info.AddValue(Megadesk.StandardColumn.HelpId, _helpId)
         info.AddValue(Megadesk.SerializationConsts.OverrideObjectName, _overrideObjectName)
         info.AddValue(Megadesk.SerializationConsts.OverrideObjectWhere, _overrideObjectWhere)
@@ -431,45 +435,25 @@ Imports OBRIVIA.Web
         info.AddValue(Megadesk.SerializationConsts.ConfirmOkText, _confirmOkText)
         info.AddValue(Megadesk.SerializationConsts.ParentName, _parentName)
         info.AddValue(Megadesk.SerializationConsts.FieldsString, _fieldsString)
-        If _fields.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.Fields, _fields)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.Fields, _fields)
         info.AddValue(Megadesk.StandardColumn.ConnStringId, _connStringId)
         info.AddValue(Megadesk.SerializationConsts.AdditionalOn, _additionalOn)
-        If _additionalTables.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.AdditionalTables, _additionalTables)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.AdditionalTables, _additionalTables)
         info.AddValue(Megadesk.SerializationConsts.ViewsLoaded, _viewsLoaded)
-        If _dataViews.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.DataViews, _dataViews)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.DataViews, _dataViews)
         info.AddValue(Megadesk.SerializationConsts.RelatedObjectsLoaded, _relatedObjectsLoaded)
-        If _relatedObjects.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.RelatedObjects, _relatedObjects)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.RelatedObjects, _relatedObjects)
         info.AddValue(Megadesk.SerializationConsts.RelatedFromLoaded, _relatedFromLoaded)
-        If _relatedFrom.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.RelatedFrom, _relatedFrom)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.RelatedFrom, _relatedFrom)
         info.AddValue(Megadesk.SerializationConsts.PropertiesLoaded, _propertiesLoaded)
         info.AddValue(Megadesk.SerializationConsts.SearchSettingsLoaded, _searchSettingsLoaded)
-        If _properties.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.Properties, _properties)
-        End If
-        If _searchSettings.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.SearchSettings, _searchSettings)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.Properties, _properties)
+        info.AddValue(Megadesk.SerializationConsts.SearchSettings, _searchSettings)
         info.AddValue(Megadesk.SerializationConsts.ProcessesLoaded, _processesLoaded)
-        If _processes.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.Processes, _processes)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.Processes, _processes)
         info.AddValue(Megadesk.SerializationConsts.ReportsLoaded, _reportsLoaded)
-        If _reports.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.Reports, _reports)
-        End If
-        If _templates.Count > 0 Then
-            info.AddValue(Megadesk.SerializationConsts.Templates, _templates)
-        End If
+        info.AddValue(Megadesk.SerializationConsts.Reports, _reports)
+        info.AddValue(Megadesk.SerializationConsts.Templates, _templates)
     End Sub
 
 #End Region
@@ -879,7 +863,7 @@ Imports OBRIVIA.Web
                 _arr = _fieldsToLoad.Split("|"c)
                 Try
                     For i = 0 To _arr.GetUpperBound(0)
-                        _viewKeys.Add(Fields(_arr(i)).FieldName, Fields(_arr(i)))
+                        _viewKeys.Add(Fields(_arr(i)))
                     Next
                 Catch ex As Exception
                     ' i still holds the index being processed, so the message names the entry
@@ -1120,7 +1104,7 @@ Imports OBRIVIA.Web
                 Dim _keys As New FieldSettingsCollection
                 For Each _field As FieldSettings In Fields.Values
                     If _field.Key And _field.TableName = TableName Then
-                        _keys.Add(_field.FieldName, _field)
+                        _keys.Add(_field)
                     End If
                 Next
                 Return _keys
@@ -1301,27 +1285,23 @@ Imports OBRIVIA.Web
                     ._height = 1
                     ._name = _field.FieldName
                     ._dataType = _field.FieldType
-                    .SetDbType(_field.DataTypeSQL)
-                    ._typeId = resolveTypeId(_field)
+                    .SQLDataType = _field.DataTypeSQL
+                    ._ControlType = resolveTypeId(_field)
                     ._label = _field.FieldName
                     ' Length is kept only for string-typed fields; every other type gets 0.
                     ' IIf evaluates both arguments before it chooses one.
-                    ._length = CInt(IIf(_field.FieldType.Name = Megadesk.SqlOptions.TypeNameString, _field.Length, 0))
-                    ' IgnoreDBRequired discards the schema's nullability. Nothing is required
-                    ' and the condition is left empty.
+                    ._MaxNumOfChars = CInt(IIf(_field.FieldType.Name = Megadesk.SqlOptions.TypeNameString, _field.Length, 0))
+                    ' IgnoreDBRequired discards the schema's nullability, so nothing is required.
                     If IgnoreDBRequired Then
-                        ._required = False
-                        ._requiredCondition = Megadesk.staticValues.empty
+                        ._IsRequired = False
                     Else
                         ' Identity columns keep the property's own required default. Any other
-                        ' column is required exactly when it does not allow nulls, with the
-                        ' Unless_Filled condition.
+                        ' column is required exactly when it does not allow nulls.
                         If Not _field.Identity Then
-                            ._required = Not _field.AllowsNulls
-                            ._requiredCondition = Megadesk.staticValues.Unless_Filled
+                            ._IsRequired = Not _field.AllowsNulls
                         End If
                     End If
-                    ._table = _field.TableName
+                    ._TableName = _field.TableName
                     ._locked = False
                 End With
                 _properties.Add(_property)
@@ -1377,74 +1357,31 @@ Imports OBRIVIA.Web
                         ._width = CInt(rw(Megadesk.StandardColumn.Width))
                         ._height = CInt(rw(Megadesk.StandardColumn.Height))
                         ._hide = CBool(rw(Megadesk.StandardColumn.Hide))
-                        ._isSearchable = CBool(rw(Megadesk.StandardColumn.Searchable))
-                        ._isSortable = CBool(rw(Megadesk.StandardColumn.Sortable))
-                        ._typeId = rw(Megadesk.StandardColumn.TypeId).ToString
-                        ._format = rw(Megadesk.StandardColumn.Format).ToString
-                        ._tip = rw(Megadesk.StandardColumn.Tip).ToString
-                        ._captionStyle = rw(Megadesk.StandardColumn.CaptionStyle).ToString
+                        ._ControlType = rw(Megadesk.StandardColumn.TypeId).ToString
+                        ._FormatString = rw(Megadesk.StandardColumn.Format).ToString
+                        ._LabelStyle = rw(Megadesk.StandardColumn.CaptionStyle).ToString
                         ._SQlSentence = rw(Megadesk.StandardColumn.ComboSentence).ToString
                         ._SQLEditSentence = rw(Megadesk.StandardColumn.ComboEditSentence).ToString
-                        ._comboFilter = rw(Megadesk.StandardColumn.ComboFilter).ToString
+                        ._SQLFilter = rw(Megadesk.StandardColumn.ComboFilter).ToString
                         ' Columns tested with Columns.Contains are optional in the procedure's
                         ' result; when one is absent, the property keeps its previous value.
                         ' Columns read without that test must be present, because the DataRow
                         ' indexer throws for an unknown column.
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.AllowsCreateOnDeclare) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.AllowsCreateOnDeclare)) Then
-                            ._allowsCreateOnDeclare = CBool(rw(Megadesk.StandardColumn.AllowsCreateOnDeclare))
-                        End If
-                        ._editStyle = rw(Megadesk.StandardColumn.EditStyle).ToString
-                        ._validation = rw(Megadesk.StandardColumn.Validation).ToString
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.Extra) Then
-                            ._extra = rw(Megadesk.StandardColumn.Extra).ToString
-                        End If
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.Decimals) Then
-                            ._decimals = rw(Megadesk.StandardColumn.Decimals).ToString
-                        End If
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.ToolTip) Then
-                            ._toolTip = rw(Megadesk.StandardColumn.ToolTip).ToString
-                        End If
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.WarningValue) Then
-                            ._warningValue = rw(Megadesk.StandardColumn.WarningValue).ToString
+                            ._DecimalPlaces = rw(Megadesk.StandardColumn.Decimals).ToString
                         End If
                         ._defaultValue = rw(Megadesk.StandardColumn.DefaultValue).ToString
                         ._whereSentence = rw(Megadesk.StandardColumn.WhereSentence).ToString
                         ._label = rw(Megadesk.StandardColumn.Label).ToString
                         ._hasDefinition = CBool(rw(Megadesk.StandardColumn.HasDefinition))
-                        ._regEx = rw(Megadesk.StandardColumn.RegEx).ToString
-                        ._upCase = CBool(rw(Megadesk.StandardColumn.UpCase))
-                        ._lowCase = CBool(rw(Megadesk.StandardColumn.LowCase))
+                        ._RegExp = rw(Megadesk.StandardColumn.RegEx).ToString
                         ._locked = CBool(rw(Megadesk.StandardColumn.Locked))
-                        ._icon = rw(Megadesk.StandardColumn.Icon).ToString
                         ._mask = rw(Megadesk.StandardColumn.Mask).ToString
-                        ._message = rw(Megadesk.StandardColumn.Message).ToString
                         ._cssClass = rw(Megadesk.StandardColumn.CssClass).ToString
-                        ._sideLabel = rw(Megadesk.StandardColumn.SideLabel).ToString
-                        ._sideLabelVertical = rw(Megadesk.StandardColumn.SideLabelVertical).ToString
-                        ._download = rw(Megadesk.StandardColumn.Download).ToString
-                        ._upload = rw(Megadesk.StandardColumn.Upload).ToString
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.OriginalPropertyName) Then
-                            ._originalPropertyName = rw(Megadesk.StandardColumn.OriginalPropertyName).ToString
-                        End If
-                        ._export = rw(Megadesk.StandardColumn.Export).ToString
-                        ._relatedFromFkeys = rw(Megadesk.StandardColumn.RelatedFromFkeys).ToString
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.CustomFilterCriteria) Then
-                            ._customFilterCriteria = rw(Megadesk.StandardColumn.CustomFilterCriteria).ToString
-                        End If
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.ReadView) Then
-                            ._readView = rw(Megadesk.StandardColumn.ReadView).ToString
-                        End If
-                        ._customFilterClass = rw(Megadesk.StandardColumn.CustomFilterClass).ToString
-                        ._customFilterProperties = rw(Megadesk.StandardColumn.CustomFilterProperties).ToString
-                        ._iconName = rw(Megadesk.StandardColumn.IconName).ToString
-                        ._customFilterOperands = rw(Megadesk.StandardColumn.CustomFilterOperands).ToString
-                        ._customFilterValues = rw(Megadesk.StandardColumn.CustomFilterValues).ToString
-                        If Not Util.IsBlank(rw(Megadesk.StandardColumn.PropertySearchId)) Then
-                            ._searchId = CInt(rw(Megadesk.StandardColumn.PropertySearchId))
-                        End If
-                        ._customFilterType = rw(Megadesk.StandardColumn.CustomFilterType).ToString
-                        ._customFilterCaption = rw(Megadesk.StandardColumn.CustomFilterCaption).ToString
-                        ._genericPath = rw(Megadesk.StandardColumn.GenericPath).ToString
+                        ._IconClass = rw(Megadesk.StandardColumn.IconName).ToString
+                        ._SQLValueField = rw(Megadesk.StandardColumn.SQLValueField).ToString
+                        ._SQLDisplayField = rw(Megadesk.StandardColumn.SQLDisplayField).ToString
+                        ._Separator = rw(Megadesk.StandardColumn.Separator).ToString
                         ._helpId = rw(Megadesk.StandardColumn.HelpId).ToString
                         ._connStringId = rw(Megadesk.StandardColumn.ConnStringId).ToString
                         ' Required is resolved in this order. A property that is locked by its
@@ -1455,53 +1392,28 @@ Imports OBRIVIA.Web
                         ' required. Keys is rebuilt on every row and may read Fields or
                         ' ViewKeys.
                         If _current.Locked AndAlso Keys.Contains(_current.Name) Then
-                            ._required = False
+                            ._IsRequired = False
                         Else
-                            ._required = CBool(IIf(CBool(rw(Megadesk.StandardColumn.Required)), True, ._required))
+                            ._IsRequired = CBool(IIf(CBool(rw(Megadesk.StandardColumn.Required)), True, ._IsRequired))
                         End If
-                        ' The condition always comes from metadata, so it replaces the
-                        ' Unless_Filled set from the schema, even when the metadata value is
-                        ' empty.
-                        ._requiredCondition = rw(Megadesk.StandardColumn.RequiredCondition).ToString
-                        If Not Util.IsBlank(rw(Megadesk.StandardColumn.CustomFilterDefaultClass)) Then
-                            ._customFilterDefaultClass = rw(Megadesk.StandardColumn.CustomFilterDefaultClass).ToString
-                        End If
-                        ._customFilterDefaultProperties = rw(Megadesk.StandardColumn.CustomFilterDefaultProperties).ToString
-                        If Not Util.IsBlank(rw(Megadesk.StandardColumn.CustomFilterDefaultControl)) Then
-                            ._customFilterDefaultControl = rw(Megadesk.StandardColumn.CustomFilterDefaultControl).ToString
-                        End If
-                        ._readOnlySql = rw(Megadesk.StandardColumn.ReadOnlySql).ToString
-                        ._conditionSentence = rw(Megadesk.StandardColumn.ConditionSentence).ToString
                         ._placeHolder = rw(Megadesk.StandardColumn.PlaceHolder).ToString
                         ._sqlValidator = rw(Megadesk.StandardColumn.SQLValidator).ToString
                         ._validatorMessage = rw(Megadesk.StandardColumn.ValidatorMessage).ToString
                         ._onChangeJsFunction = rw(Megadesk.StandardColumn.OnChangeJsFunction).ToString
                         ._style = rw(Megadesk.StandardColumn.Style).ToString
                         ._connStringId = rw(Megadesk.StandardColumn.ConnStringId).ToString
-                        ._fillZeros = rw(Megadesk.StandardColumn.FillZeros).ToString
                         ._webComponent = rw(Megadesk.StandardColumn.WebComponent).ToString
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.SourcePath) Then
-                            ._sourcePath = rw(Megadesk.StandardColumn.SourcePath).ToString
-                        End If
-                        ._valueSource = rw(Megadesk.StandardColumn.ValueSource).ToString
-                        ._valueSourcePath = rw(Megadesk.StandardColumn.ValueSourcePath).ToString
-                        ._sourceComponent = rw(Megadesk.StandardColumn.SourceComponent).ToString
                         'Make the import procress always editable.
-                        ._isImport = CBool(rw(Megadesk.StandardColumn.isImport).ToString())
                         ' Import properties get a definition and are never required, which
                         ' overrides both the schema and the Required value set above. This
                         ' block must therefore stay after the required logic.
-                        If ._isImport Then
+                        If CBool(rw(Megadesk.StandardColumn.isImport).ToString()) Then
                             ._hasDefinition = True
-                            ._required = False
-                            ._fillZeros = Megadesk.staticValues.Hash
+                            ._IsRequired = False
                         End If
 
                         'Additional configurations
                         ._objectName = _objectName
-                        ' Every property that received a metadata row is marked as having
-                        ' data. Phase-one properties without a row are not touched here.
-                        ._hasData = True
 
                         'Fills the type if not filled.
                         If Util.IsBlank(._dataType) Then
@@ -1509,30 +1421,21 @@ Imports OBRIVIA.Web
                         End If
 
                         'Fills the type id if not filled.
-                        If Util.IsBlank(._typeId) Then
-                            ._typeId = Megadesk.staticValues.defaultTypeId
+                        If Util.IsBlank(._ControlType) Then
+                            ._ControlType = Megadesk.staticValues.defaultTypeId
                         End If
 
                         'Fills the tablename if not filled.
-                        If Util.IsBlank(._table) Then
+                        If Util.IsBlank(._TableName) Then
                             ' A blank table means the property belongs to the main table;
                             ' metadata-only properties get their table this way.
-                            ._table = TableName
+                            ._TableName = TableName
                         End If
 
                         'Fills the connStringId if not filled.
                         If Util.IsBlank(._connStringId) Then
                             ' A blank connection id falls back to the object's own.
                             ._connStringId = ConnStringId
-                        End If
-
-                        'Fills the Relation Button
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.RelationButton) Then
-                            ._relationButton = CBool(rw(Megadesk.StandardColumn.RelationButton))
-                        End If
-
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.GridCaption) Then
-                            ._gridCaption = rw(Megadesk.StandardColumn.GridCaption).ToString
                         End If
 
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.DropDownRows) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.DropDownRows).ToString) Then
@@ -1548,43 +1451,15 @@ Imports OBRIVIA.Web
                         End If
 
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.MaxLength) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.MaxLength)) Then
-                            ._maxLength = CInt(rw(Megadesk.StandardColumn.MaxLength))
+                            ._MaxNumOfChars = CInt(rw(Megadesk.StandardColumn.MaxLength))
                         End If
 
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.IsFunctionName) Then
-                            ._isFunctionName = CBool(rw(Megadesk.StandardColumn.IsFunctionName))
-                        End If
-
-                        'Fills the text of a YES label
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.YesText) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.YesText)) Then
-                            ._yesText = rw(Megadesk.StandardColumn.YesText).ToString
-                        End If
-
-                        'Fills the text of a NO checkbox label
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.NoText) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.NoText)) Then
-                            ._noText = rw(Megadesk.StandardColumn.NoText).ToString
-                        End If
-
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.IsHtml) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.IsHtml)) Then
-                            ._isHtml = CBool(rw(Megadesk.StandardColumn.IsHtml))
-                        End If
-
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.AutoTranslate) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.AutoTranslate)) Then
-                            ._autoTranslate = CBool(rw(Megadesk.StandardColumn.AutoTranslate))
+                            ._IsFunction = CBool(rw(Megadesk.StandardColumn.IsFunctionName))
                         End If
 
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.CleanOnChange) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.CleanOnChange)) Then
-                            ._cleanOnChange = CBool(rw(Megadesk.StandardColumn.CleanOnChange))
-                        End If
-
-                        'Fills the download template of the property
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.DownloadTemplate) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.DownloadTemplate)) Then
-                            ._downloadTemplate = rw(Megadesk.StandardColumn.DownloadTemplate).ToString
-                        End If
-
-                        'If the ExtendGrid is returned then, add that info
-                        If rw.Table.Columns.Contains(Megadesk.StandardColumn.ExtendGrid) AndAlso Not Util.IsBlank(rw(Megadesk.StandardColumn.ExtendGrid)) Then
-                            ._extendGrid = rw(Megadesk.StandardColumn.ExtendGrid).ToString
+                            ._CascadeDependencies = CBool(rw(Megadesk.StandardColumn.CleanOnChange))
                         End If
                     End With
                 Next
@@ -1612,10 +1487,11 @@ Imports OBRIVIA.Web
         Dim _objectToCompare As String
         Dim _dvProps As DataView
         Dim _dvDeps As DataView
+        Dim _dm As DataManager = Nothing
 
         Try
             _result = New SearchSettingsCollection
-            Dim _dm As New DataManager(My.Resources.constants.OBRIVIA_OBJECTS, False, Nothing)
+            _dm = New DataManager(My.Resources.constants.OBRIVIA_OBJECTS, False, Nothing)
             _ds = New DataSet
             ' Search settings are stored against the collection. A collection queries with its
             ' own name, and an entity queries with its parent's name.
@@ -1714,6 +1590,7 @@ Imports OBRIVIA.Web
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingSearchSettings, _objectName)
         Finally
             _dtAux.Dispose()
+            If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
 
@@ -1810,22 +1687,14 @@ Imports OBRIVIA.Web
                 For Each rw As DataRow In _dt.Rows
                     Dim _new_relation As New ObjectRelationsSettings
                     With _new_relation
-                        ._childObjectName = rw(Megadesk.StandardColumn.ObjectName).ToString
-                        ._parentObjectName = rw(Megadesk.StandardColumn.ParentName).ToString
-                        ._isCollection = CBool(rw(Megadesk.StandardColumn.isCollection))
-                        ._active = CBool(rw(Megadesk.StandardColumn.RelationActive))
-                        ._antonym = rw(Megadesk.StandardColumn.Antonym).ToString
-                        ._antonymPlural = rw(Megadesk.StandardColumn.AntonymPlural).ToString
-                        ' These flags are read as text and converted by CBool. The column may
-                        ' hold a boolean or its text form, but a DBNull becomes empty text, on
-                        ' which CBool throws.
-                        ._hideInSummary = CBool(rw(Megadesk.StandardColumn.hideInSummary).ToString)
-                        ._hideInQuestionnaire = CBool(rw(Megadesk.StandardColumn.hideInQuestionnaire).ToString)
+                        .mChildCollection = rw(Megadesk.StandardColumn.ObjectName).ToString
+                        .mObjectName = rw(Megadesk.StandardColumn.ParentName).ToString
+                        .mRelation = rw(Megadesk.StandardColumn.Relation).ToString
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.sqlEnabled) Then
-                            ._sqlEnabled = rw(Megadesk.StandardColumn.sqlEnabled).ToString
+                            .mSQLEnabled = rw(Megadesk.StandardColumn.sqlEnabled).ToString
                         End If
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.sqlEnabledDescrip) Then
-                            ._sqlEnabledDescrip = rw(Megadesk.StandardColumn.sqlEnabledDescrip).ToString
+                            .mSQLEnabledDescrip = rw(Megadesk.StandardColumn.sqlEnabledDescrip).ToString
                         End If
                     End With
                     ' Relations are added with Add here and with AddParent in loadRelatedBy.
@@ -1860,19 +1729,14 @@ Imports OBRIVIA.Web
                     Dim _new_relation As New ObjectRelationsSettings
                     'Declares thypified variables
                     With _new_relation
-                        ._childObjectName = rw(Megadesk.StandardColumn.ObjectName).ToString
-                        ._parentObjectName = rw(Megadesk.StandardColumn.ParentName).ToString
-                        ._isCollection = CBool(rw(Megadesk.StandardColumn.isCollection))
-                        ._active = CBool(rw(Megadesk.StandardColumn.RelationActive))
-                        ._antonym = rw(Megadesk.StandardColumn.Antonym).ToString
-                        ._antonymPlural = rw(Megadesk.StandardColumn.AntonymPlural).ToString
-                        ._hideInSummary = CBool(rw(Megadesk.StandardColumn.hideInSummary).ToString)
-                        ._hideInQuestionnaire = CBool(rw(Megadesk.StandardColumn.hideInQuestionnaire).ToString)
+                        .mChildCollection = rw(Megadesk.StandardColumn.ObjectName).ToString
+                        .mObjectName = rw(Megadesk.StandardColumn.ParentName).ToString
+                        .mRelation = rw(Megadesk.StandardColumn.Relation).ToString
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.sqlEnabled) Then
-                            ._sqlEnabled = rw(Megadesk.StandardColumn.sqlEnabled).ToString
+                            .mSQLEnabled = rw(Megadesk.StandardColumn.sqlEnabled).ToString
                         End If
                         If rw.Table.Columns.Contains(Megadesk.StandardColumn.sqlEnabledDescrip) Then
-                            ._sqlEnabledDescrip = rw(Megadesk.StandardColumn.sqlEnabledDescrip).ToString
+                            .mSQLEnabledDescrip = rw(Megadesk.StandardColumn.sqlEnabledDescrip).ToString
                         End If
                     End With
                     _relatedFrom.AddParent(_new_relation)
@@ -1941,7 +1805,7 @@ Imports OBRIVIA.Web
                             .PrimaryKeys = _r(Megadesk.StandardColumn.primaryKeys).ToString.Split("|"c)
                         End If
                         'Loops all the properties and adds them in the object property collection
-                        _dvProps.RowFilter = String.Format(My.Resources.constants.objectNameViewNameFilter, ObjectName, _r(Megadesk.StandardColumn.viewName).ToString)
+                        _dvProps.RowFilter = String.Format(My.Resources.constants.objectNameViewNameFilter, _table, _r(Megadesk.StandardColumn.viewName).ToString)
                         ' View properties are keyed by position as text, as in the search
                         ' settings.
                         Dim _idx As Integer = 0
@@ -2071,7 +1935,6 @@ Imports OBRIVIA.Web
     ''' </summary>
     Private Sub loadFieldsSchema()
         Dim _dm As DataManager = New DataManager(ConnStringId, False, Nothing)
-        Dim _dmObj As DataManager = New DataManager(My.Resources.constants.OBRIVIA_OBJECTS, False, Nothing)
         Try
             ' Reads the main table's column schema over the object's own connection, not the
             ' metadata one.
@@ -2118,7 +1981,6 @@ Imports OBRIVIA.Web
         Catch ex As Exception
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingFields, _objectName.ToUpper)
         Finally
-            If _dmObj IsNot Nothing Then _dmObj.Close()
             If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
@@ -2159,6 +2021,7 @@ Imports OBRIVIA.Web
                 Next
                 'Loads the defaults for the additional tables
                 loadDefaults(_aOT.TableName, _aOT.ConnStringId)
+                _dm.Close()
             Next
         Catch ex As Exception
             If _dm IsNot Nothing Then _dm.Close()
@@ -2300,7 +2163,7 @@ Imports OBRIVIA.Web
             Dim _isExtension As Boolean = CBool(IIf(aTable = _tableName, False, True))
 
             'Find the primary ons
-            Dim _keys As DataTable = New DataManager(Me.ConnStringId, False, Nothing).DataTable(String.Concat(My.Resources.constants.primaryKeyKeySQLFilter, aTable.Replace("'", "''"), Megadesk.staticValues.sqlClosecommand), Nothing)
+            Dim _keys As DataTable = _dm.DataTable(String.Concat(My.Resources.constants.primaryKeyKeySQLFilter, aTable.Replace("'", "''"), Megadesk.staticValues.sqlClosecommand))
 
             'Load the fields
             For Each _field In Fields.Values

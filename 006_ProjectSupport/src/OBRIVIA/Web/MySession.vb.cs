@@ -17,6 +17,9 @@ namespace OBRIVIA.Web
 {
 	public class MySession : System.Web.SessionState.IRequiresSessionState
 	{
+		/// <summary>The key of the user's configuration token in the user's session.</summary>
+		public const string ConfTokenPassKey = "ConfToken";
+
 		public static bool disable = Config.AppSettings[StringTable.EncodedStrings.GetStringOne()] == null ? true : Conversions.ToBoolean(Config.AppSettings[StringTable.EncodedStrings.GetStringOne()].Value);
 
 		public static void AddItem(string key, object item)

@@ -189,6 +189,11 @@ End Class
 <Serializable()> Public Class ObjectAdditionalTablesCollection
   Inherits OBRIVIA.Utilities.General.ClassCollection(Of ObjectAditionalTableSettings)
 
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
 
 #Region "Operators"
   Public Sub New()

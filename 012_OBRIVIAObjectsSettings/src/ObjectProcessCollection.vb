@@ -5,6 +5,14 @@ Imports OBRIVIA.Utilities.General
 Public Class ObjectProcessCollection
     Inherits ClassCollection(Of ObjectProcess)
 
+    Public Sub New()
+    End Sub
+
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
     Public Overloads Function Add(ByVal aObjectProcess As ObjectProcess) As Boolean
         Try
             Me.Add(aObjectProcess.ProcessName, aObjectProcess)

@@ -5,6 +5,11 @@
 Public Class ObjectPropertyCollection
     Inherits Utilities.General.ClassCollection(Of ObjectProperty)
 
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
 #Region "Constructors"
 
     ''' <summary>

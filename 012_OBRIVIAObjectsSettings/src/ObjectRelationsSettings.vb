@@ -130,6 +130,14 @@ End Class
 Public Class ObjectRelationsSettingsCollection
     Inherits ClassCollection(Of ObjectRelationsSettings)
 
+    Public Sub New()
+    End Sub
+
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
 
     ''' <summary>
     ''' Stores the entry under its ChildCollection value. Any exception from the keyed add,

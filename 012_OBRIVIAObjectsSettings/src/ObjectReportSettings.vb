@@ -96,6 +96,14 @@ End Class
 Public Class ObjectReportCollection
     Inherits ClassCollection(Of ObjectReport)
 
+    Public Sub New()
+    End Sub
+
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
     ''' <summary>
     ''' Stores the entry under its ReportName. Any failure, a Nothing argument included, returns
     ''' False instead of throwing.
@@ -174,7 +182,6 @@ Public Class ReportSettings
         Dim col As New OBRIVIA.Utilities.General.BaseCollection
 
         Dim ds As New DataSet
-        Dim Translator As New Translator
 
         Try
 
@@ -230,141 +237,67 @@ Public Class ReportSettings
                     Param = New ObjectReportsParam
                     With Param
 
-                        ._IsLoaded = True
-
                         .ReportName = r(Tags.ReportName).ToString
                         .Name = r(Tags.PropertyName).ToString
-                        .ApiOrder = r(Tags.ApiOrder)
-                        .ColumnGridWidth = r(Tags.GridWidth)
-                        .SF_AttributeOrder = r(Tags.AttributeOrder)
-                        .SF_AttributeWidth = r(Tags.AttributeWidth)
-                        .ReadOnly = r(Tags.ReadOnly)
-                        .Visible = r(Tags.Visible)
+                        .ClientReadOnly = r(Tags.ReadOnly)
+                        .Hide = Not CBool(r(Tags.Visible))
                         .PropertyTypeId = r(Tags.PropertyTypeId).ToString
-                        .CustomPropertyValue = r(Tags.CusPropValue).ToString
                         ._SQlSentence = r(Tags.SqlComboSentence).ToString
-                        .SqlValueField = r(Tags.SqlValueField).ToString
-                        If r.Table.Columns.Contains(Tags.GridSortable) AndAlso Not Util.IsBlank(r(Tags.GridSortable)) Then
-                            .Sortable = r(Tags.GridSortable)
-                        End If
-                        .ValuesType = r(Tags.ValuesType).ToString
-                        .GridValuesType = r(Tags.GridValuesType).ToString
-                        If r.Table.Columns.Contains(Tags.SqlComboParent) Then
-                            .SqlComboParent = r(Tags.SqlComboParent).ToString()
-                        End If
-                        If r.Table.Columns.Contains(Tags.ComboContextValue) Then
-                            .ComboContextValue = r(Tags.ComboContextValue).ToString
-                        End If
+                        ._SQLValueField = r(Tags.SqlValueField).ToString
                         If r.Table.Columns.Contains(Tags.OnChangeFunction) Then
-                            .OnChangeFunction = r(Tags.OnChangeFunction).ToString
-                        End If
-                        If r.Table.Columns.Contains(Tags.SqlComboFilter) Then
-                            .SqlComboFilter = r(Tags.SqlComboFilter).ToString
+                            ._OnChangeJsFunction = r(Tags.OnChangeFunction).ToString
                         End If
                         .Label = r(Tags.PropertyLabel).ToString
-                        ._IsTranslated = True
-                        ' Only the tooltip goes through the Translator. Label and HelpSummary
-                        ' are copied as stored.
-                        .Tooltip = Translator.Translate(r(Tags.Tooltip).ToString, eTranslation_Areas.Field)
-                        .HelpSummary = r(Tags.Description).ToString
                         .IsRequired = r(Tags.IsRequired)
-                        .Mask = r(Tags.Mask).ToString
-                        .DecimalPositions = r(Tags.DecimalPositions).ToString
+                        ._Mask = r(Tags.Mask).ToString
+                        ._DecimalPlaces = r(Tags.DecimalPositions).ToString
                         .LabelStyle = r(Tags.LabelStyle).ToString
-                        .GridTotalType = r(Tags.ColumnTotalType).ToString
-                        .DependsProperty = r(Tags.ParentProperty).ToString
-                        .DependsPropertyValue = r(Tags.ParentPropertyValue).ToString
-                        .GridJustification = r(Tags.GridJust).ToString
-                        .TypeParameter = r(Tags.TypeParamerter).ToString()
                         If r.Table.Columns.Contains(Tags.Placeholder) Then
                             .Placeholder = r(Tags.Placeholder).ToString
                         End If
-                        .GridClass = r(Tags.GridColumnClass).ToString
                         .DefaultValue = r(Tags.DefaultValue).ToString
                         If r.Table.Columns.Contains(Tags.ControlClass) Then
-                            .ControlClass = r(Tags.ControlClass).ToString
+                            .CssClass = r(Tags.ControlClass).ToString
                         End If
                         If r.Table.Columns.Contains(Tags.HelpId) Then
                             .HelpId = r(Tags.HelpId).ToString
                         End If
                         .ControlType = r(Tags.ControlType).ToString
-                        .WebComponent = r(Tags.WebComponent).ToString
-                        .IconClass = r(Tags.IconClass).ToString
+                        ._WebComponent = r(Tags.WebComponent).ToString
+                        ._IconClass = r(Tags.IconClass).ToString
                         .Style = r(Tags.Style).ToString
-                        .Validator = r(Tags.Validator).ToString
-                        ' A blank LimitsType becomes 0. For example, DBNull gives 0 and 2
-                        ' gives 2.
-                        .LimitsType = CInt(IIf(Util.IsBlank(r(Tags.LimitsType)), 0, r(Tags.LimitsType)))
-                        .ValidatorMessage = r(Tags.ValidatorMessage).ToString
-                        .RegExp = r(Tags.RegExp).ToString
-                        .RegExpText = r(Tags.RegExpText).ToString
-                        .SQLValidator = r(Tags.SQLValidator).ToString
-                        .SqlFilter = r(Tags.SqlFilter).ToString
+                        ._ValidatorMessage = r(Tags.ValidatorMessage).ToString
+                        ._RegExp = r(Tags.RegExp).ToString
+                        ._RegExpText = r(Tags.RegExpText).ToString
+                        ._SQLValidator = r(Tags.SQLValidator).ToString
+                        ._SQLFilter = r(Tags.SqlFilter).ToString
                         .ConnStringId = r(Tags.ConnStringId).ToString
-                        .AutoSelect = r(Tags.AutoSelect)
-                        .SearchFunction = r(Tags.SearchFunction).ToString
-                        ' Tab and SectionName are only assigned when not blank. Otherwise they
-                        ' keep whatever value ObjectReportsParam starts with.
-                        If Not Util.IsBlank(r(Tags.Tab)) Then
-                            .Tab = r(Tags.Tab).ToString
-                        End If
-                        .DisplayField = r(Tags.DisplayField).ToString
-                        If Not Util.IsBlank(r(Tags.SectionName)) Then
-                            .SectionName = r(Tags.SectionName).ToString
-                        End If
-                        .Format = r(Tags.Format).ToString
-                        .LinkFunction = r(Tags.LinkFunction).ToString
-                        .LinkObject = r(Tags.LinkObject).ToString
-                        .LinkDefaults = r(Tags.LinkDefaults).ToString
-                        .TargetId = r(Tags.TargetId).ToString
-                        .ExtensionId = r(Tags.ExtensionId).ToString
+                        ._Autoselect = r(Tags.AutoSelect)
+                        ._SearchFunction = r(Tags.SearchFunction).ToString
+                        ._SQLDisplayField = r(Tags.DisplayField).ToString
+                        ._FormatString = r(Tags.Format).ToString
+                        .TargetIdLink = r(Tags.TargetId).ToString
+                        ._ExtensionId = r(Tags.ExtensionId).ToString
                         .ObjNameLink = r(Tags.ObjNameLink).ToString
                         .ObjWhereLink = r(Tags.ObjWhereLink).ToString
-                        .Options = r(Tags.Options).ToString
-                        If r.Table.Columns.Contains(Tags.CustomClass) Then
-                            .CustomClass = r(Tags.CustomClass).ToString
-                        End If
                         ' Must come after PropertyTypeId is set above, since the data type is
                         ' derived from it.
                         ._DataType = GetDataType(.PropertyTypeId)
-                        .ToolbarName = r(Tags.ToolbarName).ToString
-                        .DefaultFunction = r(Tags.DefaultFunction).ToString
-                        .Settings = r(Tags.Settings).ToString
-                        If r.Table.Columns.Contains(Tags.GridVisible) Then
-                            .GridVisible = r(Tags.GridVisible)
-                        End If
-                        If r.Table.Columns.Contains(Tags.GridComponent) Then
-                            .GridComponent = r(Tags.GridComponent).ToString
-                        End If
+                        ._ToolbarName = r(Tags.ToolbarName).ToString
                         ' For these columns both the column's existence and a non-blank value
                         ' are required. A missing or null value leaves the parameter's own
                         ' default.
-                        If r.Table.Columns.Contains(Tags.MinLength) AndAlso Not Util.IsBlank(r(Tags.MinLength)) Then
-                            .MinLength = r(Tags.MinLength)
-                        End If
                         If r.Table.Columns.Contains(Tags.MaxLength) AndAlso Not Util.IsBlank(r(Tags.MaxLength)) Then
-                            .MaxLength = r(Tags.MaxLength)
+                            ._MaxNumOfChars = r(Tags.MaxLength)
                         End If
                         If r.Table.Columns.Contains(Tags.ControlWidth) AndAlso Not Util.IsBlank(r(Tags.ControlWidth)) Then
-                            .ControlWidth = r(Tags.ControlWidth)
+                            .Width = r(Tags.ControlWidth)
                         End If
                         If r.Table.Columns.Contains(Tags.MinValue) AndAlso Not Util.IsBlank(r(Tags.MinValue)) Then
-                            .MinValue = r(Tags.MinValue).ToString
+                            ._MinValue = r(Tags.MinValue).ToString
                         End If
                         If r.Table.Columns.Contains(Tags.MaxValue) AndAlso Not Util.IsBlank(r(Tags.MaxValue)) Then
-                            .MaxValue = r(Tags.MaxValue).ToString
-                        End If
-                        If r.Table.Columns.Contains(Tags.DependantFilter) AndAlso Not Util.IsBlank(r(Tags.DependantFilter)) Then
-                            .DependantFilter = r(Tags.DependantFilter)
-                        End If
-                        If r.Table.Columns.Contains(Tags.Searchable) AndAlso Not Util.IsBlank(r(Tags.Searchable)) Then
-                            .Searchable = r(Tags.Searchable)
-                        End If
-                        If r.Table.Columns.Contains(Tags.GridGroupable) AndAlso Not Util.IsBlank(r(Tags.GridGroupable)) Then
-                            .Groupable = r(Tags.GridGroupable)
-                        End If
-                        If r.Table.Columns.Contains(Tags.TypeValidationNeeds) AndAlso Not Util.IsBlank(r(Tags.TypeValidationNeeds)) Then
-                            .TypeValidationNeeds = r(Tags.TypeValidationNeeds).ToString
+                            ._MaxValue = r(Tags.MaxValue).ToString
                         End If
                         If r.Table.Columns.Contains(Tags.DropDownRows) AndAlso Not Util.IsBlank(r(Tags.DropDownRows).ToString) Then
                             .DropDownRows = r(Tags.DropDownRows)
@@ -375,9 +308,9 @@ Public Class ReportSettings
                 Next
 
                 ' Each dependant row produces two mirrored entries. Take a row whose property
-                ' is "Country" and whose dependant is "City". Country's oProperties gets an
-                ' entry pointing at City, and City's oParents gets an entry pointing back at
-                ' Country.
+                ' is "Country" and whose dependant is "City". Country's DependingProperties gets
+                ' an entry pointing at City, and City's DependingFrom gets an entry pointing back
+                ' at Country.
                 Dim d As ObjectDependantProperty
                 Dim f As ObjectDependantProperty
                 For Each r As DataRow In ds.Tables(TablesAndViews.ReportDependantsPropertiesView).Rows
@@ -406,7 +339,7 @@ Public Class ReportSettings
                     d.DependantPropertyName = r(Tags.DependantProperty).ToString
                     ' Both the property name and the dependant name of every row must match a
                     ' parameter loaded above.
-                    Params.Item(d.PropertyName).oProperties.Add(d)
+                    Params.Item(d.PropertyName).DependingProperties.Add(d)
 
                     ' f starts from d's values. Only the two names are then swapped, so both
                     ' entries carry the same SQL rules.
@@ -414,7 +347,7 @@ Public Class ReportSettings
                     f.CloneFrom(d)
                     f.PropertyName = r(Tags.DependantProperty).ToString
                     f.DependantPropertyName = ParentProperty
-                    Params.Item(f.PropertyName).oParents.Add(f)
+                    Params.Item(f.PropertyName).DependingFrom.Add(f)
                 Next
             Else
                 Throw dm.LastException
@@ -525,6 +458,12 @@ Public Class ObjectReportsParam
             _ReportName = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Type id of the parameter's value (bool, bit, datetime, date, decimal, integer, ...), from
+    ''' which LoadReport derives its DataType.
+    ''' </summary>
+    Public Property PropertyTypeId As String
 
 End Class
 

@@ -576,6 +576,14 @@ End Class
 <Serializable()>
 Public Class ObjectDataViewCollection
     Inherits ClassCollection(Of ObjectDataViewSettings)
+
+    Public Sub New()
+    End Sub
+
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
     ''' <summary>
     ''' Keyed by Name as it stands at insertion time. Any exception, including the one from a
     ''' Nothing argument, comes back as False instead of being thrown.

@@ -64,7 +64,7 @@ Public Class ProcessConfig
 
     Private Sub LoadFromDB(ByVal aProcess As String)
         Dim lManager As New DataManager(Environment.ProcessConnStringId, False, Nothing)
-        Me.ProcessName = lManager.GetValue(String.Format(SQLs.GetProcessName, If(aProcess, String.Empty).Replace("'", "''")), Nothing)
+        Me.ProcessName = lManager.GetValue(String.Format(SQLs.GetProcessName, If(aProcess, String.Empty).Replace("'", "''")))
         Dim paramsBag As BaseCollection = New BaseCollection()
         Dim ProcessDs As DataSet = New DataSet()
         Dim Trans As New Translator
@@ -136,113 +136,39 @@ Public Class ProcessConfig
                     For Each ParamsDr As DataRow In ProcessDs.Tables(Consts._cpr_params).Rows
                         Dim lParam As New ProcessParam
                         With lParam
-                            .ProcessParam = True
                             .ProcessName = ParamsDr.Item(Consts.codigo).ToString()
                             .Name = ParamsDr.Item(Consts.par_id).ToString
-                            .Vinculo = ParamsDr.Item(Consts.vnc_id)
-                            .IORQ = ParamsDr.Item(Consts.cpar_io_tp_id)
-                            .jc_io_tp_id = ParamsDr.Item(Consts.jc_io_tp_id)
-                            .ptc_io_tp_id = ParamsDr.Item(Consts.ptc_io_tp_id)
                             .Hide = ParamsDr.Item(Consts.cpar_hide)
-                            .In_Jform = ParamsDr.Item(Consts.in_jform)
-                            .ControlType = ParamsDr.Item(Consts.cpr_tp_id).ToString
-                            .ValuesQuery = ParamsDr.Item(Consts.cpar_values_query).ToString()
+                            .ControlType = ParamsDr.Item(Consts.cpar_tp_id).ToString
                             .SQLSentence = ParamsDr.Item(Consts.cpar_sql_sentence).ToString()
-                            .EnumType = ParamsDr.Item(Consts.cpar_enum_tp_id).ToString()
 
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_over_p3p) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_over_p3p)) Then
-                                .OverP3p = CBool(ParamsDr.Item(Consts.cpar_over_p3p))
-                            End If
-
-                            .Formula = ParamsDr.Item(Consts.cpar_formula).ToString()
-                            .AmbitFormula = ParamsDr.Item(Consts.cpar_ambit_formula).ToString
-
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_subtype) Then
-                                .SubType = ParamsDr.Item(Consts.cpar_subtype).ToString()
-                            End If
-
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_group) Then
-                                .Group = ParamsDr.Item(Consts.cpar_group).ToString()
-                            End If
-
-                            If ParamsDr.Table.Columns.Contains(Consts.step_position) Then
-                                .StepPosition = ParamsDr.Item(Consts.step_position).ToString()
-                            End If
-
-                            If ParamsDr.Table.Columns.Contains(Consts.ctr_id) Then
-                                .Country = ParamsDr.Item(Consts.ctr_id).ToString()
-                            End If
-
-                            .Description = ParamsDr.Item(Consts.cpar_descrip).ToString
-                            .SelectDescription = True
                             .Label = Trans.Translate(ParamsDr.Item(Consts.cpar_label).ToString, CType(11, eTranslation_Areas))
-                            .ToolTip = ParamsDr.Item(Consts.cpar_tool_tip).ToString()
-                            .Required = CBool(ParamsDr.Item(Consts.cpar_required))
-                            .Default = ParamsDr.Item(Consts.cpar_default).ToString
-                            .Size = ParamsDr.Item(Consts.cpar_size).ToString
-                            .Restriction = ParamsDr.Item(Consts.cpar_restriction).ToString()
-                            .HelpTextValue = ParamsDr.Item(Consts.cpar_text_hlpdb_value).ToString()
-                            .OnChange = ParamsDr.Item(Consts.cpar_onchange).ToString
-                            .OnClick = ParamsDr.Item(Consts.cpar_onclick).ToString
-                            .OnKeyUp = ParamsDr.Item(Consts.cpar_onkeyup).ToString
-                            .Decimals = ParamsDr.Item(Consts.cpar_decimals).ToString
+                            .IsRequired = CBool(ParamsDr.Item(Consts.cpar_required))
+                            .DefaultValue = ParamsDr.Item(Consts.cpar_default).ToString
+                            ._OnChangeJsFunction = ParamsDr.Item(Consts.cpar_onchange).ToString
+                            ._DecimalPlaces = ParamsDr.Item(Consts.cpar_decimals).ToString
                             If ParamsDr.Table.Columns.Contains(Consts.cpar_mask) Then
-                                .Mask = ParamsDr.Item(Consts.cpar_mask).ToString
+                                ._Mask = ParamsDr.Item(Consts.cpar_mask).ToString
                             End If
-                            .SubItemType = ParamsDr.Item(Consts.cpar_subitm_tp_id).ToString
-                            .OnValueField = ParamsDr.Item(Consts.cpar_onvalfield).ToString()
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_parent) Then
-                                .Parent = ParamsDr.Item(Consts.cpar_parent).ToString()
-                            End If
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_select_parent_descrip) Then
-                                .SelectParentDescription = ParamsDr.Item(Consts.cpar_select_parent_descrip).ToString()
-                            End If
-                            .EmailResultField = ParamsDr.Item(Consts.cpar_email_resultfield).ToString()
-                            .Format = ParamsDr.Item(Consts.cpar_format).ToString()
-                            .AliasName = ParamsDr.Item(Consts.cpar_name_as).ToString()
+                            ._FormatString = ParamsDr.Item(Consts.cpar_format).ToString()
                             .Width = ParamsDr.Item(Consts.cpar_width).ToString()
                             .Height = ParamsDr.Item(Consts.cpar_height).ToString()
-
-                            .Vertical = IIf(IsBlank(ParamsDr.Item(Consts.cpar_vertical)), 0, ParamsDr.Item(Consts.cpar_vertical))
-                            .Filter = ParamsDr.Item(Consts.cpar_filter).ToString()
-                            .Regexp = ParamsDr.Item(Consts.cpar_regexp).ToString()
-                            .Items = ParamsDr.Item(Consts.cpar_items).ToString()
-                            .SelectLabel = ParamsDr.Item(Consts.cpar_select_label).ToString
+                            ._RegExp = ParamsDr.Item(Consts.cpar_regexp).ToString()
                             .HelpId = ParamsDr.Item(Consts.hlp_id).ToString()
                             .ConnStringId = ParamsDr.Item(Consts.cnn_id).ToString()
-                            .AutoPostBack = CBool(ParamsDr.Item(Consts.cpar_autopostback))
-                            .TextPortition = ParamsDr.Item(Consts.cpar_text_portition).ToString
-
-                            If Not IsBlank(ParamsDr.Item(Consts.cpar_default_pairs_prop_name)) Then
-                                .DefaultPairsPropertyName = ParamsDr.Item(Consts.cpar_default_pairs_prop_name).ToString()
-                            End If
-
-                            .SQLComboSentence = ParamsDr.Item(Consts.cpar_sql_combo).ToString
+                            ._SQLEditSentence = ParamsDr.Item(Consts.cpar_sql_combo).ToString
                             If Not IsBlank(ParamsDr.Item(Consts.cpar_sql_combo_flt)) Then
-                                .SQLComboFilter = ParamsDr.Item(Consts.cpar_sql_combo_flt).ToString
+                                ._SQLFilter = ParamsDr.Item(Consts.cpar_sql_combo_flt).ToString
                             End If
-                            .FilterType = ParamsDr.Item(Consts.cpar_filter_tp_id).ToString
-                            .Columns = ParamsDr.Item(Consts.cpar_columns).ToString
-                            .RetFields = ParamsDr.Item(Consts.cpar_ret_fields).ToString
-                            .WebComponent = ParamsDr.Item(Consts.cpar_web_component).ToString
-                            .OfflineWebComponent = ParamsDr.Item(Consts.cpar_offline_web_component).ToString
-                            .IconClass = ParamsDr.Item(Consts.cpar_icon_class).ToString
+                            ._WebComponent = ParamsDr.Item(Consts.cpar_web_component).ToString
+                            ._OfflineWebComponent = ParamsDr.Item(Consts.cpar_offline_web_component).ToString
+                            ._IconClass = ParamsDr.Item(Consts.cpar_icon_class).ToString
                             .CssClass = ParamsDr.Item(Consts.cpar_css_class).ToString
                             .Placeholder = ParamsDr.Item(Consts.cpar_placeholder).ToString
-                            .Prefix = ParamsDr.Item(Consts.cpar_prefix).ToString
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_suffix) Then
-                                .Suffix = ParamsDr.Item(Consts.cpar_suffix).ToString
-                            End If
                             .Style = ParamsDr.Item(Consts.cpar_style).ToString
-                            .Template = ParamsDr.Item(Consts.cpar_template).ToString
+                            ._Template = ParamsDr.Item(Consts.cpar_template).ToString
                             .ObjectName = ParamsDr.Item(Consts.cpar_object_name).ToString
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_searchable) Then
-                                .Searchable = CBool(ParamsDr.Item(Consts.cpar_searchable))
-                            End If
-                            If ParamsDr.Table.Columns.Contains(Consts.cpar_script) Then
-                                .Script = ParamsDr.Item(Consts.cpar_script).ToString
-                            End If
-                            .PropertyType = GetPropertyType(.ControlType)
+                            ._DataType = GetPropertyType(.ControlType)
                             .ParamTypeId = ParamsDr.Item(Consts.par_tp_id).ToString
                             .ProcessParamTypeId = ParamsDr.Item(Consts.cpa_tp_id).ToString
 
@@ -252,43 +178,24 @@ Public Class ProcessConfig
 
                         End With
                         Me.Params.Add(lParam)
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_percent) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_percent)) Then
-                            lParam.Percent = ParamsDr.Item(Consts.cpar_percent)
-                        End If
                         If ParamsDr.Table.Columns.Contains(Consts.cpar_max_length) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_max_length)) Then
-                            lParam.MaxLength = ParamsDr.Item(Consts.cpar_max_length)
+                            lParam._MaxNumOfChars = ParamsDr.Item(Consts.cpar_max_length)
                         End If
 
                         If ParamsDr.Table.Columns.Contains(Consts.cpar_min_value) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_min_value)) Then
-                            lParam.MinValue = ParamsDr.Item(Consts.cpar_min_value)
+                            lParam._MinValue = ParamsDr.Item(Consts.cpar_min_value)
                         End If
 
                         If ParamsDr.Table.Columns.Contains(Consts.cpar_max_value) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_max_value)) Then
-                            lParam.MaxValue = ParamsDr.Item(Consts.cpar_max_value).ToString
-                        End If
-
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_unit) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_unit)) Then
-                            lParam.Unit = ParamsDr.Item(Consts.cpar_unit).ToString
-                        End If
-
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_default_is_null) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_default_is_null)) Then
-                            lParam.DefaultIsNull = CBool(ParamsDr.Item(Consts.cpar_default_is_null))
-                        End If
-
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_is_primary) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_is_primary)) Then
-                            lParam.IsPrimary = CBool(ParamsDr.Item(Consts.cpar_is_primary))
-                        End If
-
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_value) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_value)) Then
-                            lParam.Value = CBool(ParamsDr.Item(Consts.cpar_value))
+                            lParam._MaxValue = ParamsDr.Item(Consts.cpar_max_value).ToString
                         End If
 
                         If ParamsDr.Table.Columns.Contains(Consts.cpar_separator) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_separator)) Then
-                            lParam.Separator = ParamsDr.Item(Consts.cpar_separator).ToString
+                            lParam._Separator = ParamsDr.Item(Consts.cpar_separator).ToString
                         End If
 
-                        If ParamsDr.Table.Columns.Contains(Consts.cpar_tp_id) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_tp_id).ToString) Then
-                            lParam.DropDownRows = ParamsDr.Item(Consts.cpar_tp_id)
+                        If ParamsDr.Table.Columns.Contains(Consts.cpar_dropdown_rows) AndAlso Not IsBlank(ParamsDr.Item(Consts.cpar_dropdown_rows).ToString) Then
+                            lParam.DropDownRows = ParamsDr.Item(Consts.cpar_dropdown_rows)
                         End If
 
                     Next
@@ -313,29 +220,17 @@ Public Class ProcessConfig
                         lObjectDependantProperty.SQLRequired = ProcessDependantPropertiesDr.Item(Consts.cde_sql_required).ToString
                         lObjectDependantProperty.RequiredValues = ProcessDependantPropertiesDr.Item(Consts.cde_required).ToString
                         lObjectDependantProperty.NotRequiredValues = ProcessDependantPropertiesDr.Item(Consts.cde_not_required).ToString
-                        If ProcessDependantPropertiesDr.Table.Columns.Contains(Consts.cde_sql_readonly) Then
-                            lObjectDependantProperty.PropertyValue = ProcessDependantPropertiesDr.Item(Consts.cde_sql_readonly).ToString
-                        End If
-
-                        If ProcessDependantPropertiesDr.Table.Columns.Contains(Consts.cde_sql_searcheable) Then
-                            lObjectDependantProperty.PropertyValue = ProcessDependantPropertiesDr.Item(Consts.cde_sql_searcheable).ToString
-                        End If
-
-                        If ProcessDependantPropertiesDr.Table.Columns.Contains(Consts.cde_script) Then
-                            lObjectDependantProperty.PropertyValue = ProcessDependantPropertiesDr.Item(Consts.cde_script).ToString
-                        End If
-
                         lObjectDependantProperty.PropertyName = lProcessDependantPropertyName
                         lObjectDependantProperty.DependantPropertyName = ProcessDependantPropertiesDr.Item(Consts.dep_par_id).ToString
 
-                        Me.Params.Item(lObjectDependantProperty.PropertyName).DependantProperties.Add(lObjectDependantProperty)
+                        Me.Params.Item(lObjectDependantProperty.PropertyName).DependingProperties.Add(lObjectDependantProperty)
 
                         Dim lNewObjectProperty As New ObjectDependantProperty
                         lNewObjectProperty.CloneFrom(lObjectDependantProperty)
 
                         lNewObjectProperty.PropertyName = ProcessDependantPropertiesDr.Item(Consts.dep_par_id).ToString
                         lNewObjectProperty.DependantPropertyName = lProcessDependantPropertyName
-                        Me.Params.Item(lNewObjectProperty.PropertyName).ReverseProperties.Add(lNewObjectProperty)
+                        Me.Params.Item(lNewObjectProperty.PropertyName).DependingFrom.Add(lNewObjectProperty)
                     Next
 
                     If Me.Params.Count > 0 Then

@@ -46,6 +46,14 @@ End Class
 <Serializable()> Public Class SearchSettingsCollection
     Inherits ClassCollection(Of SearchSettings)
 
+    Public Sub New()
+    End Sub
+
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
     ''' <summary>
     ''' Keeps every key and clones each value. Properties lists are not shared with the
     ''' original, but each SearchProperty's clone is shallow.

@@ -4,6 +4,11 @@ Namespace OBRIVIA.Data
     Public Class FieldSettingsCollection
         Inherits ClassCollection(Of FieldSettings)
 
+    Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+
+
         Public Sub New()
         End Sub
 

@@ -18,6 +18,9 @@ namespace OBRIVIA.Utilities.General
 
         public BaseCollection(BaseCollection d) : base(d, StringComparer.CurrentCultureIgnoreCase)
         { }
+
+        protected BaseCollection(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context)
+        { }
         public String ToJSon {get{ return JsonConvert.SerializeObject(this);}}
     }
 
@@ -29,6 +32,9 @@ namespace OBRIVIA.Utilities.General
         {
 
         }
+
+        protected ClassCollection(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context)
+        { }
 
         public String ToJSon { get { return JsonConvert.SerializeObject(this); } }
 

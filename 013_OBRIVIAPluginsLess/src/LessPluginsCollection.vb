@@ -152,7 +152,7 @@ Public Class ResolveUrl : Inherits [Function] : Implements System.Web.SessionSta
 
         ' VirtualPathUtility.ToAbsolute expects an app-relative ("~/img/a.png") or rooted
         ' path. Under virtual directory "/app" that example becomes "/app/img/a.png".
-        retText = OBRIVIA_SHR.CSS_OPEN_URL_FUNCTION & System.Web.VirtualPathUtility.ToAbsolute(retText) & OBRIVIA_SHR.CSS_OPEN_BRACKET
+        retText = OBRIVIA_SHR.CSS_OPEN_URL_FUNCTION & System.Web.VirtualPathUtility.ToAbsolute(retText) & OBRIVIA_SHR.CSS_CLOSE_BRACKET
 
         Return New TextNode(retText)
 

@@ -1,3 +1,6 @@
+' The cache, the session, the settings and the mock context are one per process.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Base of the tests. Outside ASP.NET, Mono's HttpUtility reads its encoder setting on first use through a web
 ''' configuration that holds only machine.config, and the test's own configuration (connections, providers) is

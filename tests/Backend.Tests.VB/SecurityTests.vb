@@ -118,11 +118,12 @@ Public Class SecurityTests
         Assert.Contains("drop", list.LastError)
         Assert.True(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "dropper"}}))
         Assert.False(list.Check("Other", New Dictionary(Of String, Object) From {{"Comment", "hi <script>"}}))
-        Database.Execute("INSERT INTO IPLockout (IPAddress, LockoutStart, LockoutExpiry) VALUES ('10.9.0.1', NOW() - INTERVAL 1 HOUR, NULL), ('10.9.0.2', NOW() - INTERVAL 2 HOUR, NOW() - INTERVAL 1 HOUR), ('10.9.0.3', NOW() + INTERVAL 1 HOUR, NULL)")
-        Assert.True(IPLockout.IsIPBlocked("10.9.0.1"))
-        Assert.False(IPLockout.IsIPBlocked("10.9.0.2"))
-        Assert.False(IPLockout.IsIPBlocked("10.9.0.3"))
-        Assert.False(IPLockout.IsIPBlocked("10.9.0.4"))
+        Dim net As String = "10." & New Random().Next(1, 250) & "." & New Random().Next(1, 250) & "."
+        Database.Execute("INSERT INTO IPLockout (IPAddress, LockoutStart, LockoutExpiry) VALUES (@p0, NOW() - INTERVAL 1 HOUR, NULL), (@p1, NOW() - INTERVAL 2 HOUR, NOW() - INTERVAL 1 HOUR), (@p2, NOW() + INTERVAL 1 HOUR, NULL)", net & "1", net & "2", net & "3")
+        Assert.True(IPLockout.IsIPBlocked(net & "1"))
+        Assert.False(IPLockout.IsIPBlocked(net & "2"))
+        Assert.False(IPLockout.IsIPBlocked(net & "3"))
+        Assert.False(IPLockout.IsIPBlocked(net & "4"))
     End Sub
 
 End Class

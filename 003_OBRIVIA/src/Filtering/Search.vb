@@ -144,7 +144,7 @@ Public Class Search
                     ' String with size 200 is the default. It stays in place for lookup searches
                     ' and for data types containing entry 22; other properties use their SQL type,
                     ' and their MaxNumOfChars when it is positive.
-                    Dim fieldType As DbType = Data.DbType.String
+                    Dim fieldType As DbType = DbType.String
                     Dim fieldSize As Integer = 200
 
                     Dim filterValue As String = filter.Value.ToString
@@ -502,7 +502,7 @@ Public Class Search
     End Function
 
     ''' <summary>
-    ''' Sends the whole table as one parameter to stored procedure entry 90. It returns True or
+    ''' Sends the whole table as one JSON parameter to stored procedure entry 90. It returns True or
     ''' throws, and never returns False.
     ''' </summary>
     Public Shared Function SaveUserSearchCriteriaOrder(UserId As String, OrderedObjects As DataTable) As Boolean
@@ -513,7 +513,7 @@ Public Class Search
 
         Try
             dict.Add(StringTable.GetStringEntry68(), UserId)
-            dict.Add(StringTable.GetStringEntry89(), OrderedObjects)
+            dict.Add(StringTable.GetStringEntry89(), Newtonsoft.Json.JsonConvert.SerializeObject(OrderedObjects))
             If datam.ExecuteStored(StringTable.GetStringEntry90(), dict) Then
                 result = True
             Else
@@ -652,7 +652,7 @@ Public Class Search
                     __criterias.Append(StringTable.GetStringEntry101())
                 End If
 
-                Dim fieldType As DbType = Data.DbType.String
+                Dim fieldType As DbType = DbType.String
                 Dim fieldSize As Integer = 200
 
                 Dim sFieldSel As String = StringTable.GetStringEntry0()

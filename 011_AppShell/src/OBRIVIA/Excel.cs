@@ -1,14 +1,15 @@
 using System;
 using System.Reflection;
-using System.Runtime.InteropServices;
+using Marshal = OBRIVIA.ComObjects; // no COM here: see ComObjects.cs
 using Microsoft.VisualBasic.CompilerServices;
 using Microsoft.Office.Interop.Excel;
 using OBRIVIA.Exceptions;
 using OBRIVIA.Utilities.General;
-using Text;
 
 namespace OBRIVIA
 {
+    using Text;
+
     public class Excel
     {
         public Excel()

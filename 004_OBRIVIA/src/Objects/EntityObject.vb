@@ -1,0 +1,258 @@
+Imports OBRIVIA.Configuration.Tokens
+Imports OBRIVIA.Data
+Imports OBRIVIA.Objects.Settings
+Imports OBRIVIA.Processing
+Imports OBRIVIA.Utilities.General
+
+Namespace Objects
+
+    ''' <summary>
+    ''' One entity of a configured object: loaded by a where clause (the first row of the object's table that meets
+    ''' it), or new when the where is blank or meets no row. Its values are read and written by property name.
+    ''' </summary>
+    Public Class EntityObject
+        Inherits EntityBase
+
+        Private ReadOnly _values As New BaseCollection()
+        Private _isNew As Boolean = True
+
+        Public Sub New(name As String, token As ConfToken)
+            MyClass.New(name, String.Empty, token, Nothing)
+        End Sub
+
+        Public Sub New(name As String, token As ConfToken, dm As DataManager)
+            MyClass.New(name, String.Empty, token, dm)
+        End Sub
+
+        Public Sub New(name As String, where As String, token As ConfToken)
+            MyClass.New(name, where, token, Nothing)
+        End Sub
+
+        Public Sub New(name As String, where As String, token As ConfToken, dm As DataManager)
+            MyBase.New(name, where, token, dm)
+            For Each p As String In _conf.Properties.Keys
+                _values(p) = Nothing
+            Next
+            If Not String.IsNullOrWhiteSpace(_where) Then
+                Dim dt As DataTable = _dm.DataTable("SELECT * FROM " & QuotedTable() & WhereSql(), 0, 1)
+                If _dm.LastException IsNot Nothing Then Throw _dm.LastException
+                If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then Fill(dt.Rows(0))
+            End If
+        End Sub
+
+        ''' <summary>An entity from a row its collection has read.</summary>
+        Friend Sub New(name As String, token As ConfToken, dm As DataManager, row As DataRow)
+            MyBase.New(name, String.Empty, token, dm)
+            Fill(row)
+        End Sub
+
+        Private Sub Fill(row As DataRow)
+            For Each c As DataColumn In row.Table.Columns
+                _values(c.ColumnName) = If(row.IsNull(c), Nothing, row(c))
+            Next
+            _isNew = False
+            _where = KeyWhere()
+        End Sub
+
+        ''' <summary>The value of a property (Nothing when it is not set).</summary>
+        Default Public Property Item(propertyName As String) As Object
+            Get
+                Dim v As Object = Nothing
+                If _values.TryGetValue(propertyName, v) Then Return v
+                Return Nothing
+            End Get
+            Set(value As Object)
+                _values(propertyName) = If(TypeOf value Is DBNull, Nothing, value)
+            End Set
+        End Property
+
+        Public ReadOnly Property IsNew As Boolean
+            Get
+                Return _isNew
+            End Get
+        End Property
+
+        ''' <summary>The key columns with their values.</summary>
+        Public ReadOnly Property KeyCollection As BaseCollection
+            Get
+                Dim keys As New BaseCollection()
+                For Each k As String In _conf.KeyFields
+                    keys(k) = Item(k)
+                Next
+                Return keys
+            End Get
+        End Property
+
+        ''' <summary>The object's properties (their settings), by name.</summary>
+        Public Function Properties() As ObjectPropertyCollection
+            Return _conf.Properties
+        End Function
+
+        ''' <summary>The where clause that finds this entity by its keys (the load where while a key is not set).</summary>
+        Public ReadOnly Property KeyWhereString As String
+            Get
+                Return KeyWhere()
+            End Get
+        End Property
+
+        ''' <summary>The where clause of this entity by its keys, the values as inline text (for callers that keep it).</summary>
+        Private Function KeyWhere() As String
+            Dim parts As New List(Of String)
+            For Each k As String In _conf.KeyFields
+                Dim v As Object = Item(k)
+                If v Is Nothing Then Return _where
+                parts.Add(_dm.QuoteName(k) & " = '" & v.ToString().Replace("'", "''") & "'")
+            Next
+            Return String.Join(" AND ", parts)
+        End Function
+
+        Public Function CanInsert() As Boolean
+            Return _token.UserSecurity.CanInsertObject(_conf, _where, _dm)
+        End Function
+
+        Public Function CanUpdate() As Boolean
+            Return _token.UserSecurity.CanUpdateObject(_conf, _where, _dm)
+        End Function
+
+        Public Function CanDelete() As Boolean
+            Return _token.UserSecurity.CanDeleteObject(_conf, _where, _dm)
+        End Function
+
+        ''' <summary>The columns of the object's table that this entity holds a value for.</summary>
+        Private Function SetColumns(withKeys As Boolean) As List(Of String)
+            Dim table As DataTable = _dm.DataTable("SELECT * FROM " & QuotedTable() & " WHERE 1 = 0")
+            Dim cols As New List(Of String)
+            For Each c As DataColumn In table.Columns
+                If Not withKeys AndAlso _conf.KeyFields.Contains(c.ColumnName) Then Continue For
+                If _values.ContainsKey(c.ColumnName) AndAlso (Item(c.ColumnName) IsNot Nothing OrElse Not withKeys) Then cols.Add(c.ColumnName)
+            Next
+            Return cols
+        End Function
+
+        ''' <summary>Where by key parameters @k0, @k1… added to ps.</summary>
+        Private Function KeyParamsWhere(ps As List(Of Common.DbParameter)) As String
+            Dim parts As New List(Of String)
+            Dim i As Integer = 0
+            For Each k As String In _conf.KeyFields
+                parts.Add(_dm.QuoteName(k) & " = @k" & i)
+                ps.Add(NewParameter("k" & i, Item(k)))
+                i += 1
+            Next
+            Return String.Join(" AND ", parts)
+        End Function
+
+        ''' <summary>The values of cols as parameters @p0, @p1…</summary>
+        Private Function ValueParams(cols As List(Of String)) As List(Of Common.DbParameter)
+            Return Enumerable.Range(0, cols.Count).Select(Function(i) NewParameter("p" & i, Item(cols(i)))).ToList()
+        End Function
+
+        ''' <summary>Runs work when the user may (allowed Nothing: no check); a refusal or a failure goes to LastException.</summary>
+        Private Function Guarded(allowed As Func(Of Boolean), action As String, work As Action) As Boolean
+            Try
+                LastException = Nothing
+                If allowed IsNot Nothing AndAlso Not allowed() Then Throw New UnauthorizedAccessException(action & " denied on " & _name)
+                work()
+                Return True
+            Catch ex As Exception
+                LastException = ex
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>Runs a statement; returns the rows affected, throws the data manager's failure.</summary>
+        Private Function Execute(sql As String, ps As List(Of Common.DbParameter)) As Integer
+            Dim rows As Integer = _dm.ExecuteSql(sql, ps)
+            If _dm.LastException IsNot Nothing Then Throw _dm.LastException
+            Return rows
+        End Function
+
+        ''' <summary>Inserts the entity when the user may; an empty single key gets the identity the table gives.</summary>
+        Public Function Insert(Optional checkSecurity As Boolean = True, Optional arg1 As Object = Nothing, Optional arg2 As Object = Nothing) As Boolean
+            Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanInsert), Nothing), "Insert",
+                Sub()
+                    Dim cols As List(Of String) = SetColumns(True)
+                    Dim ps As List(Of Common.DbParameter) = ValueParams(cols)
+                    Dim sql As String = "INSERT INTO " & QuotedTable() & " (" & String.Join(", ", cols.Select(Function(c) _dm.QuoteName(c))) &
+                                        ") VALUES (" & String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(i) "@p" & i)) & ")"
+                    Dim identity As Boolean = _conf.KeyFields.Count = 1 AndAlso Item(CStr(_conf.KeyFields(0))) Is Nothing
+                    Dim keepOpen As Boolean = _dm.KeepOpen
+                    If identity Then _dm.KeepOpen = True
+                    Try
+                        If Execute(sql, ps) <> 1 Then Throw New InvalidOperationException("No row inserted in " & _conf.TableName)
+                        If identity Then Item(CStr(_conf.KeyFields(0))) = _dm.GetValue("SELECT LAST_INSERT_ID()")
+                    Finally
+                        If identity Then
+                            _dm.KeepOpen = keepOpen
+                            If Not keepOpen AndAlso Not _dm.InTrans Then _dm.Close()
+                        End If
+                    End Try
+                    _isNew = False
+                    _where = KeyWhere()
+                End Sub)
+        End Function
+
+        ''' <summary>Writes the entity's values to its row when the user may.</summary>
+        Public Function Update(Optional checkSecurity As Boolean = True, Optional arg1 As Object = Nothing, Optional arg2 As Object = Nothing) As Boolean
+            Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanUpdate), Nothing), "Update",
+                Sub()
+                    Dim cols As List(Of String) = SetColumns(False)
+                    Dim ps As List(Of Common.DbParameter) = ValueParams(cols)
+                    Execute("UPDATE " & QuotedTable() & " SET " & String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(i) _dm.QuoteName(cols(i)) & " = @p" & i)) &
+                            " WHERE " & KeyParamsWhere(ps), ps)
+                End Sub)
+        End Function
+
+        ''' <summary>Deletes the entity's row when the user may.</summary>
+        Public Function Delete(Optional checkSecurity As Boolean = True) As Boolean
+            Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanDelete), Nothing), "Delete",
+                Sub()
+                    Dim ps As New List(Of Common.DbParameter)
+                    Execute("DELETE FROM " & QuotedTable() & " WHERE " & KeyParamsWhere(ps), ps)
+                    _isNew = True
+                End Sub)
+        End Function
+
+        Public Function InsertProcess(aTableName As String, updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
+            Return RunUpdate(updateType, processName, Function() Insert())
+        End Function
+
+        Public Function UpdateProcess(updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
+            Return RunUpdate(updateType, processName, Function() Update())
+        End Function
+
+        Public Function DeleteProcess(aTableName As String, updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
+            Return RunUpdate(updateType, processName, Function() Delete())
+        End Function
+
+        ''' <summary>
+        ''' Standard: the plain statement; DoNothing: nothing; StoredProcedure / ERPStoredProcedure: the procedure
+        ''' processName with the entity's values; DllProcess: the configured process processName on this entity.
+        ''' </summary>
+        Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean)) As Boolean
+            Try
+                LastException = Nothing
+                If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then Return standard()
+                If updateType = ObjectSettings.eUpdateType.DoNothing Then Return True
+                If updateType = ObjectSettings.eUpdateType.DllProcess Then
+                    Dim ret As ProcessManager.ProcessHelper = New ProcessManager(processName, _token).run(Me, Nothing, True)
+                    If Not ret.Success Then LastException = ret.LastException
+                    Return ret.Success
+                End If
+                Dim values As New BaseCollection(_values)
+                Dim ok As Boolean
+                If updateType = ObjectSettings.eUpdateType.ERPStoredProcedure Then
+                    ok = _dm.ExecuteERPStored(processName, values, False)
+                Else
+                    ok = _dm.ExecuteStored(processName, values)
+                End If
+                If Not ok Then LastException = If(_dm.LastException, New InvalidOperationException(processName))
+                Return ok
+            Catch ex As Exception
+                LastException = ex
+                Return False
+            End Try
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,20 @@
+Imports OBRIVIA.Configuration.Tokens
+Imports OBRIVIA.Data
+Imports OBRIVIA.Objects.Settings
+
+Namespace Objects
+
+    ''' <summary>What an entity and a collection of a configured object share: what processes receive.</summary>
+    Public Interface IEntity
+        ReadOnly Property Name As String
+        ReadOnly Property ParentName As String
+        ReadOnly Property TableName As String
+        ReadOnly Property KeyFields As String
+        ReadOnly Property Configuration As ObjectSettings
+        ReadOnly Property ConfToken As ConfToken
+        ReadOnly Property DataManager As DataManager
+        ReadOnly Property ObjectWhere As String
+        Property LastException As Exception
+    End Interface
+
+End Namespace

@@ -17,6 +17,11 @@ Public Class EntityTestProcesses
         Return True
     End Function
 
+    Public Shared Function Notify(Entity As EntityObject, ByRef Ret As ProcessManager.ProcessHelper) As Boolean
+        Ret.SuccessMessage = "saved " & CStr(Entity("Name"))
+        Return True
+    End Function
+
     Public Shared Function Fail(Entity As EntityObject, ByRef Ret As ProcessManager.ProcessHelper) As Boolean
         Throw New InvalidOperationException("refused " & CStr(Entity("Name")))
     End Function
@@ -29,6 +34,15 @@ Public Class EntityTests
     ''' <summary>A collection (name & "s") and its entity over a table of the test's own, as ObjectsTests makes them.</summary>
     Private Shared Function NewObject() As String
         Return ObjectsTests.NewObject()
+    End Function
+
+    ''' <summary>A new object (as NewObject) whose table holds one row of each name.</summary>
+    Private Shared Function NewObjectWith(ParamArray names As String()) As String
+        Dim t As String = NewObject()
+        For Each n As String In names
+            Database.Execute("INSERT INTO " & t & " (Name) VALUES (@p0)", n)
+        Next
+        Return t
     End Function
 
     <Fact>
@@ -126,6 +140,90 @@ Public Class EntityTests
         Dim params As New OBRIVIA.Utilities.General.BaseCollection()
         Assert.True(manager.GetParamList(params, Nothing))
         Assert.Equal({"Value"}, params.Keys.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AnEntityShowsItsRelatedRowsAndVisibleProperties()
+        Dim t As String = NewObjectWith("a", "b")
+        Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")
+        Dim item As New EntityObject(t, "Name = 'b'", token)
+        Assert.True(item.CanView())
+        Dim related As EntityCollection = item.RelatedObjects(t & "s")
+        Assert.Equal(1, related.Count)
+        Assert.Equal("b", related.GetPageData(0, 10).Rows(0)("Name"))
+        Assert.Throws(Of ArgumentException)(Function() item.RelatedObjects("none"))
+        Assert.Equal("b", item.BasicProperties("", True)("Name").Value)
+        Dim onlyName As OBRIVIA.Objects.Settings.BasicPropertyCollection = item.BasicProperties("Name", False)
+        Assert.Equal({"Name"}, onlyName.Keys.ToArray())
+        Assert.Null(onlyName("Name").Value)
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView) VALUES ('System', '', @p0, 0)", t)
+        Assert.False(New EntityObject(t, "Name = 'b'", OBRIVIA.Web.GlobalVars.CreateConfToken("admin")).CanView())
+    End Sub
+
+    <Fact>
+    Public Sub AViewIsCountedAndDescribedWithinTheWhere()
+        Dim t As String = NewObjectWith("a1", "a2", "b1")
+        Dim items As New EntityCollection(t & "s", "Name LIKE 'a%'", OBRIVIA.Web.GlobalVars.CreateConfToken("admin"))
+        Assert.Equal(2, items.GetDataViewCount("All", Nothing))
+        Assert.Equal(1, items.GetDataViewCount("All", "Name <> 'a1'"))
+        Assert.Equal({"Id", "Name"}, items.GetDataViewSchema("All").Select(Function(f) f.FieldName).ToArray())
+        Assert.Equal({"Name", "Id"}, items.GetViewColumnsNames("All", "name").ToArray())
+        Assert.Equal({"Name"}, items.GetViewColumnsNames("SELECT Name FROM " & t).ToArray())
+        Assert.Throws(Of ArgumentException)(Function() items.GetDataViewCount("None", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub TextsTakeTheEntitysValuesAndTemplatesAreFoundByTypeOrId()
+        Dim t As String = NewObjectWith("first")
+        Database.Execute("INSERT INTO ConfigObjectTemplates (ObjectName, TemplateId, TemplateType, Body) VALUES (@p0, 'l1', 'list', 'x'), (@p0, 'f1', 'form', 'y')", t)
+        OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
+        Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")
+        Dim item As New EntityObject(t, "Name = 'first'", token)
+        Assert.Equal("Hello first {Missing}", item.ParseString("Hello {Name} {Missing}", False))
+        item("Name") = Nothing
+        Assert.Equal("Hello {Name}", item.ParseString("Hello {Name}", True))
+        Assert.Equal({"f1"}, item.GetTemplateList("form").Keys.ToArray())
+        Assert.Equal("list", item.GetTemplate("l1").TemplateType)
+        Assert.Throws(Of ArgumentException)(Function() item.GetTemplate("none"))
+        Assert.Throws(Of ArgumentException)(Function() item.GetTemplateList("grid"))
+    End Sub
+
+    <Fact>
+    Public Sub AWriteLeavesItsProcessNamesAndMessages()
+        Dim t As String = NewObject()
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'EntityTestProcesses', 'Notify')", t & "Notify")
+        Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")
+        Dim item As New EntityObject(t, token)
+        item("Name") = "n"
+        Assert.True(item.Insert(True, "before", "after"))
+        Assert.Equal("before", item.LastReturnValues.LastProcessName)
+        Assert.Equal("after", item.LastReturnValues.LastAfterProcessName)
+        Assert.True(item.UpdateProcess(OBRIVIA.Objects.Settings.ObjectSettings.eUpdateType.DllProcess, t & "Notify"))
+        Assert.Equal("saved n", item.LastReturnValues.SuccessMessage)
+        Assert.Null(item.LastReturnValues.LastProcessName)
+    End Sub
+
+    <Fact>
+    Public Sub AnEntitysReportShowsOnlyItsRows()
+        Dim t As String = NewObjectWith("Alba", "Bruno")
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), t & ".rpt")
+        IO.File.WriteAllText(file, "{ ""title"": ""Names"", ""table"": """ & t & """, ""columns"": [ { ""field"": ""Id"" }, { ""field"": ""Name"" } ] }")
+        Database.Execute("INSERT INTO ConfigReports (ReportName, ReportDescrip, ReportPath, ReportMode) VALUES (@p0, 'Names', @p1, 'PDF')", t & "List", file)
+        Database.Execute("INSERT INTO ConfigObjectReports (ObjectName, ReportName) VALUES (@p0, @p1)", t, t & "List")
+        OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
+        Dim item As IEntity = New EntityObject(t, "Name = 'Bruno'", OBRIVIA.Web.GlobalVars.CreateConfToken("admin"))
+        Try
+            Dim report As OBRIVIA.Reporting.CrystalReportDocument = item.GetCrystalReportDocument(t & "List", "en", OBRIVIA.Reporting.eReportModes.PDF, Nothing)
+            Assert.Equal("Names", report.ReportDescrip)
+            Using pdf As UglyToad.PdfPig.PdfDocument = UglyToad.PdfPig.PdfDocument.Open(report.ReportDoc.ExportToStream(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat))
+                Dim words As List(Of String) = pdf.GetPages().SelectMany(Function(p) p.GetWords()).Select(Function(w) w.Text).ToList()
+                Assert.Contains("Bruno", words)
+                Assert.DoesNotContain("Alba", words)
+            End Using
+            Assert.Throws(Of ArgumentException)(Function() item.GetCrystalReportDocument("none", "en", OBRIVIA.Reporting.eReportModes.PDF, Nothing))
+        Finally
+            IO.File.Delete(file)
+        End Try
     End Sub
 
 End Class

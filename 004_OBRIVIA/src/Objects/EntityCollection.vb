@@ -39,17 +39,9 @@ Namespace Objects
             Return sql
         End Function
 
-        Private Function Checked(Of T)(result As T) As T
-            If _dm.LastException IsNot Nothing Then
-                LastException = _dm.LastException
-                Throw _dm.LastException
-            End If
-            Return result
-        End Function
-
         ''' <summary>Every row that meets the where clause, in the object's order.</summary>
         Public Function GetData() As DataSet
-            Return Checked(_dm.DataSet(SelectSql(Nothing, Nothing), _conf.TableName))
+            Return CheckedValue(_dm.DataSet(SelectSql(Nothing, Nothing), _conf.TableName))
         End Function
 
         ''' <summary>One page (zero-based) of the rows, in orderBy or else the object's order.</summary>
@@ -61,14 +53,14 @@ Namespace Objects
         ''' <summary>One page (zero-based) of the rows that also meet filter.</summary>
         Public Function GetPageData(page As Integer, pageSize As Integer, filter As String, withDescrips As Boolean, orderBy As String,
                                     opt1 As Boolean, opt2 As Boolean) As DataTable
-            Return Checked(_dm.DataTable(SelectSql(filter, orderBy), _conf.TableName, page, pageSize))
+            Return CheckedValue(_dm.DataTable(SelectSql(filter, orderBy), _conf.TableName, page, pageSize))
         End Function
 
         ''' <summary>How many rows meet the where clause.</summary>
         Public ReadOnly Property Count As Integer
             Get
                 Dim sql As String = "SELECT COUNT(*) FROM " & QuotedTable() & WhereSql()
-                Return CInt(Checked(_dm.GetValue(sql)))
+                Return CInt(CheckedValue(_dm.GetValue(sql)))
             End Get
         End Property
 

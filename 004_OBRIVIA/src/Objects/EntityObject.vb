@@ -83,6 +83,66 @@ Namespace Objects
             End Get
         End Property
 
+        ''' <summary>What the last insert, update or delete left for the client: process names, script, messages.</summary>
+        Public Class ReturnValues
+            Public Property JSCode As String
+            Public Property LastProcessName As String
+            Public Property LastAfterProcessName As String
+            Public Property WarningMessage As String
+            Public Property SuccessMessage As String
+        End Class
+
+        Private _lastReturn As New ReturnValues()
+
+        ''' <summary>What the last insert, update or delete left (its process names as given, a process's script and messages).</summary>
+        Public ReadOnly Property LastReturnValues As ReturnValues
+            Get
+                Return _lastReturn
+            End Get
+        End Property
+
+        Private Sub StartReturn(lastProcessName As Object, lastAfterProcessName As Object)
+            _lastReturn = New ReturnValues With {.LastProcessName = If(lastProcessName Is Nothing, Nothing, lastProcessName.ToString()),
+                                                 .LastAfterProcessName = If(lastAfterProcessName Is Nothing, Nothing, lastAfterProcessName.ToString())}
+        End Sub
+
+        Protected Overrides Function ParseValues() As BaseCollection
+            Return New BaseCollection(_values)
+        End Function
+
+        ''' <summary>
+        ''' The related collection childCollection (a relation of the object's settings) limited to the rows that
+        ''' belong to this entity: each "parentColumn = childColumn" pair of the relation matches this entity's value.
+        ''' </summary>
+        Public Function RelatedObjects(childCollection As String) As EntityCollection
+            If Not _conf.RelatedObjects.ContainsKey(childCollection) Then Throw New ArgumentException("No relation " & childCollection & " of " & _name, NameOf(childCollection))
+            Dim parts As New List(Of String)
+            For Each pair As String In _conf.RelatedObjects(childCollection).Relation.Split("|"c)
+                If String.IsNullOrWhiteSpace(pair) Then Continue For
+                Dim cols As String() = pair.Split("="c)
+                Dim v As Object = Item(cols(0).Trim())
+                parts.Add(_dm.QuoteName(cols(1).Trim()) & If(v Is Nothing, " IS NULL", " = '" & v.ToString().Replace("'", "''") & "'"))
+            Next
+            Return New EntityCollection(childCollection, String.Join(" AND ", parts), _token, _dm)
+        End Function
+
+        ''' <summary>
+        ''' The properties the user may see (only those named in the "|" list names, when it is not blank), with
+        ''' their layout and, when withValues, the entity's values.
+        ''' </summary>
+        Public Function BasicProperties(names As String, withValues As Boolean) As BasicPropertyCollection
+            Dim wanted As String() = If(String.IsNullOrWhiteSpace(names), Nothing, names.Split("|"c).Select(Function(n) n.Trim()).ToArray())
+            Dim list As New BasicPropertyCollection()
+            For Each p As ObjectProperty In _conf.Properties.Values
+                If Not p.CanView Then Continue For
+                If wanted IsNot Nothing AndAlso Not wanted.Contains(p.Name, StringComparer.OrdinalIgnoreCase) Then Continue For
+                list.Add(p.Name, New BasicProperty With {.Name = p.Name, .Label = p.Label, .Value = If(withValues, Item(p.Name), Nothing),
+                    .PositionX = p.PositionX, .PositionY = p.PositionY, .Width = p.Width, .Height = p.Height,
+                    .WebComponent = p.WebComponent, .OfflineWebComponent = p.OfflineWebComponent, .IconClass = p.IconClass})
+            Next
+            Return list
+        End Function
+
         ''' <summary>The object's properties (their settings), by name.</summary>
         Public Function Properties() As ObjectPropertyCollection
             Return _conf.Properties
@@ -167,7 +227,8 @@ Namespace Objects
         End Function
 
         ''' <summary>Inserts the entity when the user may; an empty single key gets the identity the table gives.</summary>
-        Public Function Insert(Optional checkSecurity As Boolean = True, Optional arg1 As Object = Nothing, Optional arg2 As Object = Nothing) As Boolean
+        Public Function Insert(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
+            StartReturn(lastProcessName, lastAfterProcessName)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanInsert), Nothing), "Insert",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(True)
@@ -192,7 +253,8 @@ Namespace Objects
         End Function
 
         ''' <summary>Writes the entity's values to its row when the user may.</summary>
-        Public Function Update(Optional checkSecurity As Boolean = True, Optional arg1 As Object = Nothing, Optional arg2 As Object = Nothing) As Boolean
+        Public Function Update(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
+            StartReturn(lastProcessName, lastAfterProcessName)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanUpdate), Nothing), "Update",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(False)
@@ -203,7 +265,8 @@ Namespace Objects
         End Function
 
         ''' <summary>Deletes the entity's row when the user may.</summary>
-        Public Function Delete(Optional checkSecurity As Boolean = True) As Boolean
+        Public Function Delete(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
+            StartReturn(lastProcessName, lastAfterProcessName)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanDelete), Nothing), "Delete",
                 Sub()
                     Dim ps As New List(Of Common.DbParameter)
@@ -231,11 +294,15 @@ Namespace Objects
         Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean)) As Boolean
             Try
                 LastException = Nothing
+                StartReturn(Nothing, Nothing)
                 If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then Return standard()
                 If updateType = ObjectSettings.eUpdateType.DoNothing Then Return True
                 If updateType = ObjectSettings.eUpdateType.DllProcess Then
                     Dim ret As ProcessManager.ProcessHelper = New ProcessManager(processName, _token).run(Me, Nothing, True)
                     If Not ret.Success Then LastException = ret.LastException
+                    _lastReturn.JSCode = ret.JSCode
+                    _lastReturn.WarningMessage = ret.WarningMessage
+                    _lastReturn.SuccessMessage = ret.SuccessMessage
                     Return ret.Success
                 End If
                 Dim values As New BaseCollection(_values)

@@ -15,6 +15,8 @@ Namespace Objects
         ReadOnly Property DataManager As DataManager
         ReadOnly Property ObjectWhere As String
         Property LastException As Exception
+        Function GetCrystalReportDocument(reportName As String, cultureUI As String, reportMode As Reporting.eReportModes,
+                                          params As List(Of OBRIVIA.Utilities.General.KeyValuePairs)) As Reporting.CrystalReportDocument
     End Interface
 
 End Namespace

@@ -205,9 +205,9 @@ Namespace Objects
         End Function
 
         ''' <summary>A parameter of the object's connection, named @name, with its value.</summary>
-        Protected Function NewParameter(name As String, value As Object) As Common.DbParameter
-            Using cmd As Common.DbCommand = _dm.Command(String.Empty)
-                Dim p As Common.DbParameter = cmd.CreateParameter()
+        Protected Function NewParameter(name As String, value As Object) As System.Data.Common.DbParameter
+            Using cmd As System.Data.Common.DbCommand = _dm.Command(String.Empty)
+                Dim p As System.Data.Common.DbParameter = cmd.CreateParameter()
                 p.ParameterName = "@" & name
                 p.Value = If(value, DBNull.Value)
                 If cmd.Connection IsNot Nothing AndAlso Not _dm.InTrans AndAlso Not _dm.KeepOpen Then cmd.Connection.Dispose()

@@ -190,7 +190,7 @@ Namespace Objects
         End Function
 
         ''' <summary>Where by key parameters @k0, @k1… added to ps.</summary>
-        Private Function KeyParamsWhere(ps As List(Of Common.DbParameter)) As String
+        Private Function KeyParamsWhere(ps As List(Of System.Data.Common.DbParameter)) As String
             Dim parts As New List(Of String)
             Dim i As Integer = 0
             For Each k As String In _conf.KeyFields
@@ -202,7 +202,7 @@ Namespace Objects
         End Function
 
         ''' <summary>The values of cols as parameters @p0, @p1…</summary>
-        Private Function ValueParams(cols As List(Of String)) As List(Of Common.DbParameter)
+        Private Function ValueParams(cols As List(Of String)) As List(Of System.Data.Common.DbParameter)
             Return Enumerable.Range(0, cols.Count).Select(Function(i) NewParameter("p" & i, Item(cols(i)))).ToList()
         End Function
 
@@ -220,7 +220,7 @@ Namespace Objects
         End Function
 
         ''' <summary>Runs a statement; returns the rows affected, throws the data manager's failure.</summary>
-        Private Function Execute(sql As String, ps As List(Of Common.DbParameter)) As Integer
+        Private Function Execute(sql As String, ps As List(Of System.Data.Common.DbParameter)) As Integer
             Dim rows As Integer = _dm.ExecuteSql(sql, ps)
             If _dm.LastException IsNot Nothing Then Throw _dm.LastException
             Return rows
@@ -232,7 +232,7 @@ Namespace Objects
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanInsert), Nothing), "Insert",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(True)
-                    Dim ps As List(Of Common.DbParameter) = ValueParams(cols)
+                    Dim ps As List(Of System.Data.Common.DbParameter) = ValueParams(cols)
                     Dim sql As String = "INSERT INTO " & QuotedTable() & " (" & String.Join(", ", cols.Select(Function(c) _dm.QuoteName(c))) &
                                         ") VALUES (" & String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(i) "@p" & i)) & ")"
                     Dim identity As Boolean = _conf.KeyFields.Count = 1 AndAlso Item(CStr(_conf.KeyFields(0))) Is Nothing
@@ -258,7 +258,7 @@ Namespace Objects
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanUpdate), Nothing), "Update",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(False)
-                    Dim ps As List(Of Common.DbParameter) = ValueParams(cols)
+                    Dim ps As List(Of System.Data.Common.DbParameter) = ValueParams(cols)
                     Execute("UPDATE " & QuotedTable() & " SET " & String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(i) _dm.QuoteName(cols(i)) & " = @p" & i)) &
                             " WHERE " & KeyParamsWhere(ps), ps)
                 End Sub)
@@ -269,7 +269,7 @@ Namespace Objects
             StartReturn(lastProcessName, lastAfterProcessName)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanDelete), Nothing), "Delete",
                 Sub()
-                    Dim ps As New List(Of Common.DbParameter)
+                    Dim ps As New List(Of System.Data.Common.DbParameter)
                     Execute("DELETE FROM " & QuotedTable() & " WHERE " & KeyParamsWhere(ps), ps)
                     _isNew = True
                 End Sub)

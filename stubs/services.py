@@ -4,6 +4,8 @@
 
 - Google Translate v2 (GET or POST .../language/translate/v2 with key, q (repeated) and target):
   each text comes back marked with the target language, "<target>: <text>". No key: 403.
+- The licence server (GET .../license/ probe; POST .../license/register, contact, validate, refresh): refuses
+  every request with 403 and issues no licence.
 """
 import argparse
 import json
@@ -21,7 +23,14 @@ def translate(params):
     return 200, {"data": {"translations": [{"translatedText": f"{target}: {q}"} for q in texts]}}
 
 
-ROUTES = {"/language/translate/v2": translate}
+def licence_refused(params):
+    return 403, {"error": {"code": 403, "message": "The licence server stand-in issues no licence."}}
+
+
+# The licence server of AppAccessors.LicenseManager (010): the probe and the four requests, always refused.
+ROUTES = {"/language/translate/v2": translate, "/license": licence_refused, "/license/register": licence_refused,
+          "/license/contact": licence_refused, "/license/validate": licence_refused,
+          "/license/refresh": licence_refused}
 
 
 class Handler(BaseHTTPRequestHandler):

@@ -50,7 +50,7 @@ Public Class Global_asax
         Dim RootPath As String = Server.MapPath(k.CachedText383())
         Dim systemInitializer = New System.Threading.Thread(Sub()
                                                                Try
-                                                                   Dim value As Object = Manager.GetValue(k.CachedText363(), Nothing)
+                                                                   Dim value As Object = Manager.GetValue(k.CachedText363())
                                                                    If value Is Nothing OrElse value.Equals(DBNull.Value) OrElse value.ToString.Length = 0 Then
                                                                        AppAccessors.LicenseManager.SubmitLicenseReport(Manager, RootPath)
                                                                    End If

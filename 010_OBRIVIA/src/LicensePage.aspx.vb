@@ -56,7 +56,7 @@ Public Class LicensePage
                 ' On first access the id comes from m_dataManager and is then kept in ViewState.
                 ' m_dataManager is only set in Load, so this getter must not be read before Load
                 ' runs.
-                Dim newLicenseId As String = m_dataManager.GetValue(StringTable.CachedText363(), Nothing).ToString()
+                Dim newLicenseId As String = m_dataManager.GetValue(StringTable.CachedText363()).ToString()
                 ViewState(StringTable.CachedText362()) = newLicenseId
                 Return newLicenseId
             End If

@@ -144,20 +144,20 @@ Public Class context : Implements System.Web.IHttpHandler
                   .Write(String.Format(StringTable.GetString557(), skin.Variables(StringTable.GetString556()).VarValue) & StringTable.CachedText158())
                End If
 
-               If Security.getIdentity(context.User) IsNot Nothing Then
+               If Utilities.General.Security.getIdentity(context.User) IsNot Nothing Then
                   ' A blank avatar is replaced by CachedText205, so the script always gets a
                   ' value.
-                  .Write(String.Format(StringTable.GetString558(), If(Not Util.IsBlank(Security.getIdentity(context.User).GetAvatar()), Security.getIdentity(context.User).GetAvatar(), StringTable.CachedText205())) & StringTable.CachedText158())
-                  .Write(String.Format(StringTable.GetString559(), Security.getIdentity(context.User).GetEmail()) & StringTable.CachedText158())
-                  .Write(String.Format(StringTable.GetString560(), Security.getIdentity(context.User).GetReference()) & StringTable.CachedText158())
-                  .Write(String.Format(StringTable.GetString561(), Security.getIdentity(context.User).GetSubReference()) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString558(), If(Not Util.IsBlank(Utilities.General.Security.getIdentity(context.User).GetAvatar()), Utilities.General.Security.getIdentity(context.User).GetAvatar(), StringTable.CachedText205())) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString559(), Utilities.General.Security.getIdentity(context.User).GetEmail()) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString560(), Utilities.General.Security.getIdentity(context.User).GetReference()) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString561(), Utilities.General.Security.getIdentity(context.User).GetSubReference()) & StringTable.CachedText158())
                End If
 
                .Write(String.Format(StringTable.GetString562(), Conf.UserSecurity.UserName.ToString().Replace(StringTable.CachedText196(), StringTable.GetString563())) & StringTable.CachedText158())
                .Write(String.Format(StringTable.GetString564(), Conf.UserSecurity.UserId) & StringTable.CachedText158())
                .Write(String.Format(StringTable.GetString565(), Conf.UserSecurity.Profile.DefaultStartUpPageName) & StringTable.CachedText158())
-               .Write(String.Format(StringTable.GetString566(), Security.getIdentity(context.User).GetCultureId()) & StringTable.CachedText158())
-               .Write(String.Format(StringTable.GetString567(), Security.getIdentity(context.User).GetCleanCultureId()) & StringTable.CachedText158())
+               .Write(String.Format(StringTable.GetString566(), Utilities.General.Security.getIdentity(context.User).GetCultureId()) & StringTable.CachedText158())
+               .Write(String.Format(StringTable.GetString567(), Utilities.General.Security.getIdentity(context.User).GetCleanCultureId()) & StringTable.CachedText158())
                .Write(String.Format(StringTable.GetString568(), Config.AppSettings(StringTable.CachedText178()).Value) & StringTable.CachedText158())
                .Write(String.Format(StringTable.GetString569(), Conf.UserSecurity.Profile.ActiveInterface.DefaultDropDownRows) & StringTable.CachedText158())
 
@@ -174,7 +174,7 @@ Public Class context : Implements System.Web.IHttpHandler
                ' Only designers get these two values. They come from the first row that the
                ' GetString575 query returns on the CachedText23 connection.
                If Conf.UserSecurity.IsDesigner Then
-                  Dim dt = (New Data.DataManager(Conf.UserSecurity.ConnectionStrings(StringTable.CachedText23()))).DataTable(StringTable.GetString575(), Nothing)
+                  Dim dt = (New Data.DataManager(Conf.UserSecurity.ConnectionStrings(StringTable.CachedText23()))).DataTable(StringTable.GetString575())
                   .Write(StringTable.GetString576() & dt.Rows(0)(StringTable.GetString577()).ToString() & StringTable.GetString526())
                   .Write(StringTable.GetString578() & dt.Rows(0)(StringTable.CachedText112()).ToString() & StringTable.GetString526())
                End If

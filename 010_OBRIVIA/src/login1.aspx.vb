@@ -296,7 +296,7 @@ Partial Class login1
 
         Dim strSQL = String.Format(StringTable.CachedText69(), CultureId)
 
-        Dim oDt As DataTable = oDataMgr.DataTable(strSQL, Nothing)
+        Dim oDt As DataTable = oDataMgr.DataTable(strSQL)
 
         For Each oRow As DataRow In oDt.Rows
             Select Case oRow(StringTable.CachedText70()).ToString
@@ -323,7 +323,7 @@ Partial Class login1
         Dim retStr As String
         Dim rStr As String = Nothing
         If Not Util.IsBlank(CultureId) Then
-            rStr = CStr(oDataMgr.GetValue(String.Format(StringTable.CachedText81(), CultureId, Message), Nothing))
+            rStr = CStr(oDataMgr.GetValue(String.Format(StringTable.CachedText81(), CultureId, Message)))
 
             If Util.IsBlank(rStr) Then
                 rStr = Message

@@ -207,7 +207,7 @@ Public NotInheritable Class LicenseManager
     ''' Reads the current license.
     ''' </summary>
     Private Sub Licensing()
-        Dim table As DataTable = _lm.DataTable(StringTable.GetString666(), Nothing)
+        Dim table As DataTable = _lm.DataTable(StringTable.GetString666())
         If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
             Dim row As DataRow = table.Rows(0)
             _key = row(StringTable.CachedText362()).ToString
@@ -404,9 +404,9 @@ Public NotInheritable Class LicenseManager
                         If CInt(dic2.Item(StringTable.CachedText370())) > 0 Then
                             Dim numberreal As Integer = Integer.MaxValue
                             If CInt(dic2.Item(StringTable.CachedText371())) = 2 Then
-                                numberreal = CInt(_lm.GetValue(StringTable.GetString689(), Nothing))
+                                numberreal = CInt(_lm.GetValue(StringTable.GetString689()))
                             Else
-                                numberreal = CInt(_lm.GetValue(StringTable.GetString690(), Nothing))
+                                numberreal = CInt(_lm.GetValue(StringTable.GetString690()))
                             End If
                             Return numberreal >= CInt(dic2.Item(StringTable.CachedText370()))
                         Else
@@ -430,7 +430,7 @@ Public NotInheritable Class LicenseManager
 
                     Dim dic2 As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(StringProtector.Unprotect(_licensing))
                     If dic2.ContainsKey(StringTable.GetString680()) Then
-                        Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString692(), Nothing))
+                        Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString692()))
                         Return CInt(dic2.Item(StringTable.GetString680())) > 0 AndAlso numberreal > CInt(dic2.Item(StringTable.GetString680()))
                     Else
                         Return False
@@ -451,7 +451,7 @@ Public NotInheritable Class LicenseManager
 
                     Dim dic2 As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(StringProtector.Unprotect(_licensing))
                     If dic2.ContainsKey(StringTable.GetString682()) Then
-                        Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString694(), Nothing))
+                        Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString694()))
                         Return CInt(dic2.Item(StringTable.GetString682())) > 0 AndAlso numberreal > CInt(dic2.Item(StringTable.GetString682()))
                     Else
                         Return False
@@ -523,7 +523,7 @@ Public NotInheritable Class LicenseManager
                     Dim validMachine As Boolean = True
 
                     Try
-                        If dic.Item(StringTable.GetString705()) IsNot Nothing AndAlso dic.Item(StringTable.GetString705()).ToString.Length > 0 AndAlso dic.Item(StringTable.GetString705()).ToString <> Environment.MachineName Then
+                        If dic.Item(StringTable.GetString705()) IsNot Nothing AndAlso dic.Item(StringTable.GetString705()).ToString.Length > 0 AndAlso dic.Item(StringTable.GetString705()).ToString <> System.Environment.MachineName Then
                             resultCause = StringTable.GetString706()
                             validMachine = False
                         End If
@@ -579,9 +579,9 @@ Public NotInheritable Class LicenseManager
                         If dic.ContainsKey(StringTable.CachedText370()) AndAlso CInt(dic.Item(StringTable.CachedText370())) > 0 Then
                             Dim numberreal As Integer = Integer.MaxValue
                             If CInt(dic.Item(StringTable.CachedText371())) = 2 Then
-                                numberreal = CInt(_lm.GetValue(StringTable.GetString689(), Nothing))
+                                numberreal = CInt(_lm.GetValue(StringTable.GetString689()))
                             Else
-                                numberreal = CInt(_lm.GetValue(StringTable.GetString690(), Nothing))
+                                numberreal = CInt(_lm.GetValue(StringTable.GetString690()))
 
                             End If
                             If numberreal > CInt(dic.Item(StringTable.CachedText370())) Then
@@ -597,7 +597,7 @@ Public NotInheritable Class LicenseManager
 
                     Try
                         If dic.ContainsKey(StringTable.GetString680()) Then
-                            Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString692(), Nothing))
+                            Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString692()))
                             If CInt(dic.Item(StringTable.GetString680())) > 0 AndAlso numberreal > CInt(dic.Item(StringTable.GetString680())) Then
                                 resultCause = StringTable.GetString720()
                                 validMachine = False
@@ -610,7 +610,7 @@ Public NotInheritable Class LicenseManager
 
                     Try
                         If dic.ContainsKey(StringTable.GetString682()) Then
-                            Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString694(), Nothing))
+                            Dim numberreal As Integer = CInt(_lm.GetValue(StringTable.GetString694()))
                             If CInt(dic.Item(StringTable.GetString682())) > 0 AndAlso numberreal > CInt(dic.Item(StringTable.GetString682())) Then
                                 resultCause = StringTable.GetString722()
                                 validMachine = False
@@ -696,7 +696,7 @@ Public NotInheritable Class LicenseManager
     Public Shared Function BuildActivationPayload(ByVal datamanager As DataManager, ByVal license As LicenseModel, ByVal version As LicensePlan, ByVal numberreal As Integer, ByVal incaseoftradial As Boolean, ByVal additionalInformation As Dictionary(Of String, Object), ByVal source As String) As String
         Try
             Dim server As New SqlClient.SqlConnectionStringBuilder(datamanager.ConnectString)
-            Dim newfile As String = StringProtector.Protect(JsonConvert.SerializeObject(New Dictionary(Of String, Object) From {{StringTable.CachedText371(), license}, {StringTable.GetString734(), GetLicenseTrace(source)}, {StringTable.GetString735(), ClientType.Alternate}, {StringTable.GetString677(), version}, {StringTable.GetString732(), Now}, {StringTable.GetString705(), Environment.MachineName}, {StringTable.GetString708(), GetDomainName()}, {StringTable.GetString711(), server.DataSource}, {StringTable.GetString590(), server.InitialCatalog}, {StringTable.CachedText178(), AppSettings(StringTable.CachedText178()).Value}, {StringTable.GetString736(), System.Reflection.Assembly.GetExecutingAssembly().GetName.Version.ToString}, {StringTable.CachedText370(), numberreal}, {StringTable.GetString737(), incaseoftradial}, {StringTable.GetString738(), additionalInformation}}))
+            Dim newfile As String = StringProtector.Protect(JsonConvert.SerializeObject(New Dictionary(Of String, Object) From {{StringTable.CachedText371(), license}, {StringTable.GetString734(), GetLicenseTrace(source)}, {StringTable.GetString735(), ClientType.Alternate}, {StringTable.GetString677(), version}, {StringTable.GetString732(), Now}, {StringTable.GetString705(), System.Environment.MachineName}, {StringTable.GetString708(), GetDomainName()}, {StringTable.GetString711(), server.DataSource}, {StringTable.GetString590(), server.InitialCatalog}, {StringTable.CachedText178(), AppSettings(StringTable.CachedText178()).Value}, {StringTable.GetString736(), System.Reflection.Assembly.GetExecutingAssembly().GetName.Version.ToString}, {StringTable.CachedText370(), numberreal}, {StringTable.GetString737(), incaseoftradial}, {StringTable.GetString738(), additionalInformation}}))
             Return newfile
         Catch ex As Exception
             Return StringTable.CachedText56()
@@ -905,7 +905,7 @@ Public NotInheritable Class LicenseManager
 
             Dim b As New Dictionary(Of String, Object)
             b.Item(StringTable.GetString738()) = dic
-            Dim result As Object = _lm.GetValue(StringTable.GetString767(), Nothing)
+            Dim result As Object = _lm.GetValue(StringTable.GetString767())
             If result IsNot Nothing AndAlso result.ToString.Length > 0 Then
                 b.Item(StringTable.GetString759()) = result.ToString
             End If

@@ -4,7 +4,6 @@ Imports System.Drawing
 Imports System.Security.Claims
 Imports System.Web
 Imports System.Web.Optimization
-Imports StringTable = Resources.StringTable
 
 Namespace Web.UI
 ''' <summary>
@@ -20,13 +19,13 @@ Public Class Page
     ''' Json string builder to add plugins
     ''' </summary>
     ''' <remarks></remarks>
-    Dim jsStringBuilder As New Text.StringBuilder
+    Dim jsStringBuilder As New System.Text.StringBuilder
 
     ''' <summary>
     ''' Css string builder to add plugins
     ''' </summary>
     ''' <remarks></remarks>
-    Dim cssStringBuilder As New Text.StringBuilder
+    Dim cssStringBuilder As New System.Text.StringBuilder
 
     ''' <summary>
     ''' Current skin to read the css and js
@@ -65,7 +64,7 @@ Public Class Page
         'Check Security
         If Not Config.AppSettings.Contains(StringTable.CachedText344()) OrElse Config.AppSettings(StringTable.CachedText344()).Value.ToString().ToLower <> StringTable.CachedText1() Then 'If config doesnt have Landing mark as yes, we use the authentication from application and not from the login page
             'Get the identity of the current user.
-            If Utilities.General.Security.getIdentity(Context.User) Is Nothing Then
+            If Global.OBRIVIA.Utilities.General.Security.getIdentity(Context.User) Is Nothing Then
                 'Redirect to the Login page with the original URL.
                 Landing = Nothing
                 ' A request for the application root goes to login with no return address. Any
@@ -121,7 +120,7 @@ Public Class Page
         'Add reference to the skin css so we can use the css path and intellisense also.
         css = GlobalVars.Skins(currentSkinName)
 
-        Dim missingFiles As New Text.StringBuilder
+        Dim missingFiles As New System.Text.StringBuilder
 
         'Bundle Plugins (JS,CSS)
         For Each plugin As OBRIVIA.User.Interface.UserNavigateNodes.plugin In interface1.Plugins
@@ -217,9 +216,9 @@ Public Class Page
 
         ' The culture script is added only when the clean culture id differs from GetString423 and
         ' its file exists. A missing culture file is skipped silently.
-        If Not Util.IsBlank(Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCultureId) AndAlso Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId <> StringTable.GetString423() Then
-            If IO.File.Exists(MapPath(String.Format(StringTable.GetString424(), Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))) Then
-                jsnocache.Include(String.Format(StringTable.GetString424(), Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))
+        If Not Util.IsBlank(Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCultureId) AndAlso Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId <> StringTable.GetString423() Then
+            If IO.File.Exists(MapPath(String.Format(StringTable.GetString424(), Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))) Then
+                jsnocache.Include(String.Format(StringTable.GetString424(), Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))
             End If
         End If
 
@@ -564,7 +563,7 @@ Public Class Page
     ''' <remarks></remarks>
     Public Function getFavIcon() As String
 
-        Dim favicoTags As New Text.StringBuilder
+        Dim favicoTags As New System.Text.StringBuilder
 
         ' Any error while probing the files is swallowed. The tags appended so far are returned,
         ' possibly none.
@@ -694,7 +693,7 @@ Public Class Page
         If GlobalVars.ConfToken.UserSecurity.IsDesigner Then
 
             ' Only designers run this query, and each call opens a new DataManager.
-            scriptWarning = CStr((New Data.DataManager(GlobalVars.ConfToken.ConfConnString, GlobalVars.ConfToken.ConfDBType)).GetValue(scriptErrors, Nothing))
+            scriptWarning = CStr((New Data.DataManager(GlobalVars.ConfToken.ConfConnString, GlobalVars.ConfToken.ConfDBType)).GetValue(scriptErrors))
 
             If Not Util.IsBlank(scriptWarning) Then
                 'Builds the error message

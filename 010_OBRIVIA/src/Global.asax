@@ -1,0 +1,1 @@
+<%@ Application Inherits="OBRIVIA.Global_asax" Language="C#" %>

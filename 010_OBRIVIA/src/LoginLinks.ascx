@@ -1,0 +1,3 @@
+<%@ Control Language="C#" AutoEventWireup="false" Inherits="OBRIVIA.Links" %>
+<%= getLoginFolder() %>
+<%= getCustomized() %>

@@ -4,9 +4,19 @@
 
 - Google Translate v2 (GET or POST .../language/translate/v2 with key, q (repeated) and target):
   each text comes back marked with the target language, "<target>: <text>". No key: 403.
+- Power BI workspace collections (.../v1.0/collections/{collection}/workspaces/{workspace}/reports/{report}, GET,
+  and .../GenerateToken, POST), header "Authorization: AppKey <key>": the report (id, name, embedUrl built from the
+  three ids) and an embed token, the claims signed with the key (HMAC-SHA256). No key: 403; a report id that is
+  not a GUID: 404.
 """
 import argparse
+import base64
+import hashlib
+import hmac
 import json
+import re
+import time
+import uuid
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlparse
 
@@ -23,6 +33,27 @@ def translate(params):
 
 ROUTES = {"/language/translate/v2": translate}
 
+POWERBI = re.compile(r"/v1\.0/collections/([^/]+)/workspaces/([^/]+)/reports/([^/]+)(/GenerateToken)?$", re.I)
+
+
+def powerbi(match, headers):
+    auth = headers.get("Authorization") or ""
+    if not auth.startswith("AppKey ") or not auth[7:].strip():
+        return 403, {"error": {"code": "Forbidden", "message": "An access key is required."}}
+    collection, workspace, report, token = match.groups()
+    try:
+        report = str(uuid.UUID(report))
+    except ValueError:
+        return 404, {"error": {"code": "ItemNotFound", "message": f"No report {report}."}}
+    if not token:
+        return 200, {"id": report, "name": f"Report {report[:8]}",
+                     "embedUrl": f"https://embedded.powerbi.com/appTokenReportEmbed?reportId={report}"
+                                 f"&workspaceCollection={collection}&workspaceId={workspace}"}
+    claims = {"ver": "0.2.0", "wcn": collection, "wid": workspace, "rid": report, "exp": int(time.time()) + 3600}
+    payload = base64.urlsafe_b64encode(json.dumps(claims).encode()).rstrip(b"=")
+    signature = base64.urlsafe_b64encode(hmac.new(auth[7:].strip().encode(), payload, hashlib.sha256).digest()).rstrip(b"=")
+    return 200, {"token": (payload + b"." + signature).decode(), "expiration": claims["exp"]}
+
 
 class Handler(BaseHTTPRequestHandler):
     def answer(self, extra=""):
@@ -31,7 +62,11 @@ class Handler(BaseHTTPRequestHandler):
         for key, values in parse_qs(extra).items():
             params.setdefault(key, []).extend(values)
         route = next((r for p, r in ROUTES.items() if url.path.rstrip("/").endswith(p)), None)
-        status, body = route(params) if route else (404, {"error": {"code": 404, "message": url.path}})
+        match = POWERBI.search(url.path.rstrip("/"))
+        if match:
+            status, body = powerbi(match, self.headers)
+        else:
+            status, body = route(params) if route else (404, {"error": {"code": 404, "message": url.path}})
         data = json.dumps(body).encode()
         self.send_response(status)
         self.send_header("Content-Type", "application/json; charset=utf-8")

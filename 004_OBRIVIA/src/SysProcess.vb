@@ -143,6 +143,7 @@ Public Class SysProcess
             Sender.sender = Info
             Sender.masterIdentity = OBRIVIA_APP_MESSAGES.APP_GO_UPDATE_WEBHOOK_CONFIGURATION
             FireGenericUserIDEvent(Sender, Request.headers("User"))
+            Ret.Success = True
 
         Catch ex As Exception
             Ret.Success = False
@@ -335,7 +336,7 @@ Public Class SysProcess
         Dim DM As OBRIVIA.Data.DataManager
         DM = New OBRIVIA.Data.DataManager(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_DATA_CONNECTION_STRING, False, Nothing)
         Try
-            Dim CurrentMode = DM.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_USER_MODE, Ret.ConfToken.UserSecurity.UserId), Nothing).ToString
+            Dim CurrentMode = DM.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_USER_MODE, Ret.ConfToken.UserSecurity.UserId)).ToString
             If IsBlank(CurrentMode) Then
                 CurrentMode = OBRIVIA_APP_MESSAGES.APP_MESSAGE_AS_DEVELOPER
             Else
@@ -419,7 +420,7 @@ Public Class SysProcess
     Public Shared Function TranslateTextTo(ByVal Entity As OBRIVIA.Objects.EntityObject, ByVal Text As String, ByVal Lang As String, ByRef Ret As OBRIVIA.Processing.ProcessManager.ProcessHelper) As Boolean
         Try
             If Text = OBRIVIA_APP_MESSAGES.APP_MESSAGE_EMPTY Then
-                Return CBool(OBRIVIA_APP_MESSAGES.APP_MESSAGE_EMPTY)
+                Return False
             End If
             Dim String2Trad As List(Of String) = New List(Of String)
             String2Trad.Add(Text)
@@ -573,8 +574,8 @@ Public Class SysProcess
                 Dim KV_ImageName = Replace(Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_IMAGE_NAME).ToString, "'", "''")
                 Dim OldListOrder = Convert.ToInt16(Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_LIST_ORDER))
                 Dim oldVisible = Convert.ToBoolean(Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_IMAGE_IS_VISIBLE))
-                Dim DBListOrder As Short = Convert.ToInt16(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_LIST_ORDER, ObjectName), Nothing))
-                Dim DBVisible As Boolean = Convert.ToBoolean(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_IS_VISIBLE, ObjectName), Nothing))
+                Dim DBListOrder As Short = Convert.ToInt16(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_LIST_ORDER, ObjectName)))
+                Dim DBVisible As Boolean = Convert.ToBoolean(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_IS_VISIBLE, ObjectName)))
 
                 If Entity.UpdateProcess(ObjectSettings.eUpdateType.Standard, Nothing) Then
                     If oldVisible = DBVisible Then
@@ -584,7 +585,7 @@ Public Class SysProcess
                             Entity.DataManager.ExecuteSql(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_UPDATE_IMAGE_SETTING_VISIBLE_1, PropertyName, KV_ImageName, ObjectName))
                         Else
                             'First get the next image list order.
-                            If Convert.ToInt16(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_NEXT_LIST_ORDER, PropertyName, KV_ImageName), Nothing)) = 0 Then
+                            If Convert.ToInt16(Entity.DataManager.GetValue(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_GALLERY_NEXT_LIST_ORDER, PropertyName, KV_ImageName))) = 0 Then
                                 Entity.DataManager.ExecuteSql(String.Format(OBRIVIA_QUERIES.OBRIVIA_SQL_UPDATE_IMAGE_SETTING_VISIBLE_2, PropertyName, KV_ImageName, ObjectName))
                             End If
                         End If
@@ -675,8 +676,8 @@ Public Class SysProcess
     Public Shared Function AfterLoginERPValneLin(ByVal Entity As OBRIVIA.Objects.EntityObject, ByRef Ret As OBRIVIA.Processing.ProcessManager.ProcessHelper) As Boolean
         Try
             If Not CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object))(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_USER_MODE).ToString.ToLower = ERP_FREEWARE_USERMODE Then
-                If IsBlank(CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Ejercicio")) Then Throw New ArgumentException("Elrara.Error.User.DefaultEmpresaInvalid")
-                If IsBlank(CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Empresa")) Then Throw New ArgumentException("Elrara.Error.User.DefaultEjercicioInvalid")
+                If IsBlank(CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Ejercicio")) Then Throw New ArgumentException("Elrara.Error.User.DefaultEjercicioInvalid")
+                If IsBlank(CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Empresa")) Then Throw New ArgumentException("Elrara.Error.User.DefaultEmpresaInvalid")
                 CType(Entity.ConfToken.UserSecurity.ConnectionStrings, Dictionary(Of String, OBRIVIA.Data.UserConnection))(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONEXION_DATOS).SQLContext =
                     AfterLoginERP(CType(Config.AppSettings, Dictionary(Of String, Config.Setting)).Item(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_PROJECT_NAME).Value.ToString, CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Ejercicio"), CType(Entity.ConfToken.UserSecurity.DefaultVars, Dictionary(Of String, Object)).Item("Default_SQL_Empresa"), OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONEXION_DATOS)
             End If
@@ -959,7 +960,7 @@ Public Class SysProcess
 
     Public Shared Function UnlockKeyFieldsLoadProcess(ByVal aSender As ProcessManager.FormSender, ByRef Ret As OBRIVIA.Processing.ProcessManager.ProcessHelper) As List(Of FormAction)
         Try
-            Dim Entity = aSender.Entity
+            Dim Entity As EntityObject = aSender.Entity
             Dim List = New System.Collections.Generic.List(Of ProcessManager.FormAction)
             If Entity.IsNew Then
                 For Each ItemName In Entity.KeyCollection.Keys
@@ -1184,6 +1185,7 @@ Public Class SysProcess
             Try
                 Dim request = System.Net.WebRequest.Create(New Uri(Ret.ConfToken.ResolveUrlFullPath(APP_SERVER_URL_TEST_API)))
                 request.GetResponse()
+                Ret.Data.Add(OBRIVIA_APP_MESSAGES.APP_PARAMETER_USER_SERVER_IS_ON, True)
             Catch ex As System.Net.WebException
                 If CType(ex.Response, System.Net.HttpWebResponse).StatusCode <> System.Net.HttpStatusCode.NotFound Then
                     Ret.Data = New BaseCollection
@@ -1362,10 +1364,10 @@ Public Class SysProcess
             Dim ReportSetting As New OBRIVIA.Objects.EntityObject(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_POWER_BI_REPORTS, OBRIVIA_APP_PARAMETERS.APP_PARAMETER_POWER_BI_REPORT_FILTER & Replace(ReportName, "'", "''") & OBRIVIA_APP_MESSAGES.APP_MESSAGE_ENDING_CHAR, ConfToken)
             WorkspaceCollection = ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_WORKSPACE_COLLECTION).ToString
             If Not IsBlank(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_WORKSPACE_ID_QUERY).ToString) Then
-                WorkspaceId = CStr(DM.GetValue(ConfToken.UserSecurity.ParseDefaultVars(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_WORKSPACE_ID_QUERY).ToString), Nothing))
+                WorkspaceId = CStr(DM.GetValue(ConfToken.UserSecurity.ParseDefaultVars(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_WORKSPACE_ID_QUERY).ToString)))
             End If
             If Not IsBlank(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_REPORT_ID_QUERY).ToString) Then
-                ReportId = CStr(DM.GetValue(ConfToken.UserSecurity.ParseDefaultVars(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_REPORT_ID_QUERY).ToString), Nothing))
+                ReportId = CStr(DM.GetValue(ConfToken.UserSecurity.ParseDefaultVars(ReportSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_REPORT_ID_QUERY).ToString)))
             End If
         Catch ex As Exception
             Throw New OBRIVIA.Exceptions.LocalizedException(OBRIVIA_APP_MESSAGES.APP_POWER_BI_ERROR_SETTINGS, OBRIVIA.Exceptions.LocalizedException.SeverityTypes.Critic, Nothing)
@@ -1383,7 +1385,7 @@ Public Class SysProcess
             'Get the list of connections defined by the client.
             If aSender.PropertyName = OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONNECTION_ID AndAlso Not IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONNECTION_ID)) Then
                 Dim Data As DataManager = New DataManager(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONNECTION_ID).ToString, False, Nothing)
-                dt = Data.DataTable(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_CONFIGURATION, Nothing)
+                dt = Data.DataTable(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_CONFIGURATION)
                 For Each row As DataRow In dt.Rows
                     Dim ls2 As List(Of BaseCollection) = ls_value
                     ls2.Add(New BaseCollection From {
@@ -1536,8 +1538,8 @@ Public Class SysProcess
                 Dim imp = New Impersonate
                 imp.startImpersonation()
                 'Check the dorectories.
-                Dim DirLog = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR + Entity.Name.ToString + OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR_, Nothing).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
-                Dim DirTemplate = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_TEMPLATE_DIR, Nothing).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
+                Dim DirLog = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR + Entity.Name.ToString + OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR_).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
+                Dim DirTemplate = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_TEMPLATE_DIR).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
                 If Directory.Exists(Ret.ConfToken.MapPath(DirLog)) Then
                     Directory.Delete(Ret.ConfToken.MapPath(DirLog), True)
                 End If

@@ -4,9 +4,14 @@
 
 - Google Translate v2 (GET or POST .../language/translate/v2 with key, q (repeated) and target):
   each text comes back marked with the target language, "<target>: <text>". No key: 403.
+- SMS gateway (POST .../sms/send with to and text, the setting SmsServiceUrl): keeps the message and answers its
+  id, number and count of 160-character parts; a number that is not 6 to 15 digits (with an optional +): 400.
+  GET .../sms/messages (optionally with to) lists the kept messages.
 """
 import argparse
 import json
+import re
+import threading
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlparse
 
@@ -21,7 +26,26 @@ def translate(params):
     return 200, {"data": {"translations": [{"translatedText": f"{target}: {q}"} for q in texts]}}
 
 
-ROUTES = {"/language/translate/v2": translate}
+SMS_KEPT, SMS_LOCK = [], threading.Lock()
+
+
+def sms_send(params):
+    to, text = params.get("to", [""])[0], params.get("text", [""])[0]
+    if not re.fullmatch(r"\+?[0-9]{6,15}", to.replace(" ", "")) or not text:
+        return 400, {"error": {"code": 400, "message": "A valid to and a text are needed."}}
+    with SMS_LOCK:
+        message = {"id": len(SMS_KEPT) + 1, "to": to, "text": text, "parts": (len(text) + 159) // 160}
+        SMS_KEPT.append(message)
+    return 200, dict(message, status="accepted")
+
+
+def sms_messages(params):
+    to = params.get("to", [None])[0]
+    with SMS_LOCK:
+        return 200, {"messages": [m for m in SMS_KEPT if to is None or m["to"] == to]}
+
+
+ROUTES = {"/language/translate/v2": translate, "/sms/send": sms_send, "/sms/messages": sms_messages}
 
 
 class Handler(BaseHTTPRequestHandler):

@@ -1,6 +1,7 @@
 Imports OBRIVIA.Configuration.Tokens
 Imports OBRIVIA.Data
 Imports OBRIVIA.Exceptions
+Imports OBRIVIA.Mails
 Imports OBRIVIA.Objects
 Imports OBRIVIA.Processing
 Imports OBRIVIA.Processing.ProcessManager
@@ -555,7 +556,7 @@ Public Class CronProcesses
                 If blnThereAttachments Then
 
                     For Each att As mAttachment In mAttachmentsTotal
-                        Dim ea As New EntityObject(Strings.boMailsAttachm, aConftoken)
+                        Dim ea As New EntityObject(Strings.boMailsAttachm, aConftoken, dm)
                         ea(Strings.fldIdMail) = em(Strings.fldMailId)
                         ea(Strings.fldAttPath) = att.path
                         ea(Strings.fldAttName) = att.Name

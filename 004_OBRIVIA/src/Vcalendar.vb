@@ -28,7 +28,7 @@ Public Class Vcalendar
 
         ' The SMTP section from the application configuration supplies the fallback sender address
         ' when the organizer is also the attendee.
-        Dim OSection As System.Net.Configuration.SmtpSection = Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
+        Dim OSection As System.Net.Configuration.SmtpSection = System.Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
 
         dtStartDate = aStartDate
         dtEndDate = aEnddate
@@ -65,7 +65,7 @@ Public Class Vcalendar
     ''' </summary>
     Public Sub Send()
         Try
-            Dim OSection As System.Net.Configuration.SmtpSection = Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
+            Dim OSection As System.Net.Configuration.SmtpSection = System.Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
             Dim oConf As OBRIVIA.Security.EmailAccount = Nothing
             If OBRIVIA.Web.GlobalVars.IsLoggedIn AndAlso Not Utilities.General.Util.IsBlank(OBRIVIA.Web.GlobalVars.ConfToken) Then
                 oConf = OBRIVIA.Web.GlobalVars.ConfToken.UserSecurity.EmailAccountSettings

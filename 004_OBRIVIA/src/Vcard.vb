@@ -48,7 +48,7 @@ Public Class VCard
     Public Sub Send(ToEmail As String)
         Dim oTranslator As New OBRIVIA.Localization.Translator
         Try
-            Dim OSection As System.Net.Configuration.SmtpSection = Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
+            Dim OSection As System.Net.Configuration.SmtpSection = System.Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp")
             Dim oConf As OBRIVIA.Security.EmailAccount = Nothing
             If OBRIVIA.Web.GlobalVars.IsLoggedIn AndAlso Not Utilities.General.Util.IsBlank(OBRIVIA.Web.GlobalVars.ConfToken) Then
                 oConf = OBRIVIA.Web.GlobalVars.ConfToken.UserSecurity.EmailAccountSettings
@@ -117,14 +117,14 @@ Public Class VCard
     Public Function BodyText() As String
         Dim oTranslator As New OBRIVIA.Localization.Translator
 
-        Return String.Format(oTranslator.Translate("_vcard_Name_", Localization.eTranslation_Areas.project) & " {0} </p><p>" & _
-                             oTranslator.Translate("_vcard_Company_", Localization.eTranslation_Areas.project) & " {1} </p><p>" & _
-                             oTranslator.Translate("_Vcard_Address_", Localization.eTranslation_Areas.project) & " {2} </p><p>" & _
-                             oTranslator.Translate("Phone", Localization.eTranslation_Areas.project) & " {3} </p><p>" & _
-                             oTranslator.Translate("Mobile", Localization.eTranslation_Areas.project) & " {4} </p><p>" & _
-                             oTranslator.Translate("Fax", Localization.eTranslation_Areas.project) & " {5} </p><p>" & _
-                             oTranslator.Translate("_vcard_Email_", Localization.eTranslation_Areas.project) & " {6} </p><p>" & _
-                             oTranslator.Translate("_vcard_HomePage_", Localization.eTranslation_Areas.project) & " {7} </p>", _
+        Return String.Format(oTranslator.Translate("_vcard_Name_", Localization.eTranslation_Areas.project) & " {0}" & vbCrLf & _
+                             oTranslator.Translate("_vcard_Company_", Localization.eTranslation_Areas.project) & " {1}" & vbCrLf & _
+                             oTranslator.Translate("_Vcard_Address_", Localization.eTranslation_Areas.project) & " {2}" & vbCrLf & _
+                             oTranslator.Translate("Phone", Localization.eTranslation_Areas.project) & " {3}" & vbCrLf & _
+                             oTranslator.Translate("Mobile", Localization.eTranslation_Areas.project) & " {4}" & vbCrLf & _
+                             oTranslator.Translate("Fax", Localization.eTranslation_Areas.project) & " {5}" & vbCrLf & _
+                             oTranslator.Translate("_vcard_Email_", Localization.eTranslation_Areas.project) & " {6}" & vbCrLf & _
+                             oTranslator.Translate("_vcard_HomePage_", Localization.eTranslation_Areas.project) & " {7}", _
                              Me.strFirstName & " " & strLastName, _
                              Me.strCompanyName, _
                              Me.strStreetAddress & ";" & Me.strCity & ";" & Me.strZip & ";" & Me.strCountryName, _

@@ -4,7 +4,7 @@ Public Class MailTests
     Inherits ProgramTest
 
     ''' <summary>The mail that the SMTP sink of stubs/ kept with this subject (it keeps them in /tmp/smtp-sink).</summary>
-    Private Shared Function Received(subject As String) As String
+    Friend Shared Function Received(subject As String) As String
         For i As Integer = 1 To 20
             For Each f As String In IO.Directory.GetFiles("/tmp/smtp-sink", "*.eml")
                 Dim text As String = IO.File.ReadAllText(f)

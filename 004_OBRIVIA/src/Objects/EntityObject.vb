@@ -252,8 +252,9 @@ Namespace Objects
                 End Sub)
         End Function
 
-        ''' <summary>Writes the entity's values to its row when the user may.</summary>
+        ''' <summary>Writes the entity's values to its row when the user may; a new entity is inserted.</summary>
         Public Function Update(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
+            If _isNew Then Return Insert(checkSecurity, lastProcessName, lastAfterProcessName)
             StartReturn(lastProcessName, lastAfterProcessName)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanUpdate), Nothing), "Update",
                 Sub()

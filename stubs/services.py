@@ -10,6 +10,9 @@
   and .../GenerateToken, POST), header "Authorization: AppKey <key>": the report (id, name, embedUrl built from the
   three ids) and an embed token, the claims signed with the key (HMAC-SHA256). No key: 403; a report id that is
   not a GUID: 404.
+- SMS gateway (POST .../sms/send with to and text, the setting SmsServiceUrl): keeps the message and answers its
+  id, number and count of 160-character parts; a number that is not 6 to 15 digits (with an optional +): 400.
+  GET .../sms/messages (optionally with to) lists the kept messages.
 """
 import argparse
 import base64
@@ -19,6 +22,7 @@ import json
 import re
 import time
 import uuid
+import threading
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlparse
 
@@ -62,6 +66,26 @@ def powerbi(match, headers):
     payload = base64.urlsafe_b64encode(json.dumps(claims).encode()).rstrip(b"=")
     signature = base64.urlsafe_b64encode(hmac.new(auth[7:].strip().encode(), payload, hashlib.sha256).digest()).rstrip(b"=")
     return 200, {"token": (payload + b"." + signature).decode(), "expiration": claims["exp"]}
+SMS_KEPT, SMS_LOCK = [], threading.Lock()
+
+
+def sms_send(params):
+    to, text = params.get("to", [""])[0], params.get("text", [""])[0]
+    if not re.fullmatch(r"\+?[0-9]{6,15}", to.replace(" ", "")) or not text:
+        return 400, {"error": {"code": 400, "message": "A valid to and a text are needed."}}
+    with SMS_LOCK:
+        message = {"id": len(SMS_KEPT) + 1, "to": to, "text": text, "parts": (len(text) + 159) // 160}
+        SMS_KEPT.append(message)
+    return 200, dict(message, status="accepted")
+
+
+def sms_messages(params):
+    to = params.get("to", [None])[0]
+    with SMS_LOCK:
+        return 200, {"messages": [m for m in SMS_KEPT if to is None or m["to"] == to]}
+
+
+ROUTES.update({"/sms/send": sms_send, "/sms/messages": sms_messages})
 
 
 class Handler(BaseHTTPRequestHandler):

@@ -18,7 +18,7 @@ Public Class ScriptJob
         Try
             Dim dm As New DataManager(Resources.StringTable.CachedText23(), False, Nothing)
             dm.ExecuteSql("DELETE FROM ScriptJobErrors")
-            Dim folder As String = Web.Hosting.HostingEnvironment.MapPath(ScriptsFolder)
+            Dim folder As String = System.Web.Hosting.HostingEnvironment.MapPath(ScriptsFolder)
             If folder Is Nothing Then folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ScriptsFolder.TrimStart("~"c, "/"c))
             If Not Directory.Exists(folder) Then Return
             For Each file As String In Directory.GetFiles(folder, "*.sql").OrderBy(Function(f) f, StringComparer.Ordinal)

@@ -113,13 +113,13 @@ Public Class context : Implements System.Web.IHttpHandler
                ' The skin is looked up by the Skin id of the profile's active interface.
                Dim skin = Web.GlobalVars.Skins(idSkin)
                If skin.Variables.Keys.Contains(StringTable.GetString536()) Then
-                  .Write(String.Format(StringTable.GetString537(), skin.Variables(StringTable.GetString538()).VarValue.ToString().Replace(StringTable.GetString539(), StringTable.CachedText56())) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString537(), skin.Variables(StringTable.GetString536()).VarValue.ToString().Replace(StringTable.GetString539(), StringTable.CachedText56())) & StringTable.CachedText158())
                End If
                If skin.Variables.Keys.Contains(StringTable.GetString540()) Then
                   .Write(String.Format(StringTable.GetString541(), skin.Variables(StringTable.GetString540()).VarValue.ToString().Replace(StringTable.GetString539(), StringTable.CachedText56())) & StringTable.CachedText158())
                End If
                If skin.Variables.Keys.Contains(StringTable.GetString538()) Then
-                  .Write(String.Format(StringTable.GetString542(), skin.Variables(StringTable.GetString536()).VarValue.ToString().Replace(StringTable.GetString539(), StringTable.CachedText56())) & StringTable.CachedText158())
+                  .Write(String.Format(StringTable.GetString542(), skin.Variables(StringTable.GetString538()).VarValue.ToString().Replace(StringTable.GetString539(), StringTable.CachedText56())) & StringTable.CachedText158())
                End If
                .Write(String.Format(StringTable.GetString543(), defaultMarker) & StringTable.CachedText158())
                If skin.Variables.Keys.Contains(StringTable.GetString544()) Then

@@ -4,9 +4,15 @@
 
 - Google Translate v2 (GET or POST .../language/translate/v2 with key, q (repeated) and target):
   each text comes back marked with the target language, "<target>: <text>". No key: 403.
+- The FCM push WCF service (basicHttp SOAP 1.1, POST .../AhoraPushServiceFCM.svc, action SendMessageFCM): each
+  message is kept as a JSON file in the push folder (--push-dir, /tmp/push-sink), one per device token; a message
+  without the app's push token or without device tokens is refused with ErrorMsg in the reply.
 """
 import argparse
 import json
+import os
+import uuid
+import xml.etree.ElementTree as ET
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlparse
 
@@ -22,6 +28,36 @@ def translate(params):
 
 
 ROUTES = {"/language/translate/v2": translate}
+
+PUSH = {"dir": "/tmp/push-sink"}
+PUSH_FIELDS = ("sPlatform", "sNotId", "sTitle", "sMessage", "sJavaFunction", "sCausesSync", "sPushToken", "sExpiryTime",
+               "sAllUsers")
+
+
+def send_message_fcm(xml):
+    """SendMessageFCM: keeps the message once per device token; returns the ErrorMsg (None when sent)."""
+    call = next(e for e in ET.fromstring(xml).iter() if e.tag.endswith("}SendMessageFCM"))
+    values = {e.tag.split("}")[-1]: e for e in call}
+    message = {f: (values[f].text or "") if f in values else "" for f in PUSH_FIELDS}
+    tokens = [t.text for t in values["sToken"]] if "sToken" in values else []
+    if not message["sPushToken"]:
+        return "The app's push token is missing"
+    if not tokens or any(not t for t in tokens):
+        return "A device token is missing"
+    os.makedirs(PUSH["dir"], exist_ok=True)
+    for token in tokens:
+        with open(os.path.join(PUSH["dir"], uuid.uuid4().hex + ".json"), "w") as f:
+            json.dump(dict(message, sToken=token), f)
+    return None
+
+
+def soap_reply(error):
+    result = "<a:ErrorMsg i:nil=\"true\"/>" if error is None else f"<a:ErrorMsg>{error}</a:ErrorMsg>"
+    return ('<s:Envelope xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><s:Body>'
+            '<SendMessageFCMResponse xmlns="http://tempuri.org/"><SendMessageFCMResult '
+            'xmlns:a="http://schemas.datacontract.org/2004/07/AhoraPushServiceFCM" '
+            'xmlns:i="http://www.w3.org/2001/XMLSchema-instance">' + result +
+            '</SendMessageFCMResult></SendMessageFCMResponse></s:Body></s:Envelope>').encode()
 
 
 class Handler(BaseHTTPRequestHandler):
@@ -44,7 +80,16 @@ class Handler(BaseHTTPRequestHandler):
 
     def do_POST(self):
         length = int(self.headers.get("Content-Length") or 0)
-        self.answer(self.rfile.read(length).decode() if length else "")
+        body = self.rfile.read(length).decode() if length else ""
+        if urlparse(self.path).path.endswith("/AhoraPushServiceFCM.svc"):
+            data = soap_reply(send_message_fcm(body))
+            self.send_response(200)
+            self.send_header("Content-Type", "text/xml; charset=utf-8")
+            self.send_header("Content-Length", str(len(data)))
+            self.end_headers()
+            self.wfile.write(data)
+            return
+        self.answer(body)
 
     def log_message(self, *args):
         pass
@@ -53,4 +98,7 @@ class Handler(BaseHTTPRequestHandler):
 if __name__ == "__main__":
     parser = argparse.ArgumentParser()
     parser.add_argument("--port", type=int, default=18600)
-    ThreadingHTTPServer(("127.0.0.1", parser.parse_args().port), Handler).serve_forever()
+    parser.add_argument("--push-dir", default="/tmp/push-sink")
+    args = parser.parse_args()
+    PUSH["dir"] = args.push_dir
+    ThreadingHTTPServer(("127.0.0.1", args.port), Handler).serve_forever()

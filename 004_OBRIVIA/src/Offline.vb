@@ -90,7 +90,7 @@ Public Class Offline
 
             ' Usar el traductor para traducir todos los TITLE
             For Each _DT In _ds.Tables
-                Ret.Data.Add(_DT.TableName, Utilities.SQL.SQLUtilities.DataTableToList(_DT))
+                Ret.Data.Add(_DT.TableName, Utilities.SQL.SQLUtilities.DataTableToList(_DT, Ret.ConfToken))
             Next
 
             _Translator = New Localization.Translator()
@@ -311,7 +311,7 @@ Public Class Offline
                 Dim _DataManager As Data.DataManager = New Data.DataManager(Config.FULLCON, False, Nothing)
                 ' Procesar los adjuntos ...
                 ' procesar el estado de los adjuntos y de las fotos 
-                If _DataManager.DataTable(él.eIsOBJDocsEnable, Nothing).Rows.Count > 0 Then
+                If _DataManager.DataTable(él.eIsOBJDocsEnable).Rows.Count > 0 Then
                     Dim _DocCol = New Objects.EntityCollection(él.ADMIN_Docs, Ret.ConfToken)
                     Dim _DT = _DocCol.GetDataView(él.CondSinTabla, 0, 5000, él.Vacío, él.Vacío)
 
@@ -324,7 +324,7 @@ Public Class Offline
                 End If
                 ' Procesar resultado de is update.....
 
-                If Ret.Success AndAlso _DataManager.DataTable(él.eIsOBJDocsUpdateEnable, Nothing).Rows.Count > 0 AndAlso Not Util.IsBlank(_params(2).Value) Then
+                If Ret.Success AndAlso _DataManager.DataTable(él.eIsOBJDocsUpdateEnable).Rows.Count > 0 AndAlso Not Util.IsBlank(_params(2).Value) Then
 
                     Dim _json As JObject = JsonConvert.DeserializeObject(Of Object)(_params(2).Value)
                     For Each _Doc As Object In _json.Children
@@ -335,7 +335,7 @@ Public Class Offline
                             Dim _items As List(Of MobileDocument) = _serializer.Deserialize(Of List(Of MobileDocument))(_Doc.Value.ToString)
                             For Each _itemdoc As MobileDocument In _items
                                 Dim _objectName = _itemdoc.ObjectName
-                                Dim _objectId = _DataManager.GetValue(String.Format(él.eQueryByEntGUID, _itemdoc.ObjectName.ToString), Nothing)
+                                Dim _objectId = _DataManager.GetValue(String.Format(él.eQueryByEntGUID, _itemdoc.ObjectName.ToString))
                                 If Not Util.IsBlank(_objectId) Then
                                     _objectName = _objectId
                                 End If
@@ -357,7 +357,7 @@ Public Class Offline
                 End If
 
 
-                If _DataManager.DataTable(él.eIsOBJImageEnable, Nothing).Rows.Count > 0 Then
+                If _DataManager.DataTable(él.eIsOBJImageEnable).Rows.Count > 0 Then
                     Dim _RecImgCol = New Objects.EntityCollection(él.ADMIN_Recognition_Images_Upl, Ret.ConfToken)
                     Dim _DT = _RecImgCol.GetDataView(él.CondSinTablaIm, 0, 5000, él.Vacío, él.Vacío)
 
@@ -371,7 +371,7 @@ Public Class Offline
 
 
                 'image
-                If Ret.Success AndAlso _DataManager.DataTable(él.eIsOBJImageUpdateEnable, Nothing).Rows.Count > 0 AndAlso Not Util.IsBlank(_params(1).Value) Then
+                If Ret.Success AndAlso _DataManager.DataTable(él.eIsOBJImageUpdateEnable).Rows.Count > 0 AndAlso Not Util.IsBlank(_params(1).Value) Then
 
                     Dim _json As JObject = JsonConvert.DeserializeObject(Of Object)(_params(1).Value)
                     For Each _Doc As Object In _json.Children
@@ -383,7 +383,7 @@ Public Class Offline
 
                             For Each _itemdoc As MobileImage In _items
                                 Dim _objectName = _itemdoc.ObjectName
-                                Dim _objectId = _DataManager.GetValue(String.Format(él.eEntGuid, _itemdoc.ObjectName.ToString), Nothing)
+                                Dim _objectId = _DataManager.GetValue(String.Format(él.eEntGuid, _itemdoc.ObjectName.ToString))
                                 If Not Util.IsBlank(_objectId) Then
                                     _objectName = _objectId
                                 End If
@@ -409,7 +409,7 @@ Public Class Offline
             End Try
 
             Entity(él.eIsSynchronized) = True
-            Entity(él.eSyncDate) = Entity.DataManager.GetValue(él.Data_GetFechaSyncWeb, Nothing)
+            Entity(él.eSyncDate) = Entity.DataManager.GetValue(él.Data_GetFechaSyncWeb)
             If Not Entity.Update(True, Nothing, Nothing) Then
                 Ret.LastException = Entity.LastException
                 Ret.Success = False

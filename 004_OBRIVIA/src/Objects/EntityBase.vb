@@ -111,6 +111,11 @@ Namespace Objects
             Return CheckedValue(_dm.DataTable(sql, viewName, page, pageSize))
         End Function
 
+        ''' <summary>Every row of the data view viewName that meets the object's where, in the view's order.</summary>
+        Public Function GetDataView(viewName As String) As DataTable
+            Return GetDataView(viewName, 0, 0, Nothing, Nothing)
+        End Function
+
         ''' <summary>How many rows of the data view viewName meet the object's where and filter.</summary>
         Public Function GetDataViewCount(viewName As String, filter As String) As Integer
             Return CInt(CheckedValue(_dm.GetValue(ViewSql(View(viewName), "COUNT(*)", _where, filter))))

@@ -14,6 +14,8 @@ namespace OBRIVIA
     {
         public const string SettingsCacheKey = "AppSettings";
         public static string SettingsFile = "elvavelConfig.json";
+        /// <summary>The name of the connection string (Web.config) of the configuration database, for DataManager.</summary>
+        public const string FULLCON = "ApplicationServices";
 
         public class Setting
         {

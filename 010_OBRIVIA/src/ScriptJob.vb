@@ -8,6 +8,7 @@ Imports OBRIVIA.Data
 ''' </summary>
 Public Class ScriptJob
 
+    ''' <summary>The scripts folder: a full path, or ~/ for the application's folder.</summary>
     Public Shared ScriptsFolder As String = "~/App_Data/Scripts"
 
     ''' <summary>
@@ -18,8 +19,8 @@ Public Class ScriptJob
         Try
             Dim dm As New DataManager(Resources.StringTable.CachedText23(), False, Nothing)
             dm.ExecuteSql("DELETE FROM ScriptJobErrors")
-            Dim folder As String = System.Web.Hosting.HostingEnvironment.MapPath(ScriptsFolder)
-            If folder Is Nothing Then folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ScriptsFolder.TrimStart("~"c, "/"c))
+            Dim folder As String = ScriptsFolder
+            If folder.StartsWith("~") Then folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, folder.TrimStart("~"c, "/"c))
             If Not Directory.Exists(folder) Then Return
             For Each file As String In Directory.GetFiles(folder, "*.sql").OrderBy(Function(f) f, StringComparer.Ordinal)
                 dm.ExecuteSql(IO.File.ReadAllText(file))

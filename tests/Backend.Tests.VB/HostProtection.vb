@@ -22,7 +22,7 @@ Friend Class HostProtection
     Private Function Cipher() As Aes
         Dim aes As Aes = Aes.Create()
         Using hmac As New HMACSHA256(RunKey)
-            aes.Key = hmac.ComputeHash(Text.Encoding.UTF8.GetBytes(String.Join("|", _purposes)))
+            aes.Key = hmac.ComputeHash(System.Text.Encoding.UTF8.GetBytes(String.Join("|", _purposes)))
         End Using
         aes.IV = New Byte(15) {}
         Return aes

@@ -90,7 +90,7 @@ Public Class IdentityTests
     End Sub
 
     Private Shared Function Post(client As HttpClient, url As String, form As String) As HttpResponseMessage
-        Return client.PostAsync(url & "/Token", New StringContent(form, Text.Encoding.UTF8, "application/x-www-form-urlencoded")).Result
+        Return client.PostAsync(url & "/Token", New StringContent(form, System.Text.Encoding.UTF8, "application/x-www-form-urlencoded")).Result
     End Function
 
 End Class

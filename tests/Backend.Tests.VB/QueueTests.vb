@@ -101,7 +101,7 @@ Public Class QueueTests
         Run("Envia_Vcard", item, New KeyValuePairs("email", item.Name & "@example.org"))
         Dim mail As String = MailTests.Received(item.Name & "@example.org")
         Assert.Contains("Ann Doe", mail)
-        Dim card As String = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Part(mail, "filename=vCardBook.vcf").Replace(vbCrLf, "")))
+        Dim card As String = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(Part(mail, "filename=vCardBook.vcf").Replace(vbCrLf, "")))
         Assert.Contains("FN:Ann Doe", card)
         Assert.Contains("EMAIL;TYPE=INTERNET,PREF:ann@example.org", card)
         Assert.DoesNotContain("<p>", Part(mail, "content-type: text/plain" & vbCrLf))

@@ -11,7 +11,7 @@ Public Class Notices
 
         Try
 
-            Dim aUserList As DataTable = New DataManager(Constants.DBCONN_NAME, False, Nothing).DataTable(My.Resources.PRGETUSERNOTICECOUNTERS, Nothing)
+            Dim aUserList As DataTable = New DataManager(Constants.DBCONN_NAME, False, Nothing).DataTable(My.Resources.PRGETUSERNOTICECOUNTERS)
 
             Dim aUserDic As New BaseCollection
             For Each aRow As DataRow In aUserList.Rows

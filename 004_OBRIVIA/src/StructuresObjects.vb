@@ -17,16 +17,15 @@ Public Class StructuresObjects
 
         Try
 
-            Dim dt As DataTable = dm.DataTable(String.Format(LocalizedApplication.Current.Strings.StructuresSqlCommand, StructureId), Nothing)
+            Dim dt As DataTable = dm.DataTable(String.Format(LocalizedApplication.Current.Strings.StructuresSqlCommand, StructureId))
 
 
             If dt IsNot Nothing Then
                 For Each rw In dt.Rows
                     If Not structuresToInstall.Contains(rw(LocalizedApplication.Current.Strings.StructureColumn)) Then
                         structuresToInstall.Add(rw(LocalizedApplication.Current.Strings.StructureColumn))
+                        AddStrucutresRelations(rw(LocalizedApplication.Current.Strings.StructureColumn), structuresToInstall)
                     End If
-
-                    AddStrucutresRelations(rw(LocalizedApplication.Current.Strings.StructureColumn), structuresToInstall)
 
                 Next
             End If
@@ -59,13 +58,14 @@ Public Class StructuresObjects
             ' Reversing the discovery order puts each structure after those found beneath it, and
             ' the requested structure goes last. Example: S needs A and B, and A needs C;
             ' discovery gives A, C, B, so installation runs B, C, A, S.
+            structures.Remove(StructureId)
             structures.Reverse()
             structures.Add(StructureId)
             dm.BeginTrans()
 
             For Each strc In structures
                 Try
-                    dt = dm.DataTable(String.Format(LocalizedApplication.Current.Strings.StructureLinksSqlCommand, strc), Nothing)
+                    dt = dm.DataTable(String.Format(LocalizedApplication.Current.Strings.StructureLinksSqlCommand, strc))
                     If dt IsNot Nothing Then
                         For Each dr In dt.Rows
                             ' There is one DataManager per database value, and each starts its own
@@ -82,7 +82,7 @@ Public Class StructuresObjects
                                     Ret.Success = False
                                     Ret.LastException = .LastException
 
-                                    Return False
+                                    Throw .LastException
                                 End If
                             End With
 

@@ -185,7 +185,7 @@ Public Class SysImports
         Dim value As String = excelCell.CellValue.InnerText
         If excelCell.DataType IsNot Nothing AndAlso excelCell.DataType.Value = CellValues.SharedString Then
 
-            Return doc.WorkbookPart.SharedStringTablePart.SharedStringTable.ChildElements.GetItem(Integer.Parse(value)).InnerText
+            Return doc.WorkbookPart.SharedStringTablePart.SharedStringTable.ChildElements(Integer.Parse(value)).InnerText
         Else
             If excelCell.StyleIndex IsNot Nothing Then
                 Dim styleIndexValue = CInt(excelCell.StyleIndex.Value)

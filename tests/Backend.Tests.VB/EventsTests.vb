@@ -6,10 +6,11 @@ Public Class EventsTests
     Inherits ProgramTest
 
     ''' <summary>A hub context that records, for each target, the client calls made on it.</summary>
-    Private Class RecordingContext
+    Friend Class RecordingContext
         Implements IHubContext, IHubConnectionContext(Of Object)
 
         Public ReadOnly Calls As New List(Of String)
+        Public ReadOnly Sent As New List(Of KeyValuePair(Of String, Events.EventHelper))
 
         Private Class Proxy
             Implements IClientProxy
@@ -18,6 +19,7 @@ Public Class EventsTests
             Public Function Invoke(method As String, ParamArray args() As Object) As Task Implements IClientProxy.Invoke
                 Dim evt As Events.EventHelper = DirectCast(args(0), Events.EventHelper)
                 Owner.Calls.Add(Target & " " & method & " " & evt.EventClass.ToString() & " " & evt.masterIdentity)
+                Owner.Sent.Add(New KeyValuePair(Of String, Events.EventHelper)(Target, evt))
                 Return Task.FromResult(0)
             End Function
         End Class

@@ -83,6 +83,21 @@ Namespace Objects
             End Get
         End Property
 
+        ''' <summary>
+        ''' The entity's row as stored (the original version) with the entity's values set over it (the current
+        ''' version), so that GetChanges holds it with both; no row while the entity is new.
+        ''' </summary>
+        Public Function GetData() As DataSet
+            Dim data As DataSet = CheckedValue(_dm.DataSet("SELECT * FROM " & QuotedTable() & If(_isNew, " WHERE 1 = 0", WhereSql()), _conf.TableName))
+            data.AcceptChanges()
+            For Each row As DataRow In data.Tables(0).Rows
+                For Each c As DataColumn In data.Tables(0).Columns
+                    If _values.ContainsKey(c.ColumnName) Then row(c) = If(Item(c.ColumnName), DBNull.Value)
+                Next
+            Next
+            Return data
+        End Function
+
         ''' <summary>What the last insert, update or delete left for the client: process names, script, messages.</summary>
         Public Class ReturnValues
             Public Property JSCode As String

@@ -158,6 +158,8 @@ Namespace QuartzSheduler
                 aTriggerBuilder.WithCronSchedule(CronExpression, Sub(b) b.WithMisfireHandlingInstructionDoNothing())
             End If
 
+            If startDate > Now Then aTriggerBuilder = aTriggerBuilder.StartAt(startDate)
+
             If endDate IsNot Nothing AndAlso Not TypeOf endDate Is DBNull Then
                 aTriggerBuilder = aTriggerBuilder.EndAt(CDate(endDate))
             End If

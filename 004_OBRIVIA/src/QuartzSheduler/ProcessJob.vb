@@ -1,6 +1,7 @@
 Imports OBRIVIA.Data
 Imports OBRIVIA.Objects
 Imports OBRIVIA.Utilities.General
+Imports OBRIVIA.Utilities.General.Util
 Imports OBRIVIA.Configuration.Tokens
 Imports OBRIVIA.Processing
 Imports Quartz
@@ -122,7 +123,7 @@ Namespace QuartzSheduler
             End Try
         End Sub
 
-        Sub LogEnd(ExecutionId As String, JobName As String, JobEnd As Date, HasError As String, Message As String)
+        Sub LogEnd(ExecutionId As String, JobName As String, JobEnd As Date, HasError As Boolean, Message As String)
             Try
                 Dim DataManager As New DataManager(Constants.DBCONN_NAME, False, Nothing)
                 Dim BaseCollection As New BaseCollection

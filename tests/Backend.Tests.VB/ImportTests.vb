@@ -23,7 +23,7 @@ Public Class ImportTests
         Using doc As SpreadsheetDocument = SpreadsheetDocument.Create(path, SpreadsheetDocumentType.Workbook)
             Dim book As WorkbookPart = doc.AddWorkbookPart()
             book.Workbook = New Workbook()
-            book.AddNewPart(Of SharedStringTablePart)().SharedStringTable = New SharedStringTable(New SharedStringItem(New Text("Ana")))
+            book.AddNewPart(Of SharedStringTablePart)().SharedStringTable = New SharedStringTable(New SharedStringItem(New DocumentFormat.OpenXml.Spreadsheet.Text("Ana")))
             Dim sheet As WorksheetPart = book.AddNewPart(Of WorksheetPart)()
             Dim cell = Function(ref As String, value As String, type As CellValues) New Cell(New CellValue(value)) With {.CellReference = ref, .DataType = type}
             sheet.Worksheet = New Worksheet(New SheetData(

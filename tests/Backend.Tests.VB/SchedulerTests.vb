@@ -71,6 +71,7 @@ Public Class SchedulerTests
             Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM Jobs WHERE JobGroup = @p0", t)))
         Finally
             Database.Execute("DELETE FROM Jobs WHERE JobGroup = @p0", t)
+            Database.Execute("DELETE FROM CronTriggers WHERE CronTriggerId IN (@p0, @p1)", valid, invalid)
             OBRIVIA.QuartzSheduler.JobScheduler.CreateScheduler().Shutdown(True)
         End Try
     End Sub

@@ -7,8 +7,6 @@ root="$(cd "$(dirname "$0")/.." && pwd)"
 app="$root/010_OBRIVIA/src"
 port="${PORT:-8080}"
 export MONO_IOMAP=all
-# Util.LogError and the like write to the event log, which Mono keeps as files here.
-export MONO_EVENTLOG_TYPE=local:/tmp/backend-eventlog
 missing=()
 for p in mono-complete mono-fastcgi-server4 nginx-light mariadb-server; do dpkg -s "$p" >/dev/null 2>&1 || missing+=("$p"); done
 if [ ${#missing[@]} -gt 0 ]; then apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null; fi

@@ -16,6 +16,23 @@
 - The FCM push WCF service (basicHttp SOAP 1.1, POST .../AhoraPushServiceFCM.svc, action SendMessageFCM): each
   message is kept as a JSON file in the push folder (--push-dir, /tmp/push-sink), one per device token; a message
   without the app's push token or without device tokens is refused with ErrorMsg in the reply.
+- OpenID Connect sign-in (Keycloak, Azure AD) under .../openid/{tenant}/: authorize (GET with client_id,
+  redirect_uri, response_type code, optional scope, state and login_hint, the user's e-mail or name; no hint: the
+  test user openid.user@example.org) redirects back with a new code and the state; token (POST, grant_type
+  authorization_code with that code, the same client_id and redirect_uri and a client_secret, or refresh_token)
+  answers access_token, id_token (the user's claims signed with the client secret, HS256), refresh_token,
+  expires_in, scope; userinfo (header "Authorization: Bearer <access_token>") answers the claims sub, email,
+  preferred_username, name, given_name, family_name; logout redirects to post_logout_redirect_uri. A code is good
+  once; an unknown code or token, or another client or redirect_uri, gets error and error_description (400/401).
+- Google and Microsoft OAuth (.../oauth/google/authorize and token, .../oauth/microsoft/{tenant}/oauth2/v2.0/authorize
+  and token), for the calendar, contacts and mail tokens: authorize and token as above, without id_token; the scope
+  answered is the one of the token request, else the one authorized.
+- The AutoUpdater WCF service (basicHttp SOAP 1.1, POST .../autoupdater, contract IAutoUpdaterService of
+  http://OBRIVIA.ObriviaServices): keeps the versions of a package installed in each site of a project as it is told
+  about them (InstallApplication, UpdateNewVersion, setCurrentVersion, deleteVersion, UninstallApplication; the running
+  version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
+  latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
+  outcome of its last operation; a request it cannot carry out gets a SOAP fault.
 """
 import argparse
 import base64
@@ -28,8 +45,9 @@ import uuid
 import threading
 import os
 import xml.etree.ElementTree as ET
+from xml.sax.saxutils import escape
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
-from urllib.parse import parse_qs, urlparse
+from urllib.parse import parse_qs, urlencode, urlparse
 
 
 def translate(params):
@@ -123,6 +141,197 @@ def soap_reply(error):
             '</SendMessageFCMResult></SendMessageFCMResponse></s:Body></s:Envelope>').encode()
 
 
+# OpenID Connect and OAuth 2.0 authorization codes: a code remembers the issuer, client, redirect_uri, scope and user
+# it was given for; an access or refresh token the same.
+OAUTH = re.compile(r"/(?P<issuer>openid/[^/]+|oauth/google|oauth/microsoft/[^/]+/oauth2/v2\.0)/"
+                   r"(?P<action>authorize|token|userinfo|logout)$")
+OAUTH_CODES, OAUTH_TOKENS, OAUTH_REFRESH, OAUTH_LOCK = {}, {}, {}, threading.Lock()
+
+
+def oauth_user(hint):
+    email = hint if "@" in hint else f"{hint}@example.org"
+    local = email.split("@")[0]
+    names = [n.capitalize() for n in re.split(r"[._-]+", local) if n] or [local]
+    return {"sub": str(uuid.uuid5(uuid.NAMESPACE_URL, "mailto:" + email.lower())), "email": email,
+            "email_verified": True, "preferred_username": local, "name": " ".join(names),
+            "given_name": names[0], "family_name": names[-1] if len(names) > 1 else ""}
+
+
+def oauth_error(status, error, description):
+    return status, {"error": error, "error_description": description}
+
+
+def oauth_authorize(issuer, first):
+    redirect, client = first("redirect_uri"), first("client_id")
+    if not redirect or not client:
+        return oauth_error(400, "invalid_request", "client_id and redirect_uri are needed.")
+    if first("response_type") != "code":
+        return oauth_error(400, "unsupported_response_type", "Only response_type=code is served.")
+    code = uuid.uuid4().hex
+    with OAUTH_LOCK:
+        OAUTH_CODES[code] = {"issuer": issuer, "client_id": client, "redirect_uri": redirect, "scope": first("scope"),
+                             "user": oauth_user(first("login_hint") or "openid.user@example.org")}
+    query = {"code": code, "state": first("state")} if first("state") else {"code": code}
+    if issuer == "oauth/google" and first("scope"):
+        query["scope"] = first("scope")  # Google sends the granted scope back with the code
+    return 302, {"location": redirect + ("&" if "?" in redirect else "?") + urlencode(query)}
+
+
+def oauth_token(issuer, first):
+    grant, client = first("grant_type"), first("client_id")
+    with OAUTH_LOCK:
+        if grant == "authorization_code":
+            given = OAUTH_CODES.pop(first("code"), None)
+        elif grant == "refresh_token":
+            given = OAUTH_REFRESH.pop(first("refresh_token"), None)
+        else:
+            return oauth_error(400, "unsupported_grant_type", f"grant_type {grant or '(none)'} is not served.")
+    if not given or given["issuer"] != issuer:
+        return oauth_error(400, "invalid_grant", "The code or refresh token is unknown, used or of another issuer.")
+    if given["client_id"] != client or not first("client_secret"):
+        return oauth_error(401, "invalid_client", "The client is not the one the grant was given to, or has no secret.")
+    if grant == "authorization_code" and first("redirect_uri") != given["redirect_uri"]:
+        return oauth_error(400, "invalid_grant", "redirect_uri is not the one the code was given for.")
+    grant_now = dict(given, scope=first("scope") or given["scope"])
+    answer = {"access_token": uuid.uuid4().hex, "refresh_token": uuid.uuid4().hex, "token_type": "Bearer",
+              "expires_in": 3600, "scope": grant_now["scope"]}
+    with OAUTH_LOCK:
+        OAUTH_TOKENS[answer["access_token"]] = grant_now
+        OAUTH_REFRESH[answer["refresh_token"]] = grant_now
+    if issuer.startswith("openid/"):
+        now = int(time.time())
+        claims = dict(grant_now["user"], iss=issuer, aud=client, iat=now, exp=now + 3600)
+        part = lambda data: base64.urlsafe_b64encode(json.dumps(data).encode()).rstrip(b"=")
+        signed = part({"alg": "HS256", "typ": "JWT"}) + b"." + part(claims)
+        signature = hmac.new(first("client_secret").encode(), signed, hashlib.sha256).digest()
+        answer["id_token"] = (signed + b"." + base64.urlsafe_b64encode(signature).rstrip(b"=")).decode()
+    return 200, answer
+
+
+def oauth(match, params, headers):
+    issuer, action = match.group("issuer"), match.group("action")
+    first = lambda key: params.get(key, [""])[0]
+    if action == "authorize":
+        return oauth_authorize(issuer, first)
+    if action == "token":
+        return oauth_token(issuer, first)
+    if not issuer.startswith("openid/"):
+        return 404, {"error": {"code": 404, "message": action}}
+    if action == "logout":
+        target = first("post_logout_redirect_uri")
+        return (302, {"location": target}) if target else (200, {"logged_out": True})
+    auth = headers.get("Authorization") or ""
+    with OAUTH_LOCK:
+        given = OAUTH_TOKENS.get(auth[7:].strip()) if auth.startswith("Bearer ") else None
+    if not given or given["issuer"] != issuer:
+        return oauth_error(401, "invalid_token", "The bearer token is unknown or of another issuer.")
+    return 200, given["user"]
+
+
+# The AutoUpdater WCF service (contract IAutoUpdaterService): the versions of a package installed in each site of a
+# project, as it is told about them, and the outcome of its last operation (checkUpdateProgress).
+AU_NS, AU_DC = "http://OBRIVIA.ObriviaServices", "http://schemas.datacontract.org/2004/07/OBRIVIA.ObriviaServices"
+AU = {"sites": {}, "progress": ("eStateIdle", "eStatusFinished", 0, "Idle", None)}
+AU_LOCK = threading.Lock()
+
+
+class AutoUpdaterFault(Exception):
+    pass
+
+
+def au_key(version):
+    """Sort key of a version: its numbers, then a pre-release (text after '-') before the release."""
+    main, _, pre = (version or "").partition("-")
+    return [int(n) if n.isdigit() else 0 for n in main.split(".")], pre == "", pre
+
+
+def au_latest(package, current, prerelease):
+    known = [v for (_, _, p), s in AU["sites"].items() if p == package for v in s["versions"]] + [current or "0"]
+    return max((v for v in known if prerelease or "-" not in v or v == current), key=au_key)
+
+
+def au_site(a, project, site, version=None, path=None):
+    """The installation (project, site, package); the running version it is told about is recorded as current."""
+    s = AU["sites"].setdefault((a.get(project, ""), a.get(site, ""), a.get("packageName", "")),
+                               {"current": None, "versions": {}})
+    if version and not s["versions"]:
+        s["versions"][version], s["current"] = {"VirtualPath": a.get(path, ""), "DatabaseName": ""}, version
+    return s
+
+
+def au_call(op, a):
+    """Runs operation op with its arguments a (texts by name); answers the result's XML (None for a void one)."""
+    yes = lambda name: a.get(name, "").lower() == "true"
+    if op == "checkVersion":
+        return f"<a:LastVersion>{escape(au_latest(a.get('packageName', ''), a.get('currentVersion'), yes('prereleaseVersions')))}</a:LastVersion><a:ReleaseNotes i:nil=\"true\"/>"
+    if op == "checkUpdateProgress":
+        state, status, progress, text, error = AU["progress"]
+        return (f"<a:LastError>{escape(error)}</a:LastError>" if error else "<a:LastError i:nil=\"true\"/>") + \
+            f"<a:Progress>{progress}</a:Progress><a:State>{state}</a:State><a:Status>{status}</a:Status><a:StatusText>{escape(text)}</a:StatusText>"
+    if op == "getInstalledVersions":
+        s, running = au_site(a, "projectName", "currentSite", a.get("currentVersion"), "currentVirtualPath"), a.get("currentVersion", "")
+        last = au_latest(a.get("packageName", ""), running, True)
+        return "".join(f"<a:VersionInfo><a:DatabaseName>{escape(i['DatabaseName'])}</a:DatabaseName>"
+                       f"<a:IsCurrent>{str(v == s['current']).lower()}</a:IsCurrent>"
+                       f"<a:IsNew>{str(au_key(v) > au_key(running)).lower()}</a:IsNew>"
+                       f"<a:IsOld>{str(au_key(v) < au_key(running)).lower()}</a:IsOld>"
+                       f"<a:IsUpdate>{str(v == last and au_key(v) > au_key(running)).lower()}</a:IsUpdate>"
+                       f"<a:ReleaseNotes i:nil=\"true\"/><a:VersionNumber>{escape(v)}</a:VersionNumber>"
+                       f"<a:VirtualPath>{escape(i['VirtualPath'])}</a:VirtualPath></a:VersionInfo>"
+                       for v, i in sorted(s["versions"].items(), key=lambda e: au_key(e[0]), reverse=True))
+    try:
+        if op == "InstallApplication":
+            s, v = au_site(a, "projectNamee", "siteName"), a.get("version", "")
+            if not v or (v in s["versions"] and not yes("forceInstall")):
+                raise AutoUpdaterFault(f"Version '{v}' is missing or installed already.")
+            s["versions"][v] = {"VirtualPath": a.get("virtualPath", ""), "DatabaseName": a.get("databaseName", "")}
+            s["current"] = s["current"] or v
+        elif op == "UpdateNewVersion":
+            s = au_site(a, "projectName", "siteName", a.get("currentVersion"), "currentVirtualPath")
+            v = a.get("newVersion") or au_latest(a.get("packageName", ""), a.get("currentVersion"), yes("prereleaseVersions"))
+            if au_key(v) <= au_key(a.get("currentVersion")) and not yes("forceUpdate"):
+                raise AutoUpdaterFault(f"Version '{v}' is not newer than '{a.get('currentVersion', '')}'.")
+            db = s["versions"].get(s["current"], {}).get("DatabaseName", "")
+            s["versions"][v], s["current"] = {"VirtualPath": a.get("currentVirtualPath", ""), "DatabaseName": db}, v
+        elif op == "setCurrentVersion":
+            s, v = au_site(a, "projectName", "siteName", a.get("currentVersion"), "currentVirtualPath"), a.get("newVersion", "")
+            if v not in s["versions"]:
+                raise AutoUpdaterFault(f"Version '{v}' is not installed.")
+            s["current"] = v
+        elif op == "deleteVersion":
+            s, v = au_site(a, "projectName", "siteName", a.get("currentVersion"), "currentVirtualPath"), a.get("deletedVersion", "")
+            if v not in s["versions"] or v in (s["current"], a.get("currentVersion")):
+                raise AutoUpdaterFault(f"Version '{v}' is not installed or is the current one.")
+            del s["versions"][v]
+        elif op == "UninstallApplication":
+            if AU["sites"].pop((a.get("projectName", ""), a.get("siteName", ""), a.get("packageName", "")), None) is None:
+                raise AutoUpdaterFault("The application is not installed in that site.")
+        else:
+            raise AutoUpdaterFault(f"Unknown operation {op}.")
+    except AutoUpdaterFault as fault:
+        AU["progress"] = ("eStateFinishedError", "eStatusFinished", 100, f"{op} failed", str(fault))
+        raise
+    AU["progress"] = ("eStateFinishedOk", "eStatusFinished", 100, f"{op} done", None)
+    return None
+
+
+def autoupdater(xml):
+    """One SOAP 1.1 request of the AutoUpdater contract: (HTTP status, reply envelope)."""
+    call = next(iter(next(e for e in ET.fromstring(xml).iter() if e.tag.endswith("}Body"))))
+    op, args = call.tag.split("}")[-1], {e.tag.split("}")[-1]: e.text or "" for e in call}
+    try:
+        with AU_LOCK:
+            result = au_call(op, args)
+    except AutoUpdaterFault as fault:
+        return 500, ('<s:Envelope xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><s:Body><s:Fault>'
+                     f'<faultcode>s:Client</faultcode><faultstring xml:lang="en-US">{escape(str(fault))}</faultstring>'
+                     '</s:Fault></s:Body></s:Envelope>').encode()
+    inner = "" if result is None else (f'<{op}Result xmlns:a="{AU_DC}" xmlns:i="http://www.w3.org/2001/XMLSchema-instance">'
+                                       f'{result}</{op}Result>')
+    return 200, (f'<s:Envelope xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><s:Body><{op}Response xmlns="{AU_NS}">'
+                 f'{inner}</{op}Response></s:Body></s:Envelope>').encode()
+
+
 class Handler(BaseHTTPRequestHandler):
     def answer(self, extra=""):
         url = urlparse(self.path)
@@ -131,10 +340,19 @@ class Handler(BaseHTTPRequestHandler):
             params.setdefault(key, []).extend(values)
         route = next((r for p, r in ROUTES.items() if url.path.rstrip("/").endswith(p)), None)
         match = POWERBI.search(url.path.rstrip("/"))
+        sign_in = OAUTH.search(url.path.rstrip("/"))
         if match:
             status, body = powerbi(match, self.headers)
+        elif sign_in:
+            status, body = oauth(sign_in, params, self.headers)
         else:
             status, body = route(params) if route else (404, {"error": {"code": 404, "message": url.path}})
+        if status == 302:
+            self.send_response(302)
+            self.send_header("Location", body["location"])
+            self.send_header("Content-Length", "0")
+            self.end_headers()
+            return
         data = json.dumps(body).encode()
         self.send_response(status)
         self.send_header("Content-Type", "application/json; charset=utf-8")
@@ -148,9 +366,10 @@ class Handler(BaseHTTPRequestHandler):
     def do_POST(self):
         length = int(self.headers.get("Content-Length") or 0)
         body = self.rfile.read(length).decode() if length else ""
-        if urlparse(self.path).path.endswith("/AhoraPushServiceFCM.svc"):
-            data = soap_reply(send_message_fcm(body))
-            self.send_response(200)
+        path = urlparse(self.path).path.rstrip("/")
+        if path.endswith("/AhoraPushServiceFCM.svc") or path.endswith("/autoupdater"):
+            status, data = (200, soap_reply(send_message_fcm(body))) if path.endswith(".svc") else autoupdater(body)
+            self.send_response(status)
             self.send_header("Content-Type", "text/xml; charset=utf-8")
             self.send_header("Content-Length", str(len(data)))
             self.end_headers()

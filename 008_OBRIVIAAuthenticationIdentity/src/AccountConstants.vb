@@ -55,8 +55,8 @@ Friend NotInheritable Class resAccount
     Public Const YourSecurityCodeIsGreatFor As String = "Your security code is {0}"
     Public Const textCarEmpUsers As String = "ASP.NET Identity"
     Public Const AtSymbol As String = "@"
-    Public Const adminStr As String = "admin"
-    Public Const adminPassword_Error As String = "The administrator signs in with user name and password only."
+    Public Const adminStr As String = "system"
+    Public Const adminPassword_Error As String = "The system account does not sign in."
 End Class
 
 ''' <summary>

@@ -61,7 +61,7 @@ Public Class CalendarToken
                 objParams = New BaseCollection
                 objParams.Add(Resources.StringTable.CachedText24(), GlobalVars.ConfToken.UserSecurity.UserId)
                 objParams.Add(Resources.StringTable.CachedText25(), Resources.StringTable.GetString618() & ExtensionId)
-                objParams.Add(Resources.StringTable.CachedText30(), Scope)
+                objParams.Add(Resources.StringTable.CachedText31(), Scope)
                 objParams.Add(Resources.StringTable.CachedText26(), dictionary1(Resources.StringTable.CachedText27()).ToString)
                 objParams.Add(Resources.StringTable.CachedText29(), dictionary1(Resources.StringTable.CachedText28()).ToString)
                 ' The expiry is the server's local now plus the returned number of seconds. For

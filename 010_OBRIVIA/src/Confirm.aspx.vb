@@ -5,6 +5,7 @@ Imports Microsoft.AspNet.Identity
 Imports Microsoft.AspNet.Identity.Owin
 Imports OBRIVIA.Utilities.General
 Imports OBRIVIA.Web.UI
+Imports OBRIVIA.Web.UI.Page
 Imports OBRIVIA.Data
 Imports OBRIVIA.Environment
 Imports Resources
@@ -87,12 +88,12 @@ Public Class Confirm
     Public Sub CheckBlackList(ByVal FunctionName As String, ByVal Params As IDictionary(Of String, Object), ByVal Username As String)
         Dim bl = New BlackList(StringTable.CachedText66())
         If bl.Check(FunctionName, Params) = False Then
-            Dim i As Integer = Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.High, Username, StringTable.CachedText56(), bl.LastError)
+            Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.High, Username, StringTable.CachedText56(), bl.LastError)
             Throw New InvalidOperationException(StringTable.CachedText67())
         End If
         Dim blw = New BlackList(StringTable.CachedText68())
         If blw.Check(FunctionName, Params) = False Then
-            Dim i As Integer = Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.Medium, Username, StringTable.CachedText56(), blw.LastError)
+            Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.Medium, Username, StringTable.CachedText56(), blw.LastError)
         End If
     End Sub
 
@@ -100,7 +101,7 @@ Public Class Confirm
             ByVal CultureId As String) As Boolean
 
         Dim Sql As String = [String].Format(StringTable.CachedText69(), CultureId)
-        Dim dt As DataTable = New DataManager(StringTable.CachedText23(), False, Nothing).DataTable(Sql, Nothing)
+        Dim dt As DataTable = New DataManager(StringTable.CachedText23(), False, Nothing).DataTable(Sql)
         Dim field As String = ""
         ' Rows whose field matches no control are ignored. If a field repeats, the last row wins.
         For Each dr As DataRow In dt.Rows
@@ -133,9 +134,9 @@ Public Class Confirm
             ' Messages containing either marker all map to one fixed lookup instead of being
             ' looked up by their own text.
             If Message.Contains(StringTable.CachedText78()) OrElse Message.Contains(StringTable.CachedText79()) Then
-                msg = dm.GetValue([String].Format(StringTable.CachedText80(), CultureId), Nothing)
+                msg = dm.GetValue([String].Format(StringTable.CachedText80(), CultureId))
             Else
-                msg = dm.GetValue([String].Format(StringTable.CachedText81(), CultureId, Message), Nothing)
+                msg = dm.GetValue([String].Format(StringTable.CachedText81(), CultureId, Message))
             End If
             If Util.IsBlank(msg) Then msg = Message
             Return msg

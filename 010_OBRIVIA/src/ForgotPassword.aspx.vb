@@ -8,6 +8,7 @@ Imports OBRIVIA.Environment
 Imports OBRIVIA.Mails
 Imports OBRIVIA.Data
 Imports OBRIVIA.Web.UI
+Imports OBRIVIA.Web.UI.Page
 Imports System.Collections.Generic
 Imports OBRIVIA.Objects
 Imports Resources
@@ -62,12 +63,12 @@ Public Class ForgotPassword
     Public Sub CheckBlackList(ByVal FunctionName As String, ByVal Params As IDictionary(Of String, Object), ByVal Username As String)
         Dim bl = New BlackList(StringTable.CachedText66())
         If bl.Check(FunctionName, Params) = False Then
-            Dim i As Integer = Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.High, Username, StringTable.CachedText56(), bl.LastError)
+            Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.High, Username, StringTable.CachedText56(), bl.LastError)
             Throw New InvalidOperationException(StringTable.CachedText67())
         End If
         Dim blw = New BlackList(StringTable.CachedText68())
         If blw.Check(FunctionName, Params) = False Then
-            Dim i As Integer = Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.Medium, Username, StringTable.CachedText56(), blw.LastError)
+            Sentinel.logBlackListErrors(FunctionName, Params, Sentinel.eErrorSeverity.Medium, Username, StringTable.CachedText56(), blw.LastError)
         End If
     End Sub
 
@@ -75,7 +76,7 @@ Public Class ForgotPassword
             ByVal CultureId As String) As Boolean
 
         Dim Sql As String = [String].Format(StringTable.CachedText69(), CultureId)
-        Dim dt As DataTable = New DataManager(StringTable.CachedText23(), False, Nothing).DataTable(Sql, Nothing)
+        Dim dt As DataTable = New DataManager(StringTable.CachedText23(), False, Nothing).DataTable(Sql)
         Dim field As String = ""
         For Each dr As DataRow In dt.Rows
             field = dr.Item(StringTable.CachedText70()).ToString
@@ -96,7 +97,7 @@ Public Class ForgotPassword
         Dim dm As New DataManager(StringTable.CachedText23(), False, Nothing)
         Dim msg As String = Nothing
         If Not Util.IsBlank(CultureId) Then
-            msg = dm.GetValue([String].Format(StringTable.CachedText81(), CultureId, Message), Nothing)
+            msg = dm.GetValue([String].Format(StringTable.CachedText81(), CultureId, Message))
             If Util.IsBlank(msg) Then msg = Message
             Return msg
         Else

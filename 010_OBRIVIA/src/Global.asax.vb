@@ -82,7 +82,7 @@ Public Class Global_asax
         Dim application As System.Web.HttpApplication = CType(sender, System.Web.HttpApplication)
         application.Response.Filter = Nothing
         If application.Response.Headers(k.GetString492()) IsNot Nothing Then
-            ' Clear the Authorization header
+            ' Clear the Content-Encoding header that the Compress filter set
             application.Response.Headers.Remove(k.GetString492())
         End If
         Try

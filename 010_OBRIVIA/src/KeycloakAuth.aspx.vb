@@ -220,7 +220,7 @@ Public Class AzureAuth
         Dim login As New Authentication.LoginService
         Dim loginMessage As String = Global.Resources.StringTable.CachedText56()
         Dim res As SignInStatus = login.DirectSignIn(user.UserName, True, False, loginMessage)
-        login.Log_User(res, user.UserName)
+        login1.Log_User(res, user.UserName)
         If res = SignInStatus.Success Then
             SaveToken(Global.Resources.StringTable.CachedText21(), user.Id, token)
             Authentication.Identity.IdentityHelper.RedirectToReturnUrl(Request.QueryString(Global.Resources.StringTable.CachedText57()), Response, False, Context)

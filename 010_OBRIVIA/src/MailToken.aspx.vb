@@ -76,7 +76,7 @@ Public Class MailToken
                 Else
                     'Mensaje para el usuario cuando se guarda el token de manera correcta
                     TokenText.Text = ApiToken
-                    Response.Write(MailTokenFiltered)
+                    Response.Write(Mails.fnControls.MailTokenFiltered)
 
                     Dim EventHelper As New ObriVia.SignalR.Events.EventHelper(ObriVia.SignalR.Events.EventHelper.eEventClass.Push, ObriVia.SignalR.Events.EventHelper.eEventType.Notify)
                     Dim eventArgs As New Dictionary(Of String, Object)

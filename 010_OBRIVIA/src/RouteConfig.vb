@@ -6,5 +6,7 @@ Imports System.Web.Routing
 ''' </summary>
 Public Module RouteConfig
     Public Sub RegisterRoutes(ByVal routes As RouteCollection)
+        ' The confirmation link that 008's IdentityHelper mails leads to the confirm page.
+        routes.MapPageRoute("AccountConfirm", "Account/Confirm", "~/Confirm.aspx")
     End Sub
 End Module

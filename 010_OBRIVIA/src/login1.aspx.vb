@@ -106,10 +106,7 @@ Partial Class login1
                 ' away by AzureRedirect instead.
                 Throw New Exception(StringTable.CachedText144())
             Case LoginType.Estandar
-                ' The result of AccessTokenSignIn is not assigned, so oStatus keeps its default,
-                ' SignInStatus.Success (0). This attempt is therefore logged as a success and
-                ' redirected to the return URL.
-                oLoginService.AccessTokenSignIn(sUsername, Request.QueryString(StringTable.CachedText27()), True, False, strMessage, True)
+                oStatus = oLoginService.AccessTokenSignIn(sUsername, Request.QueryString(StringTable.CachedText27()), True, False, strMessage, True)
         End Select
 
         Log_User(oStatus, sUsername)

@@ -57,7 +57,7 @@ Public Class LoginService
                     Not CBool(CType(Context.ApplicationInstance, Global_asax).GetSharedCache(oConfToken).GetLicenseValue(StringTable.CachedText155(), showLicenseInfo)) AndAlso
                     userName.ToLower() <> StringTable.CachedText47() Then
                 Me.logOut()
-                If showLicenseInfo.ToString.ToLower.Contains(StringTable.CachedText156()) Then
+                If If(showLicenseInfo, StringTable.CachedText56()).ToLower.Contains(StringTable.CachedText156()) Then
                     errorMessage = If(StringTable.CachedText157() & showLicenseInfo & StringTable.CachedText158(), StringTable.CachedText56())
                 Else
                     errorMessage = StringTable.CachedText159() & showLicenseInfo & StringTable.CachedText160()

@@ -21,2464 +21,2866 @@ Namespace Global.Resources
             Return If(DecodedStrings(1), Decode(1, 11, 4))
         End Function
 
+        Public Shared Function CachedText2() As String
+            Return If(DecodedStrings(2), Decode(2, 15, 5))
+        End Function
+
+        Public Shared Function CachedText3() As String
+            Return If(DecodedStrings(3), Decode(3, 20, 4))
+        End Function
+
+        Public Shared Function CachedText4() As String
+            Return If(DecodedStrings(4), Decode(4, 24, 51))
+        End Function
+
+        Public Shared Function CachedText5() As String
+            Return If(DecodedStrings(5), Decode(5, 75, 26))
+        End Function
+
         Public Shared Function CachedText6() As String
-            Return If(DecodedStrings(6), Decode(6, 15, 14))
+            Return If(DecodedStrings(6), Decode(6, 101, 14))
+        End Function
+
+        Public Shared Function CachedText7() As String
+            Return If(DecodedStrings(7), Decode(7, 115, 14))
+        End Function
+
+        Public Shared Function CachedText8() As String
+            Return If(DecodedStrings(8), Decode(8, 129, 14))
+        End Function
+
+        Public Shared Function CachedText9() As String
+            Return If(DecodedStrings(9), Decode(9, 143, 15))
+        End Function
+
+        Public Shared Function CachedText10() As String
+            Return If(DecodedStrings(10), Decode(10, 158, 8))
+        End Function
+
+        Public Shared Function CachedText11() As String
+            Return If(DecodedStrings(11), Decode(11, 166, 8))
         End Function
 
         Public Shared Function CachedText12() As String
-            Return If(DecodedStrings(12), Decode(12, 29, 10))
+            Return If(DecodedStrings(12), Decode(12, 174, 10))
+        End Function
+
+        Public Shared Function CachedText13() As String
+            Return If(DecodedStrings(13), Decode(13, 184, 29))
+        End Function
+
+        Public Shared Function CachedText14() As String
+            Return If(DecodedStrings(14), Decode(14, 213, 10))
+        End Function
+
+        Public Shared Function CachedText15() As String
+            Return If(DecodedStrings(15), Decode(15, 223, 18))
+        End Function
+
+        Public Shared Function CachedText16() As String
+            Return If(DecodedStrings(16), Decode(16, 241, 12))
+        End Function
+
+        Public Shared Function CachedText17() As String
+            Return If(DecodedStrings(17), Decode(17, 253, 9))
+        End Function
+
+        Public Shared Function CachedText18() As String
+            Return If(DecodedStrings(18), Decode(18, 262, 13))
+        End Function
+
+        Public Shared Function CachedText19() As String
+            Return If(DecodedStrings(19), Decode(19, 275, 5))
+        End Function
+
+        Public Shared Function CachedText20() As String
+            Return If(DecodedStrings(20), Decode(20, 280, 13))
+        End Function
+
+        Public Shared Function CachedText21() As String
+            Return If(DecodedStrings(21), Decode(21, 293, 6))
+        End Function
+
+        Public Shared Function CachedText22() As String
+            Return If(DecodedStrings(22), Decode(22, 299, 36))
         End Function
 
         Public Shared Function CachedText23() As String
-            Return If(DecodedStrings(23), Decode(23, 39, 19))
+            Return If(DecodedStrings(23), Decode(23, 335, 19))
         End Function
 
         Public Shared Function CachedText24() As String
-            Return If(DecodedStrings(24), Decode(24, 58, 6))
+            Return If(DecodedStrings(24), Decode(24, 354, 6))
+        End Function
+
+        Public Shared Function CachedText25() As String
+            Return If(DecodedStrings(25), Decode(25, 360, 13))
+        End Function
+
+        Public Shared Function CachedText26() As String
+            Return If(DecodedStrings(26), Decode(26, 373, 11))
         End Function
 
         Public Shared Function CachedText27() As String
-            Return If(DecodedStrings(27), Decode(27, 64, 12))
+            Return If(DecodedStrings(27), Decode(27, 384, 12))
+        End Function
+
+        Public Shared Function CachedText28() As String
+            Return If(DecodedStrings(28), Decode(28, 396, 13))
+        End Function
+
+        Public Shared Function CachedText29() As String
+            Return If(DecodedStrings(29), Decode(29, 409, 12))
+        End Function
+
+        Public Shared Function CachedText30() As String
+            Return If(DecodedStrings(30), Decode(30, 421, 5))
+        End Function
+
+        Public Shared Function CachedText31() As String
+            Return If(DecodedStrings(31), Decode(31, 426, 6))
+        End Function
+
+        Public Shared Function CachedText32() As String
+            Return If(DecodedStrings(32), Decode(32, 432, 10))
+        End Function
+
+        Public Shared Function CachedText33() As String
+            Return If(DecodedStrings(33), Decode(33, 442, 14))
+        End Function
+
+        Public Shared Function CachedText34() As String
+            Return If(DecodedStrings(34), Decode(34, 456, 13))
+        End Function
+
+        Public Shared Function CachedText35() As String
+            Return If(DecodedStrings(35), Decode(35, 469, 22))
+        End Function
+
+        Public Shared Function CachedText36() As String
+            Return If(DecodedStrings(36), Decode(36, 491, 29))
+        End Function
+
+        Public Shared Function CachedText37() As String
+            Return If(DecodedStrings(37), Decode(37, 520, 13))
+        End Function
+
+        Public Shared Function CachedText38() As String
+            Return If(DecodedStrings(38), Decode(38, 533, 7))
         End Function
 
         Public Shared Function CachedText39() As String
-            Return If(DecodedStrings(39), Decode(39, 76, 17))
+            Return If(DecodedStrings(39), Decode(39, 540, 17))
+        End Function
+
+        Public Shared Function CachedText40() As String
+            Return If(DecodedStrings(40), Decode(40, 557, 12))
+        End Function
+
+        Public Shared Function CachedText41() As String
+            Return If(DecodedStrings(41), Decode(41, 569, 14))
+        End Function
+
+        Public Shared Function CachedText42() As String
+            Return If(DecodedStrings(42), Decode(42, 583, 14))
+        End Function
+
+        Public Shared Function CachedText43() As String
+            Return If(DecodedStrings(43), Decode(43, 597, 19))
+        End Function
+
+        Public Shared Function CachedText44() As String
+            Return If(DecodedStrings(44), Decode(44, 616, 22))
         End Function
 
         Public Shared Function CachedText45() As String
-            Return If(DecodedStrings(45), Decode(45, 93, 5))
+            Return If(DecodedStrings(45), Decode(45, 638, 5))
+        End Function
+
+        Public Shared Function CachedText46() As String
+            Return If(DecodedStrings(46), Decode(46, 643, 17))
         End Function
 
         Public Shared Function CachedText47() As String
-            Return If(DecodedStrings(47), Decode(47, 98, 5))
+            Return If(DecodedStrings(47), Decode(47, 660, 5))
+        End Function
+
+        Public Shared Function CachedText48() As String
+            Return If(DecodedStrings(48), Decode(48, 665, 20))
+        End Function
+
+        Public Shared Function CachedText49() As String
+            Return If(DecodedStrings(49), Decode(49, 685, 8))
         End Function
 
         Public Shared Function CachedText50() As String
-            Return If(DecodedStrings(50), Decode(50, 103, 4))
+            Return If(DecodedStrings(50), Decode(50, 693, 4))
+        End Function
+
+        Public Shared Function CachedText51() As String
+            Return If(DecodedStrings(51), Decode(51, 697, 71))
+        End Function
+
+        Public Shared Function CachedText52() As String
+            Return If(DecodedStrings(52), Decode(52, 768, 80))
+        End Function
+
+        Public Shared Function CachedText53() As String
+            Return If(DecodedStrings(53), Decode(53, 848, 7))
+        End Function
+
+        Public Shared Function CachedText54() As String
+            Return If(DecodedStrings(54), Decode(54, 855, 10))
+        End Function
+
+        Public Shared Function CachedText55() As String
+            Return If(DecodedStrings(55), Decode(55, 865, 84))
         End Function
 
         Public Shared Function CachedText56() As String
-            Return If(DecodedStrings(56), Decode(56, 107, 0))
+            Return If(DecodedStrings(56), Decode(56, 949, 0))
         End Function
 
         Public Shared Function CachedText57() As String
-            Return If(DecodedStrings(57), Decode(57, 107, 9))
+            Return If(DecodedStrings(57), Decode(57, 949, 9))
         End Function
 
         Public Shared Function CachedText58() As String
-            Return If(DecodedStrings(58), Decode(58, 116, 14))
+            Return If(DecodedStrings(58), Decode(58, 958, 14))
+        End Function
+
+        Public Shared Function CachedText59() As String
+            Return If(DecodedStrings(59), Decode(59, 972, 12))
+        End Function
+
+        Public Shared Function CachedText60() As String
+            Return If(DecodedStrings(60), Decode(60, 984, 66))
         End Function
 
         Public Shared Function CachedText61() As String
-            Return If(DecodedStrings(61), Decode(61, 130, 19))
+            Return If(DecodedStrings(61), Decode(61, 1050, 19))
+        End Function
+
+        Public Shared Function CachedText62() As String
+            Return If(DecodedStrings(62), Decode(62, 1069, 6))
         End Function
 
         Public Shared Function CachedText63() As String
-            Return If(DecodedStrings(63), Decode(63, 149, 8))
+            Return If(DecodedStrings(63), Decode(63, 1075, 8))
+        End Function
+
+        Public Shared Function CachedText64() As String
+            Return If(DecodedStrings(64), Decode(64, 1083, 73))
+        End Function
+
+        Public Shared Function CachedText65() As String
+            Return If(DecodedStrings(65), Decode(65, 1156, 66))
         End Function
 
         Public Shared Function CachedText66() As String
-            Return If(DecodedStrings(66), Decode(66, 157, 15))
+            Return If(DecodedStrings(66), Decode(66, 1222, 15))
         End Function
 
         Public Shared Function CachedText67() As String
-            Return If(DecodedStrings(67), Decode(67, 172, 49))
+            Return If(DecodedStrings(67), Decode(67, 1237, 49))
         End Function
 
         Public Shared Function CachedText68() As String
-            Return If(DecodedStrings(68), Decode(68, 221, 14))
+            Return If(DecodedStrings(68), Decode(68, 1286, 14))
         End Function
 
         Public Shared Function CachedText69() As String
-            Return If(DecodedStrings(69), Decode(69, 235, 122))
+            Return If(DecodedStrings(69), Decode(69, 1300, 122))
         End Function
 
         Public Shared Function CachedText70() As String
-            Return If(DecodedStrings(70), Decode(70, 357, 6))
+            Return If(DecodedStrings(70), Decode(70, 1422, 6))
+        End Function
+
+        Public Shared Function CachedText71() As String
+            Return If(DecodedStrings(71), Decode(71, 1428, 15))
+        End Function
+
+        Public Shared Function CachedText72() As String
+            Return If(DecodedStrings(72), Decode(72, 1443, 16))
+        End Function
+
+        Public Shared Function CachedText73() As String
+            Return If(DecodedStrings(73), Decode(73, 1459, 14))
+        End Function
+
+        Public Shared Function CachedText74() As String
+            Return If(DecodedStrings(74), Decode(74, 1473, 6))
+        End Function
+
+        Public Shared Function CachedText75() As String
+            Return If(DecodedStrings(75), Decode(75, 1479, 16))
         End Function
 
         Public Shared Function CachedText76() As String
-            Return If(DecodedStrings(76), Decode(76, 363, 11))
+            Return If(DecodedStrings(76), Decode(76, 1495, 11))
         End Function
 
         Public Shared Function CachedText77() As String
-            Return If(DecodedStrings(77), Decode(77, 374, 11))
+            Return If(DecodedStrings(77), Decode(77, 1506, 11))
+        End Function
+
+        Public Shared Function CachedText78() As String
+            Return If(DecodedStrings(78), Decode(78, 1517, 14))
+        End Function
+
+        Public Shared Function CachedText79() As String
+            Return If(DecodedStrings(79), Decode(79, 1531, 1))
+        End Function
+
+        Public Shared Function CachedText80() As String
+            Return If(DecodedStrings(80), Decode(80, 1532, 265))
         End Function
 
         Public Shared Function CachedText81() As String
-            Return If(DecodedStrings(81), Decode(81, 385, 136))
+            Return If(DecodedStrings(81), Decode(81, 1797, 136))
         End Function
 
         Public Shared Function CachedText82() As String
-            Return If(DecodedStrings(82), Decode(82, 521, 5))
+            Return If(DecodedStrings(82), Decode(82, 1933, 5))
+        End Function
+
+        Public Shared Function CachedText83() As String
+            Return If(DecodedStrings(83), Decode(83, 1938, 55))
+        End Function
+
+        Public Shared Function CachedText84() As String
+            Return If(DecodedStrings(84), Decode(84, 1993, 19))
+        End Function
+
+        Public Shared Function CachedText85() As String
+            Return If(DecodedStrings(85), Decode(85, 2012, 0))
+        End Function
+
+        Public Shared Function CachedText86() As String
+            Return If(DecodedStrings(86), Decode(86, 2012, 13))
         End Function
 
         Public Shared Function CachedText87() As String
-            Return If(DecodedStrings(87), Decode(87, 526, 18))
+            Return If(DecodedStrings(87), Decode(87, 2025, 18))
         End Function
 
         Public Shared Function CachedText88() As String
-            Return If(DecodedStrings(88), Decode(88, 544, 71))
+            Return If(DecodedStrings(88), Decode(88, 2043, 71))
         End Function
 
         Public Shared Function CachedText89() As String
-            Return If(DecodedStrings(89), Decode(89, 615, 62))
+            Return If(DecodedStrings(89), Decode(89, 2114, 62))
         End Function
 
         Public Shared Function CachedText90() As String
-            Return If(DecodedStrings(90), Decode(90, 677, 67))
+            Return If(DecodedStrings(90), Decode(90, 2176, 67))
         End Function
 
         Public Shared Function CachedText91() As String
-            Return If(DecodedStrings(91), Decode(91, 744, 58))
+            Return If(DecodedStrings(91), Decode(91, 2243, 58))
         End Function
 
         Public Shared Function CachedText92() As String
-            Return If(DecodedStrings(92), Decode(92, 802, 16))
+            Return If(DecodedStrings(92), Decode(92, 2301, 16))
         End Function
 
         Public Shared Function CachedText93() As String
-            Return If(DecodedStrings(93), Decode(93, 818, 65))
+            Return If(DecodedStrings(93), Decode(93, 2317, 65))
         End Function
 
         Public Shared Function CachedText94() As String
-            Return If(DecodedStrings(94), Decode(94, 883, 17))
+            Return If(DecodedStrings(94), Decode(94, 2382, 17))
         End Function
 
         Public Shared Function CachedText95() As String
-            Return If(DecodedStrings(95), Decode(95, 900, 66))
+            Return If(DecodedStrings(95), Decode(95, 2399, 66))
         End Function
 
         Public Shared Function CachedText96() As String
-            Return If(DecodedStrings(96), Decode(96, 966, 18))
+            Return If(DecodedStrings(96), Decode(96, 2465, 18))
         End Function
 
         Public Shared Function CachedText97() As String
-            Return If(DecodedStrings(97), Decode(97, 984, 74))
+            Return If(DecodedStrings(97), Decode(97, 2483, 74))
         End Function
 
         Public Shared Function CachedText98() As String
-            Return If(DecodedStrings(98), Decode(98, 1058, 65))
+            Return If(DecodedStrings(98), Decode(98, 2557, 65))
         End Function
 
         Public Shared Function CachedText99() As String
-            Return If(DecodedStrings(99), Decode(99, 1123, 9))
+            Return If(DecodedStrings(99), Decode(99, 2622, 9))
         End Function
 
         Public Shared Function CachedText100() As String
-            Return If(DecodedStrings(100), Decode(100, 1132, 5))
+            Return If(DecodedStrings(100), Decode(100, 2631, 5))
         End Function
 
         Public Shared Function CachedText101() As String
-            Return If(DecodedStrings(101), Decode(101, 1137, 55))
+            Return If(DecodedStrings(101), Decode(101, 2636, 55))
         End Function
 
         Public Shared Function CachedText102() As String
-            Return If(DecodedStrings(102), Decode(102, 1192, 4))
+            Return If(DecodedStrings(102), Decode(102, 2691, 4))
         End Function
 
         Public Shared Function CachedText103() As String
-            Return If(DecodedStrings(103), Decode(103, 1196, 10))
+            Return If(DecodedStrings(103), Decode(103, 2695, 10))
         End Function
 
         Public Shared Function CachedText104() As String
-            Return If(DecodedStrings(104), Decode(104, 1206, 5))
+            Return If(DecodedStrings(104), Decode(104, 2705, 5))
         End Function
 
         Public Shared Function CachedText105() As String
-            Return If(DecodedStrings(105), Decode(105, 1211, 56))
+            Return If(DecodedStrings(105), Decode(105, 2710, 56))
         End Function
 
         Public Shared Function CachedText106() As String
-            Return If(DecodedStrings(106), Decode(106, 1267, 4))
+            Return If(DecodedStrings(106), Decode(106, 2766, 4))
         End Function
 
         Public Shared Function CachedText108() As String
-            Return If(DecodedStrings(108), Decode(108, 1271, 13))
+            Return If(DecodedStrings(108), Decode(108, 2770, 13))
         End Function
 
         Public Shared Function CachedText112() As String
-            Return If(DecodedStrings(112), Decode(112, 1284, 7))
+            Return If(DecodedStrings(112), Decode(112, 2783, 7))
         End Function
 
         Public Shared Function CachedText121() As String
-            Return If(DecodedStrings(121), Decode(121, 1291, 10))
+            Return If(DecodedStrings(121), Decode(121, 2790, 10))
         End Function
 
         Public Shared Function CachedText122() As String
-            Return If(DecodedStrings(122), Decode(122, 1301, 8))
+            Return If(DecodedStrings(122), Decode(122, 2800, 8))
         End Function
 
         Public Shared Function CachedText127() As String
-            Return If(DecodedStrings(127), Decode(127, 1309, 5))
+            Return If(DecodedStrings(127), Decode(127, 2808, 5))
         End Function
 
         Public Shared Function CachedText128() As String
-            Return If(DecodedStrings(128), Decode(128, 1314, 12))
+            Return If(DecodedStrings(128), Decode(128, 2813, 12))
         End Function
 
         Public Shared Function CachedText129() As String
-            Return If(DecodedStrings(129), Decode(129, 1326, 43))
+            Return If(DecodedStrings(129), Decode(129, 2825, 43))
         End Function
 
         Public Shared Function CachedText130() As String
-            Return If(DecodedStrings(130), Decode(130, 1369, 43))
+            Return If(DecodedStrings(130), Decode(130, 2868, 43))
         End Function
 
         Public Shared Function CachedText131() As String
-            Return If(DecodedStrings(131), Decode(131, 1412, 16))
+            Return If(DecodedStrings(131), Decode(131, 2911, 16))
         End Function
 
         Public Shared Function CachedText132() As String
-            Return If(DecodedStrings(132), Decode(132, 1428, 9))
+            Return If(DecodedStrings(132), Decode(132, 2927, 9))
         End Function
 
         Public Shared Function CachedText133() As String
-            Return If(DecodedStrings(133), Decode(133, 1437, 7))
+            Return If(DecodedStrings(133), Decode(133, 2936, 7))
         End Function
 
         Public Shared Function CachedText134() As String
-            Return If(DecodedStrings(134), Decode(134, 1444, 8))
+            Return If(DecodedStrings(134), Decode(134, 2943, 8))
         End Function
 
         Public Shared Function CachedText135() As String
-            Return If(DecodedStrings(135), Decode(135, 1452, 7))
+            Return If(DecodedStrings(135), Decode(135, 2951, 7))
         End Function
 
         Public Shared Function CachedText136() As String
-            Return If(DecodedStrings(136), Decode(136, 1459, 13))
+            Return If(DecodedStrings(136), Decode(136, 2958, 13))
         End Function
 
         Public Shared Function CachedText137() As String
-            Return If(DecodedStrings(137), Decode(137, 1472, 15))
+            Return If(DecodedStrings(137), Decode(137, 2971, 15))
         End Function
 
         Public Shared Function CachedText138() As String
-            Return If(DecodedStrings(138), Decode(138, 1487, 17))
+            Return If(DecodedStrings(138), Decode(138, 2986, 17))
         End Function
 
         Public Shared Function CachedText139() As String
-            Return If(DecodedStrings(139), Decode(139, 1504, 15))
+            Return If(DecodedStrings(139), Decode(139, 3003, 15))
         End Function
 
         Public Shared Function CachedText140() As String
-            Return If(DecodedStrings(140), Decode(140, 1519, 11))
+            Return If(DecodedStrings(140), Decode(140, 3018, 11))
         End Function
 
         Public Shared Function CachedText141() As String
-            Return If(DecodedStrings(141), Decode(141, 1530, 10))
+            Return If(DecodedStrings(141), Decode(141, 3029, 10))
         End Function
 
         Public Shared Function CachedText142() As String
-            Return If(DecodedStrings(142), Decode(142, 1540, 18))
+            Return If(DecodedStrings(142), Decode(142, 3039, 18))
         End Function
 
         Public Shared Function CachedText143() As String
-            Return If(DecodedStrings(143), Decode(143, 1558, 9))
+            Return If(DecodedStrings(143), Decode(143, 3057, 9))
         End Function
 
         Public Shared Function CachedText144() As String
-            Return If(DecodedStrings(144), Decode(144, 1567, 57))
+            Return If(DecodedStrings(144), Decode(144, 3066, 57))
         End Function
 
         Public Shared Function CachedText145() As String
-            Return If(DecodedStrings(145), Decode(145, 1624, 42))
+            Return If(DecodedStrings(145), Decode(145, 3123, 42))
         End Function
 
         Public Shared Function CachedText146() As String
-            Return If(DecodedStrings(146), Decode(146, 1666, 10))
+            Return If(DecodedStrings(146), Decode(146, 3165, 10))
         End Function
 
         Public Shared Function CachedText147() As String
-            Return If(DecodedStrings(147), Decode(147, 1676, 8))
+            Return If(DecodedStrings(147), Decode(147, 3175, 8))
         End Function
 
         Public Shared Function CachedText148() As String
-            Return If(DecodedStrings(148), Decode(148, 1684, 26))
+            Return If(DecodedStrings(148), Decode(148, 3183, 26))
         End Function
 
         Public Shared Function CachedText149() As String
-            Return If(DecodedStrings(149), Decode(149, 1710, 6))
+            Return If(DecodedStrings(149), Decode(149, 3209, 6))
         End Function
 
         Public Shared Function CachedText150() As String
-            Return If(DecodedStrings(150), Decode(150, 1716, 10))
+            Return If(DecodedStrings(150), Decode(150, 3215, 10))
         End Function
 
         Public Shared Function CachedText151() As String
-            Return If(DecodedStrings(151), Decode(151, 1726, 14))
+            Return If(DecodedStrings(151), Decode(151, 3225, 14))
         End Function
 
         Public Shared Function CachedText152() As String
-            Return If(DecodedStrings(152), Decode(152, 1740, 47))
+            Return If(DecodedStrings(152), Decode(152, 3239, 47))
         End Function
 
         Public Shared Function CachedText153() As String
-            Return If(DecodedStrings(153), Decode(153, 1787, 47))
+            Return If(DecodedStrings(153), Decode(153, 3286, 47))
         End Function
 
         Public Shared Function CachedText154() As String
-            Return If(DecodedStrings(154), Decode(154, 1834, 10))
+            Return If(DecodedStrings(154), Decode(154, 3333, 10))
         End Function
 
         Public Shared Function CachedText155() As String
-            Return If(DecodedStrings(155), Decode(155, 1844, 5))
+            Return If(DecodedStrings(155), Decode(155, 3343, 5))
         End Function
 
         Public Shared Function CachedText156() As String
-            Return If(DecodedStrings(156), Decode(156, 1849, 7))
+            Return If(DecodedStrings(156), Decode(156, 3348, 7))
         End Function
 
         Public Shared Function CachedText157() As String
-            Return If(DecodedStrings(157), Decode(157, 1856, 25))
+            Return If(DecodedStrings(157), Decode(157, 3355, 25))
         End Function
 
         Public Shared Function CachedText158() As String
-            Return If(DecodedStrings(158), Decode(158, 1881, 2))
+            Return If(DecodedStrings(158), Decode(158, 3380, 2))
         End Function
 
         Public Shared Function CachedText159() As String
-            Return If(DecodedStrings(159), Decode(159, 1883, 26))
+            Return If(DecodedStrings(159), Decode(159, 3382, 26))
         End Function
 
         Public Shared Function CachedText160() As String
-            Return If(DecodedStrings(160), Decode(160, 1909, 27))
+            Return If(DecodedStrings(160), Decode(160, 3408, 27))
         End Function
 
         Public Shared Function CachedText161() As String
-            Return If(DecodedStrings(161), Decode(161, 1936, 10))
+            Return If(DecodedStrings(161), Decode(161, 3435, 10))
         End Function
 
         Public Shared Function CachedText162() As String
-            Return If(DecodedStrings(162), Decode(162, 1946, 4))
+            Return If(DecodedStrings(162), Decode(162, 3445, 4))
         End Function
 
         Public Shared Function CachedText163() As String
-            Return If(DecodedStrings(163), Decode(163, 1950, 66))
+            Return If(DecodedStrings(163), Decode(163, 3449, 66))
         End Function
 
         Public Shared Function CachedText164() As String
-            Return If(DecodedStrings(164), Decode(164, 2016, 58))
+            Return If(DecodedStrings(164), Decode(164, 3515, 58))
         End Function
 
         Public Shared Function CachedText165() As String
-            Return If(DecodedStrings(165), Decode(165, 2074, 1))
+            Return If(DecodedStrings(165), Decode(165, 3573, 1))
         End Function
 
         Public Shared Function CachedText166() As String
-            Return If(DecodedStrings(166), Decode(166, 2075, 61))
+            Return If(DecodedStrings(166), Decode(166, 3574, 61))
         End Function
 
         Public Shared Function CachedText167() As String
-            Return If(DecodedStrings(167), Decode(167, 2136, 47))
+            Return If(DecodedStrings(167), Decode(167, 3635, 47))
         End Function
 
         Public Shared Function CachedText168() As String
-            Return If(DecodedStrings(168), Decode(168, 2183, 14))
+            Return If(DecodedStrings(168), Decode(168, 3682, 14))
         End Function
 
         Public Shared Function CachedText169() As String
-            Return If(DecodedStrings(169), Decode(169, 2197, 16))
+            Return If(DecodedStrings(169), Decode(169, 3696, 16))
         End Function
 
         Public Shared Function CachedText170() As String
-            Return If(DecodedStrings(170), Decode(170, 2213, 38))
+            Return If(DecodedStrings(170), Decode(170, 3712, 38))
         End Function
 
         Public Shared Function CachedText171() As String
-            Return If(DecodedStrings(171), Decode(171, 2251, 6))
+            Return If(DecodedStrings(171), Decode(171, 3750, 6))
         End Function
 
         Public Shared Function CachedText172() As String
-            Return If(DecodedStrings(172), Decode(172, 2257, 19))
+            Return If(DecodedStrings(172), Decode(172, 3756, 19))
         End Function
 
         Public Shared Function CachedText173() As String
-            Return If(DecodedStrings(173), Decode(173, 2276, 18))
+            Return If(DecodedStrings(173), Decode(173, 3775, 18))
         End Function
 
         Public Shared Function CachedText174() As String
-            Return If(DecodedStrings(174), Decode(174, 2294, 17))
+            Return If(DecodedStrings(174), Decode(174, 3793, 17))
         End Function
 
         Public Shared Function CachedText175() As String
-            Return If(DecodedStrings(175), Decode(175, 2311, 12))
+            Return If(DecodedStrings(175), Decode(175, 3810, 12))
         End Function
 
         Public Shared Function CachedText176() As String
-            Return If(DecodedStrings(176), Decode(176, 2323, 16))
+            Return If(DecodedStrings(176), Decode(176, 3822, 16))
         End Function
 
         Public Shared Function CachedText177() As String
-            Return If(DecodedStrings(177), Decode(177, 2339, 7))
+            Return If(DecodedStrings(177), Decode(177, 3838, 7))
         End Function
 
         Public Shared Function CachedText178() As String
-            Return If(DecodedStrings(178), Decode(178, 2346, 11))
+            Return If(DecodedStrings(178), Decode(178, 3845, 11))
         End Function
 
         Public Shared Function CachedText179() As String
-            Return If(DecodedStrings(179), Decode(179, 2357, 24))
+            Return If(DecodedStrings(179), Decode(179, 3856, 24))
         End Function
 
         Public Shared Function CachedText180() As String
-            Return If(DecodedStrings(180), Decode(180, 2381, 9))
+            Return If(DecodedStrings(180), Decode(180, 3880, 9))
         End Function
 
         Public Shared Function CachedText181() As String
-            Return If(DecodedStrings(181), Decode(181, 2390, 17))
+            Return If(DecodedStrings(181), Decode(181, 3889, 17))
         End Function
 
         Public Shared Function CachedText182() As String
-            Return If(DecodedStrings(182), Decode(182, 2407, 13))
+            Return If(DecodedStrings(182), Decode(182, 3906, 13))
         End Function
 
         Public Shared Function CachedText183() As String
-            Return If(DecodedStrings(183), Decode(183, 2420, 6))
+            Return If(DecodedStrings(183), Decode(183, 3919, 6))
         End Function
 
         Public Shared Function CachedText184() As String
-            Return If(DecodedStrings(184), Decode(184, 2426, 4))
+            Return If(DecodedStrings(184), Decode(184, 3925, 4))
         End Function
 
         Public Shared Function CachedText185() As String
-            Return If(DecodedStrings(185), Decode(185, 2430, 8))
+            Return If(DecodedStrings(185), Decode(185, 3929, 8))
         End Function
 
         Public Shared Function CachedText186() As String
-            Return If(DecodedStrings(186), Decode(186, 2438, 11))
+            Return If(DecodedStrings(186), Decode(186, 3937, 11))
         End Function
 
         Public Shared Function CachedText187() As String
-            Return If(DecodedStrings(187), Decode(187, 2449, 11))
+            Return If(DecodedStrings(187), Decode(187, 3948, 11))
         End Function
 
         Public Shared Function CachedText188() As String
-            Return If(DecodedStrings(188), Decode(188, 2460, 6))
+            Return If(DecodedStrings(188), Decode(188, 3959, 6))
         End Function
 
         Public Shared Function CachedText189() As String
-            Return If(DecodedStrings(189), Decode(189, 2466, 9))
+            Return If(DecodedStrings(189), Decode(189, 3965, 9))
         End Function
 
         Public Shared Function CachedText190() As String
-            Return If(DecodedStrings(190), Decode(190, 2475, 12))
+            Return If(DecodedStrings(190), Decode(190, 3974, 12))
         End Function
 
         Public Shared Function CachedText191() As String
-            Return If(DecodedStrings(191), Decode(191, 2487, 7))
+            Return If(DecodedStrings(191), Decode(191, 3986, 7))
         End Function
 
         Public Shared Function CachedText192() As String
-            Return If(DecodedStrings(192), Decode(192, 2494, 9))
+            Return If(DecodedStrings(192), Decode(192, 3993, 9))
         End Function
 
         Public Shared Function CachedText193() As String
-            Return If(DecodedStrings(193), Decode(193, 2503, 7))
+            Return If(DecodedStrings(193), Decode(193, 4002, 7))
         End Function
 
         Public Shared Function CachedText194() As String
-            Return If(DecodedStrings(194), Decode(194, 2510, 11))
+            Return If(DecodedStrings(194), Decode(194, 4009, 11))
         End Function
 
         Public Shared Function CachedText195() As String
-            Return If(DecodedStrings(195), Decode(195, 2521, 15))
+            Return If(DecodedStrings(195), Decode(195, 4020, 15))
         End Function
 
         Public Shared Function CachedText196() As String
-            Return If(DecodedStrings(196), Decode(196, 2536, 1))
+            Return If(DecodedStrings(196), Decode(196, 4035, 1))
         End Function
 
         Public Shared Function CachedText197() As String
-            Return If(DecodedStrings(197), Decode(197, 2537, 60))
+            Return If(DecodedStrings(197), Decode(197, 4036, 60))
         End Function
 
         Public Shared Function CachedText198() As String
-            Return If(DecodedStrings(198), Decode(198, 2597, 84))
+            Return If(DecodedStrings(198), Decode(198, 4096, 84))
         End Function
 
         Public Shared Function CachedText199() As String
-            Return If(DecodedStrings(199), Decode(199, 2681, 20))
+            Return If(DecodedStrings(199), Decode(199, 4180, 20))
         End Function
 
         Public Shared Function CachedText200() As String
-            Return If(DecodedStrings(200), Decode(200, 2701, 14))
+            Return If(DecodedStrings(200), Decode(200, 4200, 14))
         End Function
 
         Public Shared Function CachedText201() As String
-            Return If(DecodedStrings(201), Decode(201, 2715, 14))
+            Return If(DecodedStrings(201), Decode(201, 4214, 14))
         End Function
 
         Public Shared Function CachedText202() As String
-            Return If(DecodedStrings(202), Decode(202, 2729, 25))
+            Return If(DecodedStrings(202), Decode(202, 4228, 25))
         End Function
 
         Public Shared Function CachedText203() As String
-            Return If(DecodedStrings(203), Decode(203, 2754, 10))
+            Return If(DecodedStrings(203), Decode(203, 4253, 10))
         End Function
 
         Public Shared Function CachedText204() As String
-            Return If(DecodedStrings(204), Decode(204, 2764, 11))
+            Return If(DecodedStrings(204), Decode(204, 4263, 11))
         End Function
 
         Public Shared Function CachedText205() As String
-            Return If(DecodedStrings(205), Decode(205, 2775, 14))
+            Return If(DecodedStrings(205), Decode(205, 4274, 14))
         End Function
 
         Public Shared Function CachedText206() As String
-            Return If(DecodedStrings(206), Decode(206, 2789, 14))
+            Return If(DecodedStrings(206), Decode(206, 4288, 14))
         End Function
 
         Public Shared Function CachedText207() As String
-            Return If(DecodedStrings(207), Decode(207, 2803, 11))
+            Return If(DecodedStrings(207), Decode(207, 4302, 11))
         End Function
 
         Public Shared Function CachedText208() As String
-            Return If(DecodedStrings(208), Decode(208, 2814, 14))
+            Return If(DecodedStrings(208), Decode(208, 4313, 14))
         End Function
 
         Public Shared Function CachedText209() As String
-            Return If(DecodedStrings(209), Decode(209, 2828, 68))
+            Return If(DecodedStrings(209), Decode(209, 4327, 68))
         End Function
 
         Public Shared Function CachedText210() As String
-            Return If(DecodedStrings(210), Decode(210, 2896, 8))
+            Return If(DecodedStrings(210), Decode(210, 4395, 8))
         End Function
 
         Public Shared Function CachedText211() As String
-            Return If(DecodedStrings(211), Decode(211, 2904, 14))
+            Return If(DecodedStrings(211), Decode(211, 4403, 14))
         End Function
 
         Public Shared Function CachedText212() As String
-            Return If(DecodedStrings(212), Decode(212, 2918, 1))
+            Return If(DecodedStrings(212), Decode(212, 4417, 1))
         End Function
 
         Public Shared Function CachedText213() As String
-            Return If(DecodedStrings(213), Decode(213, 2919, 18))
+            Return If(DecodedStrings(213), Decode(213, 4418, 18))
         End Function
 
         Public Shared Function CachedText214() As String
-            Return If(DecodedStrings(214), Decode(214, 2937, 47))
+            Return If(DecodedStrings(214), Decode(214, 4436, 47))
         End Function
 
         Public Shared Function CachedText215() As String
-            Return If(DecodedStrings(215), Decode(215, 2984, 48))
+            Return If(DecodedStrings(215), Decode(215, 4483, 48))
+        End Function
+
+        Public Shared Function CachedText216() As String
+            Return If(DecodedStrings(216), Decode(216, 4531, 15))
+        End Function
+
+        Public Shared Function CachedText217() As String
+            Return If(DecodedStrings(217), Decode(217, 4546, 31))
+        End Function
+
+        Public Shared Function CachedText218() As String
+            Return If(DecodedStrings(218), Decode(218, 4577, 27))
         End Function
 
         Public Shared Function CachedText219() As String
-            Return If(DecodedStrings(219), Decode(219, 3032, 12))
+            Return If(DecodedStrings(219), Decode(219, 4604, 12))
+        End Function
+
+        Public Shared Function CachedText220() As String
+            Return If(DecodedStrings(220), Decode(220, 4616, 4))
+        End Function
+
+        Public Shared Function CachedText221() As String
+            Return If(DecodedStrings(221), Decode(221, 4620, 105))
+        End Function
+
+        Public Shared Function CachedText222() As String
+            Return If(DecodedStrings(222), Decode(222, 4725, 14))
+        End Function
+
+        Public Shared Function CachedText223() As String
+            Return If(DecodedStrings(223), Decode(223, 4739, 11))
+        End Function
+
+        Public Shared Function CachedText224() As String
+            Return If(DecodedStrings(224), Decode(224, 4750, 108))
         End Function
 
         Public Shared Function CachedText231() As String
-            Return If(DecodedStrings(231), Decode(231, 3044, 1))
+            Return If(DecodedStrings(231), Decode(231, 4858, 1))
         End Function
 
         Public Shared Function CachedText232() As String
-            Return If(DecodedStrings(232), Decode(232, 3045, 18))
+            Return If(DecodedStrings(232), Decode(232, 4859, 18))
         End Function
 
         Public Shared Function CachedText235() As String
-            Return If(DecodedStrings(235), Decode(235, 3063, 13))
+            Return If(DecodedStrings(235), Decode(235, 4877, 13))
         End Function
 
         Public Shared Function CachedText238() As String
-            Return If(DecodedStrings(238), Decode(238, 3076, 1))
+            Return If(DecodedStrings(238), Decode(238, 4890, 1))
         End Function
 
         Public Shared Function CachedText248() As String
-            Return If(DecodedStrings(248), Decode(248, 3077, 16))
+            Return If(DecodedStrings(248), Decode(248, 4891, 16))
         End Function
 
         Public Shared Function CachedText336() As String
-            Return If(DecodedStrings(336), Decode(336, 3093, 1))
+            Return If(DecodedStrings(336), Decode(336, 4907, 1))
         End Function
 
         Public Shared Function CachedText344() As String
-            Return If(DecodedStrings(344), Decode(344, 3094, 7))
+            Return If(DecodedStrings(344), Decode(344, 4908, 7))
         End Function
 
         Public Shared Function CachedText346() As String
-            Return If(DecodedStrings(346), Decode(346, 3101, 39))
+            Return If(DecodedStrings(346), Decode(346, 4915, 39))
         End Function
 
         Public Shared Function CachedText349() As String
-            Return If(DecodedStrings(349), Decode(349, 3140, 1))
+            Return If(DecodedStrings(349), Decode(349, 4954, 1))
         End Function
 
         Public Shared Function CachedText358() As String
-            Return If(DecodedStrings(358), Decode(358, 3141, 1))
+            Return If(DecodedStrings(358), Decode(358, 4955, 1))
         End Function
 
         Public Shared Function CachedText360() As String
-            Return If(DecodedStrings(360), Decode(360, 3142, 8))
+            Return If(DecodedStrings(360), Decode(360, 4956, 8))
         End Function
 
         Public Shared Function CachedText361() As String
-            Return If(DecodedStrings(361), Decode(361, 3150, 17))
+            Return If(DecodedStrings(361), Decode(361, 4964, 17))
         End Function
 
         Public Shared Function CachedText362() As String
-            Return If(DecodedStrings(362), Decode(362, 3167, 9))
+            Return If(DecodedStrings(362), Decode(362, 4981, 9))
         End Function
 
         Public Shared Function CachedText363() As String
-            Return If(DecodedStrings(363), Decode(363, 3176, 39))
+            Return If(DecodedStrings(363), Decode(363, 4990, 39))
         End Function
 
         Public Shared Function CachedText364() As String
-            Return If(DecodedStrings(364), Decode(364, 3215, 13))
+            Return If(DecodedStrings(364), Decode(364, 5029, 13))
         End Function
 
         Public Shared Function CachedText365() As String
-            Return If(DecodedStrings(365), Decode(365, 3228, 31))
+            Return If(DecodedStrings(365), Decode(365, 5042, 31))
         End Function
 
         Public Shared Function CachedText366() As String
-            Return If(DecodedStrings(366), Decode(366, 3259, 9))
+            Return If(DecodedStrings(366), Decode(366, 5073, 9))
         End Function
 
         Public Shared Function CachedText367() As String
-            Return If(DecodedStrings(367), Decode(367, 3268, 21))
+            Return If(DecodedStrings(367), Decode(367, 5082, 21))
         End Function
 
         Public Shared Function CachedText368() As String
-            Return If(DecodedStrings(368), Decode(368, 3289, 14))
+            Return If(DecodedStrings(368), Decode(368, 5103, 14))
         End Function
 
         Public Shared Function CachedText369() As String
-            Return If(DecodedStrings(369), Decode(369, 3303, 4))
+            Return If(DecodedStrings(369), Decode(369, 5117, 4))
         End Function
 
         Public Shared Function CachedText370() As String
-            Return If(DecodedStrings(370), Decode(370, 3307, 5))
+            Return If(DecodedStrings(370), Decode(370, 5121, 5))
         End Function
 
         Public Shared Function CachedText371() As String
-            Return If(DecodedStrings(371), Decode(371, 3312, 5))
+            Return If(DecodedStrings(371), Decode(371, 5126, 5))
         End Function
 
         Public Shared Function CachedText372() As String
-            Return If(DecodedStrings(372), Decode(372, 3317, 4))
+            Return If(DecodedStrings(372), Decode(372, 5131, 4))
         End Function
 
         Public Shared Function CachedText373() As String
-            Return If(DecodedStrings(373), Decode(373, 3321, 7))
+            Return If(DecodedStrings(373), Decode(373, 5135, 7))
         End Function
 
         Public Shared Function CachedText374() As String
-            Return If(DecodedStrings(374), Decode(374, 3328, 25))
+            Return If(DecodedStrings(374), Decode(374, 5142, 25))
         End Function
 
         Public Shared Function CachedText375() As String
-            Return If(DecodedStrings(375), Decode(375, 3353, 59))
+            Return If(DecodedStrings(375), Decode(375, 5167, 59))
         End Function
 
         Public Shared Function CachedText376() As String
-            Return If(DecodedStrings(376), Decode(376, 3412, 29))
+            Return If(DecodedStrings(376), Decode(376, 5226, 29))
         End Function
 
         Public Shared Function CachedText377() As String
-            Return If(DecodedStrings(377), Decode(377, 3441, 8))
+            Return If(DecodedStrings(377), Decode(377, 5255, 8))
         End Function
 
         Public Shared Function CachedText378() As String
-            Return If(DecodedStrings(378), Decode(378, 3449, 8))
+            Return If(DecodedStrings(378), Decode(378, 5263, 8))
         End Function
 
         Public Shared Function CachedText379() As String
-            Return If(DecodedStrings(379), Decode(379, 3457, 9))
+            Return If(DecodedStrings(379), Decode(379, 5271, 9))
         End Function
 
         Public Shared Function CachedText380() As String
-            Return If(DecodedStrings(380), Decode(380, 3466, 29))
+            Return If(DecodedStrings(380), Decode(380, 5280, 29))
         End Function
 
         Public Shared Function CachedText381() As String
-            Return If(DecodedStrings(381), Decode(381, 3495, 20))
+            Return If(DecodedStrings(381), Decode(381, 5309, 20))
         End Function
 
         Public Shared Function CachedText382() As String
-            Return If(DecodedStrings(382), Decode(382, 3515, 11))
+            Return If(DecodedStrings(382), Decode(382, 5329, 11))
         End Function
 
         Public Shared Function CachedText383() As String
-            Return If(DecodedStrings(383), Decode(383, 3526, 2))
+            Return If(DecodedStrings(383), Decode(383, 5340, 2))
         End Function
 
         Public Shared Function CachedText384() As String
-            Return If(DecodedStrings(384), Decode(384, 3528, 66))
+            Return If(DecodedStrings(384), Decode(384, 5342, 66))
         End Function
 
         Public Shared Function CachedText385() As String
-            Return If(DecodedStrings(385), Decode(385, 3594, 13))
+            Return If(DecodedStrings(385), Decode(385, 5408, 13))
         End Function
 
         Public Shared Function CachedText386() As String
-            Return If(DecodedStrings(386), Decode(386, 3607, 2))
+            Return If(DecodedStrings(386), Decode(386, 5421, 2))
         End Function
 
         Public Shared Function GetString387() As String
-            Return If(DecodedStrings(387), Decode(387, 3609, 29))
+            Return If(DecodedStrings(387), Decode(387, 5423, 29))
         End Function
 
         Public Shared Function GetString388() As String
-            Return If(DecodedStrings(388), Decode(388, 3638, 26))
+            Return If(DecodedStrings(388), Decode(388, 5452, 26))
         End Function
 
         Public Shared Function GetString389() As String
-            Return If(DecodedStrings(389), Decode(389, 3664, 20))
+            Return If(DecodedStrings(389), Decode(389, 5478, 20))
         End Function
 
         Public Shared Function GetString390() As String
-            Return If(DecodedStrings(390), Decode(390, 3684, 35))
+            Return If(DecodedStrings(390), Decode(390, 5498, 35))
         End Function
 
         Public Shared Function GetString391() As String
-            Return If(DecodedStrings(391), Decode(391, 3719, 19))
+            Return If(DecodedStrings(391), Decode(391, 5533, 19))
         End Function
 
         Public Shared Function GetString392() As String
-            Return If(DecodedStrings(392), Decode(392, 3738, 25))
+            Return If(DecodedStrings(392), Decode(392, 5552, 25))
         End Function
 
         Public Shared Function GetString393() As String
-            Return If(DecodedStrings(393), Decode(393, 3763, 35))
+            Return If(DecodedStrings(393), Decode(393, 5577, 35))
         End Function
 
         Public Shared Function GetString394() As String
-            Return If(DecodedStrings(394), Decode(394, 3798, 16))
+            Return If(DecodedStrings(394), Decode(394, 5612, 16))
         End Function
 
         Public Shared Function GetString395() As String
-            Return If(DecodedStrings(395), Decode(395, 3814, 26))
+            Return If(DecodedStrings(395), Decode(395, 5628, 26))
         End Function
 
         Public Shared Function GetString396() As String
-            Return If(DecodedStrings(396), Decode(396, 3840, 20))
+            Return If(DecodedStrings(396), Decode(396, 5654, 20))
         End Function
 
         Public Shared Function GetString397() As String
-            Return If(DecodedStrings(397), Decode(397, 3860, 46))
+            Return If(DecodedStrings(397), Decode(397, 5674, 46))
         End Function
 
         Public Shared Function GetString398() As String
-            Return If(DecodedStrings(398), Decode(398, 3906, 27))
+            Return If(DecodedStrings(398), Decode(398, 5720, 27))
         End Function
 
         Public Shared Function GetString399() As String
-            Return If(DecodedStrings(399), Decode(399, 3933, 23))
+            Return If(DecodedStrings(399), Decode(399, 5747, 23))
         End Function
 
         Public Shared Function GetString400() As String
-            Return If(DecodedStrings(400), Decode(400, 3956, 21))
+            Return If(DecodedStrings(400), Decode(400, 5770, 21))
         End Function
 
         Public Shared Function GetString401() As String
-            Return If(DecodedStrings(401), Decode(401, 3977, 15))
+            Return If(DecodedStrings(401), Decode(401, 5791, 15))
         End Function
 
         Public Shared Function GetString402() As String
-            Return If(DecodedStrings(402), Decode(402, 3992, 22))
+            Return If(DecodedStrings(402), Decode(402, 5806, 22))
         End Function
 
         Public Shared Function GetString403() As String
-            Return If(DecodedStrings(403), Decode(403, 4014, 13))
+            Return If(DecodedStrings(403), Decode(403, 5828, 13))
         End Function
 
         Public Shared Function GetString404() As String
-            Return If(DecodedStrings(404), Decode(404, 4027, 35))
+            Return If(DecodedStrings(404), Decode(404, 5841, 35))
         End Function
 
         Public Shared Function GetString405() As String
-            Return If(DecodedStrings(405), Decode(405, 4062, 6))
+            Return If(DecodedStrings(405), Decode(405, 5876, 6))
         End Function
 
         Public Shared Function GetString406() As String
-            Return If(DecodedStrings(406), Decode(406, 4068, 8))
+            Return If(DecodedStrings(406), Decode(406, 5882, 8))
         End Function
 
         Public Shared Function GetString407() As String
-            Return If(DecodedStrings(407), Decode(407, 4076, 7))
+            Return If(DecodedStrings(407), Decode(407, 5890, 7))
         End Function
 
         Public Shared Function GetString408() As String
-            Return If(DecodedStrings(408), Decode(408, 4083, 10))
+            Return If(DecodedStrings(408), Decode(408, 5897, 10))
         End Function
 
         Public Shared Function GetString409() As String
-            Return If(DecodedStrings(409), Decode(409, 4093, 7))
+            Return If(DecodedStrings(409), Decode(409, 5907, 7))
         End Function
 
         Public Shared Function GetString410() As String
-            Return If(DecodedStrings(410), Decode(410, 4100, 4))
+            Return If(DecodedStrings(410), Decode(410, 5914, 4))
         End Function
 
         Public Shared Function GetString411() As String
-            Return If(DecodedStrings(411), Decode(411, 4104, 9))
+            Return If(DecodedStrings(411), Decode(411, 5918, 9))
         End Function
 
         Public Shared Function GetString412() As String
-            Return If(DecodedStrings(412), Decode(412, 4113, 3))
+            Return If(DecodedStrings(412), Decode(412, 5927, 3))
         End Function
 
         Public Shared Function GetString413() As String
-            Return If(DecodedStrings(413), Decode(413, 4116, 12))
+            Return If(DecodedStrings(413), Decode(413, 5930, 12))
         End Function
 
         Public Shared Function GetString414() As String
-            Return If(DecodedStrings(414), Decode(414, 4128, 11))
+            Return If(DecodedStrings(414), Decode(414, 5942, 11))
         End Function
 
         Public Shared Function GetString415() As String
-            Return If(DecodedStrings(415), Decode(415, 4139, 52))
+            Return If(DecodedStrings(415), Decode(415, 5953, 52))
         End Function
 
         Public Shared Function GetString416() As String
-            Return If(DecodedStrings(416), Decode(416, 4191, 3))
+            Return If(DecodedStrings(416), Decode(416, 6005, 3))
         End Function
 
         Public Shared Function GetString417() As String
-            Return If(DecodedStrings(417), Decode(417, 4194, 50))
+            Return If(DecodedStrings(417), Decode(417, 6008, 50))
         End Function
 
         Public Shared Function GetString418() As String
-            Return If(DecodedStrings(418), Decode(418, 4244, 27))
+            Return If(DecodedStrings(418), Decode(418, 6058, 27))
         End Function
 
         Public Shared Function GetString419() As String
-            Return If(DecodedStrings(419), Decode(419, 4271, 32))
+            Return If(DecodedStrings(419), Decode(419, 6085, 32))
         End Function
 
         Public Shared Function GetString420() As String
-            Return If(DecodedStrings(420), Decode(420, 4303, 21))
+            Return If(DecodedStrings(420), Decode(420, 6117, 21))
         End Function
 
         Public Shared Function GetString421() As String
-            Return If(DecodedStrings(421), Decode(421, 4324, 32))
+            Return If(DecodedStrings(421), Decode(421, 6138, 32))
         End Function
 
         Public Shared Function GetString422() As String
-            Return If(DecodedStrings(422), Decode(422, 4356, 16))
+            Return If(DecodedStrings(422), Decode(422, 6170, 16))
         End Function
 
         Public Shared Function GetString423() As String
-            Return If(DecodedStrings(423), Decode(423, 4372, 4))
+            Return If(DecodedStrings(423), Decode(423, 6186, 4))
         End Function
 
         Public Shared Function GetString424() As String
-            Return If(DecodedStrings(424), Decode(424, 4376, 25))
+            Return If(DecodedStrings(424), Decode(424, 6190, 25))
         End Function
 
         Public Shared Function GetString425() As String
-            Return If(DecodedStrings(425), Decode(425, 4401, 19))
+            Return If(DecodedStrings(425), Decode(425, 6215, 19))
         End Function
 
         Public Shared Function GetString426() As String
-            Return If(DecodedStrings(426), Decode(426, 4420, 33))
+            Return If(DecodedStrings(426), Decode(426, 6234, 33))
         End Function
 
         Public Shared Function GetString427() As String
-            Return If(DecodedStrings(427), Decode(427, 4453, 11))
+            Return If(DecodedStrings(427), Decode(427, 6267, 11))
         End Function
 
         Public Shared Function GetString428() As String
-            Return If(DecodedStrings(428), Decode(428, 4464, 25))
+            Return If(DecodedStrings(428), Decode(428, 6278, 25))
         End Function
 
         Public Shared Function GetString429() As String
-            Return If(DecodedStrings(429), Decode(429, 4489, 10))
+            Return If(DecodedStrings(429), Decode(429, 6303, 10))
         End Function
 
         Public Shared Function GetString430() As String
-            Return If(DecodedStrings(430), Decode(430, 4499, 46))
+            Return If(DecodedStrings(430), Decode(430, 6313, 46))
         End Function
 
         Public Shared Function GetString431() As String
-            Return If(DecodedStrings(431), Decode(431, 4545, 23))
+            Return If(DecodedStrings(431), Decode(431, 6359, 23))
         End Function
 
         Public Shared Function GetString432() As String
-            Return If(DecodedStrings(432), Decode(432, 4568, 11))
+            Return If(DecodedStrings(432), Decode(432, 6382, 11))
         End Function
 
         Public Shared Function GetString433() As String
-            Return If(DecodedStrings(433), Decode(433, 4579, 14))
+            Return If(DecodedStrings(433), Decode(433, 6393, 14))
         End Function
 
         Public Shared Function GetString434() As String
-            Return If(DecodedStrings(434), Decode(434, 4593, 6))
+            Return If(DecodedStrings(434), Decode(434, 6407, 6))
         End Function
 
         Public Shared Function GetString435() As String
-            Return If(DecodedStrings(435), Decode(435, 4599, 10))
+            Return If(DecodedStrings(435), Decode(435, 6413, 10))
         End Function
 
         Public Shared Function GetString436() As String
-            Return If(DecodedStrings(436), Decode(436, 4609, 15))
+            Return If(DecodedStrings(436), Decode(436, 6423, 15))
         End Function
 
         Public Shared Function GetString437() As String
-            Return If(DecodedStrings(437), Decode(437, 4624, 26))
+            Return If(DecodedStrings(437), Decode(437, 6438, 26))
         End Function
 
         Public Shared Function GetString438() As String
-            Return If(DecodedStrings(438), Decode(438, 4650, 21))
+            Return If(DecodedStrings(438), Decode(438, 6464, 21))
         End Function
 
         Public Shared Function GetString439() As String
-            Return If(DecodedStrings(439), Decode(439, 4671, 31))
+            Return If(DecodedStrings(439), Decode(439, 6485, 31))
         End Function
 
         Public Shared Function GetString440() As String
-            Return If(DecodedStrings(440), Decode(440, 4702, 13))
+            Return If(DecodedStrings(440), Decode(440, 6516, 13))
         End Function
 
         Public Shared Function GetString441() As String
-            Return If(DecodedStrings(441), Decode(441, 4715, 24))
+            Return If(DecodedStrings(441), Decode(441, 6529, 24))
         End Function
 
         Public Shared Function GetString442() As String
-            Return If(DecodedStrings(442), Decode(442, 4739, 59))
+            Return If(DecodedStrings(442), Decode(442, 6553, 59))
         End Function
 
         Public Shared Function GetString443() As String
-            Return If(DecodedStrings(443), Decode(443, 4798, 59))
+            Return If(DecodedStrings(443), Decode(443, 6612, 59))
         End Function
 
         Public Shared Function GetString444() As String
-            Return If(DecodedStrings(444), Decode(444, 4857, 14))
+            Return If(DecodedStrings(444), Decode(444, 6671, 14))
         End Function
 
         Public Shared Function GetString445() As String
-            Return If(DecodedStrings(445), Decode(445, 4871, 3))
+            Return If(DecodedStrings(445), Decode(445, 6685, 3))
         End Function
 
         Public Shared Function GetString446() As String
-            Return If(DecodedStrings(446), Decode(446, 4874, 5))
+            Return If(DecodedStrings(446), Decode(446, 6688, 5))
         End Function
 
         Public Shared Function GetString447() As String
-            Return If(DecodedStrings(447), Decode(447, 4879, 74))
+            Return If(DecodedStrings(447), Decode(447, 6693, 74))
         End Function
 
         Public Shared Function GetString448() As String
-            Return If(DecodedStrings(448), Decode(448, 4953, 65))
+            Return If(DecodedStrings(448), Decode(448, 6767, 65))
         End Function
 
         Public Shared Function GetString449() As String
-            Return If(DecodedStrings(449), Decode(449, 5018, 71))
+            Return If(DecodedStrings(449), Decode(449, 6832, 71))
         End Function
 
         Public Shared Function GetString450() As String
-            Return If(DecodedStrings(450), Decode(450, 5089, 62))
+            Return If(DecodedStrings(450), Decode(450, 6903, 62))
         End Function
 
         Public Shared Function GetString451() As String
-            Return If(DecodedStrings(451), Decode(451, 5151, 67))
+            Return If(DecodedStrings(451), Decode(451, 6965, 67))
         End Function
 
         Public Shared Function GetString452() As String
-            Return If(DecodedStrings(452), Decode(452, 5218, 58))
+            Return If(DecodedStrings(452), Decode(452, 7032, 58))
         End Function
 
         Public Shared Function GetString453() As String
-            Return If(DecodedStrings(453), Decode(453, 5276, 46))
+            Return If(DecodedStrings(453), Decode(453, 7090, 46))
         End Function
 
         Public Shared Function GetString454() As String
-            Return If(DecodedStrings(454), Decode(454, 5322, 40))
+            Return If(DecodedStrings(454), Decode(454, 7136, 40))
         End Function
 
         Public Shared Function GetString455() As String
-            Return If(DecodedStrings(455), Decode(455, 5362, 9))
+            Return If(DecodedStrings(455), Decode(455, 7176, 9))
         End Function
 
         Public Shared Function GetString456() As String
-            Return If(DecodedStrings(456), Decode(456, 5371, 43))
+            Return If(DecodedStrings(456), Decode(456, 7185, 43))
         End Function
 
         Public Shared Function GetString457() As String
-            Return If(DecodedStrings(457), Decode(457, 5414, 93))
+            Return If(DecodedStrings(457), Decode(457, 7228, 93))
         End Function
 
         Public Shared Function GetString458() As String
-            Return If(DecodedStrings(458), Decode(458, 5507, 60))
+            Return If(DecodedStrings(458), Decode(458, 7321, 60))
         End Function
 
         Public Shared Function GetString459() As String
-            Return If(DecodedStrings(459), Decode(459, 5567, 7))
+            Return If(DecodedStrings(459), Decode(459, 7381, 7))
         End Function
 
         Public Shared Function GetString460() As String
-            Return If(DecodedStrings(460), Decode(460, 5574, 130))
+            Return If(DecodedStrings(460), Decode(460, 7388, 130))
         End Function
 
         Public Shared Function GetString461() As String
-            Return If(DecodedStrings(461), Decode(461, 5704, 51))
+            Return If(DecodedStrings(461), Decode(461, 7518, 51))
         End Function
 
         Public Shared Function GetString462() As String
-            Return If(DecodedStrings(462), Decode(462, 5755, 60))
+            Return If(DecodedStrings(462), Decode(462, 7569, 60))
         End Function
 
         Public Shared Function GetString463() As String
-            Return If(DecodedStrings(463), Decode(463, 5815, 91))
+            Return If(DecodedStrings(463), Decode(463, 7629, 91))
         End Function
 
         Public Shared Function GetString464() As String
-            Return If(DecodedStrings(464), Decode(464, 5906, 53))
+            Return If(DecodedStrings(464), Decode(464, 7720, 53))
         End Function
 
         Public Shared Function GetString465() As String
-            Return If(DecodedStrings(465), Decode(465, 5959, 60))
+            Return If(DecodedStrings(465), Decode(465, 7773, 60))
         End Function
 
         Public Shared Function GetString466() As String
-            Return If(DecodedStrings(466), Decode(466, 6019, 53))
+            Return If(DecodedStrings(466), Decode(466, 7833, 53))
         End Function
 
         Public Shared Function GetString487() As String
-            Return If(DecodedStrings(487), Decode(487, 6072, 101))
+            Return If(DecodedStrings(487), Decode(487, 7886, 101))
         End Function
 
         Public Shared Function GetString488() As String
-            Return If(DecodedStrings(488), Decode(488, 6173, 26))
+            Return If(DecodedStrings(488), Decode(488, 7987, 26))
         End Function
 
         Public Shared Function GetString489() As String
-            Return If(DecodedStrings(489), Decode(489, 6199, 86))
+            Return If(DecodedStrings(489), Decode(489, 8013, 86))
         End Function
 
         Public Shared Function GetString490() As String
-            Return If(DecodedStrings(490), Decode(490, 6285, 16))
+            Return If(DecodedStrings(490), Decode(490, 8099, 16))
         End Function
 
         Public Shared Function GetString491() As String
-            Return If(DecodedStrings(491), Decode(491, 6301, 16))
+            Return If(DecodedStrings(491), Decode(491, 8115, 16))
         End Function
 
         Public Shared Function GetString492() As String
-            Return If(DecodedStrings(492), Decode(492, 6317, 16))
+            Return If(DecodedStrings(492), Decode(492, 8131, 16))
         End Function
 
         Public Shared Function GetString493() As String
-            Return If(DecodedStrings(493), Decode(493, 6333, 16))
+            Return If(DecodedStrings(493), Decode(493, 8147, 16))
         End Function
 
         Public Shared Function GetString494() As String
-            Return If(DecodedStrings(494), Decode(494, 6349, 10))
+            Return If(DecodedStrings(494), Decode(494, 8163, 10))
         End Function
 
         Public Shared Function GetString495() As String
-            Return If(DecodedStrings(495), Decode(495, 6359, 20))
+            Return If(DecodedStrings(495), Decode(495, 8173, 20))
         End Function
 
         Public Shared Function GetString496() As String
-            Return If(DecodedStrings(496), Decode(496, 6379, 21))
+            Return If(DecodedStrings(496), Decode(496, 8193, 21))
         End Function
 
         Public Shared Function GetString497() As String
-            Return If(DecodedStrings(497), Decode(497, 6400, 42))
+            Return If(DecodedStrings(497), Decode(497, 8214, 42))
         End Function
 
         Public Shared Function GetString498() As String
-            Return If(DecodedStrings(498), Decode(498, 6442, 4))
+            Return If(DecodedStrings(498), Decode(498, 8256, 4))
         End Function
 
         Public Shared Function GetString499() As String
-            Return If(DecodedStrings(499), Decode(499, 6446, 44))
+            Return If(DecodedStrings(499), Decode(499, 8260, 44))
         End Function
 
         Public Shared Function GetString500() As String
-            Return If(DecodedStrings(500), Decode(500, 6490, 45))
+            Return If(DecodedStrings(500), Decode(500, 8304, 45))
         End Function
 
         Public Shared Function GetString501() As String
-            Return If(DecodedStrings(501), Decode(501, 6535, 6))
+            Return If(DecodedStrings(501), Decode(501, 8349, 6))
         End Function
 
         Public Shared Function GetString502() As String
-            Return If(DecodedStrings(502), Decode(502, 6541, 4))
+            Return If(DecodedStrings(502), Decode(502, 8355, 4))
         End Function
 
         Public Shared Function GetString503() As String
-            Return If(DecodedStrings(503), Decode(503, 6545, 10))
+            Return If(DecodedStrings(503), Decode(503, 8359, 10))
         End Function
 
         Public Shared Function GetString504() As String
-            Return If(DecodedStrings(504), Decode(504, 6555, 17))
+            Return If(DecodedStrings(504), Decode(504, 8369, 17))
         End Function
 
         Public Shared Function GetString505() As String
-            Return If(DecodedStrings(505), Decode(505, 6572, 1))
+            Return If(DecodedStrings(505), Decode(505, 8386, 1))
         End Function
 
         Public Shared Function GetString506() As String
-            Return If(DecodedStrings(506), Decode(506, 6573, 1))
+            Return If(DecodedStrings(506), Decode(506, 8387, 1))
         End Function
 
         Public Shared Function GetString507() As String
-            Return If(DecodedStrings(507), Decode(507, 6574, 15))
+            Return If(DecodedStrings(507), Decode(507, 8388, 15))
         End Function
 
         Public Shared Function GetString508() As String
-            Return If(DecodedStrings(508), Decode(508, 6589, 17))
+            Return If(DecodedStrings(508), Decode(508, 8403, 17))
         End Function
 
         Public Shared Function GetString509() As String
-            Return If(DecodedStrings(509), Decode(509, 6606, 15))
+            Return If(DecodedStrings(509), Decode(509, 8420, 15))
         End Function
 
         Public Shared Function GetString510() As String
-            Return If(DecodedStrings(510), Decode(510, 6621, 12))
+            Return If(DecodedStrings(510), Decode(510, 8435, 12))
         End Function
 
         Public Shared Function GetString511() As String
-            Return If(DecodedStrings(511), Decode(511, 6633, 11))
+            Return If(DecodedStrings(511), Decode(511, 8447, 11))
         End Function
 
         Public Shared Function GetString512() As String
-            Return If(DecodedStrings(512), Decode(512, 6644, 10))
+            Return If(DecodedStrings(512), Decode(512, 8458, 10))
         End Function
 
         Public Shared Function GetString513() As String
-            Return If(DecodedStrings(513), Decode(513, 6654, 13))
+            Return If(DecodedStrings(513), Decode(513, 8468, 13))
         End Function
 
         Public Shared Function GetString514() As String
-            Return If(DecodedStrings(514), Decode(514, 6667, 11))
+            Return If(DecodedStrings(514), Decode(514, 8481, 11))
         End Function
 
         Public Shared Function GetString515() As String
-            Return If(DecodedStrings(515), Decode(515, 6678, 11))
+            Return If(DecodedStrings(515), Decode(515, 8492, 11))
         End Function
 
         Public Shared Function GetString516() As String
-            Return If(DecodedStrings(516), Decode(516, 6689, 65))
+            Return If(DecodedStrings(516), Decode(516, 8503, 65))
         End Function
 
         Public Shared Function GetString517() As String
-            Return If(DecodedStrings(517), Decode(517, 6754, 29))
+            Return If(DecodedStrings(517), Decode(517, 8568, 29))
         End Function
 
         Public Shared Function GetString518() As String
-            Return If(DecodedStrings(518), Decode(518, 6783, 36))
+            Return If(DecodedStrings(518), Decode(518, 8597, 36))
         End Function
 
         Public Shared Function GetString519() As String
-            Return If(DecodedStrings(519), Decode(519, 6819, 28))
+            Return If(DecodedStrings(519), Decode(519, 8633, 28))
         End Function
 
         Public Shared Function GetString520() As String
-            Return If(DecodedStrings(520), Decode(520, 6847, 36))
+            Return If(DecodedStrings(520), Decode(520, 8661, 36))
         End Function
 
         Public Shared Function GetString521() As String
-            Return If(DecodedStrings(521), Decode(521, 6883, 28))
+            Return If(DecodedStrings(521), Decode(521, 8697, 28))
         End Function
 
         Public Shared Function GetString522() As String
-            Return If(DecodedStrings(522), Decode(522, 6911, 28))
+            Return If(DecodedStrings(522), Decode(522, 8725, 28))
         End Function
 
         Public Shared Function GetString523() As String
-            Return If(DecodedStrings(523), Decode(523, 6939, 36))
+            Return If(DecodedStrings(523), Decode(523, 8753, 36))
         End Function
 
         Public Shared Function GetString524() As String
-            Return If(DecodedStrings(524), Decode(524, 6975, 32))
+            Return If(DecodedStrings(524), Decode(524, 8789, 32))
         End Function
 
         Public Shared Function GetString525() As String
-            Return If(DecodedStrings(525), Decode(525, 7007, 24))
+            Return If(DecodedStrings(525), Decode(525, 8821, 24))
         End Function
 
         Public Shared Function GetString526() As String
-            Return If(DecodedStrings(526), Decode(526, 7031, 4))
+            Return If(DecodedStrings(526), Decode(526, 8845, 4))
         End Function
 
         Public Shared Function GetString527() As String
-            Return If(DecodedStrings(527), Decode(527, 7035, 25))
+            Return If(DecodedStrings(527), Decode(527, 8849, 25))
         End Function
 
         Public Shared Function GetString528() As String
-            Return If(DecodedStrings(528), Decode(528, 7060, 22))
+            Return If(DecodedStrings(528), Decode(528, 8874, 22))
         End Function
 
         Public Shared Function GetString529() As String
-            Return If(DecodedStrings(529), Decode(529, 7082, 21))
+            Return If(DecodedStrings(529), Decode(529, 8896, 21))
         End Function
 
         Public Shared Function GetString530() As String
-            Return If(DecodedStrings(530), Decode(530, 7103, 20))
+            Return If(DecodedStrings(530), Decode(530, 8917, 20))
         End Function
 
         Public Shared Function GetString531() As String
-            Return If(DecodedStrings(531), Decode(531, 7123, 21))
+            Return If(DecodedStrings(531), Decode(531, 8937, 21))
         End Function
 
         Public Shared Function GetString532() As String
-            Return If(DecodedStrings(532), Decode(532, 7144, 21))
+            Return If(DecodedStrings(532), Decode(532, 8958, 21))
         End Function
 
         Public Shared Function GetString533() As String
-            Return If(DecodedStrings(533), Decode(533, 7165, 23))
+            Return If(DecodedStrings(533), Decode(533, 8979, 23))
         End Function
 
         Public Shared Function GetString534() As String
-            Return If(DecodedStrings(534), Decode(534, 7188, 3))
+            Return If(DecodedStrings(534), Decode(534, 9002, 3))
         End Function
 
         Public Shared Function GetString535() As String
-            Return If(DecodedStrings(535), Decode(535, 7191, 28))
+            Return If(DecodedStrings(535), Decode(535, 9005, 28))
         End Function
 
         Public Shared Function GetString536() As String
-            Return If(DecodedStrings(536), Decode(536, 7219, 10))
+            Return If(DecodedStrings(536), Decode(536, 9033, 10))
         End Function
 
         Public Shared Function GetString537() As String
-            Return If(DecodedStrings(537), Decode(537, 7229, 28))
+            Return If(DecodedStrings(537), Decode(537, 9043, 28))
         End Function
 
         Public Shared Function GetString538() As String
-            Return If(DecodedStrings(538), Decode(538, 7257, 15))
+            Return If(DecodedStrings(538), Decode(538, 9071, 15))
         End Function
 
         Public Shared Function GetString539() As String
-            Return If(DecodedStrings(539), Decode(539, 7272, 1))
+            Return If(DecodedStrings(539), Decode(539, 9086, 1))
         End Function
 
         Public Shared Function GetString540() As String
-            Return If(DecodedStrings(540), Decode(540, 7273, 14))
+            Return If(DecodedStrings(540), Decode(540, 9087, 14))
         End Function
 
         Public Shared Function GetString541() As String
-            Return If(DecodedStrings(541), Decode(541, 7287, 32))
+            Return If(DecodedStrings(541), Decode(541, 9101, 32))
         End Function
 
         Public Shared Function GetString542() As String
-            Return If(DecodedStrings(542), Decode(542, 7319, 33))
+            Return If(DecodedStrings(542), Decode(542, 9133, 33))
         End Function
 
         Public Shared Function GetString543() As String
-            Return If(DecodedStrings(543), Decode(543, 7352, 22))
+            Return If(DecodedStrings(543), Decode(543, 9166, 22))
         End Function
 
         Public Shared Function GetString544() As String
-            Return If(DecodedStrings(544), Decode(544, 7374, 12))
+            Return If(DecodedStrings(544), Decode(544, 9188, 12))
         End Function
 
         Public Shared Function GetString545() As String
-            Return If(DecodedStrings(545), Decode(545, 7386, 30))
+            Return If(DecodedStrings(545), Decode(545, 9200, 30))
         End Function
 
         Public Shared Function GetString546() As String
-            Return If(DecodedStrings(546), Decode(546, 7416, 14))
+            Return If(DecodedStrings(546), Decode(546, 9230, 14))
         End Function
 
         Public Shared Function GetString547() As String
-            Return If(DecodedStrings(547), Decode(547, 7430, 32))
+            Return If(DecodedStrings(547), Decode(547, 9244, 32))
         End Function
 
         Public Shared Function GetString548() As String
-            Return If(DecodedStrings(548), Decode(548, 7462, 15))
+            Return If(DecodedStrings(548), Decode(548, 9276, 15))
         End Function
 
         Public Shared Function GetString549() As String
-            Return If(DecodedStrings(549), Decode(549, 7477, 33))
+            Return If(DecodedStrings(549), Decode(549, 9291, 33))
         End Function
 
         Public Shared Function GetString550() As String
-            Return If(DecodedStrings(550), Decode(550, 7510, 9))
+            Return If(DecodedStrings(550), Decode(550, 9324, 9))
         End Function
 
         Public Shared Function GetString551() As String
-            Return If(DecodedStrings(551), Decode(551, 7519, 27))
+            Return If(DecodedStrings(551), Decode(551, 9333, 27))
         End Function
 
         Public Shared Function GetString552() As String
-            Return If(DecodedStrings(552), Decode(552, 7546, 11))
+            Return If(DecodedStrings(552), Decode(552, 9360, 11))
         End Function
 
         Public Shared Function GetString553() As String
-            Return If(DecodedStrings(553), Decode(553, 7557, 29))
+            Return If(DecodedStrings(553), Decode(553, 9371, 29))
         End Function
 
         Public Shared Function GetString554() As String
-            Return If(DecodedStrings(554), Decode(554, 7586, 9))
+            Return If(DecodedStrings(554), Decode(554, 9400, 9))
         End Function
 
         Public Shared Function GetString555() As String
-            Return If(DecodedStrings(555), Decode(555, 7595, 27))
+            Return If(DecodedStrings(555), Decode(555, 9409, 27))
         End Function
 
         Public Shared Function GetString556() As String
-            Return If(DecodedStrings(556), Decode(556, 7622, 8))
+            Return If(DecodedStrings(556), Decode(556, 9436, 8))
         End Function
 
         Public Shared Function GetString557() As String
-            Return If(DecodedStrings(557), Decode(557, 7630, 26))
+            Return If(DecodedStrings(557), Decode(557, 9444, 26))
         End Function
 
         Public Shared Function GetString558() As String
-            Return If(DecodedStrings(558), Decode(558, 7656, 28))
+            Return If(DecodedStrings(558), Decode(558, 9470, 28))
         End Function
 
         Public Shared Function GetString559() As String
-            Return If(DecodedStrings(559), Decode(559, 7684, 27))
+            Return If(DecodedStrings(559), Decode(559, 9498, 27))
         End Function
 
         Public Shared Function GetString560() As String
-            Return If(DecodedStrings(560), Decode(560, 7711, 31))
+            Return If(DecodedStrings(560), Decode(560, 9525, 31))
         End Function
 
         Public Shared Function GetString561() As String
-            Return If(DecodedStrings(561), Decode(561, 7742, 34))
+            Return If(DecodedStrings(561), Decode(561, 9556, 34))
         End Function
 
         Public Shared Function GetString562() As String
-            Return If(DecodedStrings(562), Decode(562, 7776, 22))
+            Return If(DecodedStrings(562), Decode(562, 9590, 22))
         End Function
 
         Public Shared Function GetString563() As String
-            Return If(DecodedStrings(563), Decode(563, 7798, 2))
+            Return If(DecodedStrings(563), Decode(563, 9612, 2))
         End Function
 
         Public Shared Function GetString564() As String
-            Return If(DecodedStrings(564), Decode(564, 7800, 20))
+            Return If(DecodedStrings(564), Decode(564, 9614, 20))
         End Function
 
         Public Shared Function GetString565() As String
-            Return If(DecodedStrings(565), Decode(565, 7820, 27))
+            Return If(DecodedStrings(565), Decode(565, 9634, 27))
         End Function
 
         Public Shared Function GetString566() As String
-            Return If(DecodedStrings(566), Decode(566, 7847, 25))
+            Return If(DecodedStrings(566), Decode(566, 9661, 25))
         End Function
 
         Public Shared Function GetString567() As String
-            Return If(DecodedStrings(567), Decode(567, 7872, 30))
+            Return If(DecodedStrings(567), Decode(567, 9686, 30))
         End Function
 
         Public Shared Function GetString568() As String
-            Return If(DecodedStrings(568), Decode(568, 7902, 33))
+            Return If(DecodedStrings(568), Decode(568, 9716, 33))
         End Function
 
         Public Shared Function GetString569() As String
-            Return If(DecodedStrings(569), Decode(569, 7935, 32))
+            Return If(DecodedStrings(569), Decode(569, 9749, 32))
         End Function
 
         Public Shared Function GetString570() As String
-            Return If(DecodedStrings(570), Decode(570, 7967, 2))
+            Return If(DecodedStrings(570), Decode(570, 9781, 2))
         End Function
 
         Public Shared Function GetString571() As String
-            Return If(DecodedStrings(571), Decode(571, 7969, 2))
+            Return If(DecodedStrings(571), Decode(571, 9783, 2))
         End Function
 
         Public Shared Function GetString572() As String
-            Return If(DecodedStrings(572), Decode(572, 7971, 10))
+            Return If(DecodedStrings(572), Decode(572, 9785, 10))
         End Function
 
         Public Shared Function GetString573() As String
-            Return If(DecodedStrings(573), Decode(573, 7981, 1))
+            Return If(DecodedStrings(573), Decode(573, 9795, 1))
         End Function
 
         Public Shared Function GetString574() As String
-            Return If(DecodedStrings(574), Decode(574, 7982, 6))
+            Return If(DecodedStrings(574), Decode(574, 9796, 6))
         End Function
 
         Public Shared Function GetString575() As String
-            Return If(DecodedStrings(575), Decode(575, 7988, 55))
+            Return If(DecodedStrings(575), Decode(575, 9802, 55))
         End Function
 
         Public Shared Function GetString576() As String
-            Return If(DecodedStrings(576), Decode(576, 8043, 21))
+            Return If(DecodedStrings(576), Decode(576, 9857, 21))
         End Function
 
         Public Shared Function GetString577() As String
-            Return If(DecodedStrings(577), Decode(577, 8064, 12))
+            Return If(DecodedStrings(577), Decode(577, 9878, 12))
         End Function
 
         Public Shared Function GetString578() As String
-            Return If(DecodedStrings(578), Decode(578, 8076, 24))
+            Return If(DecodedStrings(578), Decode(578, 9890, 24))
         End Function
 
         Public Shared Function GetString579() As String
-            Return If(DecodedStrings(579), Decode(579, 8100, 9))
+            Return If(DecodedStrings(579), Decode(579, 9914, 9))
         End Function
 
         Public Shared Function GetString580() As String
-            Return If(DecodedStrings(580), Decode(580, 8109, 31))
+            Return If(DecodedStrings(580), Decode(580, 9923, 31))
         End Function
 
         Public Shared Function GetString581() As String
-            Return If(DecodedStrings(581), Decode(581, 8140, 30))
+            Return If(DecodedStrings(581), Decode(581, 9954, 30))
         End Function
 
         Public Shared Function GetString582() As String
-            Return If(DecodedStrings(582), Decode(582, 8170, 59))
+            Return If(DecodedStrings(582), Decode(582, 9984, 59))
         End Function
 
         Public Shared Function GetString583() As String
-            Return If(DecodedStrings(583), Decode(583, 8229, 11))
+            Return If(DecodedStrings(583), Decode(583, 10043, 11))
         End Function
 
         Public Shared Function GetString584() As String
-            Return If(DecodedStrings(584), Decode(584, 8240, 12))
+            Return If(DecodedStrings(584), Decode(584, 10054, 12))
         End Function
 
         Public Shared Function GetString585() As String
-            Return If(DecodedStrings(585), Decode(585, 8252, 9))
+            Return If(DecodedStrings(585), Decode(585, 10066, 9))
         End Function
 
         Public Shared Function GetString586() As String
-            Return If(DecodedStrings(586), Decode(586, 8261, 8))
+            Return If(DecodedStrings(586), Decode(586, 10075, 8))
         End Function
 
         Public Shared Function GetString587() As String
-            Return If(DecodedStrings(587), Decode(587, 8269, 5))
+            Return If(DecodedStrings(587), Decode(587, 10083, 5))
         End Function
 
         Public Shared Function GetString588() As String
-            Return If(DecodedStrings(588), Decode(588, 8274, 6))
+            Return If(DecodedStrings(588), Decode(588, 10088, 6))
         End Function
 
         Public Shared Function GetString589() As String
-            Return If(DecodedStrings(589), Decode(589, 8280, 10))
+            Return If(DecodedStrings(589), Decode(589, 10094, 10))
         End Function
 
         Public Shared Function GetString590() As String
-            Return If(DecodedStrings(590), Decode(590, 8290, 12))
+            Return If(DecodedStrings(590), Decode(590, 10104, 12))
         End Function
 
         Public Shared Function GetString591() As String
-            Return If(DecodedStrings(591), Decode(591, 8302, 9))
+            Return If(DecodedStrings(591), Decode(591, 10116, 9))
         End Function
 
         Public Shared Function GetString592() As String
-            Return If(DecodedStrings(592), Decode(592, 8311, 5))
+            Return If(DecodedStrings(592), Decode(592, 10125, 5))
         End Function
 
         Public Shared Function GetString593() As String
-            Return If(DecodedStrings(593), Decode(593, 8316, 5))
+            Return If(DecodedStrings(593), Decode(593, 10130, 5))
         End Function
 
         Public Shared Function GetString594() As String
-            Return If(DecodedStrings(594), Decode(594, 8321, 8))
+            Return If(DecodedStrings(594), Decode(594, 10135, 8))
         End Function
 
         Public Shared Function GetString595() As String
-            Return If(DecodedStrings(595), Decode(595, 8329, 13))
+            Return If(DecodedStrings(595), Decode(595, 10143, 13))
         End Function
 
         Public Shared Function GetString596() As String
-            Return If(DecodedStrings(596), Decode(596, 8342, 11))
+            Return If(DecodedStrings(596), Decode(596, 10156, 11))
         End Function
 
         Public Shared Function GetString597() As String
-            Return If(DecodedStrings(597), Decode(597, 8353, 15))
+            Return If(DecodedStrings(597), Decode(597, 10167, 15))
         End Function
 
         Public Shared Function GetString598() As String
-            Return If(DecodedStrings(598), Decode(598, 8368, 12))
+            Return If(DecodedStrings(598), Decode(598, 10182, 12))
         End Function
 
         Public Shared Function GetString599() As String
-            Return If(DecodedStrings(599), Decode(599, 8380, 6))
+            Return If(DecodedStrings(599), Decode(599, 10194, 6))
         End Function
 
         Public Shared Function GetString600() As String
-            Return If(DecodedStrings(600), Decode(600, 8386, 16))
+            Return If(DecodedStrings(600), Decode(600, 10200, 16))
         End Function
 
         Public Shared Function GetString601() As String
-            Return If(DecodedStrings(601), Decode(601, 8402, 4))
+            Return If(DecodedStrings(601), Decode(601, 10216, 4))
         End Function
 
         Public Shared Function GetString602() As String
-            Return If(DecodedStrings(602), Decode(602, 8406, 51))
+            Return If(DecodedStrings(602), Decode(602, 10220, 51))
         End Function
 
         Public Shared Function GetString603() As String
-            Return If(DecodedStrings(603), Decode(603, 8457, 49))
+            Return If(DecodedStrings(603), Decode(603, 10271, 49))
         End Function
 
         Public Shared Function GetString604() As String
-            Return If(DecodedStrings(604), Decode(604, 8506, 44))
+            Return If(DecodedStrings(604), Decode(604, 10320, 44))
         End Function
 
         Public Shared Function GetString605() As String
-            Return If(DecodedStrings(605), Decode(605, 8550, 15))
+            Return If(DecodedStrings(605), Decode(605, 10364, 15))
         End Function
 
         Public Shared Function GetString606() As String
-            Return If(DecodedStrings(606), Decode(606, 8565, 63))
+            Return If(DecodedStrings(606), Decode(606, 10379, 63))
         End Function
 
         Public Shared Function GetString607() As String
-            Return If(DecodedStrings(607), Decode(607, 8628, 45))
+            Return If(DecodedStrings(607), Decode(607, 10442, 45))
         End Function
 
         Public Shared Function GetString608() As String
-            Return If(DecodedStrings(608), Decode(608, 8673, 48))
+            Return If(DecodedStrings(608), Decode(608, 10487, 48))
         End Function
 
         Public Shared Function GetString609() As String
-            Return If(DecodedStrings(609), Decode(609, 8721, 7))
+            Return If(DecodedStrings(609), Decode(609, 10535, 7))
         End Function
 
         Public Shared Function GetString610() As String
-            Return If(DecodedStrings(610), Decode(610, 8728, 4))
+            Return If(DecodedStrings(610), Decode(610, 10542, 4))
         End Function
 
         Public Shared Function GetString611() As String
-            Return If(DecodedStrings(611), Decode(611, 8732, 38))
+            Return If(DecodedStrings(611), Decode(611, 10546, 38))
+        End Function
+
+        Public Shared Function GetString612() As String
+            Return If(DecodedStrings(612), Decode(612, 10584, 14))
+        End Function
+
+        Public Shared Function GetString613() As String
+            Return If(DecodedStrings(613), Decode(613, 10598, 18))
+        End Function
+
+        Public Shared Function GetString614() As String
+            Return If(DecodedStrings(614), Decode(614, 10616, 41))
+        End Function
+
+        Public Shared Function GetString615() As String
+            Return If(DecodedStrings(615), Decode(615, 10657, 12))
+        End Function
+
+        Public Shared Function GetString616() As String
+            Return If(DecodedStrings(616), Decode(616, 10669, 33))
+        End Function
+
+        Public Shared Function GetString617() As String
+            Return If(DecodedStrings(617), Decode(617, 10702, 19))
+        End Function
+
+        Public Shared Function GetString618() As String
+            Return If(DecodedStrings(618), Decode(618, 10721, 6))
+        End Function
+
+        Public Shared Function GetString619() As String
+            Return If(DecodedStrings(619), Decode(619, 10727, 78))
+        End Function
+
+        Public Shared Function GetString620() As String
+            Return If(DecodedStrings(620), Decode(620, 10805, 33))
         End Function
 
         Public Shared Function GetString666() As String
-            Return If(DecodedStrings(666), Decode(666, 8770, 78))
+            Return If(DecodedStrings(666), Decode(666, 10838, 78))
         End Function
 
         Public Shared Function GetString667() As String
-            Return If(DecodedStrings(667), Decode(667, 8848, 7))
+            Return If(DecodedStrings(667), Decode(667, 10916, 7))
         End Function
 
         Public Shared Function GetString668() As String
-            Return If(DecodedStrings(668), Decode(668, 8855, 11))
+            Return If(DecodedStrings(668), Decode(668, 10923, 11))
         End Function
 
         Public Shared Function GetString669() As String
-            Return If(DecodedStrings(669), Decode(669, 8866, 14))
+            Return If(DecodedStrings(669), Decode(669, 10934, 14))
         End Function
 
         Public Shared Function GetString670() As String
-            Return If(DecodedStrings(670), Decode(670, 8880, 14))
+            Return If(DecodedStrings(670), Decode(670, 10948, 14))
         End Function
 
         Public Shared Function GetString671() As String
-            Return If(DecodedStrings(671), Decode(671, 8894, 36))
+            Return If(DecodedStrings(671), Decode(671, 10962, 36))
         End Function
 
         Public Shared Function GetString672() As String
-            Return If(DecodedStrings(672), Decode(672, 8930, 10))
+            Return If(DecodedStrings(672), Decode(672, 10998, 10))
         End Function
 
         Public Shared Function GetString673() As String
-            Return If(DecodedStrings(673), Decode(673, 8940, 9))
+            Return If(DecodedStrings(673), Decode(673, 11008, 9))
         End Function
 
         Public Shared Function GetString674() As String
-            Return If(DecodedStrings(674), Decode(674, 8949, 14))
+            Return If(DecodedStrings(674), Decode(674, 11017, 14))
         End Function
 
         Public Shared Function GetString675() As String
-            Return If(DecodedStrings(675), Decode(675, 8963, 9))
+            Return If(DecodedStrings(675), Decode(675, 11031, 9))
         End Function
 
         Public Shared Function GetString676() As String
-            Return If(DecodedStrings(676), Decode(676, 8972, 4))
+            Return If(DecodedStrings(676), Decode(676, 11040, 4))
         End Function
 
         Public Shared Function GetString677() As String
-            Return If(DecodedStrings(677), Decode(677, 8976, 4))
+            Return If(DecodedStrings(677), Decode(677, 11044, 4))
         End Function
 
         Public Shared Function GetString678() As String
-            Return If(DecodedStrings(678), Decode(678, 8980, 5))
+            Return If(DecodedStrings(678), Decode(678, 11048, 5))
         End Function
 
         Public Shared Function GetString679() As String
-            Return If(DecodedStrings(679), Decode(679, 8985, 11))
+            Return If(DecodedStrings(679), Decode(679, 11053, 11))
         End Function
 
         Public Shared Function GetString680() As String
-            Return If(DecodedStrings(680), Decode(680, 8996, 11))
+            Return If(DecodedStrings(680), Decode(680, 11064, 11))
         End Function
 
         Public Shared Function GetString681() As String
-            Return If(DecodedStrings(681), Decode(681, 9007, 11))
+            Return If(DecodedStrings(681), Decode(681, 11075, 11))
         End Function
 
         Public Shared Function GetString682() As String
-            Return If(DecodedStrings(682), Decode(682, 9018, 11))
+            Return If(DecodedStrings(682), Decode(682, 11086, 11))
         End Function
 
         Public Shared Function GetString683() As String
-            Return If(DecodedStrings(683), Decode(683, 9029, 5))
+            Return If(DecodedStrings(683), Decode(683, 11097, 5))
         End Function
 
         Public Shared Function GetString684() As String
-            Return If(DecodedStrings(684), Decode(684, 9034, 4))
+            Return If(DecodedStrings(684), Decode(684, 11102, 4))
         End Function
 
         Public Shared Function GetString685() As String
-            Return If(DecodedStrings(685), Decode(685, 9038, 7))
+            Return If(DecodedStrings(685), Decode(685, 11106, 7))
         End Function
 
         Public Shared Function GetString686() As String
-            Return If(DecodedStrings(686), Decode(686, 9045, 13))
+            Return If(DecodedStrings(686), Decode(686, 11113, 13))
         End Function
 
         Public Shared Function GetString687() As String
-            Return If(DecodedStrings(687), Decode(687, 9058, 9))
+            Return If(DecodedStrings(687), Decode(687, 11126, 9))
         End Function
 
         Public Shared Function GetString688() As String
-            Return If(DecodedStrings(688), Decode(688, 9067, 16))
+            Return If(DecodedStrings(688), Decode(688, 11135, 16))
         End Function
 
         Public Shared Function GetString689() As String
-            Return If(DecodedStrings(689), Decode(689, 9083, 34))
+            Return If(DecodedStrings(689), Decode(689, 11151, 34))
         End Function
 
         Public Shared Function GetString690() As String
-            Return If(DecodedStrings(690), Decode(690, 9117, 112))
+            Return If(DecodedStrings(690), Decode(690, 11185, 112))
         End Function
 
         Public Shared Function GetString691() As String
-            Return If(DecodedStrings(691), Decode(691, 9229, 19))
+            Return If(DecodedStrings(691), Decode(691, 11297, 19))
         End Function
 
         Public Shared Function GetString692() As String
-            Return If(DecodedStrings(692), Decode(692, 9248, 63))
+            Return If(DecodedStrings(692), Decode(692, 11316, 63))
         End Function
 
         Public Shared Function GetString693() As String
-            Return If(DecodedStrings(693), Decode(693, 9311, 19))
+            Return If(DecodedStrings(693), Decode(693, 11379, 19))
         End Function
 
         Public Shared Function GetString694() As String
-            Return If(DecodedStrings(694), Decode(694, 9330, 72))
+            Return If(DecodedStrings(694), Decode(694, 11398, 72))
         End Function
 
         Public Shared Function GetString695() As String
-            Return If(DecodedStrings(695), Decode(695, 9402, 5))
+            Return If(DecodedStrings(695), Decode(695, 11470, 5))
         End Function
 
         Public Shared Function GetString696() As String
-            Return If(DecodedStrings(696), Decode(696, 9407, 20))
+            Return If(DecodedStrings(696), Decode(696, 11475, 20))
         End Function
 
         Public Shared Function GetString697() As String
-            Return If(DecodedStrings(697), Decode(697, 9427, 32))
+            Return If(DecodedStrings(697), Decode(697, 11495, 32))
         End Function
 
         Public Shared Function GetString698() As String
-            Return If(DecodedStrings(698), Decode(698, 9459, 35))
+            Return If(DecodedStrings(698), Decode(698, 11527, 35))
         End Function
 
         Public Shared Function GetString699() As String
-            Return If(DecodedStrings(699), Decode(699, 9494, 26))
+            Return If(DecodedStrings(699), Decode(699, 11562, 26))
         End Function
 
         Public Shared Function GetString700() As String
-            Return If(DecodedStrings(700), Decode(700, 9520, 40))
+            Return If(DecodedStrings(700), Decode(700, 11588, 40))
         End Function
 
         Public Shared Function GetString701() As String
-            Return If(DecodedStrings(701), Decode(701, 9560, 7))
+            Return If(DecodedStrings(701), Decode(701, 11628, 7))
         End Function
 
         Public Shared Function GetString702() As String
-            Return If(DecodedStrings(702), Decode(702, 9567, 29))
+            Return If(DecodedStrings(702), Decode(702, 11635, 29))
         End Function
 
         Public Shared Function GetString703() As String
-            Return If(DecodedStrings(703), Decode(703, 9596, 53))
+            Return If(DecodedStrings(703), Decode(703, 11664, 53))
         End Function
 
         Public Shared Function GetString704() As String
-            Return If(DecodedStrings(704), Decode(704, 9649, 46))
+            Return If(DecodedStrings(704), Decode(704, 11717, 46))
         End Function
 
         Public Shared Function GetString705() As String
-            Return If(DecodedStrings(705), Decode(705, 9695, 11))
+            Return If(DecodedStrings(705), Decode(705, 11763, 11))
         End Function
 
         Public Shared Function GetString706() As String
-            Return If(DecodedStrings(706), Decode(706, 9706, 43))
+            Return If(DecodedStrings(706), Decode(706, 11774, 43))
         End Function
 
         Public Shared Function GetString707() As String
-            Return If(DecodedStrings(707), Decode(707, 9749, 48))
+            Return If(DecodedStrings(707), Decode(707, 11817, 48))
         End Function
 
         Public Shared Function GetString708() As String
-            Return If(DecodedStrings(708), Decode(708, 9797, 10))
+            Return If(DecodedStrings(708), Decode(708, 11865, 10))
         End Function
 
         Public Shared Function GetString709() As String
-            Return If(DecodedStrings(709), Decode(709, 9807, 42))
+            Return If(DecodedStrings(709), Decode(709, 11875, 42))
         End Function
 
         Public Shared Function GetString710() As String
-            Return If(DecodedStrings(710), Decode(710, 9849, 47))
+            Return If(DecodedStrings(710), Decode(710, 11917, 47))
         End Function
 
         Public Shared Function GetString711() As String
-            Return If(DecodedStrings(711), Decode(711, 9896, 10))
+            Return If(DecodedStrings(711), Decode(711, 11964, 10))
         End Function
 
         Public Shared Function GetString712() As String
-            Return If(DecodedStrings(712), Decode(712, 9906, 42))
+            Return If(DecodedStrings(712), Decode(712, 11974, 42))
         End Function
 
         Public Shared Function GetString713() As String
-            Return If(DecodedStrings(713), Decode(713, 9948, 47))
+            Return If(DecodedStrings(713), Decode(713, 12016, 47))
         End Function
 
         Public Shared Function GetString714() As String
-            Return If(DecodedStrings(714), Decode(714, 9995, 44))
+            Return If(DecodedStrings(714), Decode(714, 12063, 44))
         End Function
 
         Public Shared Function GetString715() As String
-            Return If(DecodedStrings(715), Decode(715, 10039, 48))
+            Return If(DecodedStrings(715), Decode(715, 12107, 48))
         End Function
 
         Public Shared Function GetString716() As String
-            Return If(DecodedStrings(716), Decode(716, 10087, 43))
+            Return If(DecodedStrings(716), Decode(716, 12155, 43))
         End Function
 
         Public Shared Function GetString717() As String
-            Return If(DecodedStrings(717), Decode(717, 10130, 48))
+            Return If(DecodedStrings(717), Decode(717, 12198, 48))
         End Function
 
         Public Shared Function GetString718() As String
-            Return If(DecodedStrings(718), Decode(718, 10178, 45))
+            Return If(DecodedStrings(718), Decode(718, 12246, 45))
         End Function
 
         Public Shared Function GetString719() As String
-            Return If(DecodedStrings(719), Decode(719, 10223, 47))
+            Return If(DecodedStrings(719), Decode(719, 12291, 47))
         End Function
 
         Public Shared Function GetString720() As String
-            Return If(DecodedStrings(720), Decode(720, 10270, 52))
+            Return If(DecodedStrings(720), Decode(720, 12338, 52))
         End Function
 
         Public Shared Function GetString721() As String
-            Return If(DecodedStrings(721), Decode(721, 10322, 54))
+            Return If(DecodedStrings(721), Decode(721, 12390, 54))
         End Function
 
         Public Shared Function GetString722() As String
-            Return If(DecodedStrings(722), Decode(722, 10376, 52))
+            Return If(DecodedStrings(722), Decode(722, 12444, 52))
         End Function
 
         Public Shared Function GetString723() As String
-            Return If(DecodedStrings(723), Decode(723, 10428, 54))
+            Return If(DecodedStrings(723), Decode(723, 12496, 54))
         End Function
 
         Public Shared Function GetString724() As String
-            Return If(DecodedStrings(724), Decode(724, 10482, 47))
+            Return If(DecodedStrings(724), Decode(724, 12550, 47))
         End Function
 
         Public Shared Function GetString725() As String
-            Return If(DecodedStrings(725), Decode(725, 10529, 56))
+            Return If(DecodedStrings(725), Decode(725, 12597, 56))
         End Function
 
         Public Shared Function GetString726() As String
-            Return If(DecodedStrings(726), Decode(726, 10585, 34))
+            Return If(DecodedStrings(726), Decode(726, 12653, 34))
         End Function
 
         Public Shared Function GetString727() As String
-            Return If(DecodedStrings(727), Decode(727, 10619, 8))
+            Return If(DecodedStrings(727), Decode(727, 12687, 8))
         End Function
 
         Public Shared Function GetString728() As String
-            Return If(DecodedStrings(728), Decode(728, 10627, 16))
+            Return If(DecodedStrings(728), Decode(728, 12695, 16))
         End Function
 
         Public Shared Function GetString729() As String
-            Return If(DecodedStrings(729), Decode(729, 10643, 1))
+            Return If(DecodedStrings(729), Decode(729, 12711, 1))
         End Function
 
         Public Shared Function GetString730() As String
-            Return If(DecodedStrings(730), Decode(730, 10644, 7))
+            Return If(DecodedStrings(730), Decode(730, 12712, 7))
         End Function
 
         Public Shared Function GetString731() As String
-            Return If(DecodedStrings(731), Decode(731, 10651, 7))
+            Return If(DecodedStrings(731), Decode(731, 12719, 7))
         End Function
 
         Public Shared Function GetString732() As String
-            Return If(DecodedStrings(732), Decode(732, 10658, 9))
+            Return If(DecodedStrings(732), Decode(732, 12726, 9))
         End Function
 
         Public Shared Function GetString733() As String
-            Return If(DecodedStrings(733), Decode(733, 10667, 4))
+            Return If(DecodedStrings(733), Decode(733, 12735, 4))
         End Function
 
         Public Shared Function GetString734() As String
-            Return If(DecodedStrings(734), Decode(734, 10671, 7))
+            Return If(DecodedStrings(734), Decode(734, 12739, 7))
         End Function
 
         Public Shared Function GetString735() As String
-            Return If(DecodedStrings(735), Decode(735, 10678, 10))
+            Return If(DecodedStrings(735), Decode(735, 12746, 10))
         End Function
 
         Public Shared Function GetString736() As String
-            Return If(DecodedStrings(736), Decode(736, 10688, 7))
+            Return If(DecodedStrings(736), Decode(736, 12756, 7))
         End Function
 
         Public Shared Function GetString737() As String
-            Return If(DecodedStrings(737), Decode(737, 10695, 8))
+            Return If(DecodedStrings(737), Decode(737, 12763, 8))
         End Function
 
         Public Shared Function GetString738() As String
-            Return If(DecodedStrings(738), Decode(738, 10703, 21))
+            Return If(DecodedStrings(738), Decode(738, 12771, 21))
         End Function
 
         Public Shared Function GetString739() As String
-            Return If(DecodedStrings(739), Decode(739, 10724, 13))
+            Return If(DecodedStrings(739), Decode(739, 12792, 13))
         End Function
 
         Public Shared Function GetString740() As String
-            Return If(DecodedStrings(740), Decode(740, 10737, 13))
+            Return If(DecodedStrings(740), Decode(740, 12805, 13))
         End Function
 
         Public Shared Function GetString741() As String
-            Return If(DecodedStrings(741), Decode(741, 10750, 14))
+            Return If(DecodedStrings(741), Decode(741, 12818, 14))
         End Function
 
         Public Shared Function GetString742() As String
-            Return If(DecodedStrings(742), Decode(742, 10764, 13))
+            Return If(DecodedStrings(742), Decode(742, 12832, 13))
         End Function
 
         Public Shared Function GetString743() As String
-            Return If(DecodedStrings(743), Decode(743, 10777, 14))
+            Return If(DecodedStrings(743), Decode(743, 12845, 14))
         End Function
 
         Public Shared Function GetString744() As String
-            Return If(DecodedStrings(744), Decode(744, 10791, 14))
+            Return If(DecodedStrings(744), Decode(744, 12859, 14))
         End Function
 
         Public Shared Function GetString745() As String
-            Return If(DecodedStrings(745), Decode(745, 10805, 13))
+            Return If(DecodedStrings(745), Decode(745, 12873, 13))
         End Function
 
         Public Shared Function GetString746() As String
-            Return If(DecodedStrings(746), Decode(746, 10818, 13))
+            Return If(DecodedStrings(746), Decode(746, 12886, 13))
         End Function
 
         Public Shared Function GetString747() As String
-            Return If(DecodedStrings(747), Decode(747, 10831, 13))
+            Return If(DecodedStrings(747), Decode(747, 12899, 13))
         End Function
 
         Public Shared Function GetString748() As String
-            Return If(DecodedStrings(748), Decode(748, 10844, 13))
+            Return If(DecodedStrings(748), Decode(748, 12912, 13))
         End Function
 
         Public Shared Function GetString749() As String
-            Return If(DecodedStrings(749), Decode(749, 10857, 13))
+            Return If(DecodedStrings(749), Decode(749, 12925, 13))
         End Function
 
         Public Shared Function GetString750() As String
-            Return If(DecodedStrings(750), Decode(750, 10870, 14))
+            Return If(DecodedStrings(750), Decode(750, 12938, 14))
         End Function
 
         Public Shared Function GetString751() As String
-            Return If(DecodedStrings(751), Decode(751, 10884, 14))
+            Return If(DecodedStrings(751), Decode(751, 12952, 14))
         End Function
 
         Public Shared Function GetString752() As String
-            Return If(DecodedStrings(752), Decode(752, 10898, 14))
+            Return If(DecodedStrings(752), Decode(752, 12966, 14))
         End Function
 
         Public Shared Function GetString753() As String
-            Return If(DecodedStrings(753), Decode(753, 10912, 14))
+            Return If(DecodedStrings(753), Decode(753, 12980, 14))
         End Function
 
         Public Shared Function GetString754() As String
-            Return If(DecodedStrings(754), Decode(754, 10926, 14))
+            Return If(DecodedStrings(754), Decode(754, 12994, 14))
         End Function
 
         Public Shared Function GetString755() As String
-            Return If(DecodedStrings(755), Decode(755, 10940, 14))
+            Return If(DecodedStrings(755), Decode(755, 13008, 14))
         End Function
 
         Public Shared Function GetString756() As String
-            Return If(DecodedStrings(756), Decode(756, 10954, 14))
+            Return If(DecodedStrings(756), Decode(756, 13022, 14))
         End Function
 
         Public Shared Function GetString757() As String
-            Return If(DecodedStrings(757), Decode(757, 10968, 13))
+            Return If(DecodedStrings(757), Decode(757, 13036, 13))
         End Function
 
         Public Shared Function GetString758() As String
-            Return If(DecodedStrings(758), Decode(758, 10981, 9))
+            Return If(DecodedStrings(758), Decode(758, 13049, 9))
         End Function
 
         Public Shared Function GetString759() As String
-            Return If(DecodedStrings(759), Decode(759, 10990, 8))
+            Return If(DecodedStrings(759), Decode(759, 13058, 8))
         End Function
 
         Public Shared Function GetString760() As String
-            Return If(DecodedStrings(760), Decode(760, 10998, 13))
+            Return If(DecodedStrings(760), Decode(760, 13066, 13))
         End Function
 
         Public Shared Function GetString761() As String
-            Return If(DecodedStrings(761), Decode(761, 11011, 20))
+            Return If(DecodedStrings(761), Decode(761, 13079, 20))
         End Function
 
         Public Shared Function GetString762() As String
-            Return If(DecodedStrings(762), Decode(762, 11031, 38))
+            Return If(DecodedStrings(762), Decode(762, 13099, 38))
         End Function
 
         Public Shared Function GetString763() As String
-            Return If(DecodedStrings(763), Decode(763, 11069, 26))
+            Return If(DecodedStrings(763), Decode(763, 13137, 26))
         End Function
 
         Public Shared Function GetString764() As String
-            Return If(DecodedStrings(764), Decode(764, 11095, 36))
+            Return If(DecodedStrings(764), Decode(764, 13163, 36))
         End Function
 
         Public Shared Function GetString765() As String
-            Return If(DecodedStrings(765), Decode(765, 11131, 45))
+            Return If(DecodedStrings(765), Decode(765, 13199, 45))
         End Function
 
         Public Shared Function GetString766() As String
-            Return If(DecodedStrings(766), Decode(766, 11176, 26))
+            Return If(DecodedStrings(766), Decode(766, 13244, 26))
         End Function
 
         Public Shared Function GetString767() As String
-            Return If(DecodedStrings(767), Decode(767, 11202, 38))
+            Return If(DecodedStrings(767), Decode(767, 13270, 38))
         End Function
 
         Public Shared Function GetString768() As String
-            Return If(DecodedStrings(768), Decode(768, 11240, 7))
+            Return If(DecodedStrings(768), Decode(768, 13308, 7))
         End Function
 
         Public Shared Function GetString769() As String
-            Return If(DecodedStrings(769), Decode(769, 11247, 8))
+            Return If(DecodedStrings(769), Decode(769, 13315, 8))
         End Function
 
         Public Shared Function GetString770() As String
-            Return If(DecodedStrings(770), Decode(770, 11255, 7))
+            Return If(DecodedStrings(770), Decode(770, 13323, 7))
         End Function
 
         Public Shared Function GetString771() As String
-            Return If(DecodedStrings(771), Decode(771, 11262, 8))
+            Return If(DecodedStrings(771), Decode(771, 13330, 8))
         End Function
 
         Public Shared Function CachedString772() As String
-            Return If(DecodedStrings(772), Decode(772, 11270, 7))
+            Return If(DecodedStrings(772), Decode(772, 13338, 7))
         End Function
 
         Public Shared Function CachedString773() As String
-            Return If(DecodedStrings(773), Decode(773, 11277, 34))
+            Return If(DecodedStrings(773), Decode(773, 13345, 34))
         End Function
 
         Public Shared Function CachedString774() As String
-            Return If(DecodedStrings(774), Decode(774, 11311, 243))
+            Return If(DecodedStrings(774), Decode(774, 13379, 243))
         End Function
 
         Public Shared Function CachedString775() As String
-            Return If(DecodedStrings(775), Decode(775, 11554, 47))
+            Return If(DecodedStrings(775), Decode(775, 13622, 47))
         End Function
 
         Public Shared Function CachedString776() As String
-            Return If(DecodedStrings(776), Decode(776, 11601, 38))
+            Return If(DecodedStrings(776), Decode(776, 13669, 38))
         End Function
 
         Public Shared Function CachedString777() As String
-            Return If(DecodedStrings(777), Decode(777, 11639, 42))
+            Return If(DecodedStrings(777), Decode(777, 13707, 42))
         End Function
 
         Public Shared Function CachedString1142() As String
-            Return If(DecodedStrings(1142), Decode(1142, 11681, 21))
+            Return If(DecodedStrings(1142), Decode(1142, 13749, 21))
         End Function
 
         Shared Sub New()
             DecodedStrings = New String(1142) {}
-            EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 234, 202, 222, 214, 240, 218, 237, 217, 206, _
-                221, 198, 194, 210, 211, 204, 198, 208, 249, 228, 253, 251, 237, 234, 241, 204, 242, 243, 236, 232, 229, 230, 240, 236, _
-                245, 245, 203, 252, 236, 233, 245, 254, 247, 224, 197, 226, 243, 229, 221, 241, 139, 136, 139, 140, 157, 156, 179, 153, _
-                141, 136, 133, 143, 169, 151, 129, 139, 179, 159, 170, 156, 154, 150, 142, 152, 145, 135, 165, 131, 159, 146, 153, 148, _
-                163, 167, 169, 173, 163, 166, 162, 152, 177, 166, 178, 147, 163, 179, 177, 183, 180, 142, 170, 181, 154, 186, 186, 188, _
-                167, 191, 164, 146, 163, 187, 160, 160, 88, 78, 110, 70, 92, 72, 67, 89, 114, 66, 83, 82, 81, 72, 86, 65, _
-                20, 90, 75, 73, 70, 111, 93, 78, 65, 68, 95, 67, 82, 117, 88, 84, 105, 96, 68, 96, 125, 123, 75, 97, _
-                109, 97, 97, 109, 82, 111, 97, 37, 104, 126, 105, 108, 123, 108, 104, 61, 113, 124, 126, 101, 119, 126, 122, 102, _
-                74, 10, 72, 31, 15, 3, 25, 8, 66, 23, 8, 0, 18, 71, 13, 22, 90, 21, 23, 13, 94, 30, 16, 17, _
-                29, 4, 21, 21, 88, 53, 24, 20, 41, 32, 4, 32, 61, 59, 14, 44, 49, 42, 35, 18, 3, 11, 1, 6, _
-                14, 123, 44, 119, 17, 45, 53, 58, 59, 61, 124, 113, 34, 121, 0, 39, 203, 197, 219, 197, 207, 219, 197, 194, _
-                204, 131, 230, 243, 233, 234, 132, 241, 200, 218, 214, 202, 210, 222, 200, 212, 221, 221, 195, 145, 194, 151, 227, 253, _
-                207, 217, 205, 169, 250, 161, 205, 255, 231, 226, 160, 188, 166, 160, 200, 234, 253, 242, 246, 190, 190, 222, 210, 217, _
-                178, 231, 190, 221, 247, 249, 243, 224, 139, 140, 141, 160, 138, 207, 209, 205, 197, 152, 208, 156, 193, 199, 165, 171, _
-                190, 219, 140, 215, 170, 141, 157, 147, 129, 159, 145, 133, 159, 152, 154, 213, 246, 245, 232, 238, 233, 128, 190, 164, _
-                165, 170, 174, 177, 170, 166, 167, 160, 178, 180, 180, 189, 187, 173, 136, 175, 179, 189, 163, 189, 183, 163, 189, 186, _
-                68, 120, 109, 101, 107, 108, 120, 13, 86, 13, 116, 83, 71, 73, 87, 73, 91, 79, 81, 86, 80, 31, 122, 111, _
-                125, 126, 16, 101, 68, 86, 90, 70, 102, 106, 124, 96, 97, 97, 127, 45, 118, 35, 87, 73, 67, 85, 65, 37, _
-                110, 53, 89, 107, 123, 126, 60, 32, 50, 52, 93, 116, 101, 100, 117, 114, 15, 24, 79, 73, 47, 33, 40, 77, _
-                22, 77, 44, 0, 8, 0, 17, 4, 29, 30, 49, 29, 94, 66, 92, 90, 9, 67, 13, 86, 86, 54, 58, 49, _
-                106, 63, 102, 6, 60, 38, 43, 36, 44, 99, 125, 97, 97, 60, 117, 56, 125, 123, 25, 23, 26, 127, 40, 115, _
-                6, 33, 49, 63, 37, 59, 53, 33, 195, 196, 198, 137, 146, 145, 140, 138, 133, 230, 205, 192, 207, 203, 199, 208, _
-                201, 207, 215, 212, 145, 217, 221, 203, 219, 208, 223, 223, 152, 199, 218, 210, 182, 231, 225, 231, 229, 175, 254, 232, _
-                238, 190, 162, 242, 238, 232, 246, 241, 249, 238, 236, 185, 247, 252, 243, 243, 176, 179, 228, 232, 230, 242, 169, 183, _
-                131, 134, 137, 142, 139, 192, 156, 131, 133, 193, 192, 137, 148, 130, 130, 216, 216, 152, 141, 138, 138, 144, 145, 210, _
-                148, 146, 134, 152, 149, 152, 154, 219, 186, 165, 175, 235, 238, 224, 242, 241, 174, 170, 174, 170, 230, 181, 161, 169, _
-                231, 249, 177, 186, 177, 177, 254, 253, 166, 170, 160, 180, 235, 245, 189, 184, 75, 76, 77, 6, 94, 65, 75, 15, _
-                2, 75, 82, 68, 64, 26, 6, 70, 79, 72, 76, 86, 83, 16, 90, 92, 68, 90, 83, 94, 88, 25, 68, 91, _
-                109, 41, 40, 38, 48, 51, 96, 100, 108, 104, 32, 115, 99, 107, 57, 39, 105, 115, 119, 107, 106, 124, 105, 105, _
-                50, 122, 115, 126, 120, 53, 52, 97, 19, 27, 13, 84, 76, 6, 1, 12, 5, 6, 79, 25, 75, 14, 7, 10, _
-                20, 89, 88, 17, 12, 26, 26, 64, 80, 21, 17, 7, 31, 20, 27, 27, 100, 34, 43, 38, 108, 111, 99, 115, _
-                126, 47, 41, 47, 45, 103, 54, 32, 54, 102, 122, 48, 61, 48, 50, 127, 114, 39, 41, 33, 51, 106, 118, 60, _
-                199, 202, 207, 204, 129, 215, 129, 196, 193, 204, 206, 131, 134, 207, 214, 192, 220, 134, 154, 223, 223, 201, 213, 222, _
-                221, 221, 158, 216, 213, 216, 150, 149, 165, 181, 235, 252, 253, 251, 227, 224, 173, 239, 239, 230, 239, 233, 170, 230, _
-                233, 232, 164, 245, 247, 241, 247, 189, 224, 246, 252, 172, 180, 228, 224, 236, 134, 142, 155, 129, 139, 138, 152, 207, _
-                194, 151, 153, 145, 131, 218, 198, 145, 159, 131, 140, 214, 157, 140, 143, 223, 210, 155, 130, 148, 144, 202, 214, 150, _
-                191, 184, 188, 166, 163, 224, 160, 162, 165, 170, 174, 239, 165, 180, 183, 231, 250, 244, 230, 186, 171, 172, 168, 178, _
-                191, 252, 179, 164, 165, 163, 187, 184, 4, 72, 91, 90, 18, 67, 69, 67, 73, 3, 82, 68, 74, 26, 6, 86, _
-                78, 66, 84, 92, 77, 87, 89, 88, 70, 17, 16, 69, 79, 71, 81, 8, 40, 127, 109, 113, 122, 32, 111, 126, _
-                113, 33, 32, 105, 116, 98, 98, 56, 56, 120, 109, 106, 106, 112, 113, 50, 113, 102, 99, 101, 121, 122, 58, 118, _
-                25, 24, 74, 73, 65, 81, 15, 24, 17, 23, 15, 12, 73, 1, 5, 19, 19, 24, 23, 23, 80, 22, 31, 18, _
-                78, 31, 25, 31, 29, 87, 6, 16, 38, 118, 106, 58, 38, 32, 62, 57, 33, 54, 52, 97, 47, 36, 43, 43, _
-                120, 123, 44, 32, 46, 58, 97, 127, 59, 62, 49, 54, 51, 120, 44, 120, 195, 200, 199, 199, 140, 143, 196, 223, _
-                199, 197, 157, 131, 197, 210, 215, 209, 213, 214, 151, 223, 223, 201, 213, 222, 221, 221, 158, 216, 213, 216, 150, 149, _
-                165, 181, 180, 229, 231, 225, 231, 173, 240, 230, 236, 188, 164, 238, 231, 234, 244, 185, 184, 237, 231, 239, 249, 160, _
-                176, 250, 253, 240, 241, 242, 187, 237, 199, 130, 139, 134, 128, 205, 204, 133, 144, 134, 134, 220, 196, 132, 145, 150, _
-                142, 148, 149, 214, 152, 158, 138, 148, 145, 156, 158, 223, 159, 148, 155, 215, 234, 228, 246, 170, 189, 188, 227, 161, _
-                173, 164, 169, 175, 236, 233, 167, 182, 169, 231, 180, 176, 176, 180, 252, 175, 183, 191, 237, 243, 165, 163, 173, 185, _
-                79, 88, 64, 76, 75, 91, 14, 13, 86, 90, 80, 68, 27, 5, 80, 64, 66, 79, 23, 90, 77, 76, 30, 29, _
-                90, 65, 85, 87, 11, 21, 87, 70, 121, 36, 100, 102, 105, 102, 98, 34, 32, 35, 47, 63, 101, 114, 119, 113, _
-                117, 118, 55, 122, 109, 108, 54, 51, 113, 96, 99, 45, 122, 126, 122, 126, 74, 25, 13, 5, 83, 77, 31, 25, _
-                27, 15, 5, 18, 14, 2, 1, 17, 88, 91, 12, 0, 14, 26, 65, 95, 6, 22, 8, 5, 89, 20, 7, 6, _
-                104, 107, 32, 59, 43, 41, 113, 111, 33, 54, 51, 53, 41, 42, 107, 38, 41, 40, 119, 123, 126, 112, 98, 35, _
-                125, 63, 63, 54, 63, 57, 101, 123, 203, 216, 216, 209, 234, 202, 223, 206, 208, 202, 208, 213, 195, 223, 208, 138, _
-                202, 215, 217, 208, 208, 234, 207, 216, 192, 253, 209, 220, 211, 251, 219, 210, 227, 229, 205, 251, 252, 224, 254, 192, _
-                231, 240, 243, 224, 225, 226, 208, 237, 255, 187, 249, 250, 253, 240, 233, 243, 230, 179, 249, 226, 182, 251, 251, 246, _
-                129, 142, 140, 201, 129, 154, 152, 195, 194, 183, 146, 152, 198, 134, 131, 132, 147, 149, 216, 149, 159, 139, 153, 143, _
-                220, 167, 152, 148, 214, 130, 135, 144, 184, 235, 166, 168, 163, 170, 236, 162, 176, 227, 180, 169, 163, 231, 180, 164, _
-                169, 168, 175, 182, 172, 187, 252, 180, 161, 243, 190, 190, 162, 247, 162, 180, 70, 66, 76, 7, 107, 87, 79, 72, _
-                82, 87, 73, 78, 72, 106, 65, 86, 73, 90, 95, 92, 119, 111, 125, 89, 86, 65, 85, 66, 69, 117, 70, 90, _
-                125, 120, 109, 123, 66, 110, 98, 106, 119, 98, 103, 100, 85, 114, 103, 102, 127, 104, 107, 85, 113, 120, 117, 115, _
-                94, 124, 119, 78, 69, 118, 98, 112, 37, 27, 13, 7, 39, 11, 32, 2, 5, 10, 14, 53, 3, 31, 16, 36, _
-                22, 23, 23, 14, 44, 26, 27, 20, 1, 7, 2, 16, 2, 30, 27, 27, 24, 46, 47, 32, 61, 59, 62, 44, _
-                54, 42, 47, 47, 19, 53, 40, 122, 8, 62, 44, 44, 44, 49, 9, 47, 62, 110, 60, 62, 53, 54, 56, 57, _
-                197, 204, 193, 199, 225, 223, 201, 195, 235, 199, 225, 212, 210, 200, 246, 192, 222, 210, 202, 220, 221, 203, 240, 249, _
-                243, 227, 252, 222, 209, 222, 218, 224, 249, 238, 250, 250, 174, 224, 234, 173, 246, 235, 229, 161, 245, 238, 227, 235, _
-                183, 242, 246, 185, 238, 237, 243, 235, 251, 247, 245, 227, 182, 228, 253, 242, 132, 203, 129, 135, 206, 155, 132, 159, _
-                141, 150, 135, 137, 198, 142, 144, 150, 218, 153, 141, 141, 138, 144, 146, 211, 140, 220, 156, 158, 145, 158, 154, 196, _
-                228, 170, 187, 185, 182, 240, 158, 168, 182, 182, 178, 175, 147, 181, 168, 248, 161, 235, 165, 255, 140, 186, 177, 184, _
-                191, 177, 181, 163, 155, 178, 233, 174, 27, 86, 122, 76, 93, 90, 64, 89, 97, 76, 68, 68, 111, 119, 104, 74, _
-                89, 80, 93, 93, 113, 125, 110, 116, 100, 122, 113, 31, 101, 82, 87, 64, 120, 98, 124, 112, 32, 70, 92, 65, _
-                109, 96, 107, 110, 115, 115, 87, 108, 125, 117, 81, 119, 76, 122, 113, 120, 127, 113, 117, 99, 91, 114, 82, 122, _
-                24, 12, 7, 29, 62, 14, 31, 30, 21, 12, 18, 5, 50, 15, 13, 22, 90, 14, 11, 28, 12, 95, 17, 28, _
-                11, 83, 30, 30, 2, 87, 7, 28, 45, 37, 104, 32, 32, 111, 42, 63, 45, 46, 96, 53, 46, 46, 55, 101, _
-                19, 11, 120, 56, 58, 59, 46, 56, 33, 32, 126, 5, 62, 62, 39, 117, 223, 216, 205, 219, 142, 198, 223, 141, _
-                206, 204, 195, 202, 195, 195, 138, 133, 249, 212, 214, 205, 223, 220, 200, 157, 198, 219, 213, 145, 215, 211, 217, 220, _
-                228, 226, 251, 253, 252, 238, 248, 226, 240, 173, 200, 224, 245, 203, 237, 230, 255, 245, 235, 252, 200, 254, 240, 244, _
-                246, 246, 232, 225, 255, 229, 241, 241, 190, 131, 141, 201, 130, 134, 143, 136, 140, 144, 133, 193, 142, 134, 151, 197, _
-                159, 131, 136, 144, 140, 154, 152, 199, 210, 254, 250, 165, 158, 146, 212, 153, 163, 168, 173, 167, 189, 170, 236, 164, _
-                177, 227, 174, 174, 178, 231, 178, 164, 182, 178, 188, 227, 254, 255, 159, 178, 188, 167, 177, 178, 162, 247, 160, 189, _
-                79, 11, 73, 77, 67, 70, 66, 68, 81, 87, 82, 64, 82, 72, 86, 11, 115, 85, 81, 77, 125, 83, 85, 88, _
-                92, 71, 68, 67, 67, 82, 113, 91, 126, 110, 122, 41, 122, 103, 105, 45, 97, 118, 114, 115, 99, 105, 112, 37, _
-                106, 122, 107, 106, 105, 112, 110, 121, 62, 51, 100, 121, 115, 55, 122, 112, 29, 75, 24, 8, 29, 28, 27, 2, _
-                16, 7, 64, 0, 8, 3, 68, 12, 14, 8, 88, 26, 17, 17, 26, 20, 0, 30, 17, 5, 31, 24, 26, 91, _
-                31, 27, 12, 8, 26, 10, 108, 12, 49, 51, 14, 36, 50, 18, 55, 32, 40, 40, 120, 10, 27, 11, 124, 16, _
-                39, 32, 36, 18, 62, 54, 58, 50, 207, 251, 201, 218, 221, 216, 195, 223, 198, 131, 157, 129, 150, 135, 243, 237, _
-                255, 233, 253, 153, 247, 219, 156, 128, 146, 148, 151, 229, 222, 210, 148, 219, 239, 252, 168, 249, 239, 252, 255, 250, _
-                237, 241, 228, 161, 235, 242, 247, 241, 186, 249, 253, 185, 250, 246, 250, 251, 247, 225, 245, 255, 226, 183, 242, 231, _
-                133, 134, 200, 157, 134, 138, 204, 142, 151, 145, 146, 132, 136, 147, 196, 149, 155, 136, 139, 142, 145, 141, 152, 211, _
-                166, 155, 149, 209, 134, 150, 135, 134, 189, 164, 186, 173, 238, 174, 162, 169, 226, 170, 180, 178, 230, 164, 171, 171, _
-                188, 178, 170, 180, 191, 171, 181, 178, 188, 243, 180, 190, 246, 185, 187, 161, 10, 70, 73, 93, 77, 71, 2, 97, _
-                75, 64, 69, 79, 85, 66, 105, 68, 84, 90, 95, 92, 76, 106, 79, 88, 64, 127, 89, 92, 95, 67, 102, 80, _
-                107, 104, 96, 108, 106, 91, 100, 104, 34, 111, 105, 98, 99, 105, 119, 96, 58, 127, 119, 124, 109, 63, 114, 114, _
-                102, 51, 113, 125, 122, 120, 99, 53, 7, 4, 26, 12, 78, 26, 31, 8, 16, 16, 78, 52, 21, 2, 22, 44, _
-                30, 40, 29, 26, 11, 13, 21, 9, 11, 44, 37, 31, 26, 24, 23, 30, 31, 56, 45, 59, 3, 58, 63, 57, _
-                1, 43, 33, 47, 33, 34, 20, 36, 41, 40, 47, 54, 44, 59, 15, 56, 33, 32, 57, 62, 56, 27, 59, 50, _
-                250, 217, 199, 202, 203, 220, 223, 254, 199, 208, 211, 200, 201, 201, 232, 202, 221, 242, 220, 236, 205, 218, 206, 243, _
-                211, 222, 213, 145, 139, 151, 147, 206, 186, 246, 175, 203, 239, 236, 231, 232, 236, 231, 208, 243, 233, 237, 225, 230, _
-                238, 213, 249, 244, 251, 203, 244, 248, 178, 224, 245, 226, 229, 254, 251, 251, 202, 135, 135, 142, 206, 159, 158, 130, _
-                129, 134, 147, 146, 198, 199, 130, 132, 147, 151, 157, 157, 196, 223, 189, 141, 130, 159, 153, 146, 151, 131, 157, 154, _
-                164, 136, 167, 166, 165, 166, 169, 227, 141, 129, 146, 136, 144, 142, 133, 235, 155, 174, 172, 177, 159, 169, 189, 169, _
-                179, 161, 158, 176, 187, 178, 154, 188, 73, 64, 102, 72, 67, 74, 124, 69, 77, 77, 69, 111, 83, 74, 70, 64, _
-                72, 107, 74, 86, 88, 86, 80, 88, 124, 82, 93, 84, 100, 88, 88, 80, 67, 111, 90, 108, 104, 106, 126, 104, _
-                108, 96, 101, 82, 115, 101, 86, 96, 124, 126, 106, 124, 112, 124, 121, 78, 103, 97, 94, 112, 123, 114, 87, 96, _
-                6, 31, 29, 27, 11, 38, 8, 36, 50, 36, 18, 14, 19, 23, 55, 0, 14, 43, 25, 10, 13, 8, 19, 15, _
-                22, 48, 31, 31, 16, 30, 6, 24, 26, 42, 59, 58, 57, 32, 62, 41, 30, 11, 37, 45, 42, 40, 100, 62, _
-                106, 38, 116, 84, 84, 82, 86, 30, 61, 61, 54, 56, 36, 58, 116, 44, 197, 222, 218, 137, 207, 204, 207, 194, _
-                215, 205, 212, 129, 196, 222, 132, 202, 202, 222, 214, 208, 208, 216, 156, 201, 218, 218, 195, 145, 218, 222, 218, 222, _
-                176, 171, 243, 184, 243, 179, 252, 179, 202, 230, 236, 237, 233, 167, 255, 181, 231, 183, 164, 182, 238, 161, 160, 237, _
-                172, 208, 255, 255, 240, 254, 230, 248, 202, 146, 135, 156, 156, 207, 141, 142, 129, 140, 149, 143, 146, 199, 134, 156, _
-                218, 148, 136, 156, 144, 150, 146, 154, 210, 207, 145, 209, 158, 133, 145, 147, 247, 233, 179, 248, 179, 237, 242, 185, _
-                170, 170, 179, 225, 170, 174, 170, 174, 230, 244, 185, 231, 240, 227, 243, 173, 236, 144, 191, 191, 176, 190, 166, 184, _
-                10, 82, 71, 92, 92, 15, 77, 78, 65, 76, 85, 79, 82, 100, 75, 75, 92, 82, 74, 84, 127, 92, 95, 82, _
-                71, 93, 68, 100, 69, 82, 70, 124, 110, 43, 53, 41, 41, 116, 60, 112, 37, 90, 111, 116, 38, 106, 101, 124, _
-                58, 117, 119, 109, 62, 124, 110, 120, 115, 103, 117, 49, 99, 100, 113, 103, 25, 69, 15, 0, 24, 10, 2, 50, _
-                12, 2, 13, 4, 0, 6, 9, 12, 22, 2, 39, 23, 31, 18, 25, 20, 31, 20, 95, 16, 0, 22, 0, 20, _
-                56, 101, 56, 39, 41, 1, 41, 58, 23, 48, 37, 51, 22, 53, 43, 35, 51, 55, 61, 23, 59, 40, 9, 46, _
-                55, 33, 2, 62, 58, 50, 16, 48, 204, 202, 221, 197, 218, 236, 217, 193, 214, 214, 210, 196, 242, 207, 193, 133, _
-                207, 200, 221, 203, 158, 220, 211, 200, 222, 215, 144, 223, 217, 195, 148, 215, 239, 171, 235, 251, 235, 238, 248, 232, _
-                230, 163, 230, 243, 233, 234, 164, 241, 242, 254, 184, 253, 255, 235, 253, 189, 253, 245, 176, 229, 254, 242, 180, 230, _
-                131, 140, 134, 196, 135, 129, 204, 157, 144, 140, 150, 136, 130, 130, 150, 203, 175, 136, 157, 139, 176, 158, 145, 152, _
-                183, 158, 145, 152, 154, 180, 155, 155, 172, 162, 186, 164, 171, 171, 252, 132, 146, 132, 178, 174, 179, 183, 183, 154, _
-                153, 179, 189, 186, 181, 138, 175, 184, 160, 135, 184, 184, 165, 247, 161, 166, 79, 89, 8, 68, 79, 86, 12, 67, _
-                77, 87, 0, 82, 79, 64, 74, 5, 83, 85, 24, 95, 76, 80, 81, 29, 70, 91, 89, 66, 22, 126, 100, 21, _
-                107, 111, 108, 123, 107, 124, 127, 35, 86, 107, 101, 33, 79, 87, 36, 100, 126, 127, 106, 124, 109, 108, 60, 114, _
-                116, 51, 100, 121, 115, 55, 97, 102, 15, 25, 72, 10, 1, 26, 0, 9, 66, 13, 15, 21, 70, 5, 1, 69, _
-                25, 19, 29, 26, 21, 26, 24, 83, 12, 92, 57, 31, 18, 18, 12, 91, 43, 56, 56, 49, 100, 12, 35, 63, _
-                49, 2, 44, 45, 41, 48, 33, 33, 21, 41, 49, 62, 55, 49, 47, 10, 55, 49, 17, 33, 63, 18, 58, 52, _
-                200, 199, 205, 205, 129, 206, 220, 221, 206, 202, 195, 192, 210, 206, 203, 203, 149, 209, 203, 214, 208, 145, 240, 220, _
-                220, 215, 217, 223, 209, 246, 215, 214, 239, 248, 251, 169, 232, 253, 227, 224, 162, 247, 232, 232, 245, 167, 205, 213, _
-                186, 250, 252, 253, 236, 250, 239, 238, 178, 250, 227, 177, 244, 251, 251, 246, 129, 142, 140, 199, 222, 195, 190, 136, _
-                140, 134, 151, 136, 136, 128, 177, 150, 159, 137, 176, 152, 141, 173, 153, 154, 155, 128, 132, 148, 132, 146, 144, 185, _
-                163, 168, 173, 167, 189, 170, 133, 169, 145, 134, 140, 132, 133, 147, 228, 136, 155, 131, 240, 181, 240, 147, 181, 190, _
-                183, 189, 163, 180, 159, 179, 253, 245, 108, 121, 103, 100, 14, 99, 69, 78, 71, 77, 83, 68, 85, 7, 72, 109, _
-                91, 72, 123, 86, 80, 81, 89, 94, 70, 90, 95, 95, 94, 67, 64, 69, 48, 36, 39, 56, 60, 56, 34, 61, _
-                44, 51, 46, 48, 60, 54, 60, 51, 42, 43, 55, 117, 119, 124, 121, 115, 97, 118, 63, 80, 117, 99, 125, 99, _
-                11, 31, 13, 13, 58, 7, 9, 77, 14, 10, 3, 4, 8, 20, 1, 69, 19, 8, 88, 15, 31, 19, 21, 25, _
-                92, 50, 19, 5, 31, 1, 21, 1, 35, 36, 38, 10, 33, 43, 41, 25, 59, 51, 37, 20, 53, 34, 54, 54, _
-                23, 52, 60, 60, 50, 15, 48, 60, 60, 22, 62, 53, 18, 54, 32, 48, 254, 195, 205, 137, 194, 198, 207, 200, _
-                204, 208, 197, 129, 207, 212, 132, 203, 213, 207, 152, 207, 223, 211, 213, 217, 156, 234, 223, 196, 150, 214, 198, 208, _
-                170, 249, 237, 238, 231, 252, 248, 232, 240, 230, 228, 175, 166, 212, 237, 226, 244, 187, 241, 247, 190, 235, 243, 189, _
-                224, 246, 243, 244, 255, 225, 241, 181, 158, 131, 141, 201, 143, 140, 152, 132, 148, 130, 148, 136, 137, 137, 196, 134, _
-                149, 159, 157, 215, 170, 151, 153, 221, 158, 154, 147, 148, 152, 132, 145, 213, 163, 184, 232, 167, 161, 187, 236, 172, _
-                161, 183, 169, 183, 167, 179, 161, 161, 244, 152, 183, 183, 170, 182, 178, 168, 183, 146, 179, 165, 191, 161, 181, 161, _
-                79, 121, 77, 88, 91, 74, 95, 89, 71, 71, 97, 1, 74, 78, 71, 64, 84, 72, 93, 25, 86, 94, 79, 29, _
-                80, 86, 85, 95, 22, 69, 81, 68, 127, 110, 123, 125, 107, 107, 34, 89, 106, 102, 114, 100, 38, 110, 119, 37, _
-                116, 116, 56, 117, 119, 124, 121, 115, 97, 118, 62, 82, 121, 122, 100, 116, 4, 18, 38, 8, 3, 10, 18, 66, _
-                35, 67, 12, 8, 5, 2, 10, 22, 31, 91, 16, 24, 13, 95, 30, 24, 23, 29, 80, 3, 19, 6, 1, 16, _
-                57, 63, 45, 45, 96, 111, 28, 44, 49, 55, 37, 97, 50, 47, 33, 101, 54, 50, 59, 60, 48, 44, 57, 125, _
-                54, 50, 36, 48, 118, 46, 59, 32, 138, 217, 205, 202, 203, 198, 218, 200, 198, 141, 193, 194, 210, 206, 210, 192, _
-                215, 212, 220, 204, 210, 218, 207, 145, 146, 231, 216, 212, 150, 219, 221, 214, 239, 229, 251, 236, 174, 253, 233, 252, _
-                247, 230, 243, 245, 166, 238, 247, 165, 255, 246, 232, 237, 231, 177, 217, 243, 230, 246, 226, 177, 239, 248, 225, 231, _
-                202, 142, 197, 132, 143, 134, 128, 205, 131, 135, 132, 147, 131, 148, 151, 203, 191, 149, 140, 156, 140, 223, 133, 146, _
-                135, 129, 208, 129, 151, 132, 135, 130, 165, 185, 172, 231, 154, 167, 169, 237, 174, 170, 163, 164, 168, 180, 161, 229, _
-                185, 180, 173, 181, 186, 255, 178, 178, 166, 243, 178, 180, 246, 184, 182, 161, 75, 66, 70, 76, 74, 21, 12, 97, _
-                75, 64, 69, 79, 85, 66, 118, 64, 75, 78, 93, 74, 74, 122, 78, 79, 93, 65, 117, 95, 66, 82, 70, 21, _
-                124, 106, 100, 96, 106, 47, 96, 100, 97, 102, 110, 114, 99, 39, 96, 100, 110, 122, 54, 77, 118, 122, 60, 113, _
-                123, 112, 117, 127, 101, 114, 52, 118, 5, 30, 4, 13, 78, 1, 3, 25, 66, 1, 5, 65, 7, 4, 16, 12, _
-                12, 26, 12, 28, 26, 81, 48, 20, 17, 22, 30, 2, 19, 51, 21, 1, 43, 14, 58, 59, 33, 61, 9, 35, _
-                54, 38, 50, 97, 63, 40, 49, 55, 122, 62, 117, 52, 63, 54, 48, 125, 51, 55, 52, 35, 51, 36, 39, 123, _
-                239, 197, 220, 204, 220, 143, 213, 194, 215, 209, 128, 209, 199, 212, 215, 210, 213, 201, 220, 151, 234, 215, 217, 157, _
-                222, 218, 211, 212, 216, 196, 209, 149, 249, 238, 250, 255, 235, 253, 172, 233, 235, 231, 160, 239, 233, 243, 164, 228, _
-                249, 248, 253, 233, 234, 191, 232, 245, 247, 179, 227, 248, 241, 249, 185, 252, 132, 197, 188, 129, 139, 207, 156, 140, _
-                145, 144, 151, 142, 148, 131, 151, 197, 158, 148, 216, 151, 145, 139, 220, 144, 147, 135, 147, 153, 216, 178, 154, 129, _
-                175, 185, 232, 189, 166, 170, 236, 174, 173, 174, 176, 160, 168, 190, 228, 171, 187, 182, 189, 247, 155, 177, 168, 184, _
-                160, 243, 177, 241, 166, 191, 187, 187, 79, 11, 70, 92, 67, 77, 73, 95, 12, 98, 67, 85, 79, 81, 69, 81, _
-                83, 84, 86, 124, 76, 77, 83, 79, 126, 90, 83, 84, 88, 68, 81, 113, 107, 127, 105, 70, 126, 123, 101, 98, _
-                108, 70, 114, 115, 105, 117, 71, 100, 121, 115, 125, 52, 93, 112, 114, 105, 96, 124, 124, 127, 121, 58, 119, 116, _
-                9, 3, 13, 69, 78, 1, 3, 64, 17, 23, 15, 19, 3, 75, 68, 8, 15, 8, 12, 84, 12, 26, 10, 28, _
-                30, 26, 20, 16, 2, 18, 36, 7, 43, 44, 37, 40, 32, 32, 97, 46, 35, 32, 40, 36, 3, 63, 52, 44, _
-                40, 62, 43, 39, 113, 61, 41, 51, 54, 63, 53, 34, 121, 51, 49, 51, 203, 222, 196, 221, 129, 204, 223, 222, _
-                141, 199, 197, 210, 207, 192, 202, 192, 200, 148, 210, 202, 145, 207, 208, 200, 213, 218, 222, 194, 153, 212, 199, 198, _
-                165, 251, 228, 252, 233, 230, 226, 254, 173, 233, 243, 189, 234, 238, 234, 238, 186, 233, 253, 245, 163, 189, 239, 233, _
-                235, 255, 245, 226, 254, 242, 241, 225, 200, 203, 156, 144, 158, 138, 209, 207, 150, 134, 152, 149, 201, 132, 151, 150, _
-                216, 219, 144, 139, 155, 153, 193, 223, 137, 195, 141, 211, 214, 216, 202, 202, 188, 246, 244, 186, 173, 189, 165, 189, _
-                182, 227, 180, 184, 182, 162, 249, 231, 174, 190, 160, 173, 241, 181, 189, 171, 179, 160, 179, 163, 191, 167, 160, 247, _
-                10, 88, 90, 74, 19, 13, 87, 29, 95, 1, 30, 29, 9, 84, 71, 87, 83, 75, 76, 7, 110, 83, 73, 90, _
-                91, 93, 16, 87, 95, 91, 81, 21, 100, 100, 124, 41, 104, 96, 121, 99, 102, 57, 32, 122, 54, 122, 14, 86, _
-                113, 114, 118, 57, 109, 107, 101, 113, 119, 51, 99, 121, 115, 114, 96, 53, 4, 4, 28, 73, 8, 0, 25, 3, _
-                6, 89, 64, 26, 86, 26, 110, 27, 85, 8, 27, 11, 23, 15, 8, 14, 93, 23, 21, 2, 31, 16, 26, 16, _
-                56, 101, 34, 58, 7, 33, 56, 40, 48, 37, 33, 34, 35, 103, 55, 38, 40, 50, 40, 45, 126, 49, 51, 41, _
-                114, 53, 63, 36, 56, 51, 110, 117, 209, 155, 213, 163, 208, 128, 223, 206, 208, 202, 208, 213, 213, 136, 197, 213, _
-                202, 149, 210, 202, 219, 209, 233, 238, 204, 156, 195, 210, 196, 222, 196, 193, 249, 164, 235, 252, 226, 251, 249, 255, _
-                231, 240, 175, 250, 182, 250, 170, 239, 233, 217, 237, 247, 250, 243, 249, 210, 226, 231, 249, 252, 255, 237, 245, 225, _
-                131, 132, 134, 154, 210, 156, 143, 159, 139, 147, 148, 193, 146, 158, 148, 128, 199, 217, 140, 156, 134, 139, 211, 151, _
-                147, 133, 145, 130, 149, 133, 157, 133, 190, 233, 246, 196, 196, 194, 198, 241, 237, 176, 163, 179, 175, 183, 176, 251, _
-                230, 168, 172, 160, 178, 186, 252, 169, 171, 163, 181, 236, 244, 163, 177, 173, 94, 4, 75, 90, 93, 13, 18, 32, _
-                40, 46, 42, 29, 9, 84, 80, 92, 86, 94, 6, 5, 87, 82, 91, 29, 81, 95, 81, 66, 69, 10, 22, 89, _
-                101, 108, 103, 43, 46, 124, 126, 110, 63, 33, 105, 108, 97, 40, 104, 106, 125, 116, 54, 105, 112, 120, 62, 61, _
-                115, 127, 100, 44, 52, 53, 52, 58, 84, 87, 1, 4, 9, 79, 15, 1, 3, 16, 19, 92, 68, 11, 11, 2, _
-                21, 89, 88, 10, 12, 28, 65, 95, 80, 83, 17, 29, 2, 74, 86, 87, 106, 100, 118, 14, 43, 59, 31, 37, _
-                35, 49, 37, 37, 5, 38, 39, 45, 63, 20, 58, 51, 59, 60, 40, 19, 61, 115, 60, 56, 53, 50, 58, 54, _
-                207, 226, 198, 223, 207, 195, 197, 201, 130, 207, 201, 194, 195, 201, 199, 192, 249, 212, 214, 205, 223, 220, 200, 157, _
-                203, 220, 197, 195, 150, 214, 208, 216, 227, 229, 225, 250, 250, 253, 237, 249, 237, 241, 204, 232, 229, 226, 234, 230, _
-                255, 187, 246, 246, 234, 191, 253, 254, 230, 250, 230, 240, 226, 242, 240, 212, 137, 159, 129, 159, 143, 155, 137, 205, _
-                139, 151, 192, 142, 136, 199, 144, 141, 159, 219, 148, 144, 157, 154, 146, 158, 151, 211, 128, 144, 145, 146, 189, 155, _
-                141, 185, 169, 170, 171, 159, 169, 191, 171, 172, 164, 149, 174, 162, 228, 169, 179, 184, 189, 183, 189, 186, 252, 181, _
-                179, 160, 240, 180, 174, 167, 189, 167, 79, 79, 6, 21, 79, 15, 79, 65, 67, 80, 83, 28, 4, 75, 77, 70, _
-                95, 85, 91, 92, 19, 83, 85, 83, 89, 17, 16, 89, 68, 82, 82, 8, 40, 71, 97, 106, 107, 97, 127, 104, _
-                82, 98, 103, 100, 40, 102, 119, 117, 98, 57, 38, 85, 119, 124, 121, 115, 113, 118, 44, 62, 119, 41, 40, 124, _
-                7, 12, 72, 10, 2, 14, 31, 30, 95, 65, 12, 14, 1, 8, 70, 69, 9, 9, 27, 68, 92, 27, 29, 9, _
-                19, 73, 25, 28, 23, 16, 17, 90, 49, 123, 53, 114, 44, 46, 63, 40, 116, 119, 108, 58, 119, 58, 102, 101, _
-                59, 55, 44, 100, 124, 125, 124, 114, 108, 45, 127, 56, 59, 48, 123, 57, 197, 204, 199, 135, 222, 193, 203, 221, _
-                204, 196, 225, 211, 207, 198, 200, 153, 214, 210, 214, 210, 158, 205, 217, 209, 143, 145, 195, 217, 217, 197, 192, 214, _
-                255, 255, 168, 224, 237, 224, 226, 175, 162, 247, 249, 241, 227, 186, 166, 236, 247, 250, 255, 252, 177, 231, 177, 244, _
-                241, 252, 254, 179, 182, 255, 230, 240, 140, 214, 202, 138, 155, 156, 152, 130, 143, 204, 134, 128, 144, 142, 135, 138, _
-                148, 213, 145, 154, 145, 221, 220, 210, 204, 207, 156, 152, 152, 156, 212, 135, 175, 167, 245, 235, 167, 172, 163, 163, _
-                224, 227, 180, 184, 182, 162, 249, 231, 179, 182, 185, 190, 187, 240, 164, 240, 187, 176, 191, 191, 244, 247, 188, 167, _
-                79, 77, 21, 11, 77, 90, 95, 89, 77, 78, 15, 71, 71, 81, 77, 70, 85, 85, 22, 80, 93, 80, 30, 29, _
-                29, 13, 12, 93, 95, 89, 95, 21, 120, 110, 100, 52, 44, 124, 100, 98, 112, 119, 99, 116, 114, 39, 109, 102, _
-                117, 117, 58, 57, 106, 102, 108, 120, 47, 49, 121, 124, 119, 112, 113, 58, 26, 5, 15, 75, 78, 7, 30, 8, _
-                4, 94, 66, 2, 19, 20, 16, 10, 23, 84, 30, 24, 8, 22, 31, 18, 28, 93, 0, 31, 17, 85, 84, 90, _
-                116, 119, 36, 32, 32, 36, 108, 63, 39, 47, 125, 99, 47, 36, 43, 43, 120, 123, 44, 32, 46, 58, 97, 127, _
-                59, 62, 49, 54, 51, 120, 36, 59, 205, 137, 136, 193, 220, 202, 202, 144, 128, 192, 213, 210, 210, 200, 201, 138, _
-                220, 218, 206, 208, 221, 208, 210, 147, 194, 221, 215, 147, 150, 152, 138, 137, 230, 226, 230, 226, 174, 253, 233, 225, _
-                191, 161, 243, 233, 233, 245, 240, 230, 239, 239, 184, 240, 253, 240, 242, 191, 178, 231, 233, 225, 243, 170, 182, 252, _
-                135, 138, 143, 140, 193, 151, 193, 132, 129, 140, 142, 195, 198, 143, 150, 128, 156, 198, 218, 159, 159, 137, 149, 158, _
-                157, 157, 222, 152, 149, 152, 214, 213, 229, 245, 244, 165, 167, 161, 167, 237, 176, 166, 172, 252, 228, 174, 167, 170, _
-                180, 249, 248, 173, 167, 175, 185, 224, 240, 186, 189, 176, 177, 178, 251, 173, 7, 66, 75, 70, 64, 13, 12, 69, _
-                80, 70, 70, 28, 4, 65, 69, 83, 83, 88, 87, 87, 16, 86, 95, 82, 16, 19, 31, 15, 10, 89, 85, 67, _
-                42, 98, 108, 52, 44, 98, 109, 100, 108, 77, 97, 119, 86, 102, 106, 96, 118, 57, 56, 122, 114, 126, 111, 110, _
-                47, 49, 125, 112, 127, 121, 57, 123, 11, 29, 74, 87, 82, 64, 2, 12, 20, 93, 92, 9, 3, 6, 0, 0, _
-                8, 91, 17, 29, 67, 93, 17, 28, 27, 29, 61, 20, 24, 2, 86, 85, 41, 39, 41, 58, 61, 114, 110, 32, _
-                35, 42, 46, 108, 43, 34, 42, 48, 120, 101, 100, 118, 54, 58, 61, 57, 55, 33, 110, 109, 56, 54, 34, 117, _
-                195, 207, 149, 139, 195, 202, 194, 216, 128, 131, 195, 205, 199, 212, 215, 152, 152, 214, 221, 215, 203, 157, 130, 129, _
-                157, 221, 209, 199, 136, 139, 155, 221, 239, 234, 236, 236, 252, 177, 176, 254, 225, 241, 233, 241, 242, 167, 240, 252, _
-                234, 254, 165, 187, 234, 250, 228, 233, 189, 249, 241, 231, 247, 228, 247, 231, 131, 155, 156, 203, 208, 152, 133, 131, _
-                134, 140, 151, 207, 167, 151, 148, 197, 199, 219, 143, 144, 144, 155, 147, 138, 220, 178, 128, 129, 214, 139, 136, 213, _
-                177, 182, 243, 233, 143, 191, 188, 227, 171, 173, 169, 181, 133, 171, 173, 160, 180, 175, 248, 228, 254, 171, 174, 168, _
-                183, 232, 236, 254, 165, 180, 166, 188, 90, 95, 22, 21, 93, 76, 94, 68, 82, 87, 0, 85, 95, 87, 65, 24, _
-                24, 79, 93, 65, 74, 16, 86, 92, 68, 82, 67, 82, 68, 94, 68, 65, 40, 53, 105, 101, 107, 125, 120, 37, _
-                37, 120, 49, 124, 90, 105, 88, 107, 97, 43, 101, 62, 55, 36, 32, 50, 97, 112, 98, 120, 102, 99, 42, 66, _
-                11, 25, 6, 0, 0, 8, 63, 40, 46, 38, 35, 53, 70, 36, 43, 36, 54, 62, 43, 58, 59, 87, 59, 47, _
-                61, 38, 32, 46, 53, 56, 58, 54, 11, 31, 96, 10, 1, 1, 15, 12, 22, 107, 37, 111, 21, 36, 54, 44, _
-                42, 47, 22, 56, 51, 58, 112, 125, 117, 105, 112, 118, 122, 119, 49, 123, 239, 217, 218, 198, 220, 226, 201, 222, _
-                209, 194, 199, 196, 143, 135, 235, 247, 254, 254, 234, 153, 252, 230, 156, 216, 156, 250, 212, 145, 229, 242, 228, 244, _
-                216, 202, 220, 198, 220, 175, 171, 173, 254, 163, 167, 168, 170, 167, 163, 162, 179, 187, 222, 203, 209, 210, 188, 206, _
-                241, 225, 249, 225, 226, 221, 251, 247, 175, 153, 154, 134, 156, 156, 204, 136, 182, 139, 133, 193, 130, 134, 144, 132, _
-                152, 154, 139, 156, 222, 140, 159, 143, 155, 131, 132, 130, 214, 133, 129, 155, 234, 170, 188, 233, 189, 187, 173, 191, _
-                182, 227, 178, 164, 182, 168, 182, 177, 191, 191, 248, 188, 172, 173, 179, 175, 161, 233, 240, 237, 165, 180, 166, 188, _
-                90, 95, 8, 93, 87, 95, 73, 16, 0, 87, 69, 89, 82, 8, 78, 68, 76, 90, 75, 90, 76, 86, 76, 73, _
-                16, 13, 81, 93, 83, 69, 64, 29, 45, 112, 57, 116, 82, 97, 80, 99, 121, 51, 125, 38, 47, 60, 56, 42, _
-                105, 120, 106, 112, 110, 107, 34, 33, 97, 112, 98, 120, 102, 99, 52, 97, 19, 27, 13, 84, 76, 27, 9, 21, _
-                22, 76, 10, 0, 16, 6, 23, 6, 8, 18, 8, 13, 92, 65, 29, 17, 23, 1, 4, 89, 81, 12, 68, 8, _
-                109, 98, 115, 105, 57, 38, 34, 41, 45, 52, 110, 45, 41, 36, 37, 49, 51, 52, 54, 119, 54, 45, 57, 59, _
-                114, 110, 112, 118, 58, 56, 51, 60, 196, 154, 134, 200, 221, 223, 212, 138, 153, 159, 143, 210, 197, 213, 205, 213, _
-                206, 133, 132, 202, 221, 205, 213, 205, 198, 147, 196, 200, 198, 210, 137, 151, 254, 238, 240, 253, 161, 229, 237, 251, _
-                227, 240, 227, 243, 239, 247, 240, 167, 164, 250, 244, 252, 236, 235, 180, 186, 233, 163, 237, 182, 191, 172, 168, 186, _
-                153, 136, 154, 128, 158, 155, 210, 209, 145, 128, 146, 136, 150, 147, 196, 145, 131, 139, 157, 196, 220, 139, 153, 133, _
-                134, 220, 154, 144, 128, 150, 135, 150, 184, 162, 184, 189, 236, 241, 173, 161, 167, 177, 180, 233, 225, 188, 245, 184, _
-                134, 181, 132, 183, 165, 239, 161, 250, 251, 232, 236, 254, 165, 180, 166, 188, 90, 95, 22, 21, 93, 76, 94, 68, _
-                82, 87, 0, 85, 95, 87, 65, 24, 24, 79, 93, 65, 74, 16, 86, 92, 68, 82, 67, 82, 68, 94, 68, 65, _
-                40, 53, 105, 101, 107, 125, 120, 37, 37, 120, 48, 124, 33, 46, 63, 57, 53, 104, 123, 107, 119, 111, 104, 35, _
-                70, 123, 117, 49, 114, 118, 96, 116, 8, 10, 27, 12, 78, 28, 9, 31, 20, 6, 18, 65, 5, 6, 10, 11, _
-                21, 15, 88, 27, 27, 95, 14, 24, 19, 16, 24, 20, 18, 89, 84, 54, 34, 46, 43, 34, 110, 59, 36, 40, _
-                98, 2, 48, 49, 42, 46, 39, 36, 46, 50, 55, 55, 13, 58, 46, 43, 59, 48, 53, 34, 118, 52, 59, 59, _
-                196, 206, 203, 221, 199, 192, 194, 141, 209, 215, 210, 200, 200, 192, 132, 204, 212, 155, 239, 220, 220, 145, 223, 210, _
-                220, 213, 217, 214, 152, 228, 241, 249, 207, 200, 220, 169, 199, 235, 172, 203, 208, 204, 205, 161, 199, 244, 244, 203, _
-                255, 239, 205, 234, 251, 237, 239, 201, 250, 246, 176, 245, 247, 227, 245, 247, 139, 152, 141, 201, 149, 223, 145, 205, _
-                129, 130, 142, 143, 137, 147, 196, 135, 159, 219, 138, 156, 159, 155, 198, 221, 155, 135, 131, 209, 130, 150, 150, 153, _
-                175, 184, 232, 168, 188, 170, 236, 160, 171, 176, 179, 168, 168, 160, 228, 170, 168, 251, 172, 177, 187, 255, 169, 174, _
-                183, 161, 240, 188, 183, 174, 244, 187, 69, 95, 8, 91, 75, 78, 72, 13, 86, 75, 69, 76, 8, 99, 77, 86, _
-                91, 89, 84, 92, 109, 92, 84, 88, 86, 70, 92, 84, 68, 115, 93, 70, 107, 105, 100, 108, 93, 108, 126, 100, _
-                114, 119, 74, 110, 100, 68, 107, 107, 110, 126, 118, 109, 51, 90, 114, 126, 125, 119, 121, 127, 113, 105, 59, 80, _
-                24, 25, 7, 27, 62, 14, 11, 8, 76, 2, 19, 17, 30, 73, 22, 0, 9, 20, 13, 11, 29, 26, 15, 47, _
-                23, 0, 31, 29, 0, 30, 26, 18, 106, 42, 59, 58, 43, 34, 46, 33, 59, 121, 96, 19, 35, 33, 33, 55, _
-                63, 53, 59, 60, 58, 127, 61, 46, 33, 54, 61, 51, 58, 46, 110, 117, 250, 222, 202, 197, 199, 204, 140, 198, _
-                199, 218, 128, 213, 201, 204, 193, 203, 154, 212, 222, 153, 202, 215, 217, 157, 192, 198, 222, 223, 223, 217, 211, 149, _
-                235, 248, 251, 236, 227, 237, 224, 244, 184, 163, 238, 238, 232, 226, 212, 240, 248, 247, 241, 250, 190, 244, 249, 228, _
-                178, 231, 255, 250, 243, 249, 180, 250, 140, 203, 156, 129, 139, 207, 158, 136, 147, 150, 133, 146, 146, 130, 128, 197, _
-                155, 136, 139, 156, 147, 157, 144, 132, 200, 211, 160, 132, 148, 155, 157, 150, 234, 160, 173, 176, 238, 187, 163, 166, _
-                167, 173, 224, 174, 160, 231, 176, 173, 191, 251, 170, 188, 184, 186, 174, 184, 188, 176, 181, 181, 246, 182, 167, 166, _
-                79, 70, 74, 69, 87, 21, 12, 127, 71, 83, 79, 83, 82, 9, 64, 73, 86, 69, 23, 107, 91, 79, 83, 79, _
-                70, 64, 31, 82, 89, 89, 64, 71, 101, 103, 100, 108, 124, 76, 99, 99, 118, 102, 120, 117, 93, 90, 112, 96, _
-                98, 111, 55, 115, 127, 105, 125, 110, 113, 97, 121, 97, 98, 67, 102, 116, 4, 24, 4, 8, 26, 6, 3, 3, _
-                35, 0, 20, 8, 16, 2, 32, 0, 28, 26, 13, 21, 10, 51, 29, 19, 21, 6, 17, 22, 19, 51, 17, 19, _
-                43, 62, 36, 61, 26, 39, 41, 32, 39, 7, 37, 39, 39, 50, 40, 49, 28, 52, 54, 45, 26, 58, 58, 60, _
-                39, 63, 36, 28, 55, 39, 16, 48, 204, 202, 221, 197, 218, 226, 205, 223, 201, 198, 210, 229, 195, 193, 197, 208, _
-                214, 207, 244, 214, 217, 208, 248, 216, 212, 210, 197, 221, 194, 254, 215, 218, 228, 164, 162, 169, 221, 251, 237, 255, _
-                246, 174, 245, 241, 166, 241, 229, 233, 239, 254, 235, 185, 241, 249, 188, 233, 250, 246, 176, 230, 243, 245, 180, 246, _
-                134, 130, 141, 135, 154, 195, 204, 154, 144, 138, 148, 149, 131, 137, 196, 135, 131, 219, 140, 145, 155, 223, 143, 152, _
-                128, 133, 149, 131, 216, 215, 222, 218, 199, 193, 190, 168, 188, 239, 141, 189, 178, 227, 253, 225, 177, 174, 170, 161, _
-                181, 172, 246, 152, 174, 175, 252, 161, 174, 243, 171, 172, 237, 218, 222, 148, 90, 91, 6, 90, 75, 91, 88, 68, _
-                76, 68, 83, 1, 27, 7, 101, 85, 74, 21, 75, 92, 74, 75, 85, 83, 85, 64, 16, 77, 74, 23, 79, 72, _
-                49, 6, 2, 72, 126, 127, 34, 126, 105, 106, 110, 33, 59, 39, 69, 117, 106, 53, 107, 114, 119, 113, 60, 97, _
-                110, 51, 107, 108, 45, 26, 30, 84, 26, 27, 70, 0, 10, 10, 2, 25, 11, 23, 25, 65, 91, 71, 37, 21, _
-                10, 85, 17, 29, 27, 17, 8, 20, 6, 10, 80, 13, 10, 87, 15, 8, 113, 70, 66, 8, 62, 63, 98, 56, _
-                49, 38, 50, 97, 123, 103, 5, 53, 42, 117, 45, 42, 59, 45, 124, 33, 46, 115, 43, 44, 109, 90, 94, 20, _
-                218, 219, 134, 223, 207, 221, 223, 141, 159, 131, 225, 209, 214, 137, 210, 196, 200, 200, 152, 197, 194, 159, 199, 192, _
-                137, 190, 186, 240, 198, 199, 154, 209, 235, 255, 233, 235, 239, 252, 233, 173, 191, 163, 193, 241, 246, 169, 224, 228, _
-                238, 250, 250, 248, 237, 250, 188, 225, 238, 179, 235, 236, 173, 154, 158, 212, 154, 155, 198, 154, 139, 155, 152, 132, _
-                140, 132, 147, 207, 138, 136, 135, 132, 150, 146, 130, 152, 138, 150, 147, 147, 210, 206, 208, 138, 198, 138, 207, 180, _
-                186, 187, 230, 186, 171, 187, 184, 164, 172, 164, 179, 239, 167, 183, 180, 149, 187, 175, 176, 249, 227, 255, 251, 250, _
-                233, 222, 218, 144, 166, 167, 250, 166, 79, 95, 92, 64, 64, 72, 95, 3, 78, 66, 78, 70, 83, 70, 67, 64, _
-                26, 6, 24, 30, 127, 79, 76, 19, 65, 86, 68, 69, 95, 89, 83, 70, 36, 127, 96, 108, 99, 106, 44, 48, _
-                34, 36, 65, 113, 118, 41, 119, 96, 110, 111, 113, 119, 121, 108, 50, 123, 125, 125, 100, 49, 43, 55, 51, 84, _
-                26, 27, 70, 26, 11, 27, 24, 4, 12, 4, 19, 79, 11, 6, 20, 69, 71, 91, 95, 56, 14, 15, 82, 14, _
-                23, 7, 4, 24, 24, 16, 7, 91, 38, 36, 47, 38, 110, 114, 108, 106, 3, 51, 48, 111, 53, 34, 48, 49, _
-                51, 53, 63, 42, 112, 54, 63, 50, 60, 115, 109, 113, 113, 22, 36, 37, 132, 216, 205, 221, 218, 198, 194, 202, _
-                209, 141, 205, 206, 194, 210, 200, 192, 201, 155, 133, 153, 133, 178, 182, 252, 194, 195, 158, 194, 211, 195, 192, 220, _
-                228, 236, 251, 167, 227, 224, 232, 248, 238, 230, 243, 161, 187, 167, 223, 216, 161, 150, 146, 255, 241, 241, 232, 219, _
-                243, 254, 249, 253, 239, 214, 228, 229, 196, 152, 131, 128, 128, 193, 138, 130, 140, 151, 166, 128, 139, 142, 136, 156, _
-                218, 198, 216, 222, 133, 207, 129, 218, 201, 135, 153, 133, 154, 146, 178, 154, 164, 191, 142, 168, 163, 166, 160, 180, _
-                229, 174, 165, 175, 179, 129, 171, 171, 174, 157, 185, 180, 183, 179, 165, 156, 162, 163, 254, 162, 189, 190, 186, 251, _
-                71, 78, 70, 92, 104, 64, 66, 89, 100, 66, 77, 72, 74, 94, 4, 24, 26, 28, 67, 9, 67, 24, 7, 124, _
-                66, 67, 30, 66, 93, 94, 90, 27, 126, 98, 124, 101, 107, 73, 99, 99, 118, 69, 97, 108, 111, 107, 125, 37, _
-                39, 59, 63, 98, 46, 98, 59, 38, 83, 99, 96, 63, 101, 124, 125, 123, 68, 6, 9, 27, 5, 10, 30, 77, _
-                95, 67, 27, 81, 27, 92, 20, 23, 19, 22, 25, 11, 7, 60, 19, 17, 29, 1, 49, 1, 6, 89, 7, 30, _
-                35, 37, 102, 57, 60, 38, 33, 44, 48, 58, 3, 46, 42, 40, 54, 101, 103, 123, 127, 34, 110, 34, 123, 102, _
-                33, 54, 51, 62, 56, 51, 53, 39, 211, 232, 199, 197, 193, 221, 237, 221, 210, 141, 211, 202, 207, 201, 138, 214, _
-                223, 216, 215, 215, 218, 222, 206, 196, 241, 220, 220, 222, 196, 151, 137, 149, 173, 240, 184, 244, 169, 180, 238, 236, _
-                225, 232, 231, 243, 233, 242, 234, 225, 217, 244, 244, 246, 236, 222, 236, 237, 188, 224, 251, 248, 248, 185, 246, 244, _
-                137, 128, 143, 155, 129, 154, 130, 137, 161, 140, 140, 142, 148, 199, 217, 197, 221, 128, 200, 132, 217, 196, 136, 152, _
-                138, 135, 179, 158, 154, 152, 134, 180, 186, 187, 230, 186, 165, 166, 162, 227, 182, 166, 184, 181, 133, 168, 168, 170, _
-                168, 251, 229, 249, 249, 164, 236, 160, 245, 232, 184, 180, 183, 179, 177, 167, 105, 68, 68, 70, 92, 110, 92, 93, _
-                12, 80, 75, 72, 72, 9, 76, 64, 91, 95, 93, 75, 125, 80, 80, 82, 64, 19, 13, 17, 17, 76, 4, 72, _
-                45, 48, 101, 108, 96, 122, 79, 98, 110, 108, 114, 64, 118, 119, 42, 118, 113, 114, 118, 55, 115, 122, 114, 104, _
-                81, 124, 124, 126, 100, 55, 41, 53, 77, 16, 88, 20, 73, 84, 10, 2, 12, 23, 51, 8, 28, 2, 37, 21, _
-                10, 85, 11, 18, 23, 17, 82, 27, 29, 29, 4, 34, 31, 13, 17, 85, 119, 107, 111, 50, 126, 50, 107, 118, _
-                3, 51, 48, 111, 47, 35, 33, 43, 46, 50, 44, 32, 112, 62, 42, 60, 38, 50, 34, 113, 107, 119, 115, 46, _
-                154, 214, 143, 146, 239, 223, 220, 131, 203, 199, 197, 207, 210, 206, 208, 220, 148, 222, 213, 216, 215, 211, 156, 128, _
-                146, 148, 203, 129, 203, 144, 143, 244, 250, 251, 166, 224, 234, 234, 226, 249, 235, 247, 249, 175, 244, 226, 226, 224, _
-                232, 254, 246, 250, 251, 191, 161, 189, 181, 232, 160, 236, 177, 172, 213, 229, 154, 197, 129, 141, 139, 129, 152, 132, _
-                150, 154, 206, 146, 147, 133, 182, 128, 156, 158, 138, 156, 144, 156, 153, 221, 207, 211, 215, 138, 198, 138, 211, 206, _
-                139, 187, 184, 231, 187, 188, 169, 191, 236, 173, 161, 172, 163, 231, 249, 229, 253, 160, 232, 164, 249, 228, 128, 129, _
-                147, 163, 160, 255, 163, 164, 177, 167, 4, 66, 76, 9, 19, 15, 11, 86, 18, 94, 7, 26, 103, 87, 84, 11, _
-                79, 72, 93, 75, 16, 76, 72, 92, 64, 71, 96, 80, 81, 82, 20, 8, 42, 44, 115, 57, 115, 40, 55, 76, _
-                114, 115, 46, 116, 117, 98, 118, 43, 121, 110, 116, 109, 107, 109, 121, 61, 47, 51, 55, 106, 38, 106, 51, 46, _
-                43, 27, 24, 71, 27, 28, 9, 31, 76, 0, 12, 4, 7, 9, 39, 16, 22, 15, 13, 11, 27, 95, 65, 93, _
-                85, 8, 64, 12, 81, 76, 53, 5, 58, 101, 59, 44, 58, 59, 37, 35, 37, 48, 110, 49, 52, 40, 46, 32, _
-                57, 47, 22, 56, 51, 58, 124, 96, 114, 116, 43, 97, 43, 112, 111, 20, 218, 219, 134, 218, 203, 219, 216, 196, _
-                204, 196, 211, 143, 194, 213, 203, 213, 254, 212, 207, 215, 236, 208, 203, 206, 146, 142, 144, 202, 134, 202, 143, 233, _
-                173, 215, 230, 200, 254, 255, 162, 251, 227, 241, 243, 218, 161, 167, 163, 216, 186, 166, 184, 190, 205, 218, 208, 216, _
-                209, 199, 176, 213, 215, 195, 213, 215, 171, 184, 173, 193, 199, 207, 173, 190, 194, 167, 129, 149, 135, 133, 133, 150, _
-                159, 181, 153, 148, 155, 211, 220, 171, 183, 161, 163, 184, 185, 185, 220, 220, 234, 138, 155, 233, 138, 170, 191, 174, _
-                176, 170, 176, 128, 182, 183, 234, 161, 187, 175, 185, 187, 191, 172, 185, 243, 188, 178, 189, 180, 246, 234, 244, 242, _
-                110, 74, 92, 72, 76, 78, 95, 72, 108, 66, 77, 68, 103, 87, 84, 11, 94, 90, 76, 88, 92, 94, 79, 88, _
-                28, 87, 85, 66, 85, 69, 93, 69, 42, 54, 40, 46, 67, 110, 124, 76, 114, 106, 75, 100, 127, 70, 116, 117, _
-                52, 104, 125, 109, 106, 118, 114, 122, 97, 61, 125, 112, 102, 86, 100, 124, 33, 14, 17, 73, 83, 79, 75, 22, _
-                82, 30, 71, 90, 39, 23, 20, 75, 9, 30, 12, 13, 23, 17, 27, 14, 92, 30, 17, 1, 55, 7, 29, 62, _
-                47, 50, 104, 116, 110, 104, 107, 118, 79, 73, 20, 41, 35, 103, 55, 49, 59, 41, 44, 116, 43, 47, 124, 46, _
-                49, 33, 57, 33, 34, 119, 59, 51, 138, 223, 192, 204, 142, 216, 201, 207, 130, 192, 204, 200, 195, 201, 208, 133, _
-                217, 212, 205, 213, 218, 159, 210, 210, 198, 147, 210, 212, 150, 192, 198, 220, 254, 255, 237, 231, 160, 195, 237, 254, _
-                246, 213, 229, 243, 245, 238, 235, 235, 200, 254, 244, 252, 255, 236, 249, 211, 253, 231, 245, 226, 218, 246, 231, 225, _
-                175, 153, 154, 134, 156, 191, 158, 130, 133, 145, 133, 146, 149, 180, 144, 132, 142, 158, 171, 141, 159, 139, 137, 142, _
-                161, 135, 145, 133, 131, 132, 160, 144, 178, 191, 140, 168, 186, 174, 174, 172, 177, 166, 142, 160, 171, 162, 141, 182, _
-                153, 174, 170, 171, 187, 177, 168, 148, 161, 157, 181, 166, 159, 164, 155, 185, 78, 98, 91, 124, 94, 75, 77, 89, _
-                71, 117, 69, 83, 85, 78, 75, 75, 116, 78, 85, 91, 91, 77, 106, 84, 64, 71, 69, 80, 90, 103, 85, 65, _
-                98, 72, 103, 123, 125, 64, 126, 100, 101, 106, 110, 114, 89, 64, 97, 113, 85, 105, 113, 126, 119, 113, 60, 32, _
-                50, 52, 58, 54, 89, 101, 125, 114, 3, 5, 32, 0, 10, 10, 41, 31, 16, 12, 18, 37, 3, 19, 5, 12, _
-                22, 8, 12, 11, 11, 26, 63, 18, 31, 3, 2, 20, 5, 4, 29, 26, 36, 107, 59, 34, 39, 63, 60, 40, _
-                38, 121, 96, 53, 46, 34, 100, 35, 51, 55, 44, 60, 44, 127, 63, 50, 60, 39, 53, 41, 34, 119, 61, 38, _
-                138, 198, 193, 218, 221, 198, 194, 202, 140, 224, 207, 204, 214, 213, 193, 214, 201, 210, 215, 215, 158, 204, 215, 212, _
-                194, 195, 213, 213, 140, 151, 192, 221, 239, 171, 192, 221, 218, 223, 172, 238, 237, 237, 244, 228, 254, 243, 164, 236, _
-                233, 187, 245, 240, 237, 236, 245, 243, 245, 189, 211, 254, 251, 231, 230, 240, 153, 152, 129, 134, 128, 207, 159, 134, _
-                139, 147, 144, 132, 130, 221, 196, 145, 146, 158, 216, 139, 155, 142, 137, 152, 129, 135, 208, 152, 133, 215, 153, 156, _
-                185, 184, 161, 167, 169, 225, 141, 174, 161, 166, 176, 181, 235, 130, 170, 166, 181, 191, 177, 183, 185, 156, 179, 176, _
-                162, 161, 181, 162, 165, 190, 187, 187, 10, 88, 67, 64, 94, 95, 73, 73, 24, 3, 84, 73, 67, 7, 86, 64, _
-                75, 78, 93, 74, 74, 31, 84, 92, 65, 19, 94, 94, 22, 118, 87, 86, 111, 123, 124, 36, 75, 97, 111, 98, _
-                102, 106, 110, 102, 38, 111, 97, 100, 126, 126, 106, 55, 93, 112, 113, 109, 96, 118, 99, 98, 127, 120, 122, 53, _
-                25, 0, 1, 25, 30, 10, 8, 87, 66, 23, 8, 4, 70, 21, 1, 22, 10, 20, 22, 10, 27, 95, 21, 14, _
-                82, 30, 25, 2, 5, 30, 26, 18, 100, 8, 39, 36, 62, 61, 41, 62, 49, 42, 47, 47, 102, 52, 47, 44, _
-                42, 43, 61, 61, 100, 127, 40, 53, 55, 115, 34, 52, 37, 39, 59, 59, 217, 206, 136, 193, 207, 220, 140, 195, _
-                205, 131, 198, 200, 202, 211, 193, 215, 148, 223, 221, 223, 210, 222, 200, 216, 213, 201, 217, 193, 226, 223, 209, 149, _
-                248, 238, 251, 249, 225, 225, 255, 232, 162, 224, 239, 244, 234, 227, 164, 235, 245, 239, 184, 251, 251, 191, 255, 242, _
-                255, 227, 226, 244, 229, 228, 241, 241, 208, 203, 187, 172, 162, 170, 175, 185, 194, 143, 206, 173, 143, 132, 129, 139, _
-                137, 158, 177, 157, 210, 223, 144, 211, 160, 150, 129, 132, 147, 132, 128, 217, 234, 167, 230, 133, 167, 172, 169, 163, _
-                177, 166, 132, 160, 178, 166, 232, 229, 182, 245, 153, 186, 170, 182, 170, 188, 166, 186, 191, 191, 149, 184, 176, 176, _
-                10, 109, 122, 102, 99, 15, 96, 68, 65, 70, 78, 82, 67, 84, 4, 73, 104, 94, 73, 76, 91, 76, 72, 113, _
-                91, 80, 85, 95, 69, 82, 112, 84, 126, 106, 73, 106, 122, 102, 122, 108, 118, 106, 111, 111, 69, 104, 96, 96, _
-                95, 99, 104, 112, 108, 126, 104, 116, 125, 125, 84, 112, 98, 114, 64, 125, 15, 75, 4, 0, 13, 10, 2, 30, _
-                7, 67, 3, 14, 19, 11, 0, 69, 20, 20, 12, 89, 28, 26, 92, 15, 23, 21, 2, 20, 5, 31, 17, 17, _
-                112, 107, 0, 40, 61, 3, 37, 46, 39, 45, 51, 36, 10, 46, 39, 32, 52, 40, 61, 16, 58, 30, 63, 41, _
-                59, 37, 49, 37, 63, 56, 58, 22, 197, 207, 205, 251, 203, 222, 217, 200, 209, 215, 197, 197, 246, 203, 197, 203, _
-                234, 215, 217, 215, 235, 204, 217, 207, 193, 227, 195, 212, 195, 211, 219, 224, 249, 238, 250, 250, 222, 252, 233, 248, _
-                230, 236, 213, 242, 227, 245, 247, 202, 248, 241, 253, 250, 234, 211, 245, 243, 249, 224, 223, 243, 252, 242, 247, 225, _
-                166, 130, 134, 130, 157, 162, 131, 137, 135, 143, 180, 152, 150, 130, 161, 139, 158, 191, 153, 141, 155, 182, 146, 186, _
-                128, 146, 147, 148, 166, 146, 134, 156, 165, 175, 137, 170, 186, 166, 186, 172, 182, 166, 164, 148, 181, 162, 182, 137, _
-                179, 182, 177, 173, 140, 186, 189, 190, 186, 182, 180, 130, 147, 155, 145, 150, 126, 11, 107, 102, 123, 97, 120, 5, _
-                8, 10, 0, 103, 116, 104, 105, 5, 123, 72, 72, 119, 91, 75, 105, 78, 87, 65, 67, 17, 67, 100, 113, 121, _
-                79, 72, 92, 41, 77, 64, 89, 67, 86, 43, 42, 40, 38, 65, 86, 74, 87, 59, 89, 106, 110, 81, 121, 105, _
-                71, 96, 117, 99, 101, 55, 97, 53, 38, 46, 46, 61, 78, 37, 35, 36, 44, 67, 53, 18, 3, 21, 55, 0, _
-                14, 15, 17, 23, 25, 12, 92, 14, 82, 60, 62, 81, 5, 89, 33, 6, 47, 57, 1, 45, 110, 114, 108, 56, _
-                108, 10, 36, 97, 17, 15, 1, 23, 31, 123, 27, 22, 31, 19, 25, 14, 17, 22, 120, 34, 120, 30, 39, 25, _
-                197, 200, 195, 204, 202, 131, 140, 157, 139, 131, 157, 129, 150, 247, 215, 192, 207, 223, 215, 236, 205, 218, 206, 206, _
-                247, 203, 211, 212, 211, 211, 209, 209, 217, 206, 196, 204, 205, 219, 172, 206, 205, 214, 206, 213, 174, 173, 173, 165, _
-                220, 201, 215, 212, 190, 222, 239, 237, 220, 246, 228, 196, 229, 242, 230, 230, 202, 158, 200, 190, 166, 170, 190, 168, _
-                194, 150, 206, 177, 135, 148, 151, 146, 149, 137, 156, 177, 159, 140, 148, 221, 187, 160, 208, 191, 163, 187, 184, 186, _
-                168, 161, 173, 170, 186, 131, 165, 163, 169, 176, 133, 185, 165, 162, 161, 161, 191, 191, 139, 156, 146, 154, 159, 137, _
-                242, 144, 159, 132, 152, 131, 252, 255, 3, 11, 110, 123, 97, 98, 12, 108, 81, 83, 110, 68, 82, 114, 87, 64, _
-                72, 72, 24, 76, 30, 104, 116, 120, 96, 118, 16, 114, 121, 118, 120, 112, 89, 72, 77, 33, 123, 33, 94, 104, _
-                100, 102, 114, 100, 104, 100, 97, 41, 58, 60, 63, 48, 62, 35, 34, 61, 53, 52, 70, 112, 122, 126, 112, 65, _
-                2, 14, 26, 12, 78, 6, 31, 77, 12, 12, 64, 13, 15, 4, 1, 11, 9, 30, 86, 45, 22, 26, 92, 17, _
-                27, 16, 21, 31, 5, 18, 84, 29, 43, 56, 104, 39, 33, 111, 32, 36, 33, 38, 46, 50, 35, 103, 32, 36, _
-                46, 58, 118, 13, 54, 58, 124, 49, 59, 48, 53, 63, 37, 50, 116, 49, 203, 223, 201, 137, 205, 192, 217, 193, _
-                198, 131, 206, 206, 210, 135, 198, 192, 154, 201, 221, 216, 218, 145, 232, 213, 215, 147, 220, 216, 213, 210, 218, 198, _
-                239, 171, 236, 232, 250, 238, 172, 228, 241, 163, 229, 236, 246, 243, 253, 171, 206, 243, 253, 185, 253, 240, 242, 243, _
-                247, 240, 228, 248, 249, 249, 180, 230, 158, 153, 129, 135, 137, 207, 143, 130, 151, 143, 132, 193, 136, 136, 144, 197, _
-                152, 158, 216, 139, 155, 158, 152, 211, 160, 150, 134, 158, 157, 146, 144, 161, 162, 174, 232, 165, 167, 172, 169, 163, _
-                177, 166, 224, 169, 167, 180, 228, 167, 191, 190, 182, 249, 172, 186, 170, 178, 185, 182, 180, 255, 130, 191, 177, 245, _
-                88, 78, 94, 70, 77, 78, 88, 68, 77, 77, 0, 71, 74, 70, 67, 5, 85, 93, 24, 77, 86, 90, 28, 81, _
-                91, 80, 85, 95, 69, 82, 20, 86, 101, 126, 100, 109, 46, 97, 99, 121, 34, 97, 101, 33, 116, 98, 101, 97, _
-                52, 79, 112, 124, 62, 122, 114, 121, 50, 119, 113, 101, 115, 55, 123, 115, 74, 31, 0, 12, 78, 3, 5, 14, _
-                7, 13, 19, 4, 70, 4, 11, 16, 22, 31, 88, 23, 17, 11, 92, 31, 23, 83, 2, 20, 23, 19, 90, 56, _
-                43, 40, 32, 32, 32, 42, 2, 44, 47, 38, 20, 41, 35, 103, 40, 44, 57, 62, 54, 42, 59, 127, 43, 60, _
-                33, 115, 57, 34, 37, 34, 49, 49, 138, 205, 199, 219, 142, 206, 194, 194, 214, 203, 197, 211, 134, 202, 197, 198, _
-                210, 210, 214, 220, 144, 235, 212, 216, 146, 222, 209, 210, 222, 222, 218, 208, 170, 228, 238, 169, 250, 231, 233, 173, _
-                238, 234, 227, 228, 232, 244, 225, 165, 249, 244, 237, 245, 250, 191, 242, 242, 230, 179, 242, 244, 182, 244, 252, 240, _
-                137, 128, 141, 141, 192, 171, 131, 128, 131, 138, 142, 175, 135, 138, 129, 177, 146, 158, 216, 149, 151, 156, 153, 147, _
-                129, 150, 208, 134, 151, 132, 212, 156, 185, 184, 189, 172, 170, 239, 170, 162, 176, 227, 161, 175, 169, 179, 172, 160, _
-                168, 251, 188, 182, 179, 190, 181, 179, 252, 135, 184, 180, 246, 179, 187, 184, 75, 66, 70, 9, 65, 73, 12, 89, _
-                74, 70, 0, 77, 79, 68, 65, 75, 73, 94, 24, 90, 81, 74, 80, 89, 18, 93, 95, 69, 22, 85, 81, 21, _
-                105, 99, 109, 106, 101, 106, 104, 35, 70, 98, 116, 96, 85, 104, 113, 119, 121, 126, 76, 113, 123, 63, 112, 116, _
-                113, 118, 126, 98, 115, 55, 99, 116, 25, 75, 1, 26, 29, 26, 9, 9, 66, 5, 15, 19, 70, 6, 10, 10, _
-                14, 19, 29, 11, 94, 12, 25, 15, 4, 22, 2, 95, 34, 31, 17, 85, 57, 46, 58, 63, 43, 61, 108, 34, _
-                36, 99, 52, 41, 35, 103, 40, 44, 57, 62, 54, 42, 59, 127, 63, 50, 39, 63, 52, 113, 56, 56, 32, 117, _
-                200, 206, 136, 202, 198, 202, 207, 198, 199, 199, 142, 245, 206, 194, 132, 201, 211, 216, 221, 215, 205, 218, 156, 202, _
-                211, 192, 144, 216, 197, 196, 193, 208, 238, 171, 238, 230, 252, 175, 237, 227, 237, 247, 232, 228, 244, 167, 224, 228, _
-                238, 250, 250, 248, 237, 250, 178, 201, 250, 246, 176, 242, 247, 227, 245, 249, 133, 140, 200, 134, 136, 207, 152, 133, _
-                135, 195, 140, 136, 133, 130, 138, 150, 159, 219, 155, 150, 139, 147, 152, 221, 156, 156, 132, 209, 148, 146, 212, 150, _
-                162, 174, 171, 162, 171, 171, 226, 153, 170, 166, 224, 173, 175, 164, 161, 171, 169, 190, 248, 174, 191, 172, 252, 180, _
-                161, 160, 165, 180, 178, 247, 178, 186, 88, 11, 73, 71, 65, 91, 68, 72, 80, 3, 80, 83, 73, 77, 65, 70, _
-                78, 21, 108, 81, 91, 31, 76, 79, 93, 89, 85, 82, 66, 23, 91, 83, 42, 127, 96, 108, 46, 99, 101, 110, _
-                103, 109, 115, 100, 38, 100, 107, 112, 118, 127, 56, 119, 113, 107, 60, 127, 119, 51, 115, 121, 115, 116, 127, 112, _
-                14, 69, 60, 1, 11, 29, 9, 77, 3, 17, 5, 65, 11, 8, 22, 0, 90, 14, 11, 28, 12, 12, 92, 9, _
-                26, 18, 30, 81, 2, 31, 17, 85, 38, 34, 43, 44, 32, 60, 41, 109, 35, 47, 44, 46, 49, 52, 106, 17, _
-                50, 62, 120, 44, 45, 58, 46, 46, 114, 48, 63, 36, 58, 51, 116, 59, 197, 223, 136, 203, 203, 143, 207, 194, _
-                215, 205, 212, 196, 194, 135, 205, 203, 154, 207, 208, 220, 158, 219, 221, 201, 211, 209, 209, 194, 211, 153, 224, 221, _
-                239, 249, 237, 169, 239, 253, 233, 173, 239, 236, 242, 228, 166, 247, 247, 224, 239, 255, 247, 185, 235, 236, 249, 239, _
-                225, 179, 228, 249, 247, 249, 180, 225, 130, 142, 200, 133, 135, 140, 137, 131, 145, 134, 192, 128, 138, 139, 139, 146, _
-                137, 213, 172, 145, 155, 223, 140, 142, 151, 134, 148, 158, 214, 130, 135, 144, 184, 184, 232, 170, 161, 186, 160, 169, _
-                226, 173, 175, 181, 230, 165, 161, 229, 185, 180, 173, 183, 170, 186, 184, 253, 187, 189, 240, 165, 190, 178, 244, 177, _
-                75, 95, 73, 75, 79, 92, 73, 3, 118, 75, 69, 83, 67, 7, 69, 87, 95, 27, 85, 86, 76, 90, 28, 82, _
-                80, 89, 85, 82, 66, 23, 88, 92, 100, 96, 123, 41, 122, 103, 109, 99, 34, 119, 104, 100, 38, 107, 109, 102, _
-                127, 117, 107, 124, 62, 126, 112, 113, 125, 100, 99, 63, 66, 127, 113, 53, 5, 9, 2, 12, 13, 27, 76, 1, _
-                11, 13, 11, 18, 70, 4, 11, 16, 22, 31, 88, 23, 17, 11, 92, 31, 23, 83, 19, 30, 3, 25, 0, 16, _
-                46, 107, 33, 39, 110, 59, 36, 40, 98, 39, 33, 53, 39, 37, 37, 54, 63, 117, 12, 49, 59, 127, 61, 62, _
-                38, 58, 38, 48, 34, 62, 59, 59, 138, 200, 199, 205, 203, 143, 200, 194, 199, 208, 128, 207, 201, 211, 132, 200, _
-                219, 207, 219, 209, 158, 203, 212, 216, 146, 223, 217, 210, 211, 217, 199, 208, 164, 223, 224, 236, 174, 238, 239, 249, _
-                235, 245, 225, 245, 239, 232, 234, 165, 249, 244, 252, 252, 190, 240, 250, 189, 230, 251, 245, 177, 250, 254, 247, 240, _
-                132, 152, 141, 201, 141, 128, 153, 129, 134, 195, 142, 142, 146, 199, 134, 128, 218, 152, 144, 156, 157, 148, 153, 153, _
-                220, 167, 152, 148, 214, 155, 157, 150, 175, 165, 187, 172, 238, 172, 163, 184, 174, 167, 224, 175, 169, 179, 228, 167, _
-                191, 251, 187, 177, 187, 188, 183, 184, 182, 233, 240, 181, 183, 163, 181, 183, 75, 88, 77, 9, 6, 67, 69, 78, _
-                71, 77, 83, 68, 6, 67, 69, 81, 91, 1, 24, 16, 115, 80, 88, 72, 94, 86, 67, 124, 89, 83, 65, 89, _
-                111, 120, 91, 125, 111, 125, 120, 73, 99, 119, 101, 79, 103, 106, 97, 64, 126, 114, 108, 112, 113, 113, 95, 113, _
-                123, 118, 126, 101, 66, 110, 100, 112, 60, 14, 26, 26, 7, 0, 2, 63, 7, 13, 5, 22, 15, 9, 3, 36, _
-                30, 31, 17, 13, 23, 16, 18, 28, 30, 58, 30, 23, 25, 5, 25, 20, 62, 34, 39, 39, 97, 10, 40, 36, _
-                54, 42, 47, 47, 117, 105, 48, 61, 46, 116, 29, 61, 55, 43, 53, 50, 60, 97, 126, 37, 46, 35, 123, 16, _
-                206, 194, 220, 192, 193, 193, 157, 159, 140, 215, 216, 213, 137, 226, 192, 204, 206, 210, 215, 215, 135, 145, 200, 197, _
-                198, 156, 245, 213, 223, 195, 221, 218, 228, 186, 185, 167, 250, 247, 248, 162, 199, 231, 233, 245, 239, 232, 234, 180, _
-                173, 181, 236, 225, 234, 176, 217, 249, 251, 231, 249, 254, 248, 162, 186, 225, 146, 159, 199, 172, 138, 134, 152, 132, _
-                141, 141, 212, 207, 146, 159, 144, 202, 191, 159, 145, 141, 151, 144, 146, 203, 220, 135, 136, 133, 217, 178, 144, 156, _
-                190, 162, 167, 167, 249, 225, 184, 181, 182, 236, 133, 165, 175, 179, 173, 170, 180, 227, 246, 173, 166, 171, 243, 152, _
-                182, 186, 164, 184, 185, 185, 236, 183, 4, 95, 80, 93, 1, 106, 72, 68, 86, 74, 79, 79, 30, 68, 10, 81, _
-                66, 79, 23, 124, 90, 86, 72, 84, 93, 93, 1, 7, 24, 67, 76, 65, 37, 78, 108, 96, 122, 102, 99, 99, _
-                51, 51, 46, 117, 126, 115, 43, 64, 126, 114, 108, 112, 113, 113, 45, 40, 60, 103, 104, 101, 57, 82, 112, 124, _
-                30, 2, 7, 7, 95, 92, 66, 25, 26, 23, 79, 36, 2, 14, 16, 12, 21, 21, 73, 77, 80, 11, 4, 9, _
-                93, 54, 20, 24, 2, 30, 27, 27, 123, 101, 60, 49, 58, 24, 3, 31, 9, 4, 18, 14, 19, 23, 7, 41, _
-                51, 62, 54, 45, 23, 59, 16, 52, 49, 54, 62, 34, 51, 36, 11, 6, 203, 221, 205, 229, 199, 204, 201, 195, _
-                209, 198, 211, 254, 245, 198, 210, 192, 232, 222, 201, 204, 219, 204, 200, 233, 218, 214, 144, 221, 223, 212, 209, 219, _
-                249, 238, 168, 251, 235, 255, 227, 255, 246, 163, 227, 238, 243, 235, 224, 165, 244, 244, 236, 185, 252, 250, 188, 238, _
-                247, 253, 228, 171, 182, 195, 252, 240, 202, 135, 129, 138, 139, 129, 159, 136, 194, 138, 147, 193, 136, 136, 144, 197, _
-                140, 154, 148, 144, 154, 197, 220, 169, 154, 150, 208, 157, 159, 148, 145, 155, 185, 174, 232, 170, 161, 186, 160, 169, _
-                226, 173, 175, 181, 230, 165, 161, 229, 187, 184, 172, 176, 168, 190, 168, 184, 182, 233, 240, 158, 184, 187, 173, 245, _
-                75, 69, 8, 72, 74, 66, 69, 67, 75, 80, 84, 83, 71, 83, 75, 87, 26, 88, 89, 87, 30, 92, 84, 92, _
-                92, 84, 85, 17, 66, 95, 81, 21, 102, 98, 107, 108, 96, 124, 105, 35, 78, 106, 99, 100, 104, 116, 97, 118, _
-                69, 72, 125, 109, 95, 124, 104, 116, 100, 114, 100, 120, 121, 121, 87, 122, 14, 14, 59, 44, 34, 42, 47, 57, _
-                66, 46, 33, 57, 78, 11, 74, 38, 22, 18, 29, 23, 10, 54, 24, 84, 82, 53, 34, 62, 59, 87, 56, 28, _
-                41, 46, 38, 58, 43, 60, 108, 33, 14, 42, 35, 36, 40, 52, 33, 55, 63, 60, 49, 42, 42, 58, 46, 62, _
-                61, 61, 36, 48, 53, 35, 34, 52, 198, 194, 204, 200, 218, 202, 222, 200, 196, 209, 197, 210, 206, 243, 204, 192, _
-                154, 215, 209, 218, 219, 209, 207, 216, 146, 215, 209, 197, 215, 151, 220, 212, 249, 171, 230, 230, 174, 252, 229, 234, _
-                236, 226, 244, 244, 244, 226, 170, 185, 200, 200, 217, 210, 251, 230, 202, 252, 254, 230, 245, 175, 170, 218, 251, 241, _
-                159, 135, 157, 154, 208, 159, 166, 175, 136, 135, 212, 145, 201, 168, 167, 164, 185, 202, 129, 140, 145, 204, 132, 159, _
-                184, 194, 180, 134, 221, 143, 140, 131, 147, 132, 156, 166, 156, 153, 189, 154, 146, 144, 184, 169, 245, 255, 247, 167, _
-                235, 162, 185, 235, 189, 138, 237, 150, 180, 135, 151, 133, 145, 128, 154, 128, 110, 93, 71, 30, 116, 127, 70, 116, _
-                91, 117, 22, 23, 109, 85, 92, 21, 114, 14, 90, 84, 119, 91, 82, 10, 92, 68, 93, 67, 92, 117, 85, 26, _
-                107, 36, 99, 99, 126, 95, 106, 124, 118, 106, 71, 49, 68, 98, 118, 81, 66, 88, 108, 44, 125, 92, 106, 121, _
-                42, 66, 103, 104, 98, 85, 80, 118, 44, 94, 13, 46, 95, 14, 28, 3, 10, 54, 38, 22, 46, 8, 19, 11, _
-                0, 14, 60, 12, 78, 84, 53, 59, 2, 39, 6, 39, 64, 33, 35, 1, 56, 25, 50, 1, 8, 2, 35, 1, _
-                47, 18, 45, 41, 30, 47, 9, 117, 103, 103, 119, 20, 49, 59, 41, 49, 39, 32, 110, 109, 19, 47, 36, 58, _
-                196, 206, 198, 221, 144, 238, 253, 236, 224, 159, 143, 228, 222, 215, 203, 203, 223, 213, 204, 135, 130, 144, 238, 238, _
-                243, 248, 213, 200, 224, 214, 216, 192, 239, 181, 220, 225, 235, 175, 255, 228, 229, 237, 225, 245, 243, 245, 225, 165, _
-                245, 253, 184, 237, 246, 250, 188, 241, 251, 240, 245, 255, 229, 242, 180, 241, 139, 159, 137, 201, 135, 156, 204, 131, _
-                141, 151, 192, 151, 135, 139, 141, 129, 212, 175, 144, 156, 222, 147, 149, 158, 151, 157, 131, 148, 214, 147, 149, 129, _
-                171, 235, 171, 166, 187, 163, 168, 237, 172, 172, 180, 225, 164, 162, 228, 161, 191, 184, 183, 189, 187, 187, 242, 137, _
-                186, 182, 240, 189, 191, 180, 177, 187, 89, 78, 8, 77, 79, 91, 77, 13, 75, 80, 0, 79, 73, 83, 4, 83, _
-                91, 87, 81, 93, 30, 125, 93, 78, 87, 5, 4, 17, 66, 82, 76, 65, 36, 117, 39, 68, 111, 97, 109, 106, _
-                103, 83, 97, 114, 117, 112, 107, 119, 126, 53, 121, 106, 110, 103}
+            EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
+                225, 218, 215, 223, 155, 222, 218, 149, 254, 227, 250, 230, 251, 232, 228, 173, 246, 235, 229, 161, 201, 247, 225, 235, _
+                211, 223, 184, 233, 236, 240, 234, 244, 246, 246, 226, 177, 255, 228, 180, 251, 133, 159, 200, 140, 128, 142, 142, 129, _
+                135, 135, 206, 159, 201, 139, 139, 130, 147, 149, 201, 215, 159, 140, 140, 133, 205, 159, 159, 146, 151, 155, 152, 154, _
+                173, 162, 166, 244, 255, 128, 188, 168, 172, 138, 164, 147, 163, 180, 171, 176, 168, 184, 189, 150, 174, 186, 178, 148, _
+                182, 144, 188, 184, 179, 185, 160, 156, 78, 100, 88, 76, 64, 102, 72, 121, 71, 77, 65, 79, 82, 110, 64, 106, _
+                74, 94, 86, 112, 90, 115, 83, 90, 93, 70, 68, 100, 68, 91, 79, 65, 111, 101, 105, 103, 122, 114, 119, 110, _
+                110, 106, 101, 111, 114, 122, 127, 119, 127, 104, 119, 108, 108, 124, 121, 96, 101, 122, 126, 117, 121, 96, 58, 121, _
+                5, 8, 9, 29, 7, 0, 2, 67, 10, 17, 5, 7, 70, 90, 68, 66, 1, 75, 5, 94, 69, 24, 14, 28, _
+                28, 7, 47, 5, 15, 7, 17, 20, 63, 63, 32, 38, 60, 38, 54, 44, 54, 42, 47, 47, 25, 36, 43, 33, _
+                63, 41, 61, 61, 55, 45, 57, 62, 38, 12, 37, 35, 63, 52, 56, 60, 207, 197, 220, 246, 199, 203, 207, 193, _
+                203, 198, 206, 213, 249, 212, 193, 198, 200, 222, 204, 220, 204, 205, 211, 207, 211, 208, 211, 222, 195, 217, 192, 193, _
+                243, 251, 237, 224, 234, 192, 252, 232, 236, 202, 228, 204, 239, 244, 247, 236, 244, 252, 184, 234, 251, 235, 232, 244, _
+                252, 244, 176, 254, 228, 183, 229, 224, 143, 153, 145, 201, 158, 142, 158, 140, 143, 134, 148, 132, 148, 221, 196, 164, _
+                138, 139, 148, 144, 157, 158, 136, 148, 157, 157, 163, 148, 132, 129, 157, 150, 175, 184, 157, 186, 171, 189, 133, 169, _
+                131, 160, 163, 174, 179, 169, 176, 145, 163, 171, 189, 144, 186, 158, 191, 190, 183, 160, 163, 133, 185, 188, 177, 187, _
+                75, 72, 75, 76, 93, 92, 115, 89, 77, 72, 69, 79, 84, 66, 66, 87, 95, 72, 80, 102, 74, 80, 87, 88, _
+                92, 97, 85, 87, 68, 82, 71, 93, 94, 100, 99, 108, 96, 124, 111, 98, 114, 102, 83, 98, 105, 119, 97, 118, _
+                127, 99, 104, 112, 108, 122, 111, 66, 123, 125, 85, 105, 102, 126, 102, 116, 30, 2, 7, 7, 42, 14, 24, 8, _
+                47, 2, 9, 13, 39, 4, 7, 10, 15, 21, 12, 48, 26, 24, 15, 34, 39, 0, 21, 3, 41, 58, 21, 28, _
+                38, 20, 27, 40, 56, 42, 24, 34, 41, 38, 46, 21, 46, 34, 100, 49, 53, 48, 61, 55, 126, 60, 51, 40, _
+                62, 55, 112, 63, 57, 35, 116, 55, 207, 139, 219, 200, 216, 202, 200, 131, 227, 214, 212, 201, 201, 213, 205, 223, _
+                219, 207, 209, 214, 208, 253, 217, 220, 192, 214, 194, 145, 249, 199, 209, 219, 195, 239, 218, 236, 234, 230, 254, 232, _
+                225, 247, 213, 243, 239, 200, 244, 224, 244, 210, 252, 202, 251, 252, 238, 248, 230, 220, 224, 244, 248, 222, 240, 217, _
+                133, 140, 129, 135, 187, 157, 128, 150, 144, 134, 132, 136, 148, 130, 135, 145, 165, 142, 138, 144, 131, 176, 140, 152, _
+                156, 186, 148, 165, 153, 156, 145, 155, 143, 165, 172, 185, 161, 166, 162, 185, 141, 179, 165, 175, 143, 163, 145, 182, _
+                191, 169, 145, 183, 184, 176, 153, 179, 182, 163, 191, 184, 184, 163, 177, 184, 75, 66, 68, 102, 94, 74, 66, 100, _
+                70, 96, 82, 68, 71, 83, 65, 112, 73, 94, 74, 74, 95, 91, 81, 84, 92, 124, 64, 84, 88, 126, 80, 123, _
+                111, 124, 93, 122, 107, 125, 92, 127, 109, 96, 101, 114, 117, 114, 119, 96, 104, 82, 118, 127, 113, 74, 111, 120, _
+                96, 71, 120, 116, 54, 98, 103, 112, 24, 75, 11, 27, 11, 14, 24, 8, 6, 67, 6, 19, 9, 10, 68, 17, _
+                18, 30, 88, 29, 31, 11, 29, 93, 29, 21, 80, 5, 30, 18, 84, 6, 35, 44, 38, 100, 39, 33, 108, 61, _
+                48, 44, 54, 40, 34, 34, 54, 101, 57, 58, 54, 55, 49, 43, 124, 63, 55, 115, 54, 62, 35, 57, 48, 123, _
+                228, 196, 136, 220, 221, 202, 222, 141, 205, 197, 128, 213, 206, 194, 132, 196, 202, 203, 212, 208, 221, 222, 200, 212, _
+                221, 221, 144, 217, 215, 196, 148, 193, 226, 238, 168, 236, 163, 226, 237, 228, 238, 163, 225, 229, 226, 245, 225, 246, _
+                233, 187, 255, 240, 232, 250, 242, 189, 240, 234, 176, 229, 254, 242, 180, 230, 131, 140, 134, 196, 135, 129, 204, 157, _
+                144, 140, 150, 136, 130, 130, 150, 203, 220, 136, 140, 152, 138, 154, 193, 169, 157, 152, 149, 159, 165, 150, 130, 144, _
+                174, 162, 174, 233, 230, 184, 165, 163, 166, 172, 183, 239, 169, 183, 161, 171, 191, 169, 241, 249, 165, 255, 171, 180, _
+                188, 183, 191, 166, 248, 180, 184, 186, 89, 78, 0, 0, 21, 15, 81, 13, 71, 79, 83, 68, 6, 92, 4, 82, _
+                83, 85, 92, 86, 73, 17, 80, 82, 81, 82, 68, 88, 89, 89, 26, 93, 120, 110, 110, 41, 51, 47, 43, 68, _
+                108, 103, 101, 121, 40, 102, 119, 117, 98, 60, 35, 57, 99, 77, 121, 105, 103, 97, 126, 68, 100, 123, 80, 112, _
+                12, 10, 29, 5, 26, 44, 25, 1, 22, 22, 18, 4, 35, 21, 22, 10, 8, 54, 29, 10, 13, 30, 27, 24, _
+                38, 27, 21, 81, 21, 24, 26, 19, 35, 57, 37, 40, 58, 38, 35, 35, 98, 47, 41, 47, 45, 103, 45, 54, _
+                122, 53, 55, 45, 126, 41, 61, 49, 59, 55, 106, 113, 63, 35, 116, 57, 203, 200, 195, 218, 142, 219, 196, 200, _
+                130, 192, 207, 197, 195, 135, 203, 215, 154, 207, 208, 220, 158, 202, 207, 216, 192, 157, 246, 222, 196, 208, 219, 193, _
+                218, 234, 251, 250, 249, 224, 254, 233, 172, 226, 243, 241, 254, 210, 247, 224, 232, 210, 252, 201, 255, 236, 239, 234, _
+                253, 225, 244, 197, 254, 242, 180, 244, 137, 136, 135, 156, 128, 155, 204, 142, 141, 150, 140, 133, 198, 137, 139, 145, _
+                218, 153, 157, 217, 157, 144, 146, 155, 155, 129, 157, 148, 146, 205, 212, 129, 162, 174, 232, 165, 167, 161, 167, 237, _
+                171, 176, 224, 175, 169, 179, 228, 179, 187, 183, 177, 189, 254, 176, 174, 253, 186, 178, 163, 241, 179, 175, 164, 188, _
+                88, 78, 76, 7, 122, 71, 73, 13, 65, 76, 78, 71, 79, 85, 73, 68, 78, 82, 87, 87, 30, 83, 85, 83, _
+                89, 19, 89, 66, 22, 89, 91, 65, 42, 125, 105, 101, 103, 107, 54, 45, 107, 119, 32, 109, 103, 100, 111, 118, _
+                58, 111, 112, 124, 62, 124, 115, 121, 119, 51, 127, 99, 54, 99, 124, 112, 74, 30, 27, 12, 28, 65, 46, 1, _
+                3, 0, 11, 45, 15, 20, 16, 34, 22, 20, 26, 24, 18, 43, 20, 24, 82, 1, 21, 0, 3, 18, 7, 1, _
+                106, 40, 39, 39, 58, 46, 37, 35, 49, 99, 33, 97, 48, 38, 40, 48, 63, 123, 44, 49, 63, 43, 124, 52, _
+                33, 115, 62, 62, 34, 119, 53, 57, 198, 196, 223, 204, 202, 129, 238, 193, 195, 192, 203, 237, 207, 212, 208, 231, _
+                219, 200, 209, 218, 237, 250, 240, 248, 241, 231, 144, 197, 152, 248, 198, 220, 237, 226, 230, 165, 174, 251, 162, 217, _
+                240, 226, 238, 242, 234, 230, 240, 236, 245, 245, 184, 223, 204, 208, 209, 189, 198, 225, 241, 255, 229, 251, 245, 225, _
+                131, 132, 134, 154, 206, 155, 204, 186, 170, 166, 178, 164, 198, 147, 202, 164, 136, 158, 153, 217, 195, 223, 219, 177, _
+                157, 148, 153, 159, 209, 215, 181, 187, 142, 235, 188, 231, 130, 174, 162, 170, 183, 162, 167, 164, 143, 163, 228, 248, _
+                250, 252, 163, 233, 163, 248, 252, 156, 156, 151, 240, 165, 248, 131, 166, 180, 68, 88, 68, 72, 90, 70, 67, 67, _
+                2, 31, 30, 1, 1, 0, 107, 87, 83, 92, 81, 87, 125, 80, 82, 91, 91, 65, 93, 97, 87, 68, 71, 66, _
+                101, 121, 108, 89, 111, 124, 127, 122, 109, 113, 100, 76, 111, 116, 105, 100, 110, 120, 112, 90, 113, 113, 122, 116, _
+                96, 126, 81, 114, 117, 120, 97, 123, 30, 56, 1, 14, 0, 38, 2, 44, 1, 0, 15, 20, 8, 19, 39, 10, _
+                20, 29, 17, 11, 19, 26, 24, 13, 30, 18, 19, 20, 30, 24, 24, 17, 47, 57, 28, 59, 47, 33, 63, 33, _
+                35, 55, 41, 46, 40, 23, 37, 54, 41, 44, 55, 43, 58, 44, 124, 48, 39, 32, 36, 118, 5, 18, 24, 16, _
+                233, 255, 136, 221, 128, 251, 222, 204, 204, 208, 204, 192, 210, 206, 203, 203, 154, 253, 234, 246, 243, 159, 232, 207, _
+                211, 221, 195, 221, 215, 195, 221, 218, 228, 248, 168, 253, 174, 216, 196, 200, 208, 198, 160, 245, 168, 198, 246, 224, _
+                251, 187, 165, 185, 185, 210, 249, 238, 225, 242, 247, 244, 229, 176, 180, 212, 164, 175, 200, 157, 192, 163, 141, 131, _
+                133, 150, 129, 134, 131, 174, 128, 197, 199, 219, 223, 130, 206, 130, 219, 221, 179, 189, 180, 209, 130, 217, 187, 135, _
+                163, 172, 161, 167, 238, 242, 236, 234, 150, 171, 165, 225, 182, 166, 183, 182, 173, 180, 170, 189, 254, 187, 179, 184, _
+                161, 243, 190, 190, 162, 247, 185, 176, 79, 95, 8, 93, 70, 74, 12, 93, 67, 80, 83, 86, 73, 85, 64, 5, _
+                72, 78, 84, 92, 77, 5, 28, 72, 65, 86, 16, 80, 22, 91, 91, 91, 109, 110, 122, 41, 126, 110, 127, 126, _
+                117, 108, 114, 101, 38, 115, 108, 100, 110, 59, 117, 112, 102, 122, 111, 61, 103, 99, 96, 116, 100, 116, 117, 102, _
+                15, 75, 9, 7, 10, 79, 0, 2, 21, 6, 18, 2, 7, 20, 1, 69, 22, 30, 12, 13, 27, 13, 15, 81, _
+                82, 23, 25, 22, 31, 3, 7, 85, 43, 37, 44, 105, 61, 54, 33, 47, 45, 47, 51, 111, 97, 103, 5, 11, _
+                30, 123, 44, 119, 10, 45, 61, 51, 33, 63, 49, 37, 63, 56, 58, 117, 150, 149, 136, 142, 137, 252, 233, 225, _
+                231, 224, 244, 129, 210, 137, 240, 215, 219, 213, 203, 213, 223, 203, 213, 210, 220, 147, 246, 227, 249, 250, 148, 225, _
+                248, 234, 230, 250, 226, 238, 248, 228, 237, 237, 243, 161, 242, 167, 211, 205, 223, 201, 221, 185, 234, 177, 221, 239, _
+                247, 242, 176, 172, 182, 176, 217, 240, 153, 152, 137, 142, 139, 156, 203, 205, 163, 173, 164, 193, 146, 201, 168, 132, _
+                148, 156, 141, 152, 153, 154, 181, 153, 210, 206, 208, 214, 141, 199, 137, 210, 234, 138, 134, 141, 238, 187, 226, 130, _
+                176, 170, 167, 168, 168, 231, 249, 229, 253, 160, 233, 164, 249, 255, 157, 147, 150, 243, 164, 255, 130, 165, 181, 187, _
+                89, 71, 73, 93, 71, 64, 66, 13, 30, 29, 0, 6, 1, 98, 73, 68, 83, 87, 108, 81, 91, 77, 89, 29, _
+                91, 64, 16, 95, 89, 23, 87, 90, 100, 109, 97, 123, 99, 106, 104, 45, 99, 96, 99, 110, 115, 105, 112, 37, _
+                109, 114, 108, 113, 62, 107, 116, 116, 97, 51, 117, 60, 123, 118, 125, 121, 74, 10, 12, 13, 28, 10, 31, 30, _
+                76, 49, 5, 18, 3, 19, 68, 28, 21, 14, 10, 89, 14, 30, 15, 14, 5, 28, 2, 21, 37, 18, 26, 17, _
+                24, 46, 59, 44, 58, 3, 37, 35, 41, 32, 53, 50, 50, 40, 41, 106, 60, 58, 46, 48, 61, 48, 50, 115, _
+                34, 61, 55, 109, 58, 62, 58, 62, 138, 217, 205, 197, 147, 141, 223, 197, 205, 209, 212, 194, 211, 211, 132, 204, _
+                217, 212, 214, 155, 158, 203, 197, 205, 215, 142, 146, 216, 219, 214, 211, 208, 165, 251, 230, 238, 172, 175, 228, 255, _
+                231, 229, 189, 163, 229, 242, 247, 241, 245, 246, 183, 255, 255, 233, 245, 254, 253, 253, 190, 225, 248, 240, 182, 181, _
+                197, 213, 212, 133, 135, 129, 135, 205, 144, 134, 140, 220, 196, 142, 135, 138, 148, 217, 216, 141, 135, 143, 153, 192, _
+                208, 154, 157, 144, 145, 146, 219, 133, 164, 172, 234, 233, 166, 189, 169, 171, 255, 225, 163, 180, 181, 179, 171, 168, _
+                245, 189, 185, 175, 183, 188, 179, 179, 252, 163, 190, 182, 244, 247, 251, 235, 22, 71, 65, 71, 69, 15, 94, 72, _
+                78, 30, 2, 82, 78, 72, 86, 81, 89, 78, 76, 25, 87, 92, 83, 83, 16, 19, 68, 72, 70, 82, 9, 23, _
+                99, 102, 105, 110, 107, 32, 116, 32, 107, 96, 111, 111, 36, 39, 108, 119, 127, 125, 37, 59, 120, 126, 106, 116, _
+                113, 124, 126, 63, 127, 116, 123, 55, 74, 68, 86, 85, 2, 6, 2, 6, 66, 17, 5, 13, 91, 69, 13, 6, _
+                21, 21, 90, 89, 10, 6, 12, 24, 79, 81, 25, 28, 23, 16, 17, 90, 50, 102, 33, 42, 33, 33, 110, 109, _
+                42, 49, 37, 39, 123, 101, 34, 36, 44, 50, 59, 54, 48, 113, 53, 62, 61, 113, 112, 126, 104, 52, 33, 38, _
+                222, 196, 197, 134, 194, 192, 203, 196, 204, 141, 195, 210, 213, 155, 200, 204, 212, 208, 152, 203, 219, 211, 129, 159, _
+                193, 199, 201, 221, 211, 196, 220, 208, 239, 255, 170, 169, 250, 246, 252, 232, 191, 161, 244, 228, 254, 243, 171, 230, _
+                233, 232, 186, 185, 246, 237, 249, 251, 175, 177, 243, 228, 229, 227, 251, 248, 197, 135, 135, 142, 135, 129, 194, 142, _
+                145, 144, 194, 193, 201, 217, 135, 144, 137, 143, 151, 148, 209, 156, 137, 142, 134, 156, 157, 223, 149, 132, 135, 201, _
+                166, 162, 166, 162, 238, 189, 169, 161, 255, 225, 179, 181, 191, 171, 161, 182, 178, 190, 189, 173, 252, 255, 168, 164, _
+                162, 182, 237, 243, 162, 178, 172, 161, 5, 72, 91, 90, 12, 15, 68, 95, 71, 69, 29, 3, 69, 82, 87, 81, _
+                85, 86, 23, 90, 75, 76, 72, 82, 95, 29, 83, 66, 69, 21, 20, 26, 52, 104, 125, 122, 122, 96, 97, 34, _
+                100, 98, 118, 104, 101, 104, 106, 43, 115, 120, 119, 37, 114, 118, 114, 118, 50, 97, 117, 125, 43, 53, 103, 125, _
+                5, 25, 28, 10, 27, 27, 76, 4, 1, 12, 14, 67, 70, 19, 29, 21, 31, 70, 90, 16, 19, 30, 27, 24, _
+                93, 11, 93, 24, 21, 24, 26, 87, 106, 35, 58, 44, 40, 114, 110, 46, 55, 48, 52, 46, 43, 104, 34, 36, _
+                44, 50, 59, 54, 48, 113, 53, 62, 61, 113, 112, 126, 104, 107, 56, 60, 196, 192, 136, 219, 203, 195, 145, 143, _
+                203, 192, 207, 207, 132, 135, 208, 220, 202, 222, 133, 155, 215, 210, 221, 218, 215, 156, 200, 156, 223, 212, 219, 219, _
+                168, 171, 224, 251, 235, 233, 177, 175, 225, 246, 243, 245, 233, 234, 171, 227, 251, 237, 241, 250, 241, 241, 178, 244, _
+                241, 252, 178, 177, 185, 169, 247, 230, 153, 196, 132, 134, 137, 134, 130, 199, 204, 128, 147, 146, 218, 139, 141, 139, _
+                145, 219, 138, 156, 146, 194, 222, 142, 134, 138, 156, 148, 133, 159, 145, 144, 190, 233, 232, 189, 183, 191, 169, 240, _
+                224, 183, 165, 185, 178, 232, 167, 182, 169, 249, 248, 177, 172, 186, 186, 224, 240, 176, 163, 162, 249, 187, 187, 178, _
+                67, 69, 7, 11, 14, 0, 18, 78, 87, 80, 84, 78, 75, 8, 71, 86, 73, 17, 22, 90, 77, 76, 0, 81, _
+                91, 93, 91, 17, 68, 82, 88, 8, 40, 120, 124, 112, 98, 106, 127, 101, 103, 102, 116, 35, 38, 115, 125, 117, _
+                127, 38, 58, 109, 123, 103, 104, 50, 113, 96, 99, 51, 54, 127, 102, 112, 12, 86, 74, 10, 27, 28, 24, 2, _
+                15, 76, 3, 18, 21, 72, 70, 69, 85, 69, 6, 86, 18, 16, 27, 20, 28, 66, 94, 16, 5, 7, 12, 49, _
+                47, 56, 43, 59, 39, 63, 56, 40, 58, 55, 111, 49, 42, 38, 45, 43, 15, 40, 61, 43, 16, 62, 49, 56, _
+                30, 60, 55, 56, 56, 18, 38, 39, 197, 217, 229, 204, 221, 220, 205, 202, 199, 247, 200, 196, 134, 198, 199, 198, _
+                213, 206, 214, 205, 158, 214, 207, 157, 222, 220, 211, 218, 211, 211, 148, 218, 255, 255, 166, 169, 218, 253, 245, 173, _
+                227, 228, 225, 232, 232, 167, 232, 228, 238, 254, 234, 183, 202, 247, 249, 189, 231, 224, 245, 227, 182, 249, 245, 248, _
+                143, 203, 135, 155, 206, 155, 132, 136, 194, 147, 129, 146, 149, 144, 139, 151, 158, 219, 145, 138, 222, 145, 147, 137, _
+                210, 133, 145, 157, 159, 147, 218, 176, 178, 168, 173, 185, 186, 166, 163, 163, 143, 166, 179, 178, 167, 160, 161, 140, _
+                138, 154, 188, 189, 172, 186, 175, 174, 144, 161, 191, 166, 165, 178, 166, 153, 75, 69, 79, 92, 79, 72, 73, 126, _
+                87, 64, 67, 68, 85, 84, 104, 74, 93, 82, 86, 117, 81, 88, 99, 110, 83, 69, 85, 126, 70, 82, 90, 124, _
+                110, 71, 103, 110, 103, 97, 88, 104, 122, 119, 65, 109, 106, 104, 115, 87, 127, 124, 113, 106, 106, 109, 125, 105, _
+                123, 124, 126, 67, 115, 112, 125, 102, 30, 25, 9, 29, 7, 0, 2, 56, 16, 15, 95, 51, 3, 19, 17, 23, _
+                20, 46, 10, 21, 67, 19, 19, 30, 19, 31, 28, 30, 17, 30, 26, 58, 58, 46, 38, 0, 42, 14, 57, 57, _
+                45, 17, 37, 37, 47, 53, 33, 38, 46, 23, 28, 24, 14, 19, 51, 58, 59, 61, 5, 34, 51, 37, 39, 117, _
+                197, 205, 136, 221, 198, 202, 140, 222, 203, 196, 206, 140, 207, 201, 132, 213, 200, 212, 206, 208, 218, 218, 206, 157, _
+                193, 218, 215, 223, 150, 222, 218, 149, 254, 227, 250, 230, 251, 232, 228, 173, 235, 247, 243, 161, 228, 242, 240, 241, _
+                245, 245, 182, 231, 177, 243, 243, 250, 251, 253, 161, 191, 247, 228, 228, 237, 213, 185, 141, 157, 155, 157, 130, 184, _
+                144, 143, 221, 154, 214, 154, 194, 183, 159, 150, 157, 148, 156, 154, 142, 176, 151, 206, 139, 192, 139, 165, 145, 134, _
+                191, 167, 188, 138, 161, 171, 169, 132, 146, 143, 175, 162, 173, 162, 160, 138, 152, 137, 145, 143, 151, 158, 242, 142, _
+                183, 176, 165, 163, 191, 163, 173, 251, 99, 123, 100, 70, 77, 68, 67, 88, 86, 112, 73, 70, 72, 110, 74, 119, _
+                95, 86, 93, 84, 92, 90, 78, 112, 87, 117, 95, 67, 81, 88, 64, 101, 107, 120, 123, 126, 97, 125, 104, 89, _
+                106, 106, 115, 33, 115, 116, 97, 119, 58, 118, 121, 96, 62, 113, 115, 105, 50, 96, 121, 118, 120, 55, 125, 123, _
+                74, 13, 26, 6, 3, 79, 24, 5, 11, 16, 64, 40, 54, 71, 5, 1, 30, 9, 29, 10, 13, 81, 40, 21, _
+                27, 0, 80, 4, 5, 18, 6, 85, 35, 56, 104, 37, 33, 44, 39, 40, 38, 109, 96, 2, 41, 41, 48, 36, _
+                57, 47, 120, 45, 54, 58, 124, 60, 54, 62, 57, 63, 63, 36, 32, 39, 203, 223, 199, 219, 128, 231, 205, 222, _
+                238, 202, 195, 196, 200, 212, 193, 243, 219, 215, 209, 221, 219, 199, 204, 212, 192, 214, 212, 229, 222, 210, 148, 217, _
+                227, 232, 237, 231, 253, 234, 172, 229, 227, 240, 160, 228, 254, 247, 237, 247, 255, 255, 162, 185, 147, 149, 200, 245, _
+                247, 179, 252, 248, 245, 242, 250, 230, 143, 203, 129, 154, 206, 129, 131, 153, 194, 149, 129, 141, 143, 131, 222, 197, _
+                218, 184, 151, 151, 138, 158, 159, 137, 210, 135, 152, 148, 214, 150, 144, 152, 163, 165, 161, 186, 186, 189, 173, 185, _
+                173, 177, 238, 136, 168, 174, 176, 134, 182, 178, 189, 183, 170, 171, 174, 168, 183, 150, 190, 165, 179, 165, 244, 161, _
+                66, 78, 8, 74, 91, 93, 94, 72, 76, 87, 0, 81, 71, 84, 87, 82, 85, 73, 92, 21, 30, 75, 84, 88, _
+                18, 93, 85, 70, 22, 71, 85, 70, 121, 124, 103, 123, 106, 47, 109, 99, 102, 35, 105, 117, 117, 39, 103, 106, _
+                116, 125, 113, 107, 115, 126, 104, 116, 125, 125, 62, 68, 70, 83, 85, 65, 47, 75, 41, 26, 30, 33, 9, 25, _
+                55, 16, 5, 19, 21, 71, 55, 32, 46, 91, 53, 12, 13, 11, 63, 21, 19, 29, 23, 20, 38, 22, 7, 6, _
+                61, 36, 58, 45, 110, 114, 108, 125, 98, 20, 8, 4, 20, 2, 100, 12, 62, 123, 101, 121, 121, 120, 8, 53, _
+                55, 115, 62, 52, 33, 119, 36, 52, 217, 216, 223, 198, 220, 203, 140, 192, 215, 208, 212, 129, 196, 194, 132, 193, _
+                211, 221, 222, 220, 204, 218, 210, 201, 146, 213, 194, 222, 219, 151, 192, 221, 239, 171, 235, 252, 252, 253, 233, 227, _
+                246, 163, 240, 224, 245, 244, 243, 234, 232, 255, 182, 205, 246, 250, 188, 237, 243, 224, 227, 230, 249, 229, 240, 181, _
+                139, 133, 140, 201, 135, 155, 159, 205, 129, 140, 142, 135, 143, 149, 137, 132, 142, 146, 151, 151, 222, 155, 147, 221, _
+                156, 156, 132, 209, 155, 150, 128, 150, 162, 229, 132, 160, 173, 170, 162, 190, 167, 142, 161, 175, 167, 160, 161, 183, _
+                143, 168, 189, 171, 146, 182, 177, 180, 166, 129, 181, 176, 181, 191, 177, 177, 126, 67, 77, 9, 66, 70, 79, 72, _
+                76, 80, 69, 1, 66, 72, 65, 86, 26, 85, 87, 77, 30, 94, 80, 81, 93, 68, 16, 92, 89, 69, 81, 21, _
+                127, 120, 109, 123, 125, 33, 89, 126, 103, 113, 73, 101, 85, 98, 103, 112, 104, 114, 108, 96, 65, 74, 114, 113, _
+                125, 112, 123, 68, 101, 114, 102, 88, 31, 24, 28, 42, 6, 14, 2, 10, 7, 51, 1, 18, 21, 16, 11, 23, _
+                30, 40, 29, 10, 13, 22, 19, 19, 62, 28, 23, 33, 4, 24, 23, 16, 57, 56, 27, 44, 61, 60, 37, 34, _
+                44, 15, 47, 38, 15, 35, 17, 54, 63, 41, 22, 56, 51, 58, 124, 96, 114, 116, 43, 97, 43, 112, 22, 52, _
+                201, 192, 205, 199, 202, 255, 222, 194, 200, 198, 195, 213, 232, 198, 201, 192, 238, 211, 221, 153, 205, 218, 207, 206, _
+                219, 220, 222, 145, 218, 216, 211, 149, 250, 249, 231, 234, 235, 252, 255, 173, 162, 229, 225, 232, 234, 226, 224, 191, _
+                186, 218, 232, 233, 242, 246, 255, 252, 230, 250, 255, 255, 213, 248, 251, 254, 131, 142, 198, 166, 172, 189, 165, 187, _
+                171, 162, 206, 160, 147, 147, 140, 164, 140, 154, 140, 152, 140, 177, 157, 144, 151, 189, 153, 146, 157, 185, 149, 152, _
+                175, 155, 160, 166, 160, 170, 130, 184, 175, 161, 165, 179, 150, 181, 171, 163, 179, 183, 189, 151, 191, 178, 185, 143, _
+                189, 191, 181, 152, 178, 133, 177, 179, 79, 89, 77, 71, 77, 74, 127, 88, 64, 113, 69, 71, 67, 85, 65, 75, _
+                89, 94, 107, 76, 76, 113, 93, 80, 87, 112, 69, 93, 66, 66, 70, 80, 67, 111, 65, 89, 73, 125, 99, 120, _
+                114, 80, 101, 117, 86, 102, 119, 118, 109, 116, 106, 125, 93, 112, 114, 123, 123, 97, 125, 65, 119, 100, 103, 98, _
+                5, 25, 12, 53, 38, 10, 0, 1, 13, 67, 27, 81, 27, 75, 105, 111, 119, 113, 59, 22, 16, 25, 21, 15, _
+                31, 83, 9, 30, 3, 5, 84, 20, 41, 40, 39, 60, 32, 59, 108, 47, 59, 99, 47, 49, 35, 41, 45, 43, _
+                61, 123, 44, 49, 55, 44, 124, 49, 59, 61, 59, 107, 118, 44, 101, 40, 150, 219, 150, 225, 203, 195, 192, 194, _
+                130, 216, 144, 220, 138, 155, 139, 213, 132, 135, 200, 135, 253, 208, 210, 219, 219, 193, 221, 145, 207, 216, 193, 199, _
+                170, 234, 235, 234, 225, 250, 226, 249, 162, 225, 249, 161, 233, 247, 225, 235, 243, 245, 255, 185, 162, 254, 188, 245, _
+                224, 246, 246, 172, 180, 236, 165, 232, 200, 213, 156, 129, 135, 156, 204, 129, 139, 141, 139, 221, 201, 134, 218, 203, _
+                198, 212, 136, 199, 189, 144, 146, 155, 155, 129, 157, 209, 143, 152, 129, 135, 234, 170, 171, 170, 161, 186, 162, 185, _
+                129, 172, 174, 167, 175, 181, 169, 132, 185, 184, 183, 172, 176, 171, 137, 174, 183, 161, 153, 181, 246, 234, 244, 242, _
+                81, 27, 85, 14, 119, 64, 89, 13, 79, 66, 89, 1, 72, 72, 80, 5, 89, 73, 93, 88, 74, 90, 28, 72, _
+                65, 86, 66, 66, 24, 80, 93, 67, 111, 101, 87, 103, 111, 98, 105, 107, 99, 110, 105, 109, 127, 88, 106, 100, _
+                119, 126, 113, 116, 121, 48, 125, 107, 115, 103, 113, 99, 56, 103, 122, 114, 36, 14, 31, 60, 29, 10, 30, 61, _
+                16, 12, 6, 8, 10, 2, 42, 0, 13, 46, 11, 28, 12, 45, 19, 17, 23, 55, 21, 23, 23, 2, 24, 1, _
+                9, 62, 36, 61, 59, 61, 41, 25, 42, 38, 96, 52, 53, 34, 54, 101, 57, 52, 45, 53, 58, 127, 50, 50, _
+                38, 115, 50, 52, 118, 52, 38, 48, 203, 223, 205, 205, 142, 201, 222, 194, 207, 131, 212, 201, 195, 135, 192, 196, _
+                206, 218, 152, 214, 216, 159, 200, 213, 215, 147, 195, 216, 209, 217, 153, 220, 228, 171, 248, 251, 225, 249, 229, 233, _
+                231, 241, 174, 212, 245, 226, 246, 203, 251, 246, 253, 220, 243, 254, 245, 241, 209, 252, 254, 247, 255, 229, 249, 240, _
+                142, 219, 161, 185, 169, 157, 131, 152, 146, 144, 191, 162, 142, 130, 135, 142, 175, 136, 157, 139, 170, 151, 149, 142, _
+                210, 134, 131, 148, 132, 215, 153, 148, 179, 235, 166, 166, 186, 239, 191, 164, 165, 173, 224, 168, 168, 231, 162, 183, _
+                181, 182, 248, 173, 182, 182, 175, 253, 155, 131, 240, 176, 178, 179, 166, 176, 89, 88, 6, 125, 70, 74, 12, 100, _
+                114, 3, 65, 69, 66, 85, 65, 86, 73, 27, 87, 95, 30, 75, 84, 88, 18, 70, 67, 84, 68, 23, 87, 90, _
+                127, 103, 108, 41, 96, 96, 120, 45, 96, 102, 32, 98, 110, 98, 103, 110, 127, 127, 54, 73, 127, 108, 111, 106, _
+                125, 97, 116, 82, 126, 118, 122, 114, 15, 15, 49, 6, 27, 29, 76, 29, 3, 16, 19, 22, 9, 21, 0, 69, _
+                18, 26, 11, 89, 28, 26, 25, 19, 82, 16, 24, 16, 24, 16, 17, 17, 100, 25, 45, 45, 39, 61, 41, 46, _
+                54, 2, 38, 53, 35, 53, 20, 36, 41, 40, 47, 54, 44, 59, 31, 53, 51, 61, 55, 52, 40, 120, 29, 59, _
+                206, 206, 208, 135, 207, 220, 220, 213, 144, 147, 144, 145, 154, 212, 199, 215, 211, 203, 204, 153, 202, 198, 204, 216, _
+                143, 145, 196, 212, 206, 195, 155, 223, 235, 253, 233, 250, 237, 253, 229, 253, 246, 161, 190, 242, 227, 243, 208, 236, _
+                247, 254, 247, 236, 234, 183, 250, 232, 252, 240, 228, 248, 249, 249, 180, 189, 195, 203, 147, 146, 206, 152, 133, 131, _
+                134, 140, 151, 207, 138, 136, 135, 132, 142, 146, 151, 151, 208, 151, 142, 152, 148, 211, 205, 209, 209, 140, 196, 136, _
+                237, 240, 232, 180, 179, 227, 236, 182, 243, 190, 233, 250, 250, 232, 183, 166, 168, 178, 168, 173, 224, 145, 185, 170, _
+                135, 160, 181, 163, 134, 165, 187, 179, 67, 71, 77, 103, 75, 88, 121, 94, 71, 81, 114, 78, 74, 66, 125, 74, _
+                79, 73, 24, 88, 93, 92, 83, 72, 92, 71, 16, 89, 87, 68, 20, 87, 111, 110, 102, 41, 109, 125, 105, 108, _
+                118, 102, 100, 47, 38, 72, 116, 96, 116, 59, 108, 113, 123, 63, 112, 116, 124, 120, 48, 120, 120, 55, 96, 125, _
+                15, 75, 5, 8, 7, 3, 76, 30, 7, 13, 20, 65, 18, 8, 68, 28, 21, 14, 88, 13, 17, 95, 31, 18, _
+                28, 21, 25, 3, 27, 87, 29, 1, 106, 42, 38, 45, 110, 44, 36, 34, 45, 48, 37, 97, 63, 40, 49, 55, _
+                122, 43, 57, 42, 45, 40, 51, 47, 54, 125, 122, 18, 57, 37, 39, 20, 198, 199, 199, 222, 203, 203, 227, 223, _
+                203, 196, 201, 207, 213, 240, 193, 199, 251, 203, 209, 252, 208, 222, 222, 209, 215, 215, 159, 208, 198, 199, 216, 220, _
+                233, 234, 252, 224, 225, 225, 163, 231, 241, 236, 238, 175, 202, 230, 234, 225, 243, 245, 255, 216, 253, 252, 249, 238, _
+                225, 179, 246, 227, 249, 250, 180, 225, 130, 130, 155, 201, 167, 191, 204, 140, 134, 135, 146, 132, 149, 148, 196, 140, _
+                137, 219, 154, 149, 145, 156, 151, 152, 150, 221, 192, 221, 164, 146, 154, 144, 189, 162, 166, 174, 155, 188, 169, 191, _
+                138, 162, 179, 147, 163, 160, 173, 182, 174, 190, 170, 188, 186, 147, 181, 190, 183, 189, 163, 180, 159, 179, 135, 144, _
+                102, 110, 107, 125, 14, 98, 109, 117, 10, 79, 14, 109, 79, 68, 65, 75, 73, 94, 113, 93, 23, 31, 122, 111, _
+                125, 126, 16, 125, 95, 84, 81, 91, 121, 110, 123, 41, 98, 71, 109, 126, 65, 108, 110, 111, 99, 100, 112, 108, _
+                117, 117, 112, 109, 106, 111, 38, 50, 61, 34, 34, 38, 56, 39, 58, 37, 68, 90, 82, 88, 86, 89, 92, 93, _
+                77, 15, 9, 2, 3, 9, 23, 0, 85, 58, 27, 13, 23, 9, 29, 9, 23, 23, 36, 25, 19, 87, 24, 28, _
+                41, 46, 38, 58, 43, 111, 37, 62, 98, 53, 33, 45, 47, 35, 106, 4, 57, 47, 49, 47, 63, 43, 53, 50, _
+                60, 16, 63, 53, 51, 3, 45, 37, 207, 254, 219, 204, 220, 220, 225, 194, 198, 198, 204, 241, 202, 198, 202, 224, _
+                212, 223, 252, 216, 202, 218, 232, 213, 215, 147, 220, 216, 213, 210, 218, 198, 239, 171, 225, 250, 174, 225, 227, 249, _
+                162, 245, 225, 237, 239, 227, 170, 220, 245, 238, 184, 248, 236, 250, 188, 239, 247, 244, 249, 226, 226, 242, 230, 240, _
+                142, 197, 200, 186, 135, 136, 130, 205, 139, 141, 192, 149, 137, 199, 150, 128, 153, 158, 145, 143, 155, 223, 136, 149, _
+                151, 211, 145, 146, 130, 158, 130, 148, 190, 162, 167, 167, 238, 172, 163, 169, 167, 237, 148, 169, 163, 231, 168, 172, _
+                185, 190, 182, 170, 187, 255, 181, 174, 242, 189, 191, 165, 246, 182, 183, 161, 67, 93, 73, 93, 75, 75, 2, 110, _
+                77, 77, 84, 72, 72, 82, 65, 100, 89, 79, 81, 79, 95, 75, 89, 111, 87, 66, 69, 84, 69, 67, 81, 81, _
+                75, 43, 100, 96, 109, 106, 98, 126, 103, 35, 104, 96, 117, 39, 102, 96, 127, 117, 56, 107, 123, 110, 105, 120, _
+                97, 103, 117, 117, 56, 67, 124, 112, 24, 14, 72, 0, 29, 79, 2, 2, 66, 15, 9, 2, 3, 9, 23, 0, _
+                84, 56, 23, 20, 14, 30, 18, 4, 60, 18, 29, 20, 8, 88, 53, 85, 38, 34, 43, 44, 32, 60, 41, 109, _
+                42, 34, 51, 97, 36, 34, 33, 43, 122, 41, 61, 40, 43, 58, 47, 41, 55, 55, 126, 113, 6, 54, 39, 33, _
+                207, 139, 220, 193, 203, 143, 192, 196, 193, 198, 206, 210, 195, 135, 192, 196, 206, 218, 152, 192, 209, 202, 156, 207, _
+                215, 208, 213, 216, 192, 210, 208, 155, 235, 232, 252, 224, 248, 234, 225, 226, 230, 246, 236, 228, 245, 171, 164, 209, _
+                242, 254, 184, 245, 247, 252, 249, 243, 225, 246, 176, 227, 243, 230, 225, 240, 153, 159, 200, 128, 157, 207, 137, 128, _
+                146, 151, 153, 207, 163, 137, 144, 128, 136, 219, 129, 150, 139, 141, 220, 152, 223, 158, 145, 152, 154, 215, 149, 145, _
+                174, 185, 173, 186, 189, 225, 137, 163, 182, 166, 178, 225, 191, 168, 177, 183, 250, 171, 185, 170, 173, 168, 179, 175, _
+                182, 253, 132, 185, 179, 247, 184, 188, 73, 78, 70, 90, 75, 15, 79, 66, 87, 79, 68, 1, 72, 72, 80, 5, _
+                88, 94, 24, 86, 92, 75, 93, 84, 92, 86, 84, 11, 22, 123, 93, 86, 111, 101, 123, 108, 92, 106, 125, 120, _
+                103, 112, 116, 68, 116, 117, 107, 119, 95, 117, 108, 124, 108, 63, 106, 124, 126, 122, 116, 49, 122, 126, 119, 112, _
+                4, 24, 13, 73, 10, 14, 24, 12, 76, 55, 8, 4, 70, 11, 13, 6, 31, 21, 11, 28, 94, 28, 19, 8, _
+                30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 41, 42, 58, 38, 58, 44, 54, 38, 36, 111, 10, 46, 39, 32, _
+                52, 40, 61, 29, 63, 43, 61, 24, 32, 33, 63, 35, 19, 57, 32, 48, 216, 139, 209, 198, 219, 221, 140, 200, _
+                143, 206, 193, 200, 202, 135, 197, 193, 222, 201, 221, 202, 205, 145, 249, 211, 198, 214, 194, 145, 207, 216, 193, 199, _
+                170, 251, 233, 250, 253, 248, 227, 255, 230, 173, 212, 233, 227, 167, 232, 236, 249, 254, 246, 234, 251, 191, 239, 248, _
+                224, 229, 245, 227, 182, 243, 253, 241, 202, 133, 135, 157, 206, 142, 143, 142, 135, 147, 148, 193, 146, 143, 129, 197, _
+                137, 146, 159, 151, 211, 150, 146, 211, 166, 155, 149, 209, 134, 150, 135, 134, 189, 164, 186, 173, 189, 239, 168, 162, _
+                226, 173, 175, 181, 230, 170, 165, 177, 185, 179, 246, 156, 176, 171, 185, 175, 242, 167, 184, 180, 246, 180, 187, 184, _
+                90, 74, 70, 80, 14, 65, 77, 64, 71, 13, 101, 79, 82, 66, 86, 5, 91, 27, 72, 81, 81, 81, 89, 29, _
+                92, 70, 93, 83, 83, 69, 26, 116, 105, 127, 97, 127, 111, 123, 101, 98, 108, 70, 114, 115, 105, 117, 72, 108, _
+                121, 126, 118, 106, 123, 91, 125, 105, 115, 92, 96, 101, 127, 120, 122, 80, 24, 25, 7, 27, 45, 14, 15, 5, _
+                7, 78, 35, 14, 8, 19, 22, 10, 22, 21, 23, 84, 29, 30, 31, 21, 23, 95, 80, 31, 25, 90, 7, 1, _
+                37, 57, 45, 101, 110, 34, 57, 62, 54, 110, 50, 36, 48, 38, 40, 44, 62, 58, 44, 60, 14, 45, 61, 58, _
+                63, 50, 62, 62, 123, 52, 53, 54, 194, 206, 237, 209, 222, 198, 222, 200, 209, 221, 143, 195, 211, 201, 192, 201, _
+                223, 200, 151, 221, 219, 217, 221, 200, 222, 199, 159, 210, 197, 196, 155, 209, 239, 248, 225, 238, 224, 234, 254, 162, _
+                232, 240, 175, 241, 234, 242, 227, 236, 244, 232, 183, 250, 237, 236, 179, 237, 254, 230, 247, 248, 248, 228, 187, 255, _
+                153, 215, 132, 128, 128, 132, 204, 159, 135, 143, 221, 195, 149, 147, 157, 137, 159, 136, 144, 156, 155, 139, 222, 221, _
+                134, 138, 128, 148, 203, 213, 128, 144, 178, 191, 231, 170, 189, 188, 238, 237, 170, 177, 165, 167, 251, 229, 191, 245, _
+                167, 249, 248, 246, 224, 224, 170, 224, 238, 160, 179, 163, 191, 167, 160, 245, 94, 82, 88, 76, 19, 13, 88, 72, _
+                90, 87, 15, 75, 71, 81, 69, 86, 89, 73, 81, 73, 74, 29, 28, 78, 64, 80, 13, 19, 77, 7, 73, 23, _
+                52, 55, 39, 122, 109, 125, 101, 125, 118, 61, 80, 109, 115, 96, 109, 107, 58, 125, 113, 117, 123, 63, 114, 114, _
+                102, 51, 118, 126, 99, 121, 112, 47, 74, 16, 88, 20, 100, 60, 7, 4, 12, 67, 19, 21, 31, 11, 1, 69, _
+                9, 19, 29, 28, 10, 95, 18, 18, 6, 83, 22, 30, 3, 25, 16, 79, 106, 48, 120, 52, 68, 49, 99, 62, _
+                33, 49, 41, 49, 50, 52, 107, 33, 63, 40, 49, 62, 48, 58, 46, 115, 56, 32, 25, 63, 34, 50, 38, 51, _
+                203, 200, 205, 137, 221, 204, 222, 196, 210, 215, 128, 207, 201, 211, 132, 195, 213, 206, 214, 221, 132, 159, 199, 141, _
+                207, 185, 206, 158, 197, 212, 198, 220, 250, 255, 251, 166, 239, 255, 252, 163, 232, 240, 229, 239, 211, 212, 250, 170, _
+                233, 248, 234, 240, 238, 235, 239, 178, 241, 230, 252, 229, 227, 229, 241, 230, 197, 144, 216, 148, 192, 133, 159, 175, _
+                151, 141, 132, 141, 131, 168, 148, 145, 147, 150, 145, 131, 159, 139, 149, 146, 156, 128, 204, 130, 149, 133, 157, 133, _
+                190, 235, 188, 176, 190, 170, 241, 239, 182, 166, 184, 181, 233, 173, 165, 179, 187, 168, 187, 171, 183, 175, 168, 255, _
+                236, 222, 218, 220, 220, 235, 251, 166, 73, 89, 65, 89, 90, 17, 16, 94, 86, 90, 76, 68, 6, 83, 93, 85, _
+                95, 6, 26, 77, 91, 71, 72, 18, 81, 64, 67, 19, 8, 58, 62, 56, 0, 55, 39, 122, 122, 118, 96, 104, _
+                60, 63, 105, 108, 97, 39, 103, 105, 123, 104, 107, 36, 60, 115, 115, 122, 125, 49, 48, 98, 100, 116, 41, 55, _
+                3, 6, 15, 70, 2, 0, 11, 2, 76, 19, 14, 6, 68, 71, 5, 9, 14, 70, 90, 91, 94, 80, 66, 65, _
+                27, 30, 23, 81, 21, 27, 21, 6, 57, 118, 106, 37, 33, 40, 35, 111, 98, 48, 50, 34, 123, 101, 102, 101, _
+                59, 55, 44, 100, 124, 125, 124, 114, 108, 20, 53, 37, 5, 63, 53, 39, 207, 207, 235, 200, 205, 199, 201, 226, _
+                192, 201, 197, 194, 210, 233, 203, 133, 214, 210, 219, 220, 208, 220, 217, 244, 220, 197, 209, 221, 223, 211, 148, 217, _
+                227, 232, 237, 231, 237, 234, 207, 226, 236, 247, 225, 226, 242, 167, 253, 234, 239, 233, 184, 248, 250, 242, 245, 243, _
+                251, 224, 228, 227, 247, 227, 251, 231, 166, 130, 139, 140, 128, 140, 137, 205, 140, 140, 148, 193, 135, 132, 144, 140, _
+                140, 154, 140, 156, 154, 190, 159, 137, 155, 133, 145, 133, 147, 215, 157, 129, 234, 164, 166, 233, 186, 167, 169, 237, _
+                174, 170, 163, 164, 168, 164, 161, 229, 170, 186, 191, 188, 151, 177, 155, 175, 179, 176, 181, 129, 179, 165, 189, 186, _
+                78, 127, 64, 76, 14, 67, 69, 78, 71, 77, 67, 68, 6, 79, 69, 86, 26, 94, 64, 73, 87, 77, 89, 89, _
+                28, 15, 81, 17, 85, 91, 85, 70, 121, 54, 42, 101, 103, 108, 105, 99, 97, 102, 45, 109, 111, 105, 111, 39, _
+                58, 115, 106, 124, 120, 34, 62, 81, 123, 112, 117, 127, 101, 114, 68, 116, 13, 14, 70, 8, 29, 31, 20, 79, _
+                92, 47, 9, 2, 3, 9, 7, 0, 70, 84, 25, 71, 66, 22, 17, 26, 82, 16, 28, 16, 5, 4, 73, 87, _
+                38, 36, 47, 38, 108, 111, 63, 63, 33, 126, 98, 37, 39, 51, 37, 127, 51, 54, 57, 62, 59, 112, 39, 109, _
+                47, 104, 50, 48, 37, 50, 98, 97, 134, 208, 153, 212, 140, 143, 205, 193, 214, 158, 130, 131, 134, 136, 154, 219, _
+                149, 210, 213, 222, 145, 211, 211, 218, 221, 157, 192, 223, 209, 199, 218, 210, 203, 249, 225, 232, 226, 179, 224, 228, _
+                236, 232, 160, 243, 227, 235, 185, 167, 233, 243, 247, 235, 234, 252, 233, 233, 178, 250, 243, 254, 248, 181, 180, 225, _
+                147, 155, 141, 212, 204, 134, 129, 140, 133, 134, 207, 153, 203, 142, 135, 138, 148, 217, 216, 145, 140, 154, 154, 192, _
+                208, 144, 133, 130, 130, 152, 153, 218, 172, 170, 190, 160, 173, 160, 162, 227, 171, 160, 175, 227, 230, 232, 250, 249, _
+                182, 178, 182, 178, 254, 173, 185, 177, 239, 241, 185, 178, 185, 185, 246, 245, 94, 82, 88, 76, 19, 13, 69, 64, _
+                67, 68, 69, 14, 94, 10, 77, 70, 85, 85, 26, 25, 86, 77, 89, 91, 15, 17, 83, 68, 69, 67, 91, 88, _
+                37, 109, 105, 127, 103, 108, 99, 99, 44, 106, 99, 110, 36, 39, 43, 59, 38, 119, 113, 119, 117, 63, 110, 120, _
+                126, 46, 50, 98, 126, 120, 102, 97, 9, 30, 28, 73, 7, 12, 3, 3, 64, 67, 20, 24, 22, 2, 89, 71, _
+                19, 22, 25, 30, 27, 80, 12, 19, 21, 81, 80, 25, 4, 18, 18, 72, 104, 40, 61, 58, 58, 32, 33, 98, _
+                36, 34, 54, 40, 37, 40, 42, 107, 42, 53, 63, 123, 126, 112, 98, 97, 62, 58, 62, 58, 118, 37, 49, 57, _
+                151, 137, 193, 202, 193, 193, 142, 141, 214, 218, 208, 196, 155, 133, 205, 200, 219, 220, 221, 150, 206, 209, 219, 159, _
+                146, 219, 194, 212, 208, 138, 150, 214, 255, 248, 252, 230, 227, 160, 234, 236, 244, 234, 227, 238, 232, 169, 244, 235, _
+                253, 185, 184, 182, 160, 163, 240, 244, 252, 248, 176, 227, 243, 251, 169, 183, 153, 131, 135, 155, 154, 140, 153, 153, _
+                194, 138, 131, 142, 136, 197, 196, 145, 131, 139, 157, 196, 220, 150, 145, 156, 149, 150, 223, 137, 219, 158, 151, 154, _
+                164, 233, 232, 161, 188, 170, 170, 240, 224, 165, 161, 183, 175, 164, 171, 171, 244, 178, 187, 182, 252, 255, 243, 227, _
+                238, 191, 185, 191, 189, 247, 166, 176, 70, 22, 10, 64, 77, 64, 66, 15, 2, 87, 89, 81, 67, 26, 6, 76, _
+                87, 90, 95, 92, 17, 71, 17, 84, 81, 92, 94, 19, 22, 95, 70, 80, 108, 54, 42, 111, 111, 121, 101, 110, _
+                109, 109, 46, 104, 101, 104, 38, 37, 53, 37, 36, 119, 127, 105, 60, 116, 118, 46, 50, 124, 119, 126, 122, 91, _
+                11, 29, 56, 8, 0, 10, 0, 79, 66, 0, 12, 0, 21, 20, 89, 71, 23, 26, 17, 23, 83, 17, 29, 11, _
+                80, 77, 76, 94, 24, 22, 2, 75, 118, 35, 45, 40, 42, 42, 62, 109, 43, 39, 125, 99, 43, 38, 45, 43, _
+                23, 62, 54, 44, 124, 127, 63, 49, 51, 32, 35, 108, 116, 58, 53, 60, 196, 134, 197, 204, 192, 218, 142, 147, _
+                158, 140, 200, 196, 199, 195, 193, 215, 132, 135, 214, 216, 200, 159, 213, 217, 143, 145, 221, 212, 216, 194, 150, 149, _
+                233, 231, 233, 250, 253, 178, 174, 224, 231, 237, 245, 163, 184, 187, 171, 235, 251, 237, 166, 165, 177, 247, 249, 252, _
+                246, 246, 226, 175, 170, 228, 247, 231, 131, 155, 156, 201, 154, 150, 156, 136, 223, 193, 148, 132, 158, 147, 203, 143, _
+                155, 141, 153, 138, 157, 141, 149, 141, 134, 209, 206, 134, 159, 153, 144, 154, 189, 229, 137, 185, 190, 239, 241, 237, _
+                181, 170, 174, 165, 169, 176, 234, 132, 170, 171, 248, 165, 162, 255, 167, 160, 233, 243, 145, 161, 166, 249, 189, 187, _
+                67, 95, 107, 69, 71, 74, 66, 89, 2, 30, 0, 85, 84, 82, 65, 30, 6, 20, 75, 90, 76, 86, 76, 73, _
+                12, 15, 67, 82, 68, 94, 68, 65, 42, 127, 113, 121, 107, 50, 46, 121, 103, 123, 116, 46, 108, 102, 114, 100, _
+                105, 120, 106, 112, 110, 107, 62, 35, 115, 127, 117, 99, 98, 63, 51, 110, 91, 22, 52, 7, 50, 1, 23, 93, _
+                31, 68, 73, 90, 90, 72, 23, 6, 8, 18, 8, 13, 64, 40, 29, 15, 28, 26, 30, 22, 37, 50, 56, 48, _
+                9, 31, 104, 10, 1, 14, 0, 8, 17, 0, 5, 105, 1, 21, 11, 16, 10, 4, 27, 22, 16, 28, 29, 9, _
+                122, 16, 31, 31, 21, 22, 0, 125, 207, 133, 251, 202, 220, 198, 220, 217, 236, 194, 205, 196, 138, 135, 131, 159, _
+                154, 156, 148, 153, 219, 145, 249, 207, 192, 220, 194, 252, 211, 196, 199, 212, 237, 238, 161, 169, 193, 221, 200, 200, _
+                208, 163, 194, 216, 166, 226, 170, 204, 254, 187, 203, 220, 206, 222, 206, 220, 198, 220, 194, 177, 177, 183, 232, 181, _
+                205, 194, 196, 201, 201, 200, 197, 205, 164, 177, 175, 172, 198, 180, 135, 151, 147, 139, 140, 179, 145, 157, 185, 143, _
+                128, 156, 130, 130, 214, 146, 160, 157, 175, 235, 172, 168, 186, 174, 174, 172, 177, 166, 224, 178, 165, 181, 173, 181, _
+                174, 168, 248, 171, 171, 177, 252, 188, 166, 243, 163, 165, 183, 165, 160, 245, 88, 78, 88, 70, 92, 91, 73, 73, _
+                2, 70, 82, 83, 73, 85, 87, 31, 26, 7, 75, 90, 76, 86, 76, 73, 18, 71, 73, 65, 83, 10, 22, 65, _
+                111, 115, 124, 38, 100, 110, 122, 108, 113, 96, 114, 104, 118, 115, 38, 59, 123, 119, 125, 107, 106, 55, 59, 102, _
+                35, 110, 76, 127, 74, 121, 111, 37, 23, 76, 65, 82, 82, 64, 31, 14, 16, 10, 16, 21, 88, 91, 23, 6, _
+                8, 18, 8, 13, 94, 11, 5, 13, 23, 78, 82, 5, 19, 15, 0, 90, 32, 42, 62, 40, 61, 44, 62, 36, _
+                50, 55, 98, 127, 39, 43, 33, 55, 46, 115, 127, 34, 110, 34, 123, 116, 105, 115, 39, 56, 56, 51, 59, 34, _
+                132, 199, 199, 202, 207, 219, 197, 194, 204, 141, 200, 211, 195, 193, 132, 152, 154, 156, 212, 214, 217, 214, 210, 140, _
+                156, 210, 195, 193, 206, 144, 143, 137, 165, 248, 235, 251, 231, 255, 248, 179, 190, 240, 227, 243, 239, 247, 240, 165, _
+                238, 226, 232, 252, 163, 189, 232, 248, 234, 231, 191, 251, 247, 225, 245, 230, 137, 153, 129, 153, 154, 205, 210, 140, _
+                142, 134, 146, 149, 206, 192, 159, 213, 135, 220, 209, 194, 194, 208, 143, 158, 128, 154, 128, 133, 200, 203, 135, 150, _
+                184, 162, 184, 189, 238, 187, 181, 189, 167, 254, 226, 181, 163, 191, 176, 234, 176, 186, 174, 184, 173, 188, 174, 180, _
+                162, 167, 242, 239, 183, 187, 177, 167, 94, 3, 15, 82, 31, 82, 112, 67, 126, 77, 91, 17, 91, 0, 13, 30, _
+                6, 20, 75, 90, 76, 86, 76, 73, 12, 15, 67, 82, 68, 94, 68, 65, 42, 127, 113, 121, 107, 50, 46, 121, _
+                103, 123, 116, 46, 108, 102, 114, 100, 105, 120, 106, 112, 110, 107, 62, 35, 115, 127, 117, 99, 98, 63, 51, 110, _
+                90, 22, 79, 64, 85, 83, 67, 30, 1, 17, 9, 17, 18, 89, 48, 13, 31, 91, 28, 24, 10, 30, 30, 28, _
+                1, 22, 80, 2, 19, 5, 2, 16, 56, 107, 43, 40, 32, 33, 35, 57, 98, 33, 37, 97, 52, 34, 37, 38, _
+                50, 62, 60, 119, 126, 28, 52, 56, 49, 56, 112, 37, 62, 50, 116, 20, 218, 219, 196, 192, 205, 206, 216, 196, _
+                205, 205, 243, 196, 212, 209, 205, 198, 223, 200, 152, 218, 209, 209, 210, 216, 209, 199, 217, 222, 216, 151, 199, 193, _
+                248, 226, 230, 238, 174, 230, 226, 173, 213, 230, 226, 175, 229, 232, 234, 227, 243, 252, 182, 202, 219, 211, 217, 222, _
+                198, 179, 217, 245, 182, 209, 198, 218, 167, 203, 169, 154, 158, 161, 137, 153, 183, 144, 133, 147, 149, 179, 140, 128, _
+                218, 159, 153, 141, 159, 157, 157, 142, 151, 211, 139, 193, 139, 215, 151, 148, 164, 165, 167, 189, 238, 173, 169, 237, _
+                176, 166, 161, 165, 252, 231, 173, 177, 169, 251, 172, 184, 188, 179, 185, 174, 242, 178, 162, 180, 246, 186, 189, 166, _
+                89, 66, 70, 78, 14, 64, 94, 13, 86, 75, 69, 1, 83, 84, 65, 87, 26, 86, 89, 64, 30, 81, 83, 73, _
+                18, 65, 85, 80, 82, 23, 64, 93, 111, 102, 38, 77, 103, 124, 109, 111, 110, 102, 83, 98, 110, 98, 96, 112, _
+                118, 126, 106, 93, 119, 108, 125, 127, 126, 118, 67, 114, 100, 126, 100, 97, 32, 4, 10, 42, 1, 1, 24, 8, _
+                12, 23, 77, 36, 8, 4, 11, 1, 19, 21, 31, 7, 81, 58, 14, 15, 29, 1, 32, 16, 17, 18, 90, 20, _
+                57, 59, 48, 103, 60, 42, 63, 34, 55, 49, 35, 36, 53, 21, 33, 54, 53, 55, 46, 48, 48, 56, 124, 60, _
+                33, 32, 53, 60, 52, 59, 45, 111, 138, 249, 205, 207, 203, 221, 201, 195, 193, 198, 196, 129, 199, 212, 215, 192, _
+                215, 217, 212, 192, 132, 159, 236, 200, 208, 223, 217, 210, 150, 220, 209, 204, 170, 255, 231, 226, 235, 225, 172, 226, _
+                228, 163, 244, 233, 227, 167, 246, 240, 244, 245, 241, 247, 249, 191, 253, 238, 225, 246, 253, 243, 250, 238, 174, 181, _
+                132, 132, 134, 140, 190, 154, 142, 129, 139, 128, 192, 138, 131, 158, 196, 145, 149, 144, 157, 151, 222, 144, 154, 221, _
+                134, 155, 149, 209, 132, 146, 133, 128, 175, 184, 188, 172, 170, 239, 173, 190, 177, 166, 173, 163, 170, 190, 254, 229, _
+                138, 174, 186, 181, 183, 188, 252, 182, 183, 170, 240, 165, 185, 188, 177, 187, 10, 68, 78, 9, 90, 71, 73, 13, _
+                80, 70, 70, 68, 84, 66, 74, 70, 95, 95, 24, 88, 77, 76, 89, 80, 80, 95, 73, 11, 22, 101, 81, 69, _
+                101, 121, 124, 39, 106, 99, 96, 115, 45, 81, 101, 113, 105, 117, 112, 118, 53, 120, 119, 119, 106, 109, 115, 113, _
+                126, 118, 98, 82, 121, 121, 96, 112, 18, 31, 51, 52, 26, 10, 20, 25, 77, 9, 1, 23, 7, 20, 7, 23, _
+                19, 11, 12, 45, 12, 30, 18, 14, 30, 18, 4, 24, 25, 25, 53, 22, 62, 34, 62, 44, 10, 42, 42, 44, _
+                55, 47, 52, 13, 39, 41, 35, 48, 59, 60, 61, 29, 59, 57, 61, 40, 62, 39, 4, 57, 51, 58, 49, 17, _
+                207, 205, 201, 220, 194, 219, 234, 194, 204, 215, 228, 196, 192, 198, 209, 201, 206, 246, 217, 201, 250, 218, 218, 220, _
+                199, 223, 196, 252, 215, 197, 223, 208, 248, 207, 237, 239, 239, 250, 224, 249, 206, 236, 231, 238, 194, 226, 226, 228, _
+                239, 247, 236, 208, 253, 240, 242, 178, 184, 179, 195, 229, 247, 229, 224, 184, 159, 155, 200, 159, 143, 131, 153, 136, _
+                145, 195, 143, 135, 198, 147, 140, 128, 218, 140, 157, 155, 222, 156, 144, 148, 151, 157, 132, 221, 214, 128, 134, 156, _
+                190, 191, 173, 167, 238, 173, 181, 237, 182, 171, 165, 225, 181, 162, 182, 179, 191, 169, 246, 249, 244, 240, 209, 215, _
+                164, 178, 162, 241, 151, 167, 164, 245, 23, 11, 95, 64, 64, 75, 67, 90, 12, 98, 80, 81, 6, 91, 88, 5, _
+                65, 70, 3, 52, 52, 126, 76, 77, 28, 64, 85, 69, 66, 94, 90, 82, 121, 43, 53, 41, 79, 127, 124, 35, _
+                113, 102, 116, 117, 111, 105, 99, 118, 58, 103, 100, 57, 101, 98, 39, 16, 24, 82, 96, 97, 56, 100, 127, 124, _
+                4, 75, 85, 73, 47, 31, 28, 67, 17, 8, 9, 15, 70, 27, 24, 69, 1, 6, 67, 116, 116, 62, 12, 13, _
+                92, 26, 20, 20, 24, 3, 29, 1, 51, 107, 117, 105, 15, 63, 60, 99, 43, 39, 37, 47, 50, 46, 48, 60, _
+                122, 39, 36, 121, 37, 34, 103, 80, 88, 18, 32, 33, 120, 34, 39, 48, 216, 139, 149, 137, 239, 223, 220, 131, _
+                215, 208, 197, 211, 134, 219, 216, 133, 193, 198, 131, 180, 180, 254, 204, 205, 156, 197, 209, 195, 197, 151, 137, 149, _
+                203, 251, 248, 167, 248, 238, 254, 254, 162, 255, 252, 161, 253, 250, 191, 136, 144, 218, 232, 233, 176, 251, 253, 233, _
+                243, 241, 241, 226, 243, 183, 169, 181, 171, 155, 152, 199, 138, 142, 152, 140, 128, 130, 147, 132, 198, 155, 152, 197, _
+                129, 134, 195, 244, 244, 190, 140, 141, 220, 128, 149, 133, 130, 158, 154, 146, 185, 229, 164, 166, 173, 174, 160, 164, _
+                184, 162, 180, 168, 169, 169, 228, 248, 250, 160, 232, 164, 229, 158, 172, 173, 252, 160, 181, 165, 162, 190, 186, 178, _
+                89, 5, 73, 89, 94, 127, 77, 89, 74, 3, 29, 1, 1, 0, 31, 40, 48, 122, 72, 73, 16, 76, 89, 73, _
+                70, 90, 94, 86, 69, 25, 88, 84, 100, 108, 125, 104, 105, 106, 44, 48, 34, 36, 65, 113, 118, 41, 119, 96, _
+                110, 111, 113, 119, 121, 108, 50, 105, 122, 118, 125, 116, 54, 42, 52, 50, 43, 27, 24, 71, 29, 10, 24, 25, _
+                11, 13, 7, 18, 72, 1, 11, 11, 14, 91, 69, 89, 89, 62, 12, 13, 92, 0, 21, 5, 2, 30, 26, 18, _
+                57, 101, 37, 40, 62, 111, 113, 109, 101, 2, 48, 49, 104, 52, 33, 49, 46, 50, 54, 62, 45, 113, 48, 50, _
+                53, 60, 112, 108, 118, 112, 21, 37, 218, 133, 219, 204, 218, 219, 197, 195, 197, 208, 142, 200, 197, 200, 202, 133, _
+                135, 155, 159, 248, 206, 207, 146, 206, 215, 199, 196, 216, 216, 208, 199, 155, 231, 228, 236, 252, 226, 234, 255, 173, _
+                191, 163, 187, 140, 140, 198, 244, 245, 180, 232, 253, 237, 234, 246, 242, 250, 225, 189, 253, 254, 242, 226, 248, 240, _
+                153, 203, 213, 201, 181, 178, 215, 224, 232, 133, 143, 143, 146, 161, 133, 136, 147, 151, 129, 184, 142, 143, 210, 142, _
+                153, 154, 158, 223, 144, 152, 154, 129, 140, 170, 165, 160, 162, 182, 236, 240, 226, 228, 187, 241, 187, 224, 255, 177, _
+                179, 175, 180, 188, 152, 176, 178, 169, 148, 178, 189, 184, 186, 174, 243, 184, 79, 69, 93, 111, 65, 65, 88, 107, _
+                67, 78, 73, 77, 95, 102, 84, 85, 20, 72, 83, 80, 80, 17, 81, 88, 92, 70, 118, 94, 88, 67, 114, 84, _
+                103, 98, 100, 112, 46, 50, 44, 42, 121, 51, 125, 38, 61, 70, 116, 117, 52, 104, 115, 112, 112, 49, 104, 116, _
+                102, 127, 117, 87, 121, 121, 96, 83, 11, 6, 1, 5, 23, 79, 81, 77, 69, 24, 80, 28, 65, 92, 37, 21, _
+                10, 85, 11, 18, 23, 17, 82, 16, 19, 1, 27, 20, 4, 87, 73, 85, 49, 123, 53, 114, 62, 61, 37, 32, _
+                35, 49, 57, 2, 41, 43, 43, 55, 27, 43, 40, 119, 45, 52, 53, 51, 124, 35, 34, 56, 59, 54, 38, 44, _
+                233, 196, 196, 198, 220, 143, 145, 141, 133, 216, 144, 220, 129, 156, 215, 192, 217, 212, 214, 221, 223, 205, 197, 254, _
+                221, 223, 223, 195, 247, 199, 196, 155, 249, 224, 225, 231, 160, 252, 233, 238, 237, 237, 228, 224, 244, 254, 199, 234, _
+                246, 244, 234, 185, 163, 191, 187, 230, 162, 238, 183, 170, 244, 246, 247, 254, 141, 153, 135, 156, 128, 139, 175, 130, _
+                142, 140, 146, 160, 150, 151, 202, 150, 145, 146, 150, 215, 156, 158, 159, 150, 149, 129, 159, 132, 152, 147, 183, 154, _
+                166, 164, 186, 233, 243, 239, 235, 182, 242, 190, 231, 250, 178, 162, 188, 177, 153, 180, 180, 182, 172, 158, 172, 173, _
+                252, 160, 187, 184, 184, 249, 160, 176, 82, 95, 107, 70, 66, 64, 94, 13, 31, 3, 7, 90, 22, 90, 3, 30, _
+                82, 94, 89, 93, 91, 77, 127, 82, 94, 92, 66, 112, 70, 71, 26, 70, 97, 98, 102, 39, 102, 106, 109, 105, _
+                103, 113, 67, 110, 106, 104, 118, 37, 39, 59, 63, 98, 46, 98, 59, 38, 127, 118, 126, 100, 85, 120, 120, 122, _
+                24, 42, 24, 25, 64, 28, 7, 4, 12, 77, 13, 4, 8, 18, 39, 10, 22, 20, 10, 89, 67, 95, 91, 6, _
+                66, 14, 87, 74, 16, 24, 26, 1, 25, 34, 50, 44, 15, 63, 60, 99, 49, 40, 41, 47, 104, 33, 43, 43, _
+                46, 8, 49, 35, 59, 127, 97, 125, 117, 40, 96, 44, 113, 108, 21, 37, 218, 133, 193, 205, 203, 193, 216, 196, _
+                214, 218, 142, 192, 208, 198, 208, 196, 200, 155, 133, 153, 153, 196, 140, 192, 149, 136, 241, 193, 198, 153, 221, 209, _
+                239, 229, 252, 224, 250, 246, 162, 232, 239, 226, 233, 237, 166, 186, 164, 162, 225, 171, 229, 190, 165, 222, 236, 237, _
+                188, 250, 244, 244, 248, 227, 253, 225, 147, 197, 154, 140, 136, 138, 158, 136, 140, 128, 133, 193, 219, 199, 195, 158, _
+                202, 134, 223, 194, 191, 143, 140, 211, 155, 151, 149, 159, 130, 158, 128, 140, 228, 184, 189, 171, 156, 170, 170, 168, _
+                176, 166, 174, 162, 163, 231, 249, 229, 253, 160, 232, 164, 249, 228, 157, 173, 162, 253, 165, 162, 179, 165, 250, 187, _
+                75, 70, 77, 9, 19, 15, 11, 86, 18, 94, 7, 26, 122, 123, 101, 85, 74, 21, 77, 74, 91, 77, 18, 84, _
+                86, 19, 13, 17, 17, 76, 4, 72, 45, 48, 73, 121, 126, 33, 121, 126, 103, 113, 46, 114, 114, 102, 118, 113, _
+                74, 122, 127, 124, 62, 34, 60, 58, 105, 35, 109, 54, 45, 86, 100, 101, 68, 30, 27, 12, 28, 65, 15, 24, _
+                14, 23, 21, 19, 3, 71, 89, 69, 93, 0, 72, 4, 89, 68, 61, 13, 2, 93, 5, 2, 19, 5, 90, 22, _
+                38, 46, 41, 39, 13, 58, 32, 57, 55, 49, 37, 97, 123, 103, 99, 62, 106, 38, 127, 98, 31, 47, 44, 115, _
+                33, 54, 36, 37, 63, 57, 51, 38, 132, 219, 218, 198, 196, 202, 207, 217, 236, 194, 205, 196, 134, 154, 132, 130, _
+                193, 139, 197, 158, 133, 254, 204, 205, 156, 192, 213, 197, 194, 222, 218, 210, 249, 165, 236, 251, 225, 255, 200, 226, _
+                245, 237, 210, 238, 241, 244, 164, 184, 186, 224, 168, 228, 165, 195, 187, 193, 252, 210, 224, 225, 184, 225, 245, 231, _
+                153, 176, 207, 201, 201, 178, 204, 208, 194, 196, 179, 164, 170, 162, 167, 177, 218, 191, 185, 173, 191, 189, 189, 174, _
+                183, 219, 217, 209, 183, 164, 212, 177, 171, 191, 169, 171, 175, 188, 169, 131, 163, 174, 165, 237, 230, 145, 129, 151, _
+                137, 146, 151, 151, 246, 246, 252, 156, 129, 243, 148, 180, 165, 180, 166, 188, 90, 106, 88, 89, 0, 75, 77, 89, _
+                67, 65, 65, 82, 67, 9, 74, 68, 87, 94, 24, 4, 30, 24, 120, 92, 70, 82, 82, 80, 69, 82, 122, 84, _
+                103, 110, 73, 121, 126, 33, 104, 108, 118, 98, 98, 96, 117, 98, 42, 97, 127, 104, 123, 107, 119, 111, 60, 32, _
+                50, 52, 93, 112, 102, 86, 100, 124, 33, 14, 17, 40, 30, 31, 66, 30, 7, 23, 20, 8, 8, 0, 23, 75, _
+                23, 26, 8, 56, 14, 22, 55, 24, 11, 83, 77, 81, 81, 12, 68, 8, 109, 112, 9, 57, 62, 97, 63, 40, _
+                54, 55, 41, 47, 33, 52, 106, 40, 59, 43, 25, 41, 55, 20, 57, 36, 114, 110, 112, 118, 113, 108, 89, 95, _
+                254, 195, 205, 137, 221, 219, 205, 223, 214, 142, 213, 209, 134, 212, 199, 215, 211, 203, 204, 153, 209, 217, 156, 201, _
+                218, 214, 144, 198, 211, 213, 148, 214, 230, 226, 237, 231, 250, 175, 239, 226, 247, 239, 228, 161, 232, 232, 240, 165, _
+                248, 254, 184, 238, 236, 246, 232, 233, 247, 253, 190, 221, 247, 228, 224, 195, 143, 153, 155, 128, 129, 129, 190, 136, _
+                142, 134, 129, 146, 131, 169, 139, 145, 159, 136, 180, 152, 141, 139, 185, 143, 128, 156, 130, 161, 132, 152, 147, 135, _
+                175, 184, 187, 154, 186, 174, 184, 168, 145, 183, 161, 181, 179, 180, 151, 177, 187, 175, 173, 170, 138, 186, 164, 169, _
+                150, 178, 164, 176, 180, 182, 167, 176, 100, 74, 69, 76, 103, 92, 111, 88, 80, 81, 69, 79, 82, 110, 87, 107, _
+                95, 76, 113, 74, 113, 83, 88, 116, 65, 102, 64, 85, 87, 67, 81, 99, 111, 121, 123, 96, 97, 97, 66, 120, _
+                111, 97, 101, 115, 80, 110, 118, 113, 111, 122, 116, 73, 127, 107, 116, 94, 125, 97, 99, 94, 100, 126, 115, 124, _
+                4, 24, 55, 46, 11, 27, 35, 31, 11, 4, 9, 15, 70, 90, 68, 66, 80, 92, 55, 11, 23, 24, 21, 19, _
+                58, 26, 20, 20, 51, 5, 6, 26, 56, 15, 45, 61, 47, 38, 32, 62, 54, 49, 53, 36, 5, 40, 41, 53, _
+                40, 62, 43, 42, 55, 48, 50, 125, 33, 56, 57, 33, 38, 50, 48, 111, 138, 223, 192, 204, 142, 201, 197, 193, _
+                214, 198, 210, 129, 197, 200, 202, 209, 223, 195, 204, 153, 215, 204, 156, 208, 219, 192, 195, 216, 216, 208, 154, 246, _
+                229, 230, 248, 251, 235, 252, 255, 228, 237, 237, 160, 242, 237, 238, 244, 245, 255, 255, 162, 185, 234, 247, 249, 189, _
+                218, 199, 196, 193, 182, 244, 251, 251, 158, 142, 144, 157, 206, 134, 159, 205, 143, 138, 147, 146, 143, 137, 131, 203, _
+                185, 148, 149, 137, 140, 154, 143, 142, 155, 156, 158, 209, 133, 156, 157, 133, 186, 174, 172, 243, 238, 187, 164, 168, _
+                226, 177, 165, 176, 179, 162, 183, 177, 250, 178, 171, 249, 179, 182, 175, 174, 187, 189, 183, 255, 151, 180, 183, 176, _
+                90, 95, 5, 108, 64, 76, 67, 73, 75, 77, 71, 98, 73, 74, 84, 87, 95, 72, 75, 80, 81, 81, 28, 78, _
+                89, 90, 64, 65, 83, 83, 14, 21, 126, 99, 109, 41, 124, 106, 125, 120, 103, 112, 116, 33, 110, 102, 119, 37, _
+                116, 116, 56, 88, 125, 124, 121, 109, 102, 62, 85, 127, 117, 120, 112, 124, 4, 12, 72, 1, 11, 14, 8, 8, _
+                16, 77, 35, 14, 11, 23, 22, 0, 9, 8, 17, 22, 16, 95, 15, 22, 27, 3, 0, 20, 18, 77, 84, 1, _
+                34, 46, 104, 59, 43, 60, 60, 34, 44, 48, 37, 97, 47, 52, 100, 40, 51, 40, 43, 48, 48, 56, 114, 30, _
+                61, 62, 32, 35, 51, 36, 39, 60, 197, 197, 136, 218, 197, 198, 220, 221, 199, 199, 154, 129, 210, 207, 193, 133, _
+                200, 222, 203, 201, 209, 209, 207, 216, 146, 219, 209, 194, 150, 217, 219, 149, 236, 226, 228, 253, 235, 253, 162, 233, _
+                231, 229, 236, 224, 242, 226, 227, 255, 243, 235, 204, 241, 251, 191, 238, 248, 225, 227, 255, 255, 229, 242, 180, 246, _
+                133, 158, 132, 141, 206, 129, 131, 153, 194, 129, 133, 193, 133, 136, 137, 149, 136, 158, 139, 138, 155, 155, 198, 221, _
+                181, 156, 159, 150, 154, 146, 183, 153, 163, 174, 166, 189, 135, 171, 139, 162, 173, 164, 172, 164, 133, 171, 173, 160, _
+                180, 175, 139, 188, 189, 173, 185, 169, 186, 167, 164, 161, 236, 248, 251, 228, 24, 28, 6, 25, 0, 31, 2, 28, _
+                24, 18, 24, 23, 22, 23, 11, 74, 91, 78, 76, 81, 17, 88, 83, 82, 85, 95, 85, 30, 66, 88, 95, 80, _
+                100, 104, 103, 103, 122, 106, 98, 121, 47, 119, 121, 113, 99, 102, 116, 117, 118, 114, 123, 120, 106, 118, 115, 115, _
+                61, 107, 61, 102, 97, 96, 57, 115, 5, 25, 5, 68, 27, 29, 0, 8, 12, 0, 15, 5, 3, 3, 75, 38, _
+                27, 23, 29, 23, 26, 30, 14, 41, 29, 24, 21, 31, 88, 22, 7, 5, 50, 44, 39, 38, 41, 35, 41, 113, _
+                49, 32, 50, 40, 54, 51, 100, 49, 35, 43, 61, 100, 124, 43, 57, 37, 38, 124, 58, 48, 32, 54, 39, 54, _
+                216, 194, 216, 221, 140, 145, 197, 203, 130, 139, 215, 200, 200, 195, 203, 210, 148, 212, 200, 220, 208, 218, 206, 148, _
+                146, 200, 144, 198, 223, 217, 208, 218, 253, 165, 235, 229, 225, 252, 233, 165, 171, 184, 160, 252, 186, 168, 247, 230, _
+                232, 242, 232, 237, 160, 203, 244, 248, 178, 231, 255, 250, 243, 249, 180, 246, 133, 158, 132, 141, 206, 129, 131, 153, _
+                194, 129, 133, 193, 137, 133, 144, 132, 147, 149, 157, 157, 196, 223, 175, 184, 190, 182, 179, 165, 214, 155, 218, 185, _
+                163, 168, 173, 167, 189, 170, 133, 169, 238, 227, 172, 239, 148, 162, 181, 176, 191, 168, 172, 245, 254, 179, 242, 145, _
+                187, 176, 181, 191, 165, 178, 144, 180, 94, 74, 4, 9, 66, 1, 109, 78, 86, 74, 86, 64, 82, 78, 75, 75, _
+                121, 84, 92, 92, 30, 121, 110, 114, 127, 19, 124, 88, 85, 82, 90, 70, 111, 120, 40, 101, 92, 106, 125, 120, _
+                103, 112, 116, 77, 111, 100, 97, 107, 105, 126, 92, 120, 106, 126, 93, 126, 102, 122, 102, 112, 98, 126, 123, 123, _
+                41, 4, 12, 12, 43, 23, 28, 4, 16, 2, 20, 8, 9, 9, 32, 4, 14, 30, 44, 17, 27, 95, 16, 20, _
+                17, 22, 30, 2, 19, 87, 23, 26, 63, 39, 44, 105, 32, 32, 56, 109, 32, 38, 96, 51, 35, 33, 54, 32, _
+                41, 51, 61, 61, 100, 127, 20, 60, 33, 31, 57, 50, 51, 57, 39, 48, 230, 194, 203, 204, 192, 220, 201, 228, _
+                198, 226, 195, 213, 207, 209, 197, 209, 211, 212, 214, 250, 209, 219, 217, 239, 215, 194, 197, 212, 197, 195, 209, 209, _
+                218, 231, 233, 231, 222, 227, 237, 227, 215, 240, 229, 243, 245, 215, 247, 224, 239, 255, 247, 204, 237, 250, 238, 238, _
+                194, 224, 245, 228, 242, 248, 193, 230, 143, 153, 155, 166, 140, 133, 137, 142, 150, 175, 137, 143, 141, 148, 171, 135, _
+                144, 158, 155, 141, 178, 150, 146, 150, 129, 190, 159, 149, 147, 155, 160, 140, 186, 174, 141, 167, 170, 139, 173, 185, _
+                167, 138, 174, 134, 180, 166, 167, 160, 138, 190, 170, 176, 177, 187, 157, 190, 166, 186, 166, 176, 162, 178, 176, 128, _
+                89, 78, 90, 101, 71, 66, 69, 89, 112, 70, 65, 66, 78, 66, 64, 118, 127, 119, 125, 122, 106, 31, 127, 114, _
+                103, 125, 100, 25, 28, 30, 20, 115, 88, 68, 69, 41, 79, 124, 124, 67, 103, 119, 85, 114, 99, 117, 119, 37, _
+                111, 72, 93, 85, 91, 92, 72, 61, 81, 92, 69, 95, 66, 63, 62, 60, 74, 45, 58, 38, 35, 79, 45, 30, _
+                18, 45, 5, 21, 51, 20, 1, 23, 9, 91, 13, 89, 50, 58, 58, 41, 82, 57, 63, 56, 56, 87, 33, 6, _
+                47, 57, 27, 44, 58, 59, 37, 35, 37, 48, 96, 50, 102, 8, 10, 101, 41, 117, 13, 42, 59, 45, 21, 57, _
+                114, 110, 112, 36, 120, 30, 48, 117, 253, 227, 237, 251, 235, 143, 239, 226, 227, 239, 229, 242, 229, 226, 140, 214, _
+                148, 242, 203, 245, 209, 220, 215, 216, 214, 159, 144, 129, 159, 151, 137, 149, 186, 219, 251, 236, 251, 235, 227, 216, _
+                241, 230, 242, 242, 195, 255, 231, 224, 255, 255, 253, 253, 205, 218, 208, 216, 209, 199, 176, 210, 217, 194, 218, 193, _
+                194, 193, 193, 201, 168, 189, 163, 160, 194, 162, 147, 145, 168, 130, 144, 176, 137, 158, 138, 138, 222, 138, 220, 170, _
+                186, 182, 162, 180, 214, 130, 218, 165, 171, 184, 187, 190, 161, 189, 168, 133, 163, 176, 168, 225, 143, 148, 228, 139, _
+                143, 151, 148, 150, 188, 181, 185, 190, 166, 159, 185, 191, 189, 164, 145, 173, 73, 78, 77, 77, 75, 75, 127, 104, _
+                110, 102, 99, 117, 6, 100, 107, 112, 116, 111, 16, 19, 23, 31, 122, 111, 125, 126, 16, 112, 69, 71, 122, 80, _
+                126, 94, 123, 108, 124, 124, 44, 120, 34, 84, 72, 68, 84, 66, 36, 70, 85, 90, 84, 92, 77, 92, 89, 53, _
+                103, 61, 66, 116, 112, 114, 102, 112, 4, 8, 13, 69, 78, 72, 75, 68, 66, 95, 94, 65, 65, 64, 50, 4, _
+                22, 18, 28, 45, 22, 26, 14, 24, 82, 26, 3, 81, 24, 24, 84, 25, 35, 40, 45, 39, 61, 42, 98, 25, _
+                42, 38, 96, 45, 47, 36, 33, 43, 41, 62, 120, 49, 63, 44, 124, 51, 61, 115, 60, 56, 53, 50, 58, 38, _
+                207, 139, 204, 200, 218, 206, 130, 249, 202, 198, 128, 205, 207, 196, 193, 203, 201, 222, 152, 221, 223, 203, 221, 157, _
+                209, 220, 197, 221, 210, 151, 218, 218, 254, 171, 234, 236, 174, 253, 233, 236, 230, 173, 212, 233, 227, 167, 232, 236, _
+                249, 254, 246, 234, 251, 191, 248, 252, 230, 242, 176, 248, 229, 183, 241, 248, 154, 159, 145, 199, 186, 135, 137, 205, _
+                129, 140, 142, 143, 131, 132, 144, 140, 149, 149, 216, 138, 138, 141, 149, 147, 149, 211, 147, 158, 131, 155, 144, 213, _
+                164, 164, 188, 233, 172, 170, 236, 191, 167, 162, 164, 239, 148, 162, 178, 170, 177, 190, 188, 141, 182, 186, 252, 177, _
+                187, 176, 181, 191, 165, 178, 244, 189, 75, 88, 8, 75, 75, 74, 66, 13, 80, 70, 86, 78, 77, 66, 64, 11, _
+                110, 83, 93, 25, 76, 90, 74, 82, 81, 82, 68, 88, 89, 89, 20, 83, 102, 106, 111, 41, 97, 105, 44, 121, _
+                106, 102, 32, 109, 111, 100, 97, 107, 105, 126, 56, 122, 113, 106, 112, 121, 50, 125, 127, 101, 54, 117, 113, 53, _
+                24, 14, 9, 13, 64, 59, 4, 8, 66, 6, 14, 5, 70, 3, 5, 17, 31, 91, 23, 31, 94, 11, 20, 24, _
+                82, 31, 25, 18, 19, 25, 7, 16, 106, 40, 39, 60, 34, 43, 108, 35, 45, 55, 96, 35, 35, 103, 54, 32, _
+                59, 63, 118, 20, 63, 60, 52, 52, 60, 54, 30, 48, 59, 50, 0, 61, 207, 139, 196, 192, 205, 202, 194, 222, _
+                199, 131, 215, 192, 213, 135, 205, 214, 201, 206, 221, 221, 158, 217, 211, 207, 146, 210, 222, 222, 194, 223, 209, 199, _
+                170, 230, 233, 234, 230, 230, 226, 232, 172, 215, 232, 228, 166, 234, 229, 230, 242, 242, 246, 252, 190, 240, 250, 189, _
+                230, 251, 245, 177, 250, 254, 247, 240, 132, 152, 141, 201, 141, 128, 153, 129, 134, 195, 142, 142, 146, 199, 134, 128, _
+                218, 152, 144, 156, 157, 148, 153, 153, 220, 183, 159, 156, 151, 158, 154, 187, 171, 166, 173, 157, 166, 170, 236, 161, _
+                171, 160, 165, 175, 181, 162, 228, 178, 187, 168, 248, 176, 173, 172, 169, 184, 182, 243, 182, 190, 164, 247, 181, 187, _
+                69, 95, 64, 76, 92, 15, 72, 66, 79, 66, 73, 79, 8, 115, 76, 64, 26, 95, 87, 84, 95, 86, 82, 29, _
+                93, 85, 16, 69, 94, 82, 20, 89, 99, 104, 109, 103, 125, 106, 44, 110, 109, 118, 108, 101, 38, 105, 107, 113, _
+                58, 121, 125, 57, 125, 119, 121, 126, 121, 118, 116, 63, 82, 118, 96, 116, 57, 4, 29, 27, 13, 10, 56, 5, _
+                7, 67, 12, 8, 5, 2, 10, 22, 31, 91, 15, 24, 13, 95, 21, 14, 1, 6, 21, 21, 86, 17, 27, 7, _
+                106, 42, 38, 38, 58, 39, 41, 63, 98, 48, 37, 51, 48, 34, 54, 107, 14, 51, 61, 121, 45, 58, 46, 43, _
+                55, 33, 112, 62, 48, 119, 32, 61, 207, 139, 196, 192, 205, 202, 194, 222, 199, 131, 195, 206, 211, 203, 192, 133, _
+                212, 212, 204, 153, 220, 218, 156, 222, 218, 214, 211, 218, 211, 211, 154, 225, 226, 238, 168, 229, 231, 236, 233, 227, _
+                241, 230, 160, 246, 231, 244, 164, 236, 233, 232, 237, 252, 250, 191, 250, 242, 224, 179, 241, 255, 249, 227, 252, 240, _
+                152, 203, 140, 136, 154, 142, 142, 140, 145, 134, 206, 181, 142, 130, 196, 134, 155, 143, 153, 149, 145, 152, 220, 146, _
+                148, 211, 132, 153, 147, 215, 152, 156, 169, 174, 166, 186, 171, 239, 175, 162, 183, 175, 164, 225, 168, 168, 176, 229, _
+                184, 190, 248, 186, 182, 186, 191, 182, 183, 183, 254, 133, 190, 178, 244, 185, 67, 72, 77, 71, 93, 74, 12, 90, _
+                67, 80, 0, 72, 85, 84, 81, 64, 94, 27, 94, 86, 76, 31, 93, 83, 93, 71, 88, 84, 68, 23, 68, 71, _
+                101, 97, 109, 106, 122, 33, 88, 101, 103, 35, 112, 115, 105, 109, 97, 102, 110, 59, 119, 127, 62, 107, 116, 120, _
+                50, 127, 121, 114, 115, 121, 103, 112, 74, 8, 7, 28, 2, 11, 76, 3, 13, 23, 64, 3, 3, 71, 7, 13, _
+                31, 24, 19, 28, 26, 81, 40, 21, 23, 1, 21, 81, 23, 5, 17, 85, 39, 36, 58, 44, 110, 58, 63, 40, _
+                48, 48, 96, 53, 46, 38, 42, 101, 46, 51, 61, 121, 50, 54, 63, 56, 60, 32, 53, 113, 55, 59, 56, 58, _
+                221, 216, 134, 253, 198, 202, 140, 216, 209, 198, 210, 210, 134, 196, 203, 208, 214, 223, 152, 215, 209, 203, 156, 223, _
+                215, 147, 211, 222, 195, 217, 192, 208, 238, 171, 225, 231, 174, 251, 228, 232, 162, 231, 225, 245, 231, 229, 229, 246, _
+                255, 181, 204, 241, 251, 237, 249, 189, 243, 225, 245, 177, 251, 248, 230, 240, 202, 155, 155, 140, 155, 139, 131, 205, _
+                151, 144, 133, 147, 149, 199, 144, 141, 155, 149, 216, 141, 150, 154, 220, 145, 155, 144, 149, 159, 133, 146, 212, 148, _
+                166, 167, 167, 190, 189, 225, 152, 165, 167, 227, 176, 178, 163, 178, 160, 170, 250, 174, 171, 188, 172, 172, 252, 190, _
+                189, 166, 188, 181, 246, 185, 187, 161, 10, 73, 77, 9, 77, 64, 89, 67, 86, 70, 68, 1, 79, 73, 4, 81, _
+                82, 94, 24, 93, 95, 75, 93, 95, 83, 64, 85, 31, 98, 95, 81, 71, 111, 43, 105, 123, 107, 47, 97, 98, _
+                112, 102, 32, 110, 100, 109, 97, 102, 110, 59, 116, 112, 112, 116, 111, 61, 102, 123, 113, 127, 54, 99, 124, 112, _
+                74, 7, 1, 10, 11, 1, 31, 8, 66, 2, 12, 13, 9, 16, 23, 75, 46, 19, 29, 89, 17, 29, 22, 24, _
+                17, 7, 80, 29, 31, 25, 31, 6, 106, 40, 39, 60, 34, 43, 108, 35, 45, 55, 96, 35, 35, 103, 39, 42, _
+                47, 53, 44, 60, 58, 127, 53, 51, 114, 39, 56, 52, 118, 51, 53, 33, 203, 201, 201, 218, 203, 129, 248, 197, _
+                199, 131, 193, 194, 210, 206, 210, 196, 206, 210, 215, 215, 158, 220, 211, 217, 215, 147, 212, 222, 211, 196, 148, 219, _
+                229, 255, 168, 228, 239, 251, 239, 229, 162, 247, 232, 228, 166, 235, 237, 230, 255, 245, 235, 252, 176, 203, 244, 248, _
+                178, 242, 243, 229, 255, 225, 245, 225, 131, 132, 134, 201, 141, 128, 136, 136, 194, 140, 134, 193, 146, 143, 129, 197, _
+                150, 146, 155, 156, 144, 140, 153, 221, 145, 156, 133, 157, 146, 215, 154, 154, 190, 235, 170, 172, 238, 172, 164, 168, _
+                161, 168, 165, 165, 232, 147, 172, 160, 250, 183, 177, 186, 187, 177, 175, 184, 242, 176, 191, 164, 186, 179, 244, 187, _
+                69, 95, 8, 75, 75, 15, 79, 69, 71, 64, 75, 68, 66, 29, 4, 65, 91, 79, 89, 91, 95, 76, 89, 29, _
+                26, 95, 89, 82, 83, 89, 71, 80, 42, 111, 105, 125, 111, 53, 44, 36, 79, 108, 100, 116, 106, 98, 119, 72, _
+                117, 127, 109, 117, 123, 108, 79, 105, 115, 97, 100, 85, 119, 99, 113, 91, 11, 6, 13, 44, 10, 6, 24, 4, _
+                13, 13, 35, 13, 15, 2, 10, 17, 46, 2, 8, 28, 40, 26, 14, 14, 27, 28, 30, 35, 19, 25, 17, 2, _
+                35, 37, 47, 8, 42, 43, 37, 57, 43, 44, 46, 32, 42, 14, 42, 35, 53, 41, 53, 56, 42, 54, 51, 51, _
+                125, 22, 52, 56, 34, 62, 59, 59, 153, 133, 220, 209, 218, 128, 233, 201, 203, 215, 201, 206, 200, 149, 138, 209, _
+                194, 207, 151, 252, 218, 214, 200, 212, 221, 221, 129, 131, 152, 195, 204, 193, 165, 206, 236, 224, 250, 230, 227, 227, _
+                187, 173, 244, 249, 242, 168, 193, 225, 243, 239, 241, 246, 240, 174, 173, 179, 230, 235, 228, 190, 211, 243, 253, 225, _
+                131, 132, 134, 216, 217, 193, 152, 149, 150, 204, 165, 133, 143, 147, 141, 138, 148, 206, 214, 141, 134, 139, 211, 184, _
+                150, 154, 132, 152, 153, 153, 192, 219, 190, 179, 188, 230, 139, 171, 165, 185, 171, 172, 174, 247, 232, 179, 188, 177, _
+                245, 158, 188, 176, 170, 182, 179, 179, 229, 253, 164, 169, 162, 248, 145, 177, 67, 95, 65, 70, 64, 23, 2, 89, _
+                90, 87, 15, 100, 66, 78, 80, 76, 85, 85, 0, 91, 16, 75, 68, 73, 29, 118, 84, 88, 66, 94, 91, 91, _
+                50, 104, 38, 125, 118, 123, 35, 72, 102, 106, 116, 104, 105, 105, 53, 51, 52, 111, 96, 109, 49, 90, 120, 116, _
+                102, 122, 127, 127, 39, 39, 58, 97, 18, 31, 71, 44, 10, 6, 24, 4, 13, 13, 81, 84, 72, 19, 28, 17, _
+                85, 62, 28, 16, 10, 22, 19, 19, 67, 64, 94, 5, 14, 3, 91, 48, 46, 34, 60, 32, 33, 33, 125, 121, _
+                108, 55, 56, 53, 105, 2, 32, 44, 46, 50, 55, 55, 111, 113, 40, 37, 38, 4, 31, 3, 29, 16, 6, 26, _
+                255, 251, 235, 197, 199, 202, 194, 217, 235, 199, 236, 200, 197, 194, 202, 214, 223, 200, 231, 234, 223, 201, 217, 241, _
+                219, 208, 213, 223, 197, 210, 199, 234, 217, 234, 254, 236, 220, 234, 253, 248, 231, 240, 244, 213, 238, 226, 164, 233, _
+                243, 248, 253, 247, 237, 250, 188, 239, 247, 227, 255, 227, 226, 183, 247, 250, 159, 135, 140, 201, 128, 128, 152, 205, _
+                128, 134, 192, 146, 131, 137, 144, 223, 218, 175, 144, 156, 222, 147, 149, 158, 151, 157, 131, 148, 214, 158, 135, 213, _
+                164, 164, 188, 233, 184, 174, 160, 164, 166, 249, 224, 149, 174, 162, 228, 169, 179, 184, 189, 183, 173, 186, 252, 190, _
+                189, 166, 188, 181, 246, 185, 187, 161, 10, 73, 77, 9, 79, 76, 88, 68, 84, 66, 84, 68, 66, 29, 4, 106, _
+                84, 87, 65, 25, 95, 81, 28, 92, 86, 94, 89, 95, 95, 68, 64, 71, 107, 127, 103, 123, 46, 108, 109, 99, _
+                34, 96, 104, 96, 104, 96, 97, 37, 110, 115, 125, 57, 114, 118, 127, 120, 124, 96, 117, 63, 90, 126, 119, 112, _
+                4, 24, 13, 26, 49, 60, 9, 25, 35, 0, 20, 8, 16, 6, 16, 12, 21, 21, 59, 22, 26, 26, 47, 56, _
+                62, 54, 51, 37, 86, 58, 53, 45, 98, 39, 102, 10, 34, 38, 41, 35, 54, 10, 36, 104, 102, 1, 22, 10, _
+                23, 123, 20, 48, 61, 58, 50, 46, 55, 32, 112, 61, 26, 62, 55, 48, 196, 216, 205, 219, 203, 200, 197, 222, _
+                214, 198, 210, 194, 201, 201, 208, 196, 217, 207, 206, 216, 210, 214, 216, 220, 198, 214, 194, 212, 208, 197, 209, 198, _
+                226, 223, 224, 236, 174, 227, 229, 238, 231, 237, 243, 228, 166, 227, 229, 241, 251, 187, 240, 248, 237, 191, 242, 242, _
+                178, 224, 249, 246, 248, 246, 224, 224, 152, 142, 198, 213, 188, 188, 173, 166, 135, 154, 182, 128, 138, 146, 129, 219, _
+                198, 182, 151, 157, 139, 147, 137, 142, 204, 131, 186, 179, 156, 147, 192, 133, 229, 132, 139, 136, 141, 254, 181, 184, _
+                173, 240, 184, 163, 140, 246, 128, 178, 241, 163, 160, 175, 135, 144, 136, 178, 128, 133, 161, 134, 134, 132, 172, 189, _
+                25, 19, 27, 75, 31, 86, 77, 31, 65, 118, 17, 106, 64, 115, 99, 113, 125, 108, 118, 108, 122, 73, 83, 10, _
+                104, 99, 90, 104, 79, 97, 2, 3, 65, 121, 112, 57, 70, 58, 110, 96, 75, 103, 110, 54, 104, 112, 105, 119, _
+                112, 89, 121, 54, 127, 48, 119, 119, 98, 67, 118, 96, 98, 126, 83, 37, 40, 14, 26, 61, 54, 44, 24, 88, _
+                1, 32, 22, 5, 94, 54, 19, 28, 14, 57, 60, 26, 56, 74, 25, 58, 67, 18, 0, 31, 30, 34, 50, 2, _
+                2, 36, 63, 39, 52, 58, 8, 56, 114, 104, 9, 7, 54, 19, 50, 19, 108, 13, 15, 45, 44, 13, 38, 21, _
+                20, 30, 63, 29, 59, 6, 57, 61, 242, 195, 229, 153, 147, 147, 131, 224, 205, 199, 213, 205, 211, 212, 154, 153, _
+                255, 195, 200, 214, 208, 218, 210, 201, 140, 242, 225, 240, 244, 139, 155, 240, 242, 251, 231, 231, 235, 225, 248, 179, _
+                190, 172, 210, 210, 199, 204, 225, 252, 204, 250, 244, 236, 251, 161, 200, 245, 247, 179, 227, 248, 241, 249, 245, 225, _
+                159, 153, 141, 201, 129, 137, 204, 153, 138, 134, 192, 141, 143, 132, 129, 139, 137, 158, 216, 157, 159, 139, 157, 221, _
+                155, 128, 208, 159, 153, 131, 212, 131, 171, 167, 161, 173, 224, 155, 164, 168, 226, 175, 169, 162, 163, 169, 183, 160, _
+                250, 191, 185, 173, 191, 255, 191, 178, 167, 191, 180, 241, 184, 184, 160, 245, 72, 78, 8, 77, 75, 76, 67, 73, _
+                71, 71, 14, 117, 78, 66, 4, 73, 83, 88, 93, 87, 77, 90, 28, 89, 83, 71, 81, 17, 95, 68, 20, 91, _
+                101, 127, 40, 127, 111, 99, 101, 105, 34, 65, 97, 114, 99, 49, 48, 37, 110, 126, 96, 109, 48, 97, 51, 80, _
+                115, 125, 113, 118, 115, 71, 117, 102, 25, 28, 7, 27, 10, 65, 13, 30, 18, 27}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

@@ -90,7 +90,7 @@ Public Class Page
             Dim SignInStatus As Microsoft.AspNet.Identity.Owin.SignInStatus
             Dim Identity As String = DirectCast(Context.User, ClaimsPrincipal).Identities(0).Name
             Dim signInService As New Authentication.LoginService()
-            signInService.AccessTokenSignIn(Identity, Request.QueryString(StringTable.CachedText27()), True, False, Message, True)
+            SignInStatus = signInService.AccessTokenSignIn(Identity, Request.QueryString(StringTable.CachedText27()), True, False, Message, True)
             'Update user state
             login1.Log_User(SignInStatus, Identity)
         End If

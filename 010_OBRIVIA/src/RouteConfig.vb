@@ -6,5 +6,6 @@ Imports System.Web.Routing
 ''' </summary>
 Public Module RouteConfig
     Public Sub RegisterRoutes(ByVal routes As RouteCollection)
+        routes.MapRoute("Default", "{controller}/{action}")
     End Sub
 End Module

@@ -1,6 +1,7 @@
 Imports OBRIVIA.Configuration.Tokens
 Imports OBRIVIA.Data
 Imports OBRIVIA.Objects.Settings
+Imports OBRIVIA.User.Interface
 Imports OBRIVIA.Utilities.General
 
 Namespace Objects
@@ -207,6 +208,34 @@ Namespace Objects
                                                            Nothing, report.FilterReportReplacingSentence, _conf.KeyFields, report.UseTLS1_2)
             If Not String.IsNullOrWhiteSpace(report.ReportDescrip) Then doc.ReportDescrip = report.ReportDescrip
             Return doc
+        End Function
+
+        ''' <summary>
+        ''' A node of nodeType (id: the object's name and the type's text) whose children link the processes the
+        ''' user may run: Process all of the object's, StaticProcess those always enabled, DynamicProcess those
+        ''' enabled by their SQL, Parent those of the parent object. The defaults go with each process.
+        ''' </summary>
+        Public Function NavigationNode(nodeType As UserNavigateNodes.eNodeType, defaults As KeyValuePairs()) As UserNavigateNodes.NavigationNode Implements IEntity.NavigationNode
+            Dim conf As ObjectSettings = _conf
+            If nodeType = UserNavigateNodes.eNodeType.Parent Then conf = If(String.IsNullOrEmpty(_conf.ParentName), Nothing, _token.ObjectsConfiguration(_conf.ParentName))
+            Dim objectDefaults As New BaseCollection()
+            For Each kv As KeyValuePairs In If(defaults, New KeyValuePairs() {})
+                objectDefaults(kv.Key) = kv.Value
+            Next
+            Dim node As New UserNavigateNodes.NavigationNode With {.NodeId = _name & "_" & StringEnum.GetStringValue(nodeType), .Type = nodeType,
+                .Title = If(conf Is Nothing, _name, conf.Description), .ObjectName = _name, .ObjectWhere = _where, .ObjectDefaults = objectDefaults}
+            If conf Is Nothing Then Return node
+            For Each p As ObjectProcess In conf.ProcessCollection.Values
+                Dim dynamic As Boolean = Not String.IsNullOrWhiteSpace(p.SQLEnabled)
+                If (nodeType = UserNavigateNodes.eNodeType.StaticProcess AndAlso dynamic) OrElse (nodeType = UserNavigateNodes.eNodeType.DynamicProcess AndAlso Not dynamic) Then Continue For
+                If Not _token.UserSecurity.CanRunProcess(conf, p.ProcessName) Then Continue For
+                node.ChildNodes.Add(New UserNavigateNodes.NavigationNode With {.NodeId = p.ProcessName, .ParentNodeId = node.NodeId, .Order = p.Order,
+                    .Title = p.MenuText, .IconClass = p.IconClass, .IconPath = p.IconPath, .Type = UserNavigateNodes.eNodeType.ProcessLink,
+                    .ProcessName = p.ProcessName, .ProcessHasParams = p.ParamCount > 0, .TargetId = p.TargetId, .ObjectName = _name,
+                    .ObjectWhere = _where, .Defaults = p.Defaults, .ObjectDefaults = objectDefaults, .BagOnly = p.BagOnly,
+                    .SQLEnabled = p.SQLEnabled, .SQLEnabledDescrip = p.SQLEnabledDescrip})
+            Next
+            Return node
         End Function
 
         ''' <summary>A parameter of the object's connection, named @name, with its value.</summary>

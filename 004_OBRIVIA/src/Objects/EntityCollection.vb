@@ -56,6 +56,24 @@ Namespace Objects
             Return CheckedValue(_dm.DataTable(SelectSql(filter, orderBy), _conf.TableName, page, pageSize))
         End Function
 
+        ''' <summary>The settings of the entities the collection lists (its default child, else its own).</summary>
+        Public ReadOnly Property ChildConfiguration As ObjectSettings
+            Get
+                Return If(String.IsNullOrEmpty(_conf.DefaultChild), _conf, _token.ObjectsConfiguration(_conf.DefaultChild))
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Deletes the rows that meet the where clause (all of them, so a blank where is refused), when checkSecurity
+        ''' the user's delete right on the child object first; a failure stays in the data manager's LastException.
+        ''' </summary>
+        Public Function Delete(Optional checkSecurity As Boolean = True) As Boolean
+            If String.IsNullOrWhiteSpace(_where) Then Return False
+            If checkSecurity AndAlso Not _token.UserSecurity.CanDeleteObject(ChildConfiguration, _where, _dm) Then Return False
+            _dm.ExecuteSql("DELETE FROM " & QuotedTable() & WhereSql(), Nothing)
+            Return _dm.LastException Is Nothing
+        End Function
+
         ''' <summary>How many rows meet the where clause.</summary>
         Public ReadOnly Property Count As Integer
             Get

@@ -181,6 +181,11 @@ Namespace Objects
             Return String.Join(" AND ", parts)
         End Function
 
+        ''' <summary>Notes in the trace that the user viewed the entity, for objects that are auditable.</summary>
+        Public Sub LogView()
+            If _conf.Auditable > 0 Then Trace.TraceInformation("View of {0} where {1} by {2}", _name, _where, _token.UserSecurity.UserName)
+        End Sub
+
         Public Function CanInsert() As Boolean
             Return _token.UserSecurity.CanInsertObject(_conf, _where, _dm)
         End Function

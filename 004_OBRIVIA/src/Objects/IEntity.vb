@@ -17,6 +17,8 @@ Namespace Objects
         Property LastException As Exception
         Function GetCrystalReportDocument(reportName As String, cultureUI As String, reportMode As Reporting.eReportModes,
                                           params As List(Of OBRIVIA.Utilities.General.KeyValuePairs)) As Reporting.CrystalReportDocument
+        Function NavigationNode(nodeType As OBRIVIA.User.Interface.UserNavigateNodes.eNodeType,
+                                defaults As OBRIVIA.Utilities.General.KeyValuePairs()) As OBRIVIA.User.Interface.UserNavigateNodes.NavigationNode
     End Interface
 
 End Namespace

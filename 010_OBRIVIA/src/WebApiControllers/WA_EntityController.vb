@@ -67,7 +67,7 @@ Namespace WebApiControllers
 
                 If _objSettings.IsCollection Then
                     _objSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects(_objSettings.DefaultChild)
-                    ObjectName = _objSettings.DefaultChild
+                    ObjectName = _objSettings.ObjectName
                 End If
 
                 If Not _objSettings.WebAPICanView Then
@@ -126,8 +126,8 @@ Namespace WebApiControllers
         <BlackListFilter>
         <TokenAuthorize>
         Public Function GetView(ByVal ObjectName As String, ByVal ViewName As String, Optional ByVal filter As String = "",
-                               Optional ByVal page As Integer = Const_PageSize,
-                               Optional ByVal pagesize As Integer = 0, Optional ByVal orderBy As String = "") As IHttpActionResult
+                               Optional ByVal page As Integer = 0,
+                               Optional ByVal pagesize As Integer = Const_PageSize, Optional ByVal orderBy As String = "") As IHttpActionResult
 
             Dim _objSettings As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects.Item(ObjectName)
 
@@ -157,7 +157,7 @@ Namespace WebApiControllers
 
                 If _objSettings.IsCollection Then
                     _objSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects(_objSettings.DefaultChild)
-                    ObjectName = _objSettings.DefaultChild
+                    ObjectName = _objSettings.ObjectName
                 End If
 
                 If Not _objSettings.WebAPICanView Then
@@ -181,7 +181,7 @@ Namespace WebApiControllers
 
                 If _objSettings.IsCollection Then
                     _objSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects(_objSettings.DefaultChild)
-                    ObjectName = _objSettings.DefaultChild
+                    ObjectName = _objSettings.ObjectName
                 End If
 
                 If Not _objSettings.WebAPICanInsert Then
@@ -207,7 +207,7 @@ Namespace WebApiControllers
 
                 If _objSettings.IsCollection Then
                     _objSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects(_objSettings.DefaultChild)
-                    ObjectName = _objSettings.DefaultChild
+                    ObjectName = _objSettings.ObjectName
                 End If
 
                 If Not _objSettings.WebAPICanEdit Then
@@ -231,7 +231,7 @@ Namespace WebApiControllers
 
                 If _objSettings.IsCollection Then
                     _objSettings = GlobalVars.ConfToken.ObjectsConfiguration.AllObjects(_objSettings.DefaultChild)
-                    ObjectName = _objSettings.DefaultChild
+                    ObjectName = _objSettings.ObjectName
                 End If
 
                 If Not _objSettings.WebAPICanDelete Then

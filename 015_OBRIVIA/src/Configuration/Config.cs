@@ -32,6 +32,11 @@ namespace OBRIVIA
                 {
                     return _token is JValue value ? value.Value?.ToString() : _token?.ToString();
                 }
+                set
+                {
+                    // Kept in the cached settings (not written to the file): the auto-update check's time and version.
+                    if (_token is JValue token) token.Value = value;
+                }
             }
         }
 

@@ -8,6 +8,7 @@ Imports OBRIVIA.Objects.Settings
 Imports OBRIVIA.User.Interface
 Imports OBRIVIA.Utilities.General
 Imports OBRIVIA.Utilities.SQL
+Imports OBRIVIA.Utilities.SQL.SQLUtilities
 Imports OBRIVIA.Web
 
 Namespace Controlers.UI
@@ -122,7 +123,7 @@ Namespace Controlers.UI
                         'Datetime :: Encode to UTC
                         o.Value = CDate(o.Value).ToUniversalTime
 
-                    ElseIf Not Util.IsBlank(o.Value) AndAlso o.Value.GetType().ToString.ToLower.Contains(C_TIMESPAN) Then
+                    ElseIf Not Util.IsBlank(o.Value) AndAlso o.Value.GetType().ToString.ToLower.Contains(C_TYPE_TIMESPAN) Then
                         'Timespan :: Encode to string
                         o.Value = CType(o.Value, TimeSpan).ToString()
 
@@ -220,14 +221,14 @@ Namespace Controlers.UI
                 'security Insert
                 If ObjectName.ToLower.Equals(C_DEF_OBJECT_USER) OrElse ObjectName.ToLower.Equals(C_DEF_OBJECT_APPUSER) Then
 
-                    If CBool(CType(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_ADD_PROTECT, Nothing)) Then
-                        If CBool(CType(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_MANAGEMENT_PROTECT, Nothing)) Then
+                    If CBool(CType(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_ADD_PROTECT, Nothing)) Then
+                        If CBool(CType(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_MANAGEMENT_PROTECT, Nothing)) Then
                             Throw New InvalidOperationException(LNG.GetErrUserManagementProtected)
                         End If
                     End If
 
-                    If CBool(CType(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_ADD_PROTECT, Nothing)) Then
-                        If CBool(CType(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_CAN_ADD, Nothing)) Then
+                    If CBool(CType(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_ADD_PROTECT, Nothing)) Then
+                        If CBool(CType(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(C_AS_USER_SECURITY_CAN_ADD, Nothing)) Then
                             Throw New InvalidOperationException(LNG.GetErrCantAddUser)
                         End If
                     End If

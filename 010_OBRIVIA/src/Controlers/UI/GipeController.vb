@@ -43,7 +43,7 @@ Namespace Controlers.UI
         Public Function GetTemplates() As ActionResult
             Try
                 Dim _man As New Data.DataManager(Global.Resources.StringTable.CachedText23(), False, Nothing)
-                Dim _dt As DataTable = _man.DataTable(Global.Resources.StringTable.CachedString1013(), Nothing)
+                Dim _dt As DataTable = _man.DataTable(Global.Resources.StringTable.CachedString1013())
                 Dim _result As List(Of GipeTemplateHelper) = Utilities.SQL.SQLUtilities.DataTableToTypedList(Of GipeTemplateHelper)(_dt)
                 Return Json(_result)
             Catch ex As Exception
@@ -131,7 +131,7 @@ Namespace Controlers.UI
             Try
                 Dim _result As New List(Of GipeWorkflowVersion)
                 Dim _man As New Data.DataManager(Global.Resources.StringTable.CachedText23(), False, Nothing)
-                Dim _versions As DataTable = _man.DataTable(String.Format(Global.Resources.StringTable.CachedString1033(), Replace(workflowId, "'", "''")), Nothing)
+                Dim _versions As DataTable = _man.DataTable(String.Format(Global.Resources.StringTable.CachedString1033(), Replace(workflowId, "'", "''")))
                 For Each _version As DataRow In _versions.Rows
                     _result.Add(New GipeWorkflowVersion With {.Version = CInt(_version.Item(Global.Resources.StringTable.GetString736())), .Active = CBool(_version.Item(Global.Resources.StringTable.CachedString1019()))})
                 Next
@@ -182,7 +182,7 @@ Namespace Controlers.UI
         Public Function getActiveVersion(workflowId As String) As ActionResult
             Try
                 Dim _man As New Data.DataManager(Global.Resources.StringTable.CachedText23(), False, Nothing)
-                Dim _version = _man.GetValue(String.Format(Global.Resources.StringTable.CachedString1042(), Replace(workflowId, "'", "''")), Nothing)
+                Dim _version = _man.GetValue(String.Format(Global.Resources.StringTable.CachedString1042(), Replace(workflowId, "'", "''")))
                 Dim _result As String = Global.Resources.StringTable.CachedText56()
                 If (_version IsNot Nothing) AndAlso _version.ToString.Length > 0 Then
                     _result = CStr(_version)
@@ -306,10 +306,10 @@ Namespace Controlers.UI
                     End If
                 End If
                 'Proceso los traces de la ejecución
-                _result.Execution = Utilities.SQL.SQLUtilities.DataTableToList(_man.DataTable(String.Format(Global.Resources.StringTable.CachedString1050(), executionId), Nothing), GlobalVars.ConfToken)
+                _result.Execution = Utilities.SQL.SQLUtilities.DataTableToList(_man.DataTable(String.Format(Global.Resources.StringTable.CachedString1050(), executionId)), GlobalVars.ConfToken)
                 If _result.Execution.Count = 0 Then Throw New ArgumentException(Global.Resources.StringTable.CachedString1051())
                 'Proceso los nodos de la ejecución
-                _result.Nodes = Utilities.SQL.SQLUtilities.DataTableToList(_man.DataTable(String.Format(Global.Resources.StringTable.CachedString1052(), executionId), Nothing), GlobalVars.ConfToken)
+                _result.Nodes = Utilities.SQL.SQLUtilities.DataTableToList(_man.DataTable(String.Format(Global.Resources.StringTable.CachedString1052(), executionId)), GlobalVars.ConfToken)
                 Return Json(_result)
             Catch ex As Exception
                 Return Json(AjaxError.AjaxException(Global.Resources.StringTable.CachedString1053(), ex, Response))

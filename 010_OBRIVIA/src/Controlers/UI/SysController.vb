@@ -46,7 +46,7 @@ Namespace Controlers.UI
         If ConfToken.UserSecurity.IsDesigner = True Then
           If ConfToken.ObjectsConfiguration(StringTable.CachedString801()).CanInsert Then
             If Web.HttpContextManager.IsMockContext = False Then
-              If CBool(DirectCast(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(StringTable.GetString672(), Nothing)) AndAlso CBool(DirectCast(HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(StringTable.CachedString802(), Nothing)) Then
+              If CBool(DirectCast(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(StringTable.GetString672(), Nothing)) AndAlso CBool(DirectCast(System.Web.HttpContext.Current.ApplicationInstance, Global_asax).GetSharedCache(Nothing).GetLicenseValue(StringTable.CachedString802(), Nothing)) Then
                 'Exception se TABLE i Registres estiguin blacklisted per acces a red
                 Throw New InvalidOperationException(StringTable.CachedString803())
               End If
@@ -87,13 +87,13 @@ Namespace Controlers.UI
             Dim __embedded_SQL_Except = StringTable.CachedString811()
             Dim sEntity As String = base.Item(StringTable.CachedString807()).ToString.Replace("'", "''")
             'funcio que comprova els registres de la taula a clonar
-            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Update & sEntity & StringTable.CachedText165(), Nothing)) = True AndAlso
-               Convert.ToInt16(dm.GetValue(__embedded_SQL_Except & sEntity & StringTable.CachedText165(), Nothing)) = 0 Then
+            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Update & sEntity & StringTable.CachedText165())) = True AndAlso
+               Convert.ToInt16(dm.GetValue(__embedded_SQL_Except & sEntity & StringTable.CachedText165())) = 0 Then
               Throw New LocalizedException(StringTable.CachedString812(),
                                          LocalizedException.SeverityTypes.eError, Nothing)
             End If
 
-            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Delete & sEntity & StringTable.CachedText165(), Nothing)) = True AndAlso
+            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Delete & sEntity & StringTable.CachedText165())) = True AndAlso
               Util.IsBlank(base.Item(StringTable.CachedString806()).ToString) = True Then
               Throw New LocalizedException(StringTable.CachedString813(),
                                           LocalizedException.SeverityTypes.eError, Nothing)
@@ -106,7 +106,7 @@ Namespace Controlers.UI
                                       dt) Then
               Caching.MyCache.Clear()
               Web.MySession.Clear()
-              Return Json(dt.DataTableToList(ConfToken))
+              Return Json(SQLUtilities.DataTableToList(dt, ConfToken))
             Else
               Throw mt.LastException
             End If
@@ -303,7 +303,7 @@ Namespace Controlers.UI
     <BlacklistCheck()>
     Function saveUserSearchSettingsOrder(ByVal OrderedObjects() As KeyValuePairs) As ActionResult
       Try
-        Return Json(Search.SaveUserSearchCriteriaOrder(ConfToken.UserSecurity.UserId, OrderedObjects.ArrayToDatatable))
+        Return Json(Search.SaveUserSearchCriteriaOrder(ConfToken.UserSecurity.UserId, SQLUtilities.ArrayToDatatable(OrderedObjects)))
       Catch ex As Exception
         Sentinel.logControllerErrors(ex, Sentinel.eErrorSeverity.eWarning, StringTable.CachedString816(), StringTable.CachedText56(), StringTable.CachedText56(), StringTable.CachedText23(), StringTable.CachedString837(), ConfToken.UserSecurity.UserName, ConfToken.UserSecurity.UserId, StringTable.CachedText56())
         Return Json(AjaxError.AjaxException(StringTable.CachedString837(), ex, Response))
@@ -393,8 +393,8 @@ Namespace Controlers.UI
         Else
           o.Filters = Global.OBRIVIA.UI.List.LoadFilters(ObjectName)
         End If
-        o.Types = d.Tables(StringTable.CachedString846()).DataTableToList(ConfToken)
-        o.FilterTypes = d.Tables(StringTable.CachedString847()).DataTableToList(ConfToken)
+        o.Types = SQLUtilities.DataTableToList(d.Tables(StringTable.CachedString846()), ConfToken)
+        o.FilterTypes = SQLUtilities.DataTableToList(d.Tables(StringTable.CachedString847()), ConfToken)
 
         Return Json(o)
       Catch ex As Exception
@@ -429,7 +429,7 @@ Namespace Controlers.UI
         bc.Add(StringTable.CachedText369(), [Type])
         bc.Add(StringTable.CachedString853(), Generic)
         bc.Add(StringTable.CachedText171(), ConfToken.UserSecurity.UserId)
-        bc.Add(StringTable.CachedString854(), Properties.ArrayToDatatable)
+        bc.Add(StringTable.CachedString854(), SQLUtilities.ArrayToDatatable(Properties))
 
         If ConfToken.ObjectsConfiguration(ObjectName).IsCollection Then
           sTableToReload = ConfToken.ObjectsConfiguration(ObjectName).DefaultChild
@@ -469,7 +469,7 @@ Namespace Controlers.UI
               base.Add(StringTable.CachedString861(), ViewName)
               base.Add(StringTable.CachedText112(), ViewName)
               base.Add(StringTable.CachedString862(), SQL)
-              If Properties IsNot Nothing Then base.Add(StringTable.CachedString863(), Properties.ArrayToDatatable)
+              If Properties IsNot Nothing Then base.Add(StringTable.CachedString863(), SQLUtilities.ArrayToDatatable(Properties))
               If mt.ExecuteStored(StringTable.CachedString864(), base) = True Then
 
                 ConfToken.ObjectsConfiguration.Reload(ObjectName, ObjectSettings.eReloadType.ViewSettingsOnly)
@@ -783,7 +783,7 @@ Namespace Controlers.UI
 
         If ds.Tables.Count = 0 OrElse ds.Tables(StringTable.CachedString924()).Rows.Count = 0 Then Return Nothing
 
-        Return ds.Tables(StringTable.CachedString924()).DataTableToTypedList(Of VersionPendingChangeHelper)
+        Return SQLUtilities.DataTableToTypedList(Of VersionPendingChangeHelper)(ds.Tables(StringTable.CachedString924()))
 
       Catch ex As Exception
         Throw New InvalidOperationException(StringTable.CachedString925() & ex.Message)
@@ -1084,11 +1084,11 @@ Namespace Controlers.UI
         Dim dt As Date = Date.Now
         Dim listObservers As New List(Of moduleObserver)
 
-        Dim userName As Object = dm.GetValue(String.Format(StringTable.CachedString935(), If(UserId, String.Empty).Replace("'", "''")), Nothing)
+        Dim userName As Object = dm.GetValue(String.Format(StringTable.CachedString935(), If(UserId, String.Empty).Replace("'", "''")))
 
         If observersUsers.Exists(Function(s) s.userId = UserId AndAlso s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere) = False Then
           'afegir
-          observersUsers.Add(New moduleObserver() With {.userId = UserId, .userName = userName.ToString, .moduleName = ModuleName, .objectName = ObjectName, .objectWhere = ObjectWhere, .lastView = dt})
+          observersUsers.Add(New moduleObserver() With {.userId = UserId, .userName = If(userName, String.Empty).ToString, .moduleName = ModuleName, .objectName = ObjectName, .objectWhere = ObjectWhere, .lastView = dt})
         Else
           'actualitzar data
           If observersUsers.Find(Function(s) s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere AndAlso s.userId = UserId) IsNot Nothing Then

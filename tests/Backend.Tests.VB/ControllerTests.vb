@@ -1,0 +1,127 @@
+Imports System.Net
+Imports System.Web.Http.Results
+Imports System.Web.Mvc
+Imports OBRIVIA.Controlers.UI
+Imports OBRIVIA.Processing
+Imports OBRIVIA.Utilities.General
+Imports OBRIVIA.Web
+Imports OBRIVIA.WebApiControllers
+
+''' <summary>A process that a workflow of ControllerTests runs.</summary>
+Public Class WorkflowTestProcesses
+    Public Shared Function Stamp(Label As String, ByRef Ret As ProcessManager.ProcessHelper) As Boolean
+        Ret.SuccessMessage = "stamped " & Label
+        Return True
+    End Function
+End Class
+
+''' <summary>The jobs of 010's entity, process, designer and REST controllers, called as the routes call them.</summary>
+Public Class ControllerTests
+    Inherits ProgramTest
+    Implements IDisposable
+
+    ''' <summary>The administrator's token stands for the request's, made after the test's objects are configured.</summary>
+    Private Shared Sub SignIn()
+        HttpContextManager.SetCurrentContext(Nothing, "admin")
+        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        HttpContextManager.MockConfToken = Nothing
+    End Sub
+
+    Private Shared Function Data(Of T)(result As ActionResult) As T
+        Dim value As Object = DirectCast(result, JsonResult).Data
+        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message & DirectCast(value, OBRIVIA.Jerror).stackTrace, ""))
+        Return DirectCast(value, T)
+    End Function
+
+    Private Shared Function Pair(key As String, value As Object) As KeyValuePairs
+        Return New KeyValuePairs With {.Key = key, .Value = value}
+    End Function
+
+    <Fact>
+    Public Sub EntityControllerInsertsReadsUpdatesAndDeletes()
+        Dim t As String = ObjectsTests.NewObject()
+        SignIn()
+        Dim c As New EntityController()
+        Dim added = Data(Of EntityController.EntityHelper)(c.Insert(t, {Pair("Name", "first")}))
+        Assert.Equal(t, added.ObjectName)
+        Dim read = Data(Of EntityController.EntityHelper)(c.Read(t, added.ObjectWhere))
+        Assert.Equal("first", read.Properties("Name").Value)
+        Data(Of EntityController.EntityHelper)(c.Update(t, added.ObjectWhere, {Pair("Name", "second")}))
+        Assert.Equal("second", Database.Scalar("SELECT Name FROM " & t))
+        Data(Of EntityController.EntityHelper)(c.Delete(t, added.ObjectWhere))
+        Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM " & t)))
+    End Sub
+
+    <Fact>
+    Public Sub ProcessControllerRunsAProcessByName()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'EntityTestProcesses', 'Rename')", t & "Rename")
+        SignIn()
+        Dim ret = Data(Of ProcessManager.ProcessHelper)(New ProcessController().execProcessByName(t & "Rename", t, "Name = 'a'", {Pair("NewName", "b"), Pair("Times", 3)}))
+        Assert.True(ret.Success, If(ret.LastException Is Nothing, "", ret.LastException.ToString()))
+        Assert.Equal("bbb", Database.Scalar("SELECT Name FROM " & t))
+    End Sub
+
+    <Fact>
+    Public Sub SysControllerShowsTheViewAndReloadsTheCachesForADesigner()
+        Dim t As String = ObjectsTests.NewObject()
+        SignIn()
+        Dim c As New SysController()
+        Assert.Equal("All", Data(Of OBRIVIA.Objects.Settings.ObjectDataViewSettings)(c.getView(t, Nothing)).Name)
+        Assert.True(Data(Of Boolean)(c.resetSkinCacheVars()))
+    End Sub
+
+    <Fact>
+    Public Sub RestReadsAnEntityOnlyWithTheWebApiRight()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('rest')")
+        Dim id As String = Database.Scalar("SELECT Id FROM " & t).ToString()
+        SignIn()
+        Dim refused = Assert.IsType(Of NegotiatedContentResult(Of String))(New WA_EntityController().GetEntity(t, id))
+        Assert.Equal(HttpStatusCode.Unauthorized, refused.StatusCode)
+        Database.Execute("UPDATE ConfigObjects SET WebAPICanView = 1 WHERE ObjectName = @p0", t)
+        OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
+        SignIn()
+        Dim ok = Assert.IsType(Of OkNegotiatedContentResult(Of WA_EntityController.WebApiHelper))(New WA_EntityController().GetEntity(t, id))
+        Assert.Equal("rest", ok.Content.Properties("Name").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AGuestWebhookRunsItsProcessOnItsRow()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('hook')")
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'EntityTestProcesses', 'Notify')", t & "Notify")
+        Database.Execute("INSERT INTO WebHooks (WebHookId, ProcessName, ObjectName, ObjectWhere, AllowGuest, GuestUserName) VALUES (@p0, @p1, @p0, 'Name = ''hook''', 1, 'admin')", t, t & "Notify")
+        SignIn()
+        Dim result = Assert.IsType(Of JsonResult(Of Object))(New OBRIVIA.WebHooksControllers.WHController().GuestWebHook(t))
+        Dim answer = DirectCast(result.Content, BaseCollection)
+        Assert.True(CBool(answer("Success")), CStr(answer("Message")))
+        Assert.Equal("saved hook", answer("Message"))
+    End Sub
+
+    <Fact>
+    Public Sub AWorkflowRunsItsProcessAndWaitsForTheAnswer()
+        Dim wf As String = "wf" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id) VALUES (@p0, 'Workflow', 11)", wf)
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'WorkflowTestProcesses', 'Stamp')", wf & "Stamp")
+        Dim xml As String = "<Workflow Id='" & wf & "'><Nodes><Node Id='1' Type='start' Next='2' />" &
+            "<Node Id='2' Type='process' Name='" & wf & "Stamp' Next='3'><Param Name='Label' Value='x' /></Node>" &
+            "<Node Id='3' Type='question' Text='Go on?' Next='4' /><Node Id='4' Type='end' /></Nodes></Workflow>"
+        SignIn()
+        Dim c As New GipeController()
+        Dim saved = Data(Of GipeController.GipeWorkflow)(c.saveWorkflow(New GipeController.GipeWorkflow With {.WorkflowId = wf, .Version = 0, .AreaId = "a", .ModuleId = "m", .Descrip = "Test", .WorkflowData = xml, .Active = True}))
+        Assert.True(Data(Of Boolean)(c.generateWorkflow(wf, saved.Version)))
+        Dim id As Integer = OBRIVIA.Gipe.GipeExecutor.StartNewExecution(Nothing, GlobalVars.ConfToken, wf, "admin", False, False)
+        Dim run As OBRIVIA.Gipe.GipeExecution = OBRIVIA.Gipe.GipeExecutor.GetExecution(id)
+        Assert.Equal("waiting", run.Status)
+        Assert.Equal(3, run.NextStep.GraphId)
+        Assert.Equal("stamped x", Database.Scalar("SELECT Message FROM GipeExecutionSteps WHERE ExecutionId = @p0 AND GraphId = 2", id))
+        OBRIVIA.Gipe.GipeExecutor.SetWorkflowStepResponse(id, run.NextStep.StepId, "yes")
+        Assert.Equal("finished", OBRIVIA.Gipe.GipeExecutor.GetExecution(id).Status)
+    End Sub
+
+End Class

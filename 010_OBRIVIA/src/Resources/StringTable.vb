@@ -2305,6 +2305,1118 @@ Namespace Global.Resources
             Return If(DecodedStrings(1142), Decode(1142, 13749, 21))
         End Function
 
+        Public Shared Function CachedText233() As String
+            Return If(DecodedStrings(233), Decode(233, 13770, 7))
+        End Function
+
+        Public Shared Function CachedText234() As String
+            Return If(DecodedStrings(234), Decode(234, 13777, 58))
+        End Function
+
+        Public Shared Function CachedText236() As String
+            Return If(DecodedStrings(236), Decode(236, 13835, 16))
+        End Function
+
+        Public Shared Function CachedText237() As String
+            Return If(DecodedStrings(237), Decode(237, 13851, 95))
+        End Function
+
+        Public Shared Function CachedText239() As String
+            Return If(DecodedStrings(239), Decode(239, 13946, 6))
+        End Function
+
+        Public Shared Function CachedText240() As String
+            Return If(DecodedStrings(240), Decode(240, 13952, 6))
+        End Function
+
+        Public Shared Function CachedText241() As String
+            Return If(DecodedStrings(241), Decode(241, 13958, 6))
+        End Function
+
+        Public Shared Function CachedText242() As String
+            Return If(DecodedStrings(242), Decode(242, 13964, 7))
+        End Function
+
+        Public Shared Function CachedText243() As String
+            Return If(DecodedStrings(243), Decode(243, 13971, 24))
+        End Function
+
+        Public Shared Function CachedText244() As String
+            Return If(DecodedStrings(244), Decode(244, 13995, 9))
+        End Function
+
+        Public Shared Function CachedText245() As String
+            Return If(DecodedStrings(245), Decode(245, 14004, 8))
+        End Function
+
+        Public Shared Function CachedText246() As String
+            Return If(DecodedStrings(246), Decode(246, 14012, 7))
+        End Function
+
+        Public Shared Function CachedText247() As String
+            Return If(DecodedStrings(247), Decode(247, 14019, 53))
+        End Function
+
+        Public Shared Function CachedText249() As String
+            Return If(DecodedStrings(249), Decode(249, 14072, 20))
+        End Function
+
+        Public Shared Function CachedText250() As String
+            Return If(DecodedStrings(250), Decode(250, 14092, 57))
+        End Function
+
+        Public Shared Function CachedText251() As String
+            Return If(DecodedStrings(251), Decode(251, 14149, 10))
+        End Function
+
+        Public Shared Function CachedText252() As String
+            Return If(DecodedStrings(252), Decode(252, 14159, 18))
+        End Function
+
+        Public Shared Function CachedText253() As String
+            Return If(DecodedStrings(253), Decode(253, 14177, 6))
+        End Function
+
+        Public Shared Function CachedText254() As String
+            Return If(DecodedStrings(254), Decode(254, 14183, 6))
+        End Function
+
+        Public Shared Function CachedText255() As String
+            Return If(DecodedStrings(255), Decode(255, 14189, 74))
+        End Function
+
+        Public Shared Function CachedText256() As String
+            Return If(DecodedStrings(256), Decode(256, 14263, 25))
+        End Function
+
+        Public Shared Function CachedText257() As String
+            Return If(DecodedStrings(257), Decode(257, 14288, 39))
+        End Function
+
+        Public Shared Function CachedText258() As String
+            Return If(DecodedStrings(258), Decode(258, 14327, 2))
+        End Function
+
+        Public Shared Function CachedText259() As String
+            Return If(DecodedStrings(259), Decode(259, 14329, 66))
+        End Function
+
+        Public Shared Function CachedText260() As String
+            Return If(DecodedStrings(260), Decode(260, 14395, 59))
+        End Function
+
+        Public Shared Function CachedText261() As String
+            Return If(DecodedStrings(261), Decode(261, 14454, 42))
+        End Function
+
+        Public Shared Function CachedText262() As String
+            Return If(DecodedStrings(262), Decode(262, 14496, 82))
+        End Function
+
+        Public Shared Function CachedText263() As String
+            Return If(DecodedStrings(263), Decode(263, 14578, 83))
+        End Function
+
+        Public Shared Function CachedText264() As String
+            Return If(DecodedStrings(264), Decode(264, 14661, 43))
+        End Function
+
+        Public Shared Function CachedText265() As String
+            Return If(DecodedStrings(265), Decode(265, 14704, 41))
+        End Function
+
+        Public Shared Function CachedText266() As String
+            Return If(DecodedStrings(266), Decode(266, 14745, 34))
+        End Function
+
+        Public Shared Function CachedText267() As String
+            Return If(DecodedStrings(267), Decode(267, 14779, 42))
+        End Function
+
+        Public Shared Function CachedText268() As String
+            Return If(DecodedStrings(268), Decode(268, 14821, 32))
+        End Function
+
+        Public Shared Function CachedText269() As String
+            Return If(DecodedStrings(269), Decode(269, 14853, 114))
+        End Function
+
+        Public Shared Function CachedText270() As String
+            Return If(DecodedStrings(270), Decode(270, 14967, 11))
+        End Function
+
+        Public Shared Function CachedText271() As String
+            Return If(DecodedStrings(271), Decode(271, 14978, 19))
+        End Function
+
+        Public Shared Function CachedText272() As String
+            Return If(DecodedStrings(272), Decode(272, 14997, 37))
+        End Function
+
+        Public Shared Function CachedText273() As String
+            Return If(DecodedStrings(273), Decode(273, 15034, 100))
+        End Function
+
+        Public Shared Function CachedText274() As String
+            Return If(DecodedStrings(274), Decode(274, 15134, 1))
+        End Function
+
+        Public Shared Function CachedText275() As String
+            Return If(DecodedStrings(275), Decode(275, 15135, 66))
+        End Function
+
+        Public Shared Function CachedText276() As String
+            Return If(DecodedStrings(276), Decode(276, 15201, 19))
+        End Function
+
+        Public Shared Function CachedText277() As String
+            Return If(DecodedStrings(277), Decode(277, 15220, 64))
+        End Function
+
+        Public Shared Function CachedText278() As String
+            Return If(DecodedStrings(278), Decode(278, 15284, 18))
+        End Function
+
+        Public Shared Function CachedText279() As String
+            Return If(DecodedStrings(279), Decode(279, 15302, 36))
+        End Function
+
+        Public Shared Function CachedText280() As String
+            Return If(DecodedStrings(280), Decode(280, 15338, 86))
+        End Function
+
+        Public Shared Function CachedText281() As String
+            Return If(DecodedStrings(281), Decode(281, 15424, 4))
+        End Function
+
+        Public Shared Function CachedText282() As String
+            Return If(DecodedStrings(282), Decode(282, 15428, 26))
+        End Function
+
+        Public Shared Function CachedText283() As String
+            Return If(DecodedStrings(283), Decode(283, 15454, 7))
+        End Function
+
+        Public Shared Function CachedText284() As String
+            Return If(DecodedStrings(284), Decode(284, 15461, 8))
+        End Function
+
+        Public Shared Function CachedText285() As String
+            Return If(DecodedStrings(285), Decode(285, 15469, 13))
+        End Function
+
+        Public Shared Function CachedText286() As String
+            Return If(DecodedStrings(286), Decode(286, 15482, 7))
+        End Function
+
+        Public Shared Function CachedText287() As String
+            Return If(DecodedStrings(287), Decode(287, 15489, 63))
+        End Function
+
+        Public Shared Function CachedText288() As String
+            Return If(DecodedStrings(288), Decode(288, 15552, 29))
+        End Function
+
+        Public Shared Function CachedText289() As String
+            Return If(DecodedStrings(289), Decode(289, 15581, 51))
+        End Function
+
+        Public Shared Function CachedText290() As String
+            Return If(DecodedStrings(290), Decode(290, 15632, 8))
+        End Function
+
+        Public Shared Function CachedText291() As String
+            Return If(DecodedStrings(291), Decode(291, 15640, 21))
+        End Function
+
+        Public Shared Function CachedText292() As String
+            Return If(DecodedStrings(292), Decode(292, 15661, 20))
+        End Function
+
+        Public Shared Function CachedText293() As String
+            Return If(DecodedStrings(293), Decode(293, 15681, 66))
+        End Function
+
+        Public Shared Function CachedText294() As String
+            Return If(DecodedStrings(294), Decode(294, 15747, 39))
+        End Function
+
+        Public Shared Function CachedText295() As String
+            Return If(DecodedStrings(295), Decode(295, 15786, 31))
+        End Function
+
+        Public Shared Function CachedText296() As String
+            Return If(DecodedStrings(296), Decode(296, 15817, 44))
+        End Function
+
+        Public Shared Function CachedText297() As String
+            Return If(DecodedStrings(297), Decode(297, 15861, 44))
+        End Function
+
+        Public Shared Function CachedText298() As String
+            Return If(DecodedStrings(298), Decode(298, 15905, 3))
+        End Function
+
+        Public Shared Function CachedText299() As String
+            Return If(DecodedStrings(299), Decode(299, 15908, 2))
+        End Function
+
+        Public Shared Function CachedText300() As String
+            Return If(DecodedStrings(300), Decode(300, 15910, 6))
+        End Function
+
+        Public Shared Function CachedText301() As String
+            Return If(DecodedStrings(301), Decode(301, 15916, 25))
+        End Function
+
+        Public Shared Function CachedText302() As String
+            Return If(DecodedStrings(302), Decode(302, 15941, 7))
+        End Function
+
+        Public Shared Function CachedText303() As String
+            Return If(DecodedStrings(303), Decode(303, 15948, 6))
+        End Function
+
+        Public Shared Function CachedText304() As String
+            Return If(DecodedStrings(304), Decode(304, 15954, 4))
+        End Function
+
+        Public Shared Function CachedText305() As String
+            Return If(DecodedStrings(305), Decode(305, 15958, 7))
+        End Function
+
+        Public Shared Function CachedText306() As String
+            Return If(DecodedStrings(306), Decode(306, 15965, 6))
+        End Function
+
+        Public Shared Function CachedText307() As String
+            Return If(DecodedStrings(307), Decode(307, 15971, 6))
+        End Function
+
+        Public Shared Function CachedText308() As String
+            Return If(DecodedStrings(308), Decode(308, 15977, 20))
+        End Function
+
+        Public Shared Function CachedText309() As String
+            Return If(DecodedStrings(309), Decode(309, 15997, 20))
+        End Function
+
+        Public Shared Function CachedText310() As String
+            Return If(DecodedStrings(310), Decode(310, 16017, 8))
+        End Function
+
+        Public Shared Function CachedText311() As String
+            Return If(DecodedStrings(311), Decode(311, 16025, 10))
+        End Function
+
+        Public Shared Function CachedText312() As String
+            Return If(DecodedStrings(312), Decode(312, 16035, 31))
+        End Function
+
+        Public Shared Function CachedText313() As String
+            Return If(DecodedStrings(313), Decode(313, 16066, 5))
+        End Function
+
+        Public Shared Function CachedText314() As String
+            Return If(DecodedStrings(314), Decode(314, 16071, 4))
+        End Function
+
+        Public Shared Function CachedText315() As String
+            Return If(DecodedStrings(315), Decode(315, 16075, 24))
+        End Function
+
+        Public Shared Function CachedText316() As String
+            Return If(DecodedStrings(316), Decode(316, 16099, 7))
+        End Function
+
+        Public Shared Function CachedText317() As String
+            Return If(DecodedStrings(317), Decode(317, 16106, 7))
+        End Function
+
+        Public Shared Function CachedText318() As String
+            Return If(DecodedStrings(318), Decode(318, 16113, 23))
+        End Function
+
+        Public Shared Function CachedText319() As String
+            Return If(DecodedStrings(319), Decode(319, 16136, 8))
+        End Function
+
+        Public Shared Function CachedText320() As String
+            Return If(DecodedStrings(320), Decode(320, 16144, 43))
+        End Function
+
+        Public Shared Function CachedText321() As String
+            Return If(DecodedStrings(321), Decode(321, 16187, 6))
+        End Function
+
+        Public Shared Function CachedText322() As String
+            Return If(DecodedStrings(322), Decode(322, 16193, 38))
+        End Function
+
+        Public Shared Function CachedText323() As String
+            Return If(DecodedStrings(323), Decode(323, 16231, 35))
+        End Function
+
+        Public Shared Function CachedText324() As String
+            Return If(DecodedStrings(324), Decode(324, 16266, 1))
+        End Function
+
+        Public Shared Function CachedText325() As String
+            Return If(DecodedStrings(325), Decode(325, 16267, 28))
+        End Function
+
+        Public Shared Function CachedText326() As String
+            Return If(DecodedStrings(326), Decode(326, 16295, 6))
+        End Function
+
+        Public Shared Function CachedText327() As String
+            Return If(DecodedStrings(327), Decode(327, 16301, 118))
+        End Function
+
+        Public Shared Function CachedText338() As String
+            Return If(DecodedStrings(338), Decode(338, 16419, 3))
+        End Function
+
+        Public Shared Function GetString467() As String
+            Return If(DecodedStrings(467), Decode(467, 16422, 10))
+        End Function
+
+        Public Shared Function GetString648() As String
+            Return If(DecodedStrings(648), Decode(648, 16432, 6))
+        End Function
+
+        Public Shared Function CachedString799() As String
+            Return If(DecodedStrings(799), Decode(799, 16438, 13))
+        End Function
+
+        Public Shared Function CachedString800() As String
+            Return If(DecodedStrings(800), Decode(800, 16451, 34))
+        End Function
+
+        Public Shared Function CachedString801() As String
+            Return If(DecodedStrings(801), Decode(801, 16485, 12))
+        End Function
+
+        Public Shared Function CachedString802() As String
+            Return If(DecodedStrings(802), Decode(802, 16497, 19))
+        End Function
+
+        Public Shared Function CachedString803() As String
+            Return If(DecodedStrings(803), Decode(803, 16516, 85))
+        End Function
+
+        Public Shared Function CachedString804() As String
+            Return If(DecodedStrings(804), Decode(804, 16601, 12))
+        End Function
+
+        Public Shared Function CachedString805() As String
+            Return If(DecodedStrings(805), Decode(805, 16613, 12))
+        End Function
+
+        Public Shared Function CachedString806() As String
+            Return If(DecodedStrings(806), Decode(806, 16625, 9))
+        End Function
+
+        Public Shared Function CachedString807() As String
+            Return If(DecodedStrings(807), Decode(807, 16634, 9))
+        End Function
+
+        Public Shared Function CachedString808() As String
+            Return If(DecodedStrings(808), Decode(808, 16643, 99))
+        End Function
+
+        Public Shared Function CachedString809() As String
+            Return If(DecodedStrings(809), Decode(809, 16742, 139))
+        End Function
+
+        Public Shared Function CachedString810() As String
+            Return If(DecodedStrings(810), Decode(810, 16881, 133))
+        End Function
+
+        Public Shared Function CachedString811() As String
+            Return If(DecodedStrings(811), Decode(811, 17014, 136))
+        End Function
+
+        Public Shared Function CachedString812() As String
+            Return If(DecodedStrings(812), Decode(812, 17150, 72))
+        End Function
+
+        Public Shared Function CachedString813() As String
+            Return If(DecodedStrings(813), Decode(813, 17222, 62))
+        End Function
+
+        Public Shared Function CachedString814() As String
+            Return If(DecodedStrings(814), Decode(814, 17284, 14))
+        End Function
+
+        Public Shared Function CachedString815() As String
+            Return If(DecodedStrings(815), Decode(815, 17298, 27))
+        End Function
+
+        Public Shared Function CachedString816() As String
+            Return If(DecodedStrings(816), Decode(816, 17325, 13))
+        End Function
+
+        Public Shared Function CachedString817() As String
+            Return If(DecodedStrings(817), Decode(817, 17338, 12))
+        End Function
+
+        Public Shared Function CachedString818() As String
+            Return If(DecodedStrings(818), Decode(818, 17350, 32))
+        End Function
+
+        Public Shared Function CachedString819() As String
+            Return If(DecodedStrings(819), Decode(819, 17382, 34))
+        End Function
+
+        Public Shared Function CachedString820() As String
+            Return If(DecodedStrings(820), Decode(820, 17416, 14))
+        End Function
+
+        Public Shared Function CachedString821() As String
+            Return If(DecodedStrings(821), Decode(821, 17430, 27))
+        End Function
+
+        Public Shared Function CachedString822() As String
+            Return If(DecodedStrings(822), Decode(822, 17457, 12))
+        End Function
+
+        Public Shared Function CachedString823() As String
+            Return If(DecodedStrings(823), Decode(823, 17469, 32))
+        End Function
+
+        Public Shared Function CachedString824() As String
+            Return If(DecodedStrings(824), Decode(824, 17501, 36))
+        End Function
+
+        Public Shared Function CachedString825() As String
+            Return If(DecodedStrings(825), Decode(825, 17537, 16))
+        End Function
+
+        Public Shared Function CachedString826() As String
+            Return If(DecodedStrings(826), Decode(826, 17553, 38))
+        End Function
+
+        Public Shared Function CachedString827() As String
+            Return If(DecodedStrings(827), Decode(827, 17591, 17))
+        End Function
+
+        Public Shared Function CachedString828() As String
+            Return If(DecodedStrings(828), Decode(828, 17608, 40))
+        End Function
+
+        Public Shared Function CachedString829() As String
+            Return If(DecodedStrings(829), Decode(829, 17648, 36))
+        End Function
+
+        Public Shared Function CachedString830() As String
+            Return If(DecodedStrings(830), Decode(830, 17684, 18))
+        End Function
+
+        Public Shared Function CachedString831() As String
+            Return If(DecodedStrings(831), Decode(831, 17702, 32))
+        End Function
+
+        Public Shared Function CachedString832() As String
+            Return If(DecodedStrings(832), Decode(832, 17734, 13))
+        End Function
+
+        Public Shared Function CachedString833() As String
+            Return If(DecodedStrings(833), Decode(833, 17747, 15))
+        End Function
+
+        Public Shared Function CachedString834() As String
+            Return If(DecodedStrings(834), Decode(834, 17762, 28))
+        End Function
+
+        Public Shared Function CachedString835() As String
+            Return If(DecodedStrings(835), Decode(835, 17790, 21))
+        End Function
+
+        Public Shared Function CachedString836() As String
+            Return If(DecodedStrings(836), Decode(836, 17811, 38))
+        End Function
+
+        Public Shared Function CachedString837() As String
+            Return If(DecodedStrings(837), Decode(837, 17849, 45))
+        End Function
+
+        Public Shared Function CachedString838() As String
+            Return If(DecodedStrings(838), Decode(838, 17894, 43))
+        End Function
+
+        Public Shared Function CachedString839() As String
+            Return If(DecodedStrings(839), Decode(839, 17937, 24))
+        End Function
+
+        Public Shared Function CachedString840() As String
+            Return If(DecodedStrings(840), Decode(840, 17961, 38))
+        End Function
+
+        Public Shared Function CachedString841() As String
+            Return If(DecodedStrings(841), Decode(841, 17999, 7))
+        End Function
+
+        Public Shared Function CachedString842() As String
+            Return If(DecodedStrings(842), Decode(842, 18006, 6))
+        End Function
+
+        Public Shared Function CachedString843() As String
+            Return If(DecodedStrings(843), Decode(843, 18012, 27))
+        End Function
+
+        Public Shared Function CachedString844() As String
+            Return If(DecodedStrings(844), Decode(844, 18039, 16))
+        End Function
+
+        Public Shared Function CachedString845() As String
+            Return If(DecodedStrings(845), Decode(845, 18055, 17))
+        End Function
+
+        Public Shared Function CachedString846() As String
+            Return If(DecodedStrings(846), Decode(846, 18072, 5))
+        End Function
+
+        Public Shared Function CachedString847() As String
+            Return If(DecodedStrings(847), Decode(847, 18077, 11))
+        End Function
+
+        Public Shared Function CachedString848() As String
+            Return If(DecodedStrings(848), Decode(848, 18088, 10))
+        End Function
+
+        Public Shared Function CachedString849() As String
+            Return If(DecodedStrings(849), Decode(849, 18098, 30))
+        End Function
+
+        Public Shared Function CachedString850() As String
+            Return If(DecodedStrings(850), Decode(850, 18128, 3))
+        End Function
+
+        Public Shared Function CachedString851() As String
+            Return If(DecodedStrings(851), Decode(851, 18131, 8))
+        End Function
+
+        Public Shared Function CachedString852() As String
+            Return If(DecodedStrings(852), Decode(852, 18139, 10))
+        End Function
+
+        Public Shared Function CachedString853() As String
+            Return If(DecodedStrings(853), Decode(853, 18149, 7))
+        End Function
+
+        Public Shared Function CachedString854() As String
+            Return If(DecodedStrings(854), Decode(854, 18156, 10))
+        End Function
+
+        Public Shared Function CachedString855() As String
+            Return If(DecodedStrings(855), Decode(855, 18166, 17))
+        End Function
+
+        Public Shared Function CachedString856() As String
+            Return If(DecodedStrings(856), Decode(856, 18183, 10))
+        End Function
+
+        Public Shared Function CachedString857() As String
+            Return If(DecodedStrings(857), Decode(857, 18193, 8))
+        End Function
+
+        Public Shared Function CachedString858() As String
+            Return If(DecodedStrings(858), Decode(858, 18201, 30))
+        End Function
+
+        Public Shared Function CachedString859() As String
+            Return If(DecodedStrings(859), Decode(859, 18231, 30))
+        End Function
+
+        Public Shared Function CachedString860() As String
+            Return If(DecodedStrings(860), Decode(860, 18261, 4))
+        End Function
+
+        Public Shared Function CachedString861() As String
+            Return If(DecodedStrings(861), Decode(861, 18265, 8))
+        End Function
+
+        Public Shared Function CachedString862() As String
+            Return If(DecodedStrings(862), Decode(862, 18273, 3))
+        End Function
+
+        Public Shared Function CachedString863() As String
+            Return If(DecodedStrings(863), Decode(863, 18276, 10))
+        End Function
+
+        Public Shared Function CachedString864() As String
+            Return If(DecodedStrings(864), Decode(864, 18286, 19))
+        End Function
+
+        Public Shared Function CachedString865() As String
+            Return If(DecodedStrings(865), Decode(865, 18305, 8))
+        End Function
+
+        Public Shared Function CachedString866() As String
+            Return If(DecodedStrings(866), Decode(866, 18313, 28))
+        End Function
+
+        Public Shared Function CachedString867() As String
+            Return If(DecodedStrings(867), Decode(867, 18341, 12))
+        End Function
+
+        Public Shared Function CachedString868() As String
+            Return If(DecodedStrings(868), Decode(868, 18353, 5))
+        End Function
+
+        Public Shared Function CachedString869() As String
+            Return If(DecodedStrings(869), Decode(869, 18358, 33))
+        End Function
+
+        Public Shared Function CachedString870() As String
+            Return If(DecodedStrings(870), Decode(870, 18391, 2))
+        End Function
+
+        Public Shared Function CachedString871() As String
+            Return If(DecodedStrings(871), Decode(871, 18393, 34))
+        End Function
+
+        Public Shared Function CachedString872() As String
+            Return If(DecodedStrings(872), Decode(872, 18427, 3))
+        End Function
+
+        Public Shared Function CachedString873() As String
+            Return If(DecodedStrings(873), Decode(873, 18430, 3))
+        End Function
+
+        Public Shared Function CachedString874() As String
+            Return If(DecodedStrings(874), Decode(874, 18433, 3))
+        End Function
+
+        Public Shared Function CachedString875() As String
+            Return If(DecodedStrings(875), Decode(875, 18436, 42))
+        End Function
+
+        Public Shared Function CachedString876() As String
+            Return If(DecodedStrings(876), Decode(876, 18478, 1))
+        End Function
+
+        Public Shared Function CachedString877() As String
+            Return If(DecodedStrings(877), Decode(877, 18479, 4))
+        End Function
+
+        Public Shared Function CachedString878() As String
+            Return If(DecodedStrings(878), Decode(878, 18483, 19))
+        End Function
+
+        Public Shared Function CachedString879() As String
+            Return If(DecodedStrings(879), Decode(879, 18502, 5))
+        End Function
+
+        Public Shared Function CachedString880() As String
+            Return If(DecodedStrings(880), Decode(880, 18507, 9))
+        End Function
+
+        Public Shared Function CachedString881() As String
+            Return If(DecodedStrings(881), Decode(881, 18516, 19))
+        End Function
+
+        Public Shared Function CachedString882() As String
+            Return If(DecodedStrings(882), Decode(882, 18535, 4))
+        End Function
+
+        Public Shared Function CachedString883() As String
+            Return If(DecodedStrings(883), Decode(883, 18539, 3))
+        End Function
+
+        Public Shared Function CachedString884() As String
+            Return If(DecodedStrings(884), Decode(884, 18542, 3))
+        End Function
+
+        Public Shared Function CachedString885() As String
+            Return If(DecodedStrings(885), Decode(885, 18545, 3))
+        End Function
+
+        Public Shared Function CachedString886() As String
+            Return If(DecodedStrings(886), Decode(886, 18548, 4))
+        End Function
+
+        Public Shared Function CachedString887() As String
+            Return If(DecodedStrings(887), Decode(887, 18552, 4))
+        End Function
+
+        Public Shared Function CachedString888() As String
+            Return If(DecodedStrings(888), Decode(888, 18556, 19))
+        End Function
+
+        Public Shared Function CachedString889() As String
+            Return If(DecodedStrings(889), Decode(889, 18575, 46))
+        End Function
+
+        Public Shared Function CachedString890() As String
+            Return If(DecodedStrings(890), Decode(890, 18621, 17))
+        End Function
+
+        Public Shared Function CachedString891() As String
+            Return If(DecodedStrings(891), Decode(891, 18638, 17))
+        End Function
+
+        Public Shared Function CachedString892() As String
+            Return If(DecodedStrings(892), Decode(892, 18655, 41))
+        End Function
+
+        Public Shared Function CachedString893() As String
+            Return If(DecodedStrings(893), Decode(893, 18696, 20))
+        End Function
+
+        Public Shared Function CachedString894() As String
+            Return If(DecodedStrings(894), Decode(894, 18716, 44))
+        End Function
+
+        Public Shared Function CachedString895() As String
+            Return If(DecodedStrings(895), Decode(895, 18760, 18))
+        End Function
+
+        Public Shared Function CachedString896() As String
+            Return If(DecodedStrings(896), Decode(896, 18778, 42))
+        End Function
+
+        Public Shared Function CachedString897() As String
+            Return If(DecodedStrings(897), Decode(897, 18820, 19))
+        End Function
+
+        Public Shared Function CachedString898() As String
+            Return If(DecodedStrings(898), Decode(898, 18839, 21))
+        End Function
+
+        Public Shared Function CachedString899() As String
+            Return If(DecodedStrings(899), Decode(899, 18860, 20))
+        End Function
+
+        Public Shared Function CachedString900() As String
+            Return If(DecodedStrings(900), Decode(900, 18880, 41))
+        End Function
+
+        Public Shared Function CachedString901() As String
+            Return If(DecodedStrings(901), Decode(901, 18921, 34))
+        End Function
+
+        Public Shared Function CachedString902() As String
+            Return If(DecodedStrings(902), Decode(902, 18955, 41))
+        End Function
+
+        Public Shared Function CachedString903() As String
+            Return If(DecodedStrings(903), Decode(903, 18996, 44))
+        End Function
+
+        Public Shared Function CachedString904() As String
+            Return If(DecodedStrings(904), Decode(904, 19040, 35))
+        End Function
+
+        Public Shared Function CachedString905() As String
+            Return If(DecodedStrings(905), Decode(905, 19075, 37))
+        End Function
+
+        Public Shared Function CachedString906() As String
+            Return If(DecodedStrings(906), Decode(906, 19112, 27))
+        End Function
+
+        Public Shared Function CachedString907() As String
+            Return If(DecodedStrings(907), Decode(907, 19139, 20))
+        End Function
+
+        Public Shared Function CachedString908() As String
+            Return If(DecodedStrings(908), Decode(908, 19159, 41))
+        End Function
+
+        Public Shared Function CachedString909() As String
+            Return If(DecodedStrings(909), Decode(909, 19200, 53))
+        End Function
+
+        Public Shared Function CachedString910() As String
+            Return If(DecodedStrings(910), Decode(910, 19253, 13))
+        End Function
+
+        Public Shared Function CachedString911() As String
+            Return If(DecodedStrings(911), Decode(911, 19266, 9))
+        End Function
+
+        Public Shared Function CachedString912() As String
+            Return If(DecodedStrings(912), Decode(912, 19275, 33))
+        End Function
+
+        Public Shared Function CachedString913() As String
+            Return If(DecodedStrings(913), Decode(913, 19308, 125))
+        End Function
+
+        Public Shared Function CachedString914() As String
+            Return If(DecodedStrings(914), Decode(914, 19433, 9))
+        End Function
+
+        Public Shared Function CachedString915() As String
+            Return If(DecodedStrings(915), Decode(915, 19442, 12))
+        End Function
+
+        Public Shared Function CachedString916() As String
+            Return If(DecodedStrings(916), Decode(916, 19454, 6))
+        End Function
+
+        Public Shared Function CachedString917() As String
+            Return If(DecodedStrings(917), Decode(917, 19460, 31))
+        End Function
+
+        Public Shared Function CachedString918() As String
+            Return If(DecodedStrings(918), Decode(918, 19491, 13))
+        End Function
+
+        Public Shared Function CachedString919() As String
+            Return If(DecodedStrings(919), Decode(919, 19504, 21))
+        End Function
+
+        Public Shared Function CachedString920() As String
+            Return If(DecodedStrings(920), Decode(920, 19525, 13))
+        End Function
+
+        Public Shared Function CachedString921() As String
+            Return If(DecodedStrings(921), Decode(921, 19538, 31))
+        End Function
+
+        Public Shared Function CachedString922() As String
+            Return If(DecodedStrings(922), Decode(922, 19569, 7))
+        End Function
+
+        Public Shared Function CachedString923() As String
+            Return If(DecodedStrings(923), Decode(923, 19576, 26))
+        End Function
+
+        Public Shared Function CachedString924() As String
+            Return If(DecodedStrings(924), Decode(924, 19602, 14))
+        End Function
+
+        Public Shared Function CachedString925() As String
+            Return If(DecodedStrings(925), Decode(925, 19616, 54))
+        End Function
+
+        Public Shared Function CachedString926() As String
+            Return If(DecodedStrings(926), Decode(926, 19670, 16))
+        End Function
+
+        Public Shared Function CachedString927() As String
+            Return If(DecodedStrings(927), Decode(927, 19686, 54))
+        End Function
+
+        Public Shared Function CachedString928() As String
+            Return If(DecodedStrings(928), Decode(928, 19740, 42))
+        End Function
+
+        Public Shared Function CachedString929() As String
+            Return If(DecodedStrings(929), Decode(929, 19782, 16))
+        End Function
+
+        Public Shared Function CachedString930() As String
+            Return If(DecodedStrings(930), Decode(930, 19798, 39))
+        End Function
+
+        Public Shared Function CachedString931() As String
+            Return If(DecodedStrings(931), Decode(931, 19837, 19))
+        End Function
+
+        Public Shared Function CachedString932() As String
+            Return If(DecodedStrings(932), Decode(932, 19856, 45))
+        End Function
+
+        Public Shared Function CachedString933() As String
+            Return If(DecodedStrings(933), Decode(933, 19901, 15))
+        End Function
+
+        Public Shared Function CachedString934() As String
+            Return If(DecodedStrings(934), Decode(934, 19916, 36))
+        End Function
+
+        Public Shared Function CachedString935() As String
+            Return If(DecodedStrings(935), Decode(935, 19952, 55))
+        End Function
+
+        Public Shared Function CachedString936() As String
+            Return If(DecodedStrings(936), Decode(936, 20007, 44))
+        End Function
+
+        Public Shared Function CachedString1013() As String
+            Return If(DecodedStrings(1013), Decode(1013, 20051, 170))
+        End Function
+
+        Public Shared Function CachedString1014() As String
+            Return If(DecodedStrings(1014), Decode(1014, 20221, 56))
+        End Function
+
+        Public Shared Function CachedString1015() As String
+            Return If(DecodedStrings(1015), Decode(1015, 20277, 10))
+        End Function
+
+        Public Shared Function CachedString1016() As String
+            Return If(DecodedStrings(1016), Decode(1016, 20287, 6))
+        End Function
+
+        Public Shared Function CachedString1017() As String
+            Return If(DecodedStrings(1017), Decode(1017, 20293, 8))
+        End Function
+
+        Public Shared Function CachedString1018() As String
+            Return If(DecodedStrings(1018), Decode(1018, 20301, 12))
+        End Function
+
+        Public Shared Function CachedString1019() As String
+            Return If(DecodedStrings(1019), Decode(1019, 20313, 6))
+        End Function
+
+        Public Shared Function CachedString1020() As String
+            Return If(DecodedStrings(1020), Decode(1020, 20319, 17))
+        End Function
+
+        Public Shared Function CachedString1021() As String
+            Return If(DecodedStrings(1021), Decode(1021, 20336, 32))
+        End Function
+
+        Public Shared Function CachedString1022() As String
+            Return If(DecodedStrings(1022), Decode(1022, 20368, 13))
+        End Function
+
+        Public Shared Function CachedString1023() As String
+            Return If(DecodedStrings(1023), Decode(1023, 20381, 18))
+        End Function
+
+        Public Shared Function CachedString1024() As String
+            Return If(DecodedStrings(1024), Decode(1024, 20399, 15))
+        End Function
+
+        Public Shared Function CachedString1025() As String
+            Return If(DecodedStrings(1025), Decode(1025, 20414, 33))
+        End Function
+
+        Public Shared Function CachedString1026() As String
+            Return If(DecodedStrings(1026), Decode(1026, 20447, 78))
+        End Function
+
+        Public Shared Function CachedString1027() As String
+            Return If(DecodedStrings(1027), Decode(1027, 20525, 12))
+        End Function
+
+        Public Shared Function CachedString1028() As String
+            Return If(DecodedStrings(1028), Decode(1028, 20537, 11))
+        End Function
+
+        Public Shared Function CachedString1029() As String
+            Return If(DecodedStrings(1029), Decode(1029, 20548, 14))
+        End Function
+
+        Public Shared Function CachedString1030() As String
+            Return If(DecodedStrings(1030), Decode(1030, 20562, 69))
+        End Function
+
+        Public Shared Function CachedString1031() As String
+            Return If(DecodedStrings(1031), Decode(1031, 20631, 36))
+        End Function
+
+        Public Shared Function CachedString1032() As String
+            Return If(DecodedStrings(1032), Decode(1032, 20667, 40))
+        End Function
+
+        Public Shared Function CachedString1033() As String
+            Return If(DecodedStrings(1033), Decode(1033, 20707, 93))
+        End Function
+
+        Public Shared Function CachedString1034() As String
+            Return If(DecodedStrings(1034), Decode(1034, 20800, 32))
+        End Function
+
+        Public Shared Function CachedString1035() As String
+            Return If(DecodedStrings(1035), Decode(1035, 20832, 17))
+        End Function
+
+        Public Shared Function CachedString1036() As String
+            Return If(DecodedStrings(1036), Decode(1036, 20849, 5))
+        End Function
+
+        Public Shared Function CachedString1037() As String
+            Return If(DecodedStrings(1037), Decode(1037, 20854, 4))
+        End Function
+
+        Public Shared Function CachedString1038() As String
+            Return If(DecodedStrings(1038), Decode(1038, 20858, 13))
+        End Function
+
+        Public Shared Function CachedString1039() As String
+            Return If(DecodedStrings(1039), Decode(1039, 20871, 2))
+        End Function
+
+        Public Shared Function CachedString1040() As String
+            Return If(DecodedStrings(1040), Decode(1040, 20873, 4))
+        End Function
+
+        Public Shared Function CachedString1041() As String
+            Return If(DecodedStrings(1041), Decode(1041, 20877, 6))
+        End Function
+
+        Public Shared Function CachedString1042() As String
+            Return If(DecodedStrings(1042), Decode(1042, 20883, 113))
+        End Function
+
+        Public Shared Function CachedString1043() As String
+            Return If(DecodedStrings(1043), Decode(1043, 20996, 53))
+        End Function
+
+        Public Shared Function CachedString1044() As String
+            Return If(DecodedStrings(1044), Decode(1044, 21049, 21))
+        End Function
+
+        Public Shared Function CachedString1045() As String
+            Return If(DecodedStrings(1045), Decode(1045, 21070, 36))
+        End Function
+
+        Public Shared Function CachedString1046() As String
+            Return If(DecodedStrings(1046), Decode(1046, 21106, 50))
+        End Function
+
+        Public Shared Function CachedString1047() As String
+            Return If(DecodedStrings(1047), Decode(1047, 21156, 41))
+        End Function
+
+        Public Shared Function CachedString1048() As String
+            Return If(DecodedStrings(1048), Decode(1048, 21197, 36))
+        End Function
+
+        Public Shared Function CachedString1049() As String
+            Return If(DecodedStrings(1049), Decode(1049, 21233, 46))
+        End Function
+
+        Public Shared Function CachedString1050() As String
+            Return If(DecodedStrings(1050), Decode(1050, 21279, 265))
+        End Function
+
+        Public Shared Function CachedString1051() As String
+            Return If(DecodedStrings(1051), Decode(1051, 21544, 32))
+        End Function
+
+        Public Shared Function CachedString1052() As String
+            Return If(DecodedStrings(1052), Decode(1052, 21576, 390))
+        End Function
+
+        Public Shared Function CachedString1053() As String
+            Return If(DecodedStrings(1053), Decode(1053, 21966, 48))
+        End Function
+
+        Public Shared Function CachedString1054() As String
+            Return If(DecodedStrings(1054), Decode(1054, 22014, 7))
+        End Function
+
+        Public Shared Function CachedString1055() As String
+            Return If(DecodedStrings(1055), Decode(1055, 22021, 8))
+        End Function
+
+        Public Shared Function CachedString1056() As String
+            Return If(DecodedStrings(1056), Decode(1056, 22029, 5))
+        End Function
+
+        Public Shared Function CachedString1057() As String
+            Return If(DecodedStrings(1057), Decode(1057, 22034, 45))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -2880,7 +3992,353 @@ Namespace Global.Resources
                 250, 191, 185, 173, 191, 255, 191, 178, 167, 191, 180, 241, 184, 184, 160, 245, 72, 78, 8, 77, 75, 76, 67, 73, _
                 71, 71, 14, 117, 78, 66, 4, 73, 83, 88, 93, 87, 77, 90, 28, 89, 83, 71, 81, 17, 95, 68, 20, 91, _
                 101, 127, 40, 127, 111, 99, 101, 105, 34, 65, 97, 114, 99, 49, 48, 37, 110, 126, 96, 109, 48, 97, 51, 80, _
-                115, 125, 113, 118, 115, 71, 117, 102, 25, 28, 7, 27, 10, 65, 13, 30, 18, 27}
+                115, 125, 113, 118, 115, 71, 117, 102, 25, 28, 7, 27, 10, 65, 13, 30, 18, 27, 39, 4, 8, 2, 22, 12, _
+                25, 52, 8, 28, 12, 30, 8, 20, 29, 29, 3, 81, 25, 25, 84, 20, 36, 50, 104, 38, 44, 37, 41, 46, _
+                54, 99, 47, 39, 102, 51, 44, 32, 122, 12, 61, 59, 126, 30, 12, 20, 126, 115, 62, 48, 59, 50, 48, 117, _
+                195, 197, 136, 221, 198, 202, 140, 221, 195, 215, 200, 246, 195, 197, 132, 228, 234, 242, 152, 221, 215, 204, 221, 223, _
+                222, 214, 212, 229, 222, 210, 148, 226, 239, 233, 168, 200, 222, 198, 172, 228, 241, 163, 244, 244, 244, 233, 225, 225, _
+                186, 244, 254, 255, 164, 191, 239, 248, 230, 179, 199, 244, 244, 214, 228, 252, 175, 133, 137, 139, 130, 138, 136, 205, _
+                150, 140, 192, 149, 148, 146, 129, 197, 147, 149, 216, 141, 150, 154, 220, 142, 151, 135, 132, 152, 152, 144, 135, 213, _
+                190, 164, 232, 185, 187, 173, 160, 164, 177, 171, 224, 168, 178, 180, 228, 170, 170, 190, 170, 184, 170, 182, 179, 179, _
+                161, 253, 255, 133, 185, 188, 177, 187, 69, 74, 93, 93, 70, 29, 78, 72, 67, 81, 69, 83, 9, 80, 65, 71, _
+                91, 75, 81, 110, 91, 93, 125, 77, 91, 124, 82, 91, 83, 84, 64, 70, 78, 110, 123, 106, 124, 102, 124, 121, _
+                107, 108, 110, 122, 83, 117, 104, 87, 117, 116, 108, 100, 62, 72, 121, 127, 50, 82, 64, 88, 89, 117, 126, 112, _
+                9, 31, 27, 69, 100, 79, 76, 79, 17, 6, 3, 20, 20, 14, 16, 28, 88, 65, 88, 34, 116, 95, 92, 93, _
+                82, 8, 122, 81, 86, 87, 84, 85, 106, 105, 39, 40, 59, 59, 36, 127, 96, 121, 96, 26, 102, 26, 78, 101, _
+                122, 123, 120, 36, 84, 127, 124, 0, 125, 60, 50, 59, 51, 52, 32, 122, 209, 228, 202, 195, 203, 204, 216, 227, _
+                195, 206, 197, 220, 225, 194, 208, 133, 206, 211, 221, 153, 216, 214, 206, 206, 198, 147, 213, 221, 211, 218, 209, 219, _
+                254, 171, 231, 239, 174, 251, 228, 232, 162, 236, 226, 235, 227, 228, 240, 165, 238, 243, 249, 237, 190, 242, 249, 248, _
+                230, 224, 176, 229, 254, 242, 180, 243, 131, 135, 156, 140, 156, 160, 142, 135, 135, 128, 148, 175, 135, 138, 129, 171, _
+                155, 150, 157, 217, 145, 153, 220, 137, 154, 150, 208, 158, 148, 157, 145, 150, 190, 184, 188, 187, 167, 161, 171, 171, _
+                171, 175, 180, 164, 180, 132, 171, 171, 190, 178, 172, 176, 177, 177, 252, 178, 180, 243, 177, 191, 246, 132, 133, 153, _
+                10, 124, 96, 108, 124, 106, 12, 78, 78, 66, 85, 82, 67, 7, 12, 82, 83, 79, 80, 86, 75, 75, 28, 106, _
+                122, 118, 98, 116, 31, 23, 64, 93, 107, 127, 40, 122, 107, 99, 105, 110, 118, 112, 32, 117, 110, 98, 36, 96, _
+                118, 126, 117, 124, 112, 107, 111, 50, 125, 113, 122, 116, 117, 99, 59, 110, 37, 9, 2, 12, 13, 27, 34, 12, _
+                15, 6, 29, 78, 29, 46, 0, 24, 61, 30, 12, 89, 10, 23, 25, 93, 23, 31, 21, 28, 19, 25, 0, 85, _
+                40, 50, 104, 61, 38, 42, 108, 59, 35, 47, 53, 36, 102, 40, 34, 101, 51, 47, 43, 121, 53, 58, 37, 20, _
+                54, 5, 49, 61, 35, 50, 116, 58, 204, 139, 220, 193, 203, 143, 199, 200, 219, 131, 198, 200, 195, 203, 192, 133, _
+                213, 221, 152, 205, 214, 218, 156, 216, 222, 214, 221, 212, 216, 195, 148, 157, 229, 233, 226, 236, 237, 251, 255, 173, _
+                245, 234, 244, 233, 166, 232, 234, 224, 186, 240, 253, 224, 190, 249, 245, 248, 254, 247, 185, 208, 242, 243, 180, 244, _
+                132, 203, 141, 133, 139, 130, 137, 131, 150, 195, 148, 142, 198, 147, 140, 128, 218, 148, 154, 147, 155, 156, 136, 198, _
+                210, 135, 152, 148, 214, 149, 155, 145, 179, 235, 160, 166, 162, 171, 191, 237, 171, 183, 179, 225, 182, 181, 171, 181, _
+                191, 169, 172, 176, 187, 172, 146, 188, 191, 182, 240, 190, 176, 247, 160, 189, 79, 11, 71, 75, 68, 74, 79, 89, _
+                2, 87, 72, 68, 6, 66, 72, 64, 87, 94, 86, 77, 30, 86, 79, 29, 83, 87, 84, 84, 82, 23, 64, 90, _
+                73, 99, 105, 103, 105, 106, 44, 121, 106, 102, 32, 100, 106, 98, 105, 96, 116, 111, 56, 106, 123, 115, 121, 126, _
+                102, 118, 116, 49, 116, 110, 52, 97, 2, 14, 72, 15, 7, 3, 24, 8, 16, 88, 64, 21, 14, 2, 68, 7, _
+                21, 31, 1, 89, 22, 16, 16, 25, 1, 83, 4, 25, 19, 87, 4, 7, 37, 59, 45, 59, 58, 38, 41, 62, _
+                98, 55, 47, 97, 37, 47, 37, 43, 61, 62, 27, 49, 63, 49, 59, 56, 114, 39, 56, 52, 118, 50, 56, 48, _
+                199, 206, 198, 221, 142, 205, 213, 141, 214, 203, 197, 129, 208, 198, 200, 208, 223, 155, 215, 223, 158, 214, 200, 206, _
+                146, 216, 213, 200, 141, 151, 192, 221, 239, 171, 234, 230, 234, 246, 172, 229, 237, 239, 228, 242, 166, 243, 236, 224, _
+                186, 235, 234, 246, 238, 250, 238, 233, 251, 246, 227, 177, 226, 248, 180, 246, 130, 138, 134, 142, 139, 161, 141, 128, _
+                135, 195, 143, 135, 198, 147, 140, 128, 218, 148, 154, 147, 155, 156, 136, 221, 157, 149, 208, 133, 158, 146, 212, 144, _
+                166, 174, 165, 172, 160, 187, 236, 185, 173, 227, 163, 169, 167, 169, 163, 160, 158, 190, 180, 188, 170, 186, 252, 169, _
+                186, 182, 240, 180, 186, 178, 185, 176, 68, 95, 8, 90, 75, 67, 73, 78, 86, 70, 68, 1, 68, 94, 4, 81, _
+                82, 94, 24, 95, 87, 83, 72, 88, 64, 125, 81, 92, 83, 23, 91, 83, 42, 127, 96, 108, 46, 96, 110, 103, _
+                103, 96, 116, 33, 105, 97, 36, 113, 114, 126, 56, 124, 114, 122, 113, 120, 124, 103, 99, 85, 115, 123, 113, 97, _
+                15, 75, 28, 1, 11, 79, 9, 1, 7, 14, 5, 15, 18, 71, 6, 28, 90, 15, 16, 28, 94, 9, 29, 17, _
+                7, 22, 80, 30, 16, 87, 29, 1, 57, 107, 35, 44, 55, 96, 41, 53, 39, 32, 111, 58, 22, 53, 43, 38, _
+                63, 40, 43, 23, 63, 50, 57, 32, 125, 40, 31, 51, 60, 50, 55, 33, 228, 202, 197, 204, 211, 253, 217, 195, _
+                130, 215, 200, 196, 134, 215, 214, 202, 217, 222, 203, 202, 158, 208, 210, 157, 198, 219, 213, 145, 211, 219, 209, 216, _
+                239, 229, 252, 250, 174, 224, 234, 173, 246, 235, 229, 161, 233, 229, 238, 224, 249, 239, 184, 234, 251, 243, 249, 254, _
+                230, 246, 244, 177, 244, 238, 180, 225, 130, 142, 200, 143, 135, 131, 152, 136, 144, 216, 192, 149, 142, 130, 196, 135, _
+                149, 159, 129, 217, 150, 144, 144, 153, 129, 211, 132, 153, 147, 215, 132, 148, 184, 170, 165, 172, 186, 170, 190, 190, _
+                226, 172, 166, 225, 178, 175, 161, 229, 170, 169, 183, 186, 187, 172, 175, 141, 160, 188, 179, 180, 165, 164, 154, 180, _
+                71, 78, 102, 72, 67, 74, 12, 66, 68, 3, 84, 73, 67, 7, 84, 87, 85, 88, 93, 74, 77, 16, 89, 69, _
+                87, 80, 31, 74, 102, 69, 91, 86, 111, 120, 123, 71, 111, 98, 105, 112, 45, 120, 79, 99, 108, 98, 103, 113, _
+                84, 122, 117, 124, 99, 48, 103, 84, 118, 110, 66, 100, 120, 55, 96, 125, 15, 75, 24, 27, 1, 12, 9, 30, _
+                17, 67, 15, 15, 70, 19, 12, 0, 90, 30, 20, 28, 19, 26, 18, 9, 82, 17, 9, 81, 2, 31, 17, 85, _
+                60, 42, 36, 60, 43, 111, 35, 43, 98, 42, 52, 50, 102, 44, 33, 60, 97, 123, 44, 49, 59, 127, 62, 50, _
+                54, 42, 112, 57, 57, 59, 48, 38, 138, 223, 192, 204, 142, 223, 205, 223, 195, 206, 197, 213, 195, 213, 215, 133, _
+                213, 221, 152, 205, 214, 218, 156, 205, 192, 220, 211, 212, 197, 196, 155, 242, 239, 255, 168, 253, 230, 230, 255, 173, _
+                230, 230, 243, 226, 244, 238, 244, 241, 243, 244, 246, 185, 241, 249, 188, 233, 250, 246, 176, 198, 243, 245, 180, 212, _
+                186, 162, 200, 193, 189, 152, 141, 138, 133, 134, 146, 193, 212, 201, 212, 204, 218, 140, 145, 141, 150, 223, 149, 137, _
+                129, 211, 134, 148, 132, 132, 157, 154, 164, 228, 173, 177, 171, 172, 227, 182, 146, 177, 175, 162, 163, 180, 183, 139, _
+                187, 182, 189, 164, 140, 170, 178, 253, 166, 187, 181, 241, 166, 165, 187, 182, 79, 88, 91, 9, 89, 70, 88, 69, _
+                77, 86, 84, 1, 71, 73, 4, 74, 88, 81, 93, 90, 74, 4, 28, 73, 90, 86, 16, 83, 89, 83, 77, 21, _
+                98, 100, 100, 109, 125, 47, 101, 121, 113, 35, 112, 96, 116, 102, 105, 96, 110, 126, 106, 106, 49, 115, 117, 110, _
+                102, 60, 107, 94, 116, 125, 113, 118, 30, 37, 9, 4, 11, 18, 43, 8, 22, 67, 1, 65, 22, 6, 3, 0, _
+                90, 20, 30, 89, 10, 23, 25, 93, 0, 28, 7, 2, 86, 24, 18, 85, 62, 35, 45, 105, 33, 45, 38, 40, _
+                33, 55, 3, 46, 40, 35, 45, 49, 51, 52, 54, 121, 49, 57, 124, 60, 60, 115, 3, 0, 26, 119, 3, 29, _
+                239, 249, 237, 137, 205, 195, 205, 216, 209, 198, 128, 137, 209, 206, 208, 205, 213, 206, 204, 153, 233, 247, 249, 239, _
+                247, 154, 144, 197, 222, 214, 192, 149, 230, 226, 229, 224, 250, 252, 172, 249, 234, 230, 160, 243, 233, 240, 247, 190, _
+                186, 249, 244, 248, 240, 244, 166, 189, 243, 255, 252, 177, 228, 248, 227, 230, 154, 138, 143, 140, 160, 154, 129, 143, _
+                135, 145, 192, 142, 128, 199, 144, 141, 159, 219, 136, 152, 153, 154, 208, 221, 148, 129, 159, 156, 214, 199, 157, 155, _
+                190, 174, 175, 172, 188, 191, 173, 170, 167, 176, 169, 187, 163, 149, 171, 178, 169, 251, 168, 188, 172, 255, 172, 188, _
+                181, 182, 191, 163, 178, 178, 166, 151, 83, 120, 121, 101, 14, 96, 126, 105, 103, 113, 0, 99, 127, 7, 72, 76, _
+                73, 79, 24, 17, 73, 86, 72, 85, 93, 70, 68, 17, 121, 101, 112, 112, 88, 43, 74, 80, 39, 52, 44, 111, _
+                110, 98, 110, 106, 60, 39, 112, 109, 127, 59, 119, 123, 116, 122, 127, 105, 53, 96, 48, 126, 100, 115, 113, 103, _
+                69, 7, 1, 26, 26, 64, 23, 34, 0, 9, 5, 2, 18, 41, 5, 8, 31, 6, 87, 2, 40, 22, 25, 10, _
+                60, 18, 29, 20, 11, 48, 17, 1, 106, 42, 104, 57, 47, 40, 41, 109, 45, 37, 96, 53, 46, 34, 100, 55, _
+                53, 44, 43, 121, 49, 57, 124, 60, 114, 55, 49, 37, 55, 119, 34, 60, 207, 220, 136, 198, 200, 143, 216, 197, _
+                199, 131, 207, 195, 204, 194, 199, 209, 236, 210, 221, 206, 240, 222, 209, 216, 252, 210, 221, 212, 150, 216, 210, 149, _
+                254, 227, 237, 169, 234, 238, 248, 236, 162, 245, 233, 228, 241, 168, 247, 230, 242, 254, 245, 248, 177, 228, 211, 255, _
+                248, 246, 243, 229, 216, 246, 249, 240, 151, 172, 141, 157, 206, 155, 132, 136, 194, 144, 131, 137, 131, 138, 133, 197, _
+                149, 157, 216, 141, 150, 154, 220, 146, 144, 153, 149, 146, 130, 205, 212, 156, 190, 184, 232, 189, 175, 173, 160, 168, _
+                238, 227, 176, 179, 169, 183, 161, 183, 174, 178, 189, 170, 254, 190, 178, 185, 242, 184, 181, 168, 246, 177, 189, 176, _
+                70, 79, 91, 103, 79, 66, 73, 13, 77, 69, 0, 85, 78, 66, 4, 74, 88, 81, 93, 90, 74, 31, 75, 85, _
+                93, 64, 85, 17, 69, 84, 92, 80, 103, 106, 40, 96, 125, 47, 126, 104, 99, 103, 47, 114, 101, 111, 97, 104, _
+                123, 52, 99, 86, 124, 117, 121, 126, 102, 93, 113, 124, 115, 106, 59, 110, 60, 2, 13, 30, 32, 14, 1, 8, _
+                31, 36, 5, 21, 70, 19, 12, 0, 90, 24, 23, 21, 11, 18, 18, 14, 82, 28, 22, 81, 23, 87, 16, 20, _
+                62, 42, 104, 63, 39, 42, 59, 109, 45, 37, 96, 53, 46, 34, 100, 42, 56, 49, 61, 58, 42, 17, 61, 48, _
+                55, 115, 63, 55, 118, 35, 60, 48, 138, 207, 201, 221, 207, 143, 218, 196, 199, 212, 128, 214, 206, 200, 215, 192, _
+                154, 216, 215, 213, 203, 210, 210, 206, 146, 210, 194, 212, 150, 197, 209, 212, 238, 185, 184, 185, 193, 196, 227, 239, _
+                232, 230, 227, 245, 253, 165, 212, 247, 245, 235, 253, 235, 234, 230, 210, 252, 255, 246, 178, 171, 182, 181, 226, 244, _
+                134, 158, 141, 203, 147, 141, 131, 130, 142, 134, 129, 143, 136, 146, 137, 135, 159, 137, 154, 150, 145, 147, 152, 152, _
+                145, 154, 157, 144, 154, 147, 155, 128, 168, 167, 173, 186, 167, 161, 171, 161, 167, 135, 161, 181, 167, 132, 171, 171, _
+                180, 190, 187, 173, 183, 176, 178, 142, 166, 161, 185, 191, 177, 152, 182, 191, 79, 72, 92, 90, 109, 64, 66, 75, _
+                75, 68, 85, 83, 71, 83, 77, 74, 84, 20, 87, 91, 84, 90, 95, 73, 29, 114, 84, 85, 22, 86, 20, 91, _
+                111, 124, 40, 50, 46, 123, 100, 104, 34, 97, 111, 101, 127, 39, 108, 106, 118, 127, 107, 57, 119, 107, 111, 61, _
+                98, 97, 127, 97, 115, 101, 96, 124, 15, 24, 71, 18, 39, 11, 17, 42, 7, 23, 64, 65, 4, 30, 68, 17, _
+                18, 30, 88, 15, 31, 19, 9, 24, 82, 28, 22, 81, 31, 3, 7, 85, 33, 46, 49, 10, 38, 46, 34, 42, _
+                39, 99, 4, 36, 42, 34, 48, 32, 122, 123, 43, 60, 50, 58, 63, 41, 55, 55, 112, 51, 47, 119, 32, 61, _
+                207, 139, 206, 192, 194, 219, 201, 223, 141, 208, 195, 201, 195, 202, 197, 138, 128, 155, 203, 218, 214, 218, 209, 220, _
+                146, 155, 196, 208, 212, 219, 209, 153, 170, 251, 250, 230, 254, 234, 254, 249, 235, 230, 243, 161, 231, 233, 224, 165, _
+                241, 254, 225, 185, 248, 246, 249, 241, 246, 224, 185, 190, 250, 254, 231, 225, 197, 209, 200, 136, 206, 159, 141, 138, _
+                135, 195, 143, 135, 198, 147, 140, 128, 218, 137, 151, 142, 141, 223, 147, 155, 210, 154, 132, 130, 214, 148, 155, 153, _
+                166, 174, 171, 189, 167, 160, 162, 247, 226, 162, 224, 177, 167, 160, 161, 229, 181, 189, 248, 173, 182, 186, 252, 175, _
+                189, 164, 163, 241, 185, 177, 244, 177, 75, 95, 73, 9, 88, 70, 73, 90, 2, 4, 7, 27, 6, 83, 76, 64, _
+                26, 88, 87, 85, 75, 82, 82, 78, 18, 92, 86, 17, 82, 86, 64, 84, 42, 125, 97, 108, 121, 47, 43, 34, _
+                103, 123, 101, 98, 41, 85, 113, 107, 58, 111, 112, 124, 62, 111, 110, 114, 113, 118, 99, 98, 54, 120, 114, 53, _
+                30, 3, 13, 73, 13, 0, 0, 1, 7, 0, 20, 8, 9, 9, 68, 10, 20, 91, 12, 17, 27, 95, 25, 17, _
+                23, 30, 21, 31, 2, 4, 84, 6, 47, 39, 45, 42, 58, 42, 40, 109, 32, 58, 96, 53, 46, 34, 100, 35, _
+                51, 55, 44, 60, 44, 100, 124, 41, 58, 54, 112, 51, 57, 51, 45, 117, 194, 196, 196, 205, 221, 143, 216, 197, _
+                199, 131, 208, 192, 212, 198, 201, 192, 206, 222, 202, 202, 158, 208, 218, 157, 198, 219, 213, 145, 198, 197, 219, 214, _
+                239, 248, 251, 169, 179, 175, 195, 239, 232, 230, 227, 245, 200, 230, 233, 224, 249, 244, 252, 240, 249, 240, 221, 254, _
+                241, 246, 227, 226, 182, 243, 241, 251, 131, 142, 140, 166, 128, 131, 149, 205, 134, 134, 147, 136, 129, 137, 129, 151, _
+                137, 219, 155, 152, 144, 223, 159, 143, 151, 146, 132, 148, 214, 152, 150, 159, 175, 168, 188, 186, 224, 140, 163, 163, _
+                164, 170, 167, 142, 164, 173, 161, 166, 174, 148, 186, 179, 187, 188, 168, 145, 187, 189, 187, 162, 147, 175, 183, 176, _
+                79, 79, 77, 77, 122, 71, 73, 13, 78, 74, 67, 68, 72, 68, 65, 2, 73, 27, 84, 80, 83, 86, 72, 29, _
+                93, 85, 16, 94, 84, 93, 81, 86, 126, 43, 100, 96, 96, 100, 127, 45, 106, 98, 115, 33, 100, 98, 97, 107, _
+                58, 105, 125, 120, 125, 119, 121, 121, 40, 51, 126, 126, 54, 122, 123, 103, 15, 75, 7, 11, 4, 10, 15, 25, _
+                17, 67, 3, 0, 8, 71, 6, 0, 90, 24, 10, 28, 31, 11, 25, 25, 92, 48, 31, 31, 24, 36, 0, 7, _
+                35, 37, 47, 0, 42, 1, 41, 58, 22, 34, 34, 45, 35, 9, 37, 40, 63, 16, 61, 32, 24, 54, 57, 49, _
+                54, 32, 4, 48, 52, 59, 49, 27, 203, 198, 205, 238, 199, 217, 201, 141, 214, 203, 197, 129, 201, 197, 206, 192, _
+                217, 207, 159, 202, 158, 203, 221, 223, 222, 214, 144, 153, 226, 214, 214, 217, 239, 197, 233, 228, 235, 166, 160, 173, _
+                237, 241, 160, 224, 166, 233, 225, 242, 186, 239, 249, 251, 242, 250, 188, 181, 220, 246, 231, 197, 247, 245, 248, 240, _
+                164, 138, 133, 140, 199, 207, 155, 132, 150, 139, 192, 136, 146, 148, 196, 142, 159, 130, 216, 159, 151, 154, 144, 153, _
+                129, 211, 216, 186, 147, 142, 178, 156, 175, 167, 172, 186, 231, 225, 159, 136, 142, 134, 131, 149, 230, 132, 139, 144, _
+                148, 143, 240, 243, 247, 255, 226, 253, 226, 243, 150, 131, 153, 154, 244, 188, 68, 77, 71, 91, 67, 78, 88, 68, _
+                77, 77, 127, 82, 69, 79, 65, 72, 91, 21, 108, 120, 124, 115, 121, 110, 18, 71, 16, 102, 126, 114, 102, 112, _
+                42, 127, 38, 93, 79, 77, 64, 72, 93, 80, 67, 73, 67, 74, 69, 37, 39, 59, 92, 88, 74, 94, 94, 92, _
+                65, 86, 56, 56, 54, 86, 90, 81, 74, 31, 70, 61, 47, 45, 32, 40, 61, 55, 57, 49, 35, 71, 89, 69, _
+                93, 57, 57, 42, 59, 95, 40, 60, 48, 63, 53, 86, 86, 54, 58, 49, 106, 63, 102, 29, 15, 13, 0, 8, _
+                29, 13, 1, 12, 3, 103, 121, 101, 125, 8, 29, 21, 27, 28, 8, 125, 17, 28, 5, 31, 2, 127, 126, 124, _
+                138, 149, 136, 153, 142, 233, 254, 226, 239, 131, 201, 207, 192, 200, 214, 200, 219, 207, 209, 214, 208, 224, 207, 222, _
+                218, 214, 221, 208, 152, 227, 245, 247, 198, 206, 219, 169, 250, 175, 219, 197, 199, 209, 197, 161, 242, 169, 208, 196, _
+                216, 215, 221, 198, 205, 220, 212, 216, 223, 210, 176, 172, 182, 211, 213, 193, 171, 169, 169, 186, 171, 199, 197, 205, _
+                163, 173, 164, 193, 146, 201, 176, 164, 184, 183, 189, 166, 170, 166, 172, 184, 210, 206, 208, 214, 160, 190, 177, 162, _
+                237, 235, 137, 135, 138, 239, 184, 227, 150, 130, 130, 141, 131, 152, 138, 132, 151, 158, 248, 228, 254, 248, 143, 152, _
+                158, 150, 147, 133, 246, 148, 155, 128, 100, 127, 0, 3, 7, 15, 106, 127, 109, 110, 0, 72, 72, 65, 75, 87, _
+                87, 90, 76, 80, 81, 81, 99, 78, 81, 91, 85, 92, 87, 25, 103, 97, 75, 95, 65, 90, 90, 70, 79, 94, _
+                34, 112, 32, 86, 78, 66, 86, 64, 58, 104, 54, 77, 95, 93, 80, 88, 77, 64, 83, 89, 83, 90, 85, 53, _
+                87, 75, 44, 40, 58, 46, 46, 44, 49, 38, 72, 72, 70, 38, 42, 33, 90, 8, 86, 48, 48, 59, 57, 37, _
+                45, 61, 49, 60, 51, 87, 73, 85, 109, 27, 26, 0, 3, 14, 30, 20, 101, 99, 1, 15, 2, 103, 55, 107, _
+                14, 26, 26, 21, 27, 0, 18, 28, 31, 22, 112, 108, 118, 112, 0, 61, 207, 139, 220, 200, 204, 195, 201, 141, _
+                202, 194, 211, 129, 200, 200, 132, 213, 200, 210, 213, 216, 204, 198, 156, 214, 215, 202, 138, 145, 209, 222, 194, 208, _
+                170, 226, 252, 169, 225, 225, 233, 173, 224, 230, 230, 238, 244, 226, 164, 232, 251, 240, 241, 247, 249, 191, 253, 243, _
+                178, 252, 242, 251, 243, 244, 224, 181, 133, 141, 200, 128, 154, 193, 184, 133, 135, 195, 148, 128, 132, 139, 129, 197, _
+                147, 136, 216, 152, 222, 137, 149, 152, 133, 201, 208, 150, 159, 129, 145, 213, 190, 163, 173, 233, 161, 173, 166, 168, _
+                161, 183, 231, 178, 230, 172, 161, 188, 250, 189, 177, 188, 178, 187, 175, 253, 250, 152, 181, 168, 144, 190, 177, 185, _
+                78, 88, 1, 7, 97, 77, 70, 72, 65, 87, 83, 126, 101, 85, 65, 68, 78, 94, 97, 86, 75, 31, 81, 92, _
+                75, 19, 94, 94, 66, 23, 87, 71, 111, 106, 124, 108, 46, 96, 110, 103, 103, 96, 116, 114, 40, 84, 125, 118, _
+                89, 116, 118, 109, 108, 112, 112, 113, 119, 97, 115, 99, 115, 118, 96, 112, 37, 9, 2, 12, 13, 27, 56, 5, _
+                7, 67, 15, 3, 12, 2, 7, 17, 90, 24, 23, 12, 18, 27, 92, 19, 29, 7, 80, 19, 19, 87, 23, 7, _
+                47, 42, 60, 44, 42, 97, 3, 35, 46, 58, 96, 37, 35, 52, 45, 34, 52, 62, 42, 42, 126, 60, 61, 51, _
+                114, 48, 56, 48, 56, 48, 49, 117, 197, 201, 194, 204, 205, 219, 223, 131, 237, 193, 202, 196, 197, 211, 215, 250, _
+                239, 203, 220, 216, 202, 218, 229, 210, 199, 147, 221, 208, 207, 151, 218, 218, 254, 171, 235, 225, 239, 225, 235, 232, _
+                162, 236, 226, 235, 227, 228, 240, 246, 180, 238, 232, 253, 255, 235, 249, 210, 240, 249, 245, 242, 226, 195, 252, 240, _
+                202, 132, 138, 131, 139, 140, 152, 205, 129, 140, 149, 141, 130, 199, 138, 138, 142, 219, 154, 156, 222, 156, 148, 156, _
+                156, 148, 149, 149, 216, 184, 154, 153, 179, 235, 172, 172, 189, 166, 171, 163, 167, 177, 179, 225, 165, 166, 170, 229, _
+                185, 179, 185, 183, 185, 186, 252, 169, 186, 182, 240, 162, 189, 190, 186, 166, 4, 88, 77, 93, 125, 68, 69, 67, _
+                97, 66, 67, 73, 67, 113, 69, 87, 73, 111, 80, 92, 30, 76, 87, 84, 92, 20, 67, 17, 64, 86, 70, 92, _
+                107, 105, 100, 108, 125, 47, 111, 98, 119, 111, 100, 33, 104, 104, 112, 37, 120, 126, 56, 106, 123, 107, 50, 110, _
+                115, 101, 117, 66, 125, 126, 122, 86, 11, 8, 0, 12, 56, 14, 30, 30, 54, 11, 5, 65, 21, 12, 13, 11, _
+                93, 8, 88, 15, 31, 13, 21, 28, 16, 31, 21, 2, 86, 20, 27, 0, 38, 47, 104, 39, 33, 59, 108, 47, _
+                39, 99, 51, 32, 48, 34, 32, 107, 21, 53, 52, 32, 126, 59, 57, 46, 59, 52, 62, 52, 36, 36, 116, 54, _
+                203, 197, 136, 219, 203, 195, 195, 204, 198, 131, 212, 201, 195, 135, 215, 206, 211, 213, 203, 151, 204, 218, 207, 216, _
+                198, 224, 219, 216, 216, 244, 213, 214, 226, 238, 222, 232, 252, 252, 216, 229, 231, 163, 243, 234, 239, 233, 247, 165, _
+                249, 244, 237, 245, 250, 191, 242, 242, 230, 179, 242, 244, 182, 229, 241, 249, 133, 138, 140, 140, 138, 193, 191, 136, _
+                131, 145, 131, 137, 169, 133, 142, 128, 153, 143, 139, 173, 155, 135, 136, 221, 129, 150, 145, 131, 149, 159, 145, 145, _
+                240, 235, 156, 161, 171, 239, 191, 168, 163, 177, 163, 169, 230, 164, 171, 176, 182, 191, 248, 183, 177, 171, 252, 191, _
+                183, 243, 162, 164, 184, 249, 179, 176, 94, 126, 91, 76, 92, 124, 73, 76, 80, 64, 72, 114, 67, 83, 80, 76, _
+                84, 92, 75, 109, 86, 90, 28, 78, 87, 82, 66, 82, 94, 23, 71, 80, 126, 127, 97, 103, 105, 124, 44, 110, _
+                109, 118, 108, 101, 38, 105, 107, 113, 58, 121, 125, 57, 108, 122, 125, 121, 60, 71, 120, 116, 54, 120, 102, 113, _
+                15, 25, 72, 6, 8, 79, 24, 5, 7, 67, 19, 4, 7, 21, 7, 13, 31, 8, 88, 26, 17, 10, 16, 25, _
+                82, 29, 31, 5, 86, 21, 17, 85, 57, 42, 62, 44, 42, 97, 24, 37, 39, 99, 51, 36, 39, 53, 39, 45, _
+                122, 56, 55, 44, 50, 59, 124, 51, 61, 39, 112, 51, 51, 119, 39, 34, 195, 223, 203, 193, 203, 203, 140, 194, _
+                204, 131, 207, 211, 134, 200, 194, 195, 148, 220, 221, 205, 236, 218, 208, 220, 198, 214, 212, 254, 212, 221, 209, 193, _
+                249, 202, 230, 237, 222, 253, 227, 253, 241, 215, 232, 228, 166, 245, 225, 233, 251, 239, 253, 253, 190, 240, 254, 247, _
+                247, 240, 228, 226, 182, 244, 251, 224, 134, 143, 200, 135, 129, 155, 204, 143, 135, 195, 146, 132, 135, 131, 202, 130, _
+                159, 143, 174, 144, 155, 136, 170, 148, 151, 132, 202, 209, 162, 159, 145, 213, 188, 162, 173, 190, 238, 172, 163, 184, _
+                174, 167, 224, 175, 169, 179, 228, 167, 191, 251, 170, 188, 191, 187, 242, 155, 187, 191, 164, 180, 164, 164, 139, 146, _
+                79, 95, 124, 80, 94, 74, 95, 121, 91, 83, 69, 82, 10, 97, 77, 73, 78, 94, 74, 109, 71, 79, 89, 78, _
+                102, 74, 64, 84, 69, 113, 93, 89, 126, 110, 122, 93, 119, 127, 105, 126, 101, 102, 116, 71, 111, 107, 112, 96, _
+                104, 104, 76, 113, 123, 63, 122, 116, 126, 103, 117, 99, 101, 55, 119, 122, 31, 7, 12, 73, 0, 0, 24, 77, _
+                0, 6, 64, 19, 3, 6, 0, 75, 20, 30, 15, 42, 27, 30, 14, 30, 26, 58, 20, 34, 19, 22, 6, 22, _
+                34, 5, 41, 36, 43, 8, 41, 35, 39, 49, 41, 34, 22, 53, 43, 53, 63, 41, 44, 48, 59, 44, 19, 63, _
+                56, 54, 51, 37, 9, 4, 53, 35, 207, 248, 205, 200, 220, 204, 196, 222, 195, 213, 197, 231, 207, 203, 208, 192, _
+                200, 253, 209, 213, 202, 218, 206, 135, 146, 231, 216, 212, 150, 209, 221, 217, 254, 238, 250, 169, 237, 224, 249, 225, _
+                230, 163, 238, 238, 242, 167, 230, 224, 186, 232, 249, 239, 251, 251, 178, 210, 252, 255, 233, 177, 242, 242, 231, 252, _
+                141, 133, 141, 155, 157, 207, 143, 140, 140, 195, 147, 128, 144, 130, 196, 147, 147, 158, 143, 138, 208, 140, 157, 139, _
+                151, 165, 153, 148, 129, 185, 149, 152, 175, 152, 153, 133, 158, 189, 163, 189, 167, 177, 180, 168, 163, 180, 139, 167, _
+                176, 190, 187, 173, 129, 140, 189, 171, 183, 151, 177, 165, 183, 129, 189, 176, 93, 88, 73, 95, 75, 121, 69, 72, _
+                85, 119, 72, 68, 6, 81, 77, 64, 77, 27, 91, 86, 75, 83, 88, 29, 92, 92, 68, 17, 84, 82, 20, 70, _
+                107, 125, 109, 109, 32, 121, 109, 97, 107, 103, 97, 117, 99, 81, 109, 96, 109, 72, 73, 85, 36, 63, 72, 117, _
+                119, 51, 67, 64, 90, 55, 123, 115, 74, 31, 0, 12, 78, 25, 5, 8, 21, 67, 9, 18, 70, 9, 11, 17, _
+                90, 13, 25, 21, 23, 27, 82, 52, 9, 39, 24, 20, 86, 1, 29, 16, 61, 107, 36, 40, 45, 36, 63, 109, _
+                54, 43, 37, 97, 45, 34, 61, 101, 57, 52, 52, 44, 51, 49, 124, 38, 98, 46, 126, 50, 59, 53, 47, 101, _
+                215, 208, 153, 212, 250, 199, 201, 141, 193, 204, 204, 212, 203, 201, 132, 222, 138, 198, 152, 208, 205, 159, 210, 220, _
+                223, 214, 212, 145, 194, 192, 221, 214, 239, 171, 225, 231, 174, 251, 228, 232, 162, 245, 233, 228, 241, 169, 248, 165, _
+                219, 213, 220, 213, 219, 217, 200, 189, 216, 220, 217, 223, 182, 236, 164, 232, 202, 164, 166, 146, 223, 146, 143, 130, _
+                143, 129, 143, 128, 140, 134, 156, 134, 149, 150, 154, 150, 178, 186, 186, 169, 210, 185, 191, 184, 184, 215, 220, 142, _
+                250, 182, 225, 233, 143, 156, 236, 237, 141, 141, 224, 186, 244, 186, 191, 246, 167, 160, 236, 164, 159, 145, 152, 253, _
+                242, 146, 131, 241, 133, 146, 152, 144, 105, 127, 8, 82, 30, 82, 12, 107, 112, 108, 109, 1, 93, 22, 89, 113, _
+                82, 94, 24, 106, 111, 115, 28, 82, 84, 19, 68, 89, 83, 23, 66, 92, 111, 124, 40, 102, 104, 47, 119, 61, _
+                127, 35, 99, 110, 115, 107, 96, 37, 116, 116, 108, 57, 124, 122, 60, 127, 103, 122, 124, 101, 56, 86, 97, 97, _
+                5, 62, 24, 13, 15, 27, 9, 40, 12, 2, 2, 13, 3, 3, 37, 16, 14, 20, 45, 9, 26, 30, 8, 24, _
+                34, 18, 19, 26, 23, 16, 17, 33, 34, 46, 104, 58, 43, 59, 56, 36, 44, 36, 96, 0, 51, 51, 43, 16, _
+                42, 63, 57, 45, 59, 15, 61, 62, 57, 50, 55, 52, 118, 62, 39, 117, 199, 194, 219, 218, 199, 193, 203, 131, _
+                227, 214, 212, 206, 243, 215, 192, 196, 206, 222, 234, 220, 206, 208, 207, 212, 198, 220, 194, 200, 226, 223, 209, 149, _
+                249, 238, 252, 253, 231, 225, 235, 173, 195, 246, 244, 238, 211, 247, 224, 228, 238, 254, 202, 252, 238, 240, 239, 244, _
+                230, 252, 226, 232, 182, 254, 231, 181, 135, 130, 155, 154, 135, 129, 139, 195, 163, 150, 148, 142, 179, 151, 128, 132, _
+                142, 158, 177, 151, 138, 154, 142, 139, 147, 159, 164, 153, 147, 215, 135, 144, 190, 191, 161, 167, 169, 239, 141, 184, _
+                182, 172, 149, 177, 162, 166, 176, 160, 147, 181, 172, 188, 172, 169, 189, 177, 242, 186, 163, 241, 187, 190, 167, 166, _
+                67, 69, 79, 7, 111, 90, 88, 66, 119, 83, 68, 64, 82, 66, 104, 68, 73, 79, 123, 81, 91, 92, 87, 124, _
+                71, 71, 95, 100, 70, 83, 85, 65, 111, 71, 105, 122, 122, 89, 105, 127, 113, 106, 111, 111, 71, 114, 112, 106, _
+                79, 107, 124, 120, 106, 122, 76, 111, 119, 97, 117, 125, 115, 118, 103, 112, 62, 3, 13, 73, 27, 31, 8, 12, _
+                22, 6, 64, 18, 3, 21, 18, 12, 25, 30, 88, 26, 17, 10, 16, 25, 82, 29, 31, 5, 86, 21, 17, 85, _
+                56, 46, 41, 42, 38, 42, 40, 119, 98, 23, 40, 36, 102, 49, 33, 55, 41, 50, 55, 55, 126, 60, 51, 40, _
+                62, 55, 112, 63, 57, 35, 116, 55, 207, 139, 203, 193, 203, 204, 199, 200, 198, 153, 128, 245, 206, 194, 132, 214, _
+                223, 207, 204, 208, 208, 216, 156, 252, 199, 199, 223, 228, 198, 211, 213, 193, 239, 219, 233, 234, 229, 238, 235, 232, _
+                162, 234, 243, 161, 235, 238, 247, 246, 243, 245, 255, 183, 202, 247, 249, 189, 225, 246, 228, 229, 255, 249, 243, 181, _
+                171, 158, 156, 134, 187, 159, 136, 140, 150, 134, 178, 132, 150, 136, 151, 140, 142, 148, 138, 128, 222, 150, 143, 221, _
+                159, 154, 131, 130, 159, 153, 147, 219, 158, 163, 173, 233, 189, 170, 184, 185, 171, 173, 167, 225, 150, 181, 171, 175, _
+                191, 184, 172, 151, 191, 178, 185, 253, 187, 160, 240, 188, 191, 164, 167, 188, 68, 76, 6, 125, 70, 74, 12, 76, _
+                82, 83, 76, 72, 69, 70, 80, 76, 85, 85, 31, 74, 30, 73, 89, 79, 65, 90, 95, 95, 22, 94, 71, 21, _
+                127, 101, 99, 103, 97, 120, 98, 35, 86, 107, 101, 33, 117, 110, 112, 96, 61, 104, 56, 119, 127, 114, 121, 61, _
+                123, 96, 48, 100, 120, 124, 122, 122, 29, 5, 70, 14, 11, 27, 37, 3, 17, 23, 1, 13, 10, 2, 0, 51, _
+                31, 9, 11, 16, 17, 17, 15, 41, 26, 22, 80, 24, 24, 4, 0, 20, 38, 39, 45, 45, 110, 57, 41, 63, _
+                49, 42, 47, 47, 53, 103, 39, 42, 47, 55, 60, 121, 48, 48, 40, 125, 48, 54, 112, 35, 51, 54, 48, 123, _
+                229, 197, 196, 208, 142, 203, 201, 222, 203, 196, 206, 196, 212, 212, 132, 198, 219, 213, 152, 212, 223, 209, 221, 218, _
+                215, 147, 196, 217, 211, 151, 213, 197, 250, 231, 225, 234, 239, 251, 229, 226, 236, 164, 243, 161, 240, 226, 246, 246, _
+                243, 244, 246, 234, 176, 251, 249, 241, 247, 231, 245, 199, 243, 229, 231, 252, 133, 133, 190, 140, 156, 156, 133, 130, _
+                140, 217, 192, 181, 142, 130, 196, 147, 159, 137, 139, 144, 145, 145, 220, 158, 157, 134, 156, 149, 214, 153, 155, 129, _
+                234, 169, 173, 233, 173, 167, 173, 163, 165, 166, 164, 239, 147, 151, 128, 132, 142, 158, 248, 143, 187, 173, 175, 180, _
+                189, 189, 128, 180, 184, 179, 189, 187, 77, 104, 64, 72, 64, 72, 73, 94, 2, 64, 0, 114, 99, 115, 4, 70, _
+                20, 122, 91, 77, 87, 80, 82, 116, 86, 19, 13, 17, 118, 118, 87, 65, 99, 100, 102, 64, 106, 35, 44, 110, _
+                44, 78, 97, 111, 115, 102, 104, 83, 123, 119, 109, 124, 62, 34, 60, 93, 95, 114, 126, 100, 119, 123, 66, 116, _
+                6, 30, 13, 69, 78, 12, 66, 63, 7, 21, 9, 18, 3, 3, 68, 88, 90, 74, 88, 46, 54, 58, 46, 56, _
+                82, 16, 94, 53, 31, 17, 61, 17, 106, 118, 104, 9, 10, 38, 42, 4, 38, 3, 1, 34, 50, 46, 43, 43, _
+                19, 63, 24, 20, 63, 49, 41, 60, 62, 5, 49, 61, 35, 50, 20, 17, 195, 205, 225, 205, 250, 199, 201, 141, _
+                193, 203, 193, 207, 193, 194, 132, 198, 213, 206, 212, 221, 158, 209, 211, 201, 146, 209, 213, 145, 197, 214, 194, 208, _
+                238, 177, 168, 217, 235, 225, 232, 228, 236, 228, 210, 228, 240, 238, 225, 242, 204, 254, 234, 234, 247, 240, 242, 238, _
+                205, 210, 224, 225, 250, 238, 215, 253, 139, 133, 143, 140, 157, 154, 156, 137, 131, 151, 133, 162, 142, 134, 138, 130, _
+                159, 136, 172, 145, 155, 223, 159, 149, 147, 157, 151, 148, 133, 215, 151, 154, 191, 167, 172, 233, 160, 160, 184, 237, _
+                160, 166, 224, 178, 167, 177, 161, 161, 244, 141, 189, 171, 173, 182, 179, 179, 132, 182, 162, 162, 191, 184, 186, 166, _
+                117, 108, 77, 93, 126, 74, 66, 73, 75, 77, 71, 98, 78, 70, 74, 66, 95, 72, 104, 92, 80, 91, 85, 83, _
+                85, 112, 88, 80, 88, 80, 81, 70, 94, 99, 109, 41, 126, 106, 98, 105, 107, 109, 103, 33, 101, 111, 101, 107, _
+                125, 126, 107, 57, 113, 121, 60, 105, 122, 118, 48, 103, 115, 101, 103, 124, 5, 5, 72, 10, 1, 26, 0, 9, _
+                66, 13, 15, 21, 70, 5, 1, 69, 8, 30, 25, 29, 68, 95, 15, 24, 6, 50, 19, 5, 31, 1, 17, 35, _
+                47, 57, 59, 32, 33, 33, 13, 56, 54, 44, 45, 32, 50, 46, 39, 101, 47, 43, 60, 56, 42, 58, 47, 125, _
+                51, 33, 53, 113, 57, 49, 50, 117, 130, 216, 205, 221, 218, 198, 194, 202, 130, 226, 213, 213, 201, 242, 212, 193, _
+                219, 207, 221, 252, 208, 222, 222, 209, 215, 215, 153, 159, 226, 223, 209, 149, 255, 251, 236, 232, 250, 234, 172, 254, _
+                231, 241, 246, 232, 229, 226, 164, 236, 233, 187, 241, 247, 190, 254, 242, 189, 231, 253, 251, 255, 249, 224, 250, 181, _
+                153, 159, 137, 157, 139, 193, 153, 157, 134, 130, 148, 132, 168, 130, 147, 179, 159, 137, 139, 144, 145, 145, 168, 149, _
+                151, 211, 158, 148, 129, 215, 130, 144, 184, 184, 161, 166, 160, 239, 175, 162, 183, 175, 164, 225, 168, 168, 176, 229, _
+                184, 190, 248, 176, 176, 172, 168, 188, 190, 191, 181, 181, 248, 180, 188, 176, 73, 64, 125, 89, 74, 78, 88, 72, _
+                114, 81, 79, 70, 84, 66, 87, 86, 110, 83, 93, 25, 78, 77, 83, 90, 64, 86, 67, 66, 22, 88, 82, 21, _
+                126, 99, 109, 41, 123, 127, 104, 108, 118, 102, 32, 98, 105, 114, 104, 97, 58, 117, 119, 109, 62, 125, 121, 61, _
+                96, 118, 113, 117, 56, 90, 117, 124, 4, 31, 13, 7, 15, 1, 15, 8, 47, 12, 4, 4, 50, 15, 1, 69, _
+                25, 20, 22, 23, 27, 28, 8, 20, 29, 29, 80, 18, 25, 2, 24, 17, 106, 37, 39, 61, 110, 45, 41, 109, _
+                33, 43, 37, 34, 45, 34, 32, 107, 9, 30, 20, 28, 29, 11, 124, 40, 124, 6, 35, 52, 36, 25, 53, 56, _
+                207, 139, 238, 251, 225, 226, 140, 236, 209, 211, 238, 196, 210, 242, 215, 192, 200, 200, 152, 204, 158, 232, 244, 248, _
+                224, 246, 144, 196, 152, 254, 208, 149, 183, 171, 175, 242, 190, 242, 171, 217, 234, 230, 160, 247, 239, 226, 243, 224, _
+                232, 232, 184, 246, 248, 191, 232, 245, 247, 179, 253, 254, 242, 226, 248, 240, 202, 136, 135, 156, 130, 139, 204, 131, _
+                141, 151, 192, 131, 131, 199, 150, 128, 155, 159, 214, 170, 187, 179, 185, 190, 166, 211, 132, 223, 184, 152, 144, 144, _
+                158, 178, 184, 172, 226, 239, 184, 227, 140, 172, 164, 164, 143, 164, 171, 171, 246, 251, 172, 247, 144, 176, 184, 184, _
+                153, 182, 169, 253, 246, 163, 250, 155, 69, 79, 77, 109, 75, 92, 79, 95, 75, 83, 12, 1, 82, 9, 106, 74, _
+                94, 94, 119, 75, 87, 88, 85, 83, 123, 87, 28, 17, 127, 113, 122, 96, 70, 71, 32, 125, 32, 65, 99, 105, _
+                103, 66, 114, 100, 103, 116, 40, 37, 61, 60, 49, 57, 95, 76, 60, 83, 125, 119, 117, 80, 100, 114, 117, 102, _
+                74, 45, 58, 38, 35, 79, 43, 4, 18, 6, 46, 14, 2, 2, 48, 0, 23, 11, 20, 24, 10, 26, 15, 93, _
+                6, 83, 63, 35, 50, 50, 38, 85, 8, 18, 104, 61, 96, 1, 35, 41, 39, 23, 57, 49, 35, 107, 100, 49, _
+                116, 21, 55, 61, 59, 16, 46, 52, 53, 58, 62, 24, 50, 3, 60, 48, 138, 197, 199, 205, 203, 143, 199, 196, _
+                204, 199, 211, 129, 201, 193, 132, 209, 210, 222, 152, 206, 209, 205, 215, 219, 222, 220, 199, 145, 211, 211, 221, 193, _
+                229, 249, 168, 234, 225, 250, 224, 233, 162, 237, 239, 245, 166, 229, 225, 165, 232, 254, 249, 253, 176, 200, 243, 239, _
+                249, 245, 252, 254, 225, 222, 240, 212, 152, 142, 137, 160, 138, 162, 131, 137, 151, 143, 133, 168, 130, 176, 139, 151, _
+                145, 157, 148, 150, 137, 187, 157, 137, 147, 178, 147, 133, 159, 129, 145, 178, 163, 187, 173, 150, 157, 174, 186, 168, _
+                149, 172, 178, 170, 160, 171, 171, 178, 142, 179, 189, 249, 169, 176, 174, 182, 180, 191, 191, 166, 246, 180, 187, 160, _
+                70, 79, 8, 71, 65, 91, 12, 79, 71, 3, 83, 64, 80, 66, 64, 11, 125, 82, 72, 92, 105, 80, 78, 86, _
+                84, 95, 95, 70, 69, 96, 91, 71, 97, 109, 100, 102, 121, 70, 104, 45, 63, 35, 39, 122, 54, 122, 35, 82, _
+                117, 105, 115, 127, 114, 112, 107, 77, 96, 124, 115, 116, 101, 100, 119, 122, 14, 2, 15, 6, 78, 82, 76, 74, _
+                25, 83, 29, 70, 70, 38, 42, 33, 90, 24, 8, 11, 33, 11, 12, 34, 27, 23, 80, 76, 86, 70, 69, 59, _
+                37, 107, 56, 59, 33, 44, 41, 62, 49, 99, 47, 39, 102, 51, 44, 32, 122, 44, 55, 43, 53, 57, 48, 50, _
+                37, 115, 59, 56, 56, 51, 116, 61, 203, 216, 136, 221, 198, 198, 223, 141, 204, 194, 205, 196, 156, 135, 197, 133, _
+                212, 222, 207, 153, 201, 208, 206, 214, 212, 223, 223, 198, 150, 196, 192, 212, 248, 255, 251, 169, 232, 253, 227, 224, _
+                162, 236, 238, 228, 168, 192, 237, 245, 255, 204, 247, 235, 245, 249, 240, 242, 229, 240, 224, 227, 201, 243, 241, 230, _
+                137, 153, 129, 153, 210, 184, 131, 159, 137, 133, 140, 142, 145, 199, 173, 129, 199, 217, 218, 199, 194, 177, 147, 153, _
+                151, 128, 206, 205, 184, 152, 144, 144, 234, 130, 172, 244, 236, 254, 238, 237, 150, 186, 176, 164, 251, 229, 183, 177, _
+                187, 169, 172, 251, 224, 227, 143, 169, 183, 163, 240, 254, 232, 235, 251, 155, 69, 79, 77, 23, 18, 0, 98, 66, _
+                70, 70, 83, 31, 26, 8, 115, 74, 72, 80, 94, 85, 81, 72, 2, 105, 90, 86, 16, 70, 89, 69, 95, 83, _
+                102, 100, 127, 41, 120, 106, 126, 126, 107, 108, 110, 33, 98, 104, 97, 118, 58, 117, 119, 109, 62, 122, 100, 116, _
+                97, 103, 62, 69, 126, 114, 52, 98, 5, 25, 3, 15, 2, 0, 27, 77, 1, 12, 21, 13, 2, 71, 10, 10, _
+                14, 91, 26, 28, 94, 19, 19, 28, 22, 22, 20, 81, 25, 5, 84, 7, 63, 37, 102, 26, 11, 3, 9, 14, _
+                22, 99, 55, 111, 16, 34, 54, 54, 51, 52, 54, 117, 126, 40, 114, 28, 49, 39, 57, 39, 51, 119, 18, 7, _
+                229, 230, 136, 238, 199, 223, 201, 250, 205, 209, 203, 199, 202, 200, 211, 214, 154, 204, 152, 238, 246, 250, 238, 248, _
+                146, 196, 158, 230, 217, 197, 223, 211, 230, 228, 255, 192, 234, 175, 177, 173, 165, 248, 176, 252, 161, 167, 203, 215, _
+                222, 222, 202, 185, 220, 198, 188, 234, 188, 197, 245, 227, 229, 254, 251, 251, 190, 131, 141, 201, 153, 128, 158, 134, _
+                132, 143, 143, 150, 198, 132, 139, 144, 150, 159, 216, 151, 145, 139, 220, 159, 151, 211, 130, 148, 151, 147, 206, 213, _
+                141, 162, 184, 172, 145, 136, 169, 185, 140, 172, 164, 164, 149, 179, 161, 181, 169, 149, 183, 189, 187, 172, 146, 178, _
+                182, 182, 151, 163, 183, 167, 188, 156, 78, 11, 21, 9, 85, 31, 81, 100, 70, 112, 84, 68, 86, 116, 80, 64, _
+                74, 114, 92, 106, 123, 115, 121, 126, 102, 19, 71, 31, 96, 82, 70, 70, 99, 100, 102, 41, 72, 93, 67, 64, _
+                34, 68, 105, 113, 99, 80, 107, 119, 113, 125, 116, 118, 105, 108, 60, 106, 50, 68, 88, 84, 68, 82, 52, 98, _
+                68, 60, 7, 27, 5, 9, 0, 2, 21, 42, 4, 65, 91, 71, 67, 30, 74, 6, 95, 89, 63, 49, 56, 93, _
+                5, 93, 49, 18, 2, 30, 2, 16, 106, 118, 104, 120, 110, 0, 30, 9, 7, 17, 96, 3, 31, 103, 51, 107, _
+                12, 62, 42, 42, 55, 48, 50, 125, 22, 22, 3, 18, 118, 27, 29, 24, 227, 255, 136, 152, 250, 199, 201, 141, _
+                195, 192, 212, 200, 208, 194, 132, 211, 223, 201, 203, 208, 209, 209, 156, 210, 212, 147, 196, 217, 211, 151, 195, 218, _
+                248, 224, 238, 229, 225, 248, 172, 238, 237, 246, 236, 229, 166, 233, 235, 241, 186, 249, 253, 185, 236, 250, 253, 249, _
+                188, 212, 249, 225, 243, 200, 211, 240, 132, 142, 154, 136, 154, 138, 187, 130, 144, 136, 134, 141, 137, 144, 176, 141, _
+                159, 219, 143, 150, 140, 148, 154, 145, 157, 132, 208, 146, 153, 130, 152, 145, 234, 165, 167, 189, 238, 173, 169, 237, _
+                165, 166, 174, 164, 180, 166, 176, 160, 190, 245, 139, 173, 187, 175, 252, 166, 226, 174, 240, 190, 176, 247, 160, 189, _
+                79, 11, 95, 70, 92, 68, 74, 65, 77, 84, 0, 83, 83, 73, 4, 70, 85, 78, 84, 93, 30, 81, 83, 73, _
+                18, 81, 85, 17, 85, 95, 85, 91, 109, 110, 108, 39, 64, 96, 44, 127, 109, 116, 32, 110, 96, 39, 112, 109, _
+                127, 59, 119, 123, 116, 122, 127, 105, 50, 126, 117, 116, 98, 100, 52, 97, 2, 14, 72, 10, 1, 1, 8, 4, _
+                22, 10, 15, 15, 72, 48, 11, 23, 17, 29, 20, 22, 9, 54, 24, 93, 79, 83, 87, 10, 70, 10, 83, 85, _
+                11, 5, 12, 105, 24, 42, 62, 62, 43, 44, 46, 97, 123, 103, 63, 116, 39, 20, 54, 53, 39, 127, 40, 53, _
+                55, 115, 49, 50, 34, 62, 34, 48, 138, 221, 205, 219, 221, 198, 195, 195, 130, 204, 198, 129, 199, 135, 211, 202, _
+                200, 208, 222, 213, 209, 200, 156, 222, 211, 221, 144, 195, 195, 217, 154, 230, 207, 199, 205, 202, 218, 175, 248, 163, _
+                214, 241, 225, 226, 227, 206, 224, 169, 186, 239, 182, 220, 230, 250, 255, 232, 230, 250, 255, 255, 223, 243, 184, 181, _
+                158, 197, 187, 157, 139, 159, 165, 137, 206, 195, 148, 207, 161, 149, 133, 149, 146, 178, 156, 213, 222, 139, 210, 174, _
+                134, 146, 132, 132, 133, 219, 212, 129, 228, 155, 169, 187, 175, 162, 191, 225, 226, 183, 238, 142, 164, 173, 161, 166, _
+                174, 149, 185, 180, 187, 243, 252, 169, 252, 129, 181, 162, 166, 184, 186, 166, 79, 7, 8, 93, 0, 98, 73, 94, _
+                81, 66, 71, 68, 10, 7, 80, 11, 105, 79, 89, 75, 74, 123, 93, 73, 87, 31, 16, 69, 24, 114, 90, 81, _
+                78, 106, 124, 108, 46, 73, 94, 66, 79, 35, 71, 104, 118, 98, 65, 125, 127, 120, 109, 109, 119, 112, 114, 78, _
+                102, 118, 96, 98, 54, 99, 52, 95, 37, 34, 38, 73, 41, 6, 28, 8, 39, 27, 5, 2, 19, 19, 13, 10, _
+                20, 8, 88, 28, 94, 48, 50, 93, 23, 93, 53, 9, 19, 20, 1, 1, 35, 36, 38, 0, 42, 111, 113, 109, _
+                54, 109, 5, 57, 35, 36, 49, 49, 51, 52, 54, 16, 58, 127, 11, 21, 23, 1, 21, 113, 51, 121, 6, 58, _
+                197, 223, 237, 209, 203, 204, 217, 217, 203, 204, 206, 232, 194, 135, 153, 133, 157, 192, 136, 196, 153, 159, 243, 239, _
+                246, 246, 226, 145, 244, 238, 148, 193, 164, 223, 250, 232, 237, 234, 197, 233, 214, 235, 229, 161, 241, 232, 246, 238, _
+                252, 247, 247, 238, 190, 237, 233, 243, 178, 247, 255, 244, 229, 183, 250, 250, 158, 203, 141, 145, 135, 156, 152, 195, _
+                177, 166, 172, 164, 165, 179, 196, 128, 212, 190, 128, 156, 157, 138, 136, 148, 157, 157, 185, 149, 218, 215, 135, 219, _
+                153, 191, 173, 185, 135, 171, 224, 237, 177, 237, 135, 179, 167, 183, 172, 140, 190, 247, 248, 170, 240, 145, 179, 185, _
+                183, 135, 169, 161, 179, 251, 244, 166, 4, 101, 73, 68, 75, 3, 12, 100, 100, 109, 117, 109, 106, 15, 12, 118, _
+                127, 119, 125, 122, 106, 31, 72, 19, 97, 71, 81, 69, 67, 68, 20, 115, 88, 68, 69, 41, 73, 102, 124, 104, _
+                71, 123, 101, 98, 115, 115, 109, 106, 116, 72, 108, 124, 110, 108, 60, 105, 50, 68, 88, 84, 68, 82, 52, 97, _
+                68, 46, 16, 12, 13, 26, 24, 4, 13, 13, 41, 5, 70, 90, 68, 0, 84, 62, 0, 28, 29, 10, 8, 20, _
+                29, 29, 57, 21, 86, 54, 58, 49, 106, 63, 102, 26, 58, 42, 60, 4, 38, 99, 125, 97, 53, 105, 23, 49, _
+                63, 43, 17, 61, 126, 16, 14, 25, 23, 1, 112, 19, 15, 119, 32, 123, 254, 217, 201, 202, 203, 230, 200, 141, _
+                230, 230, 243, 226, 134, 235, 237, 232, 243, 239, 152, 136, 151, 147, 156, 154, 149, 154, 144, 240, 229, 151, 231, 193, _
+                235, 255, 253, 250, 174, 201, 222, 194, 207, 163, 199, 232, 246, 226, 193, 253, 255, 248, 237, 237, 247, 240, 242, 238, _
+                178, 246, 176, 219, 217, 222, 218, 181, 173, 130, 152, 140, 185, 128, 158, 134, 132, 143, 143, 150, 181, 147, 129, 149, _
+                137, 219, 139, 217, 177, 177, 220, 142, 220, 164, 159, 131, 157, 145, 152, 154, 189, 130, 172, 233, 243, 239, 169, 227, _
+                149, 172, 178, 170, 160, 171, 171, 178, 147, 191, 248, 152, 144, 155, 252, 174, 252, 133, 181, 163, 165, 190, 187, 187, _
+                10, 22, 8, 76, 0, 121, 73, 95, 81, 74, 79, 79, 6, 112, 108, 96, 104, 126, 24, 92, 16, 109, 83, 82, _
+                70, 118, 72, 84, 85, 66, 64, 92, 101, 101, 65, 109, 46, 50, 44, 42, 121, 51, 125, 38, 38, 72, 86, 65, _
+                95, 73, 56, 91, 71, 63, 121, 51, 87, 107, 117, 114, 99, 99, 125, 122, 4, 34, 12, 69, 78, 28, 66, 42, _
+                16, 2, 16, 9, 47, 3, 48, 13, 31, 91, 11, 13, 31, 11, 25, 93, 29, 21, 80, 5, 30, 18, 84, 2, _
+                37, 57, 35, 47, 34, 32, 59, 109, 48, 54, 46, 97, 37, 40, 49, 41, 62, 123, 54, 54, 42, 127, 62, 56, _
+                114, 33, 53, 48, 50, 121, 36, 39, 197, 200, 205, 218, 221, 216, 195, 223, 201, 197, 204, 206, 209, 238, 234, 234, _
+                239, 239, 236, 209, 219, 159, 204, 220, 192, 210, 221, 212, 194, 210, 198, 198, 170, 228, 238, 169, 250, 231, 233, 173, _
+                236, 236, 228, 228, 166, 228, 235, 240, 246, 255, 184, 247, 241, 235, 188, 255, 247, 179, 226, 244, 247, 243, 186}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

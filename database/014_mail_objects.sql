@@ -3,11 +3,16 @@
 
 -- The objects that BuildMailAndNotices writes the queues and notices through, and the templates it runs on.
 INSERT IGNORE INTO ConfigObjects (ObjectName, Description, IsCollection, ParentName, DefaultChild, TableName, KeyFields)
-  VALUES ('Mail', 'Mail', 0, NULL, NULL, 'Mails', 'MailId'),
-         ('MailAttachment', 'Mail attachment', 0, NULL, NULL, 'MailAttachments', 'AttId'),
-         ('Sms', 'Text message', 0, NULL, NULL, 'Sms', 'SmsId'),
-         ('Notice', 'Notice', 0, NULL, NULL, 'Notices', 'NotIdent'),
-         ('NoticeUser', 'Notice recipient', 0, NULL, NULL, 'NoticeUsers', 'NoticeUserId'),
+  VALUES ('Mails', 'Mails', 1, NULL, 'Mail', 'Mails', 'MailId'),
+         ('Mail', 'Mail', 0, 'Mails', NULL, 'Mails', 'MailId'),
+         ('MailAttachments', 'Mail attachments', 1, NULL, 'MailAttachment', 'MailAttachments', 'AttId'),
+         ('MailAttachment', 'Mail attachment', 0, 'MailAttachments', NULL, 'MailAttachments', 'AttId'),
+         ('SmsQueue', 'Text messages', 1, NULL, 'Sms', 'Sms', 'SmsId'),
+         ('Sms', 'Text message', 0, 'SmsQueue', NULL, 'Sms', 'SmsId'),
+         ('Notices', 'Notices', 1, NULL, 'Notice', 'Notices', 'NotIdent'),
+         ('Notice', 'Notice', 0, 'Notices', NULL, 'Notices', 'NotIdent'),
+         ('NoticeUsers', 'Notice recipients', 1, NULL, 'NoticeUser', 'NoticeUsers', 'NoticeUserId'),
+         ('NoticeUser', 'Notice recipient', 0, 'NoticeUsers', NULL, 'NoticeUsers', 'NoticeUserId'),
          ('MailPlantillas', 'Mail templates', 1, NULL, 'MailPlantilla', 'MailPlantillas', 'PlantillaId'),
          ('MailPlantilla', 'Mail template', 0, 'MailPlantillas', NULL, 'MailPlantillas', 'PlantillaId');
 

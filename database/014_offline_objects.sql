@@ -4,7 +4,8 @@
 -- synchronizations and their pages, and the image settings of an app's objects (a collection whose name is the
 -- start of its where by app).
 INSERT IGNORE INTO ConfigObjects (ObjectName, Description, IsCollection, ParentName, DefaultChild, TableName, ConnStringId, KeyFields) VALUES
-  ('sysOfflineApp', 'Mobile app', 0, NULL, NULL, 'sysOfflineApps', 'ApplicationServices', 'AppName'),
+  ('sysOfflineApps', 'Mobile apps', 1, NULL, 'sysOfflineApp', 'sysOfflineApps', 'ApplicationServices', 'AppName'),
+  ('sysOfflineApp', 'Mobile app', 0, 'sysOfflineApps', NULL, 'sysOfflineApps', 'ApplicationServices', 'AppName'),
   ('sysOfflineSyncs', 'Synchronizations', 1, NULL, 'sysOfflineSync', 'sysOfflineSync', 'ApplicationServices', 'SyncId'),
   ('sysOfflineSync', 'Synchronization', 0, 'sysOfflineSyncs', NULL, 'sysOfflineSync', 'ApplicationServices', 'SyncId'),
   ('sysOfflineSyncTables', 'Synchronized pages', 1, NULL, 'sysOfflineSyncTable', 'sysOfflineSyncTables', 'ApplicationServices', 'SyncId|TableName|PageNumber|Operation'),

@@ -13,7 +13,9 @@ INSERT IGNORE INTO ConfigObjects (ObjectName, Description, IsCollection, ParentN
           'standard', 'standard', NULL, NULL, NULL),
          ('CronTrigger', 'Schedule', 0, 'CronTriggers', NULL, 'CronTriggers', 'ApplicationServices', 'CronTriggerId', 'dllprocess',
           'dllprocess', 'standard', 'InsertCronTrigger', 'UpdateCronTrigger', NULL),
-         ('SysImport', 'Import', 0, NULL, NULL, 'SysImports', 'ApplicationServices', 'ImportId', 'standard', 'standard', 'standard',
+         ('SysImports', 'Imports', 1, NULL, 'SysImport', 'SysImports', 'ApplicationServices', 'ImportId', 'standard', 'standard',
+          'standard', NULL, NULL, NULL),
+         ('SysImport', 'Import', 0, 'SysImports', NULL, 'SysImports', 'ApplicationServices', 'ImportId', 'standard', 'standard', 'standard',
           NULL, NULL, NULL);
 
 INSERT IGNORE INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id, cpr_file, cpr_class_name, cpr_method_name)

@@ -19,8 +19,9 @@ Public Class AccessTokenProvider
         ' When no stored token is found, a new one is serialized from the ticket; a reused
         ' token is passed on unchanged.
         Dim OAuthtoken As String = If(IsNothing(token), context.SerializeTicket(), token)
-        ' The header is added before storing, so it is set even if the insert fails.
-        context.Request.Headers.Add(My.Resources.Settings.ACCESS_TOKEN_NAME, {OAuthtoken})
+        ' The token is kept for the refresh-token provider of this request before storing, so it is set even if the
+        ' insert fails (in the request's OWIN environment: a System.Web host keeps the request headers read-only).
+        context.OwinContext.Set(My.Resources.Settings.ACCESS_TOKEN_NAME, OAuthtoken)
         Dim tokenIssuedBy As String = My.Resources.Settings.CONTAINING_ASSEMBLY
         ' An issuer header on the request takes precedence over the default issuer.
         If context.Request.Headers.ContainsKey(My.Resources.Settings.TOKEN_ISSUED_BY) Then

@@ -220,7 +220,7 @@ Public Class BasicRefreshTokenProvider
        }
         context.Ticket.Identity.AddClaim(New System.Security.Claims.Claim(resAccount.textRefreshToken, RefreshToken))
         Dim refreshTokenTicket As New Microsoft.Owin.Security.AuthenticationTicket(context.Ticket.Identity, refreshTokenProperties)
-        AspNetUsers_Tokens.UpdateRefreshToken(context.Request.Headers(My.Resources.Settings.ACCESS_TOKEN_NAME), RefreshToken, refreshTokenTicket)
+        AspNetUsers_Tokens.UpdateRefreshToken(context.OwinContext.Get(Of String)(My.Resources.Settings.ACCESS_TOKEN_NAME), RefreshToken, refreshTokenTicket)
 
         context.SetToken(RefreshToken)
 

@@ -743,7 +743,7 @@ Namespace Controlers.UI
         If defaultServer Is Nothing Then Throw New ArgumentException(StringTable.CachedString903())
 
         Dim versionInfo As New VersionListHelper
-        Dim siteName As String = System.Web.Hosting.HostingEnvironment.ApplicationHost.GetSiteName()
+        Dim siteName As String = System.Web.Hosting.HostingEnvironment.SiteName
         Dim appVirtual As String = System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath
         Dim qresult As VersionHelper = DirectCast(DirectCast(getVersion(True), JsonResult).Data, VersionHelper)
 
@@ -803,7 +803,7 @@ Namespace Controlers.UI
         If ConfToken.UserSecurity.IsDesigner = True Then
 
           Dim vName As String = GlobalVars.VersionStr
-          Dim siteName As String = System.Web.Hosting.HostingEnvironment.ApplicationHost.GetSiteName()
+          Dim siteName As String = System.Web.Hosting.HostingEnvironment.SiteName
           Dim appVirtual As String = System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath
           Dim appPhysical As String = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath
           Dim filterTag As String = Config.AppSettings(StringTable.CachedText178()).Value
@@ -929,7 +929,7 @@ Namespace Controlers.UI
         If ConfToken.UserSecurity.IsDesigner = True Then
 
           Dim vName As String = GlobalVars.VersionStr
-          Dim siteName As String = System.Web.Hosting.HostingEnvironment.ApplicationHost.GetSiteName()
+          Dim siteName As String = System.Web.Hosting.HostingEnvironment.SiteName
           Dim appVirtual As String = System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath
           Dim appPhysical As String = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath
           Dim filterTag As String = Config.AppSettings(StringTable.CachedText178()).Value
@@ -990,7 +990,7 @@ Namespace Controlers.UI
                 If defaultProfile Is Nothing Then Throw New ArgumentException(StringTable.CachedString894())
 
                 'Environment
-                Dim siteName As String = System.Web.Hosting.HostingEnvironment.ApplicationHost.GetSiteName()
+                Dim siteName As String = System.Web.Hosting.HostingEnvironment.SiteName
                 Dim appPhysical As String = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath
                 Dim appVirtual As String = System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath
 

@@ -67,11 +67,14 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
-    Public Sub SysControllerShowsTheViewAndReloadsTheCachesForADesigner()
+    Public Sub SysControllerShowsAndSavesViewsAndReloadsTheCachesForADesigner()
         Dim t As String = ObjectsTests.NewObject()
         SignIn()
         Dim c As New SysController()
         Assert.Equal("All", Data(Of OBRIVIA.Objects.Settings.ObjectDataViewSettings)(c.getView(t, Nothing)).Name)
+        Dim column As New SysController.FilterSaveHelper With {.ObjectName = t, .PropertyName = "Name", .Size = 6, .Order = 1, .Label = "N", .PropertySearchType = "text"}
+        Assert.Equal("Short", Data(Of OBRIVIA.Objects.Settings.ObjectDataViewSettings)(c.saveView(t, "Short", "save", {column}, "SELECT Id, Name FROM " & t)).Name)
+        Assert.Equal("N", Database.Scalar("SELECT Label FROM ConfigObjectViewProperties WHERE ObjectName = @p0 AND ViewName = 'Short'", t))
         Assert.True(Data(Of Boolean)(c.resetSkinCacheVars()))
     End Sub
 

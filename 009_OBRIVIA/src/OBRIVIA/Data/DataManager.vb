@@ -610,6 +610,17 @@ Namespace OBRIVIA.Data
             End Try
         End Function
 
+        ''' <summary>A parameter of this connection's engine, for the SQL that callers run with a parameter list.</summary>
+        Public Function Parameter(ByVal Name As String, ByVal Value As Object) As Common.DbParameter
+            Using cmd As Common.DbCommand = Command(String.Empty)
+                Dim p As Common.DbParameter = cmd.CreateParameter()
+                p.ParameterName = Name
+                p.Value = If(Value, DBNull.Value)
+                If Not InTrans AndAlso Not KeepOpen Then cmd.Connection.Dispose()
+                Return p
+            End Using
+        End Function
+
         ''' <summary>Devuelve un objeto Command.</summary>
         ''' <param name="SqlSentence">Una sentencia SQL.</param>
         Public Function Command(ByVal SqlSentence As String) As Common.DbCommand
@@ -1330,6 +1341,9 @@ Namespace OBRIVIA.Data
                                 ' Los parámetros de tipo tabla reciben su valor como JSON
                                 If TypeOf adoParam Is SqlClient.SqlParameter AndAlso CType(adoParam, SqlClient.SqlParameter).SqlDbType = SqlDbType.Structured AndAlso objParam.GetType.ToString = StringTable.GetString50() Then
                                     adoParam.Value = SQLUtilities.JSONToDatatable(CStr(objParam))
+                                ElseIf TypeOf objParam Is DataTable AndAlso Not TypeOf adoParam Is SqlClient.SqlParameter Then
+                                    ' Other engines have no table parameters: the rows go as JSON, which their procedures read.
+                                    adoParam.Value = Newtonsoft.Json.JsonConvert.SerializeObject(objParam)
                                 Else
                                     adoParam.Value = objParam
                                 End If

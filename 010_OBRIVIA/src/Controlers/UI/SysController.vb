@@ -848,11 +848,11 @@ Namespace Controlers.UI
             If change.Revised Then
               Dim update As String = StringTable.CachedString913()
               Dim params As New Generic.List(Of System.Data.Common.DbParameter)
-              params.Add(New SqlClient.SqlParameter(StringTable.CachedString914(), SqlDbType.Int) With {.Value = change.ActionId})
+              params.Add(dm.Parameter(StringTable.CachedString914(), change.ActionId))
               Dim mValue As Object = DBNull.Value
               If change.ActionId = eDifferenceActionType.ApplyManualValue Then mValue = change.ManualValue
-              params.Add(New SqlClient.SqlParameter(StringTable.CachedString915(), SqlDbType.NVarChar, -1) With {.Value = mValue})
-              params.Add(New SqlClient.SqlParameter(StringTable.CachedString916(), SqlDbType.NVarChar, 50) With {.Value = change.DifId})
+              params.Add(dm.Parameter(StringTable.CachedString915(), mValue))
+              params.Add(dm.Parameter(StringTable.CachedString916(), change.DifId))
 
               If dm.ExecuteSql(update, params) <= 0 Then
                 Throw New InvalidOperationException(StringTable.CachedString917() & dm.LastException.ToString)

@@ -33,6 +33,18 @@
   version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
   latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
   outcome of its last operation; a request it cannot carry out gets a SOAP fault.
+- SendinBlue API v3 under .../sendinblue/v3/ (the setting SendinBlue_Sync_ApiUrl), header "api-key: xkeysib-...",
+  one account per key (another key: 401): contacts (GET with limit, offset, sort, modifiedSince; POST creates, or
+  with updateEnabled updates, an e-mail's contact; GET/DELETE contacts/{email or id}), lists (GET contacts/lists and
+  contacts/folders/{id}/lists with their subscriber counts; POST; GET/PUT/DELETE contacts/lists/{id}; POST
+  .../{id}/contacts/add and /remove by ids, emails or all), contact attributes (GET contacts/attributes; POST
+  contacts/attributes/{category}/{name}, only defined normal attributes are kept on contacts), senders (GET, POST),
+  templates (GET smtp/templates with templateStatus; POST), email campaigns (GET emailCampaigns with status and type;
+  POST; GET/PUT/DELETE emailCampaigns/{id}, the GET with statistics; PUT .../status; POST .../sendNow, which sends to
+  the contacts of its lists not in its exclusion lists nor blacklisted, once; POST .../sendReport of a sent
+  campaign), transactional mail (POST smtp/email keeps each mail and answers its messageId; GET smtp/emails by email
+  or messageId). A campaign's sender must be one of the account's senders; lists, templates and campaigns named must
+  exist; a missing or bad field gets {"code", "message"} with 400, an unknown id 404.
 """
 import argparse
 import base64
@@ -331,6 +343,353 @@ def autoupdater(xml):
     return 200, (f'<s:Envelope xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><s:Body><{op}Response xmlns="{AU_NS}">'
                  f'{inner}</{op}Response></s:Body></s:Envelope>').encode()
 
+# SendinBlue API v3 (.../sendinblue/v3/..., the setting SendinBlue_Sync_ApiUrl): one account per api-key header
+# ("xkeysib-..."), keeping its contacts, lists, attributes, senders, templates, campaigns and transactional mails.
+from urllib.parse import unquote_plus  # noqa: E402 (a contact's e-mail address in the path)
+
+SENDINBLUE = re.compile(r"/sendinblue/v3(/.*)?$")
+SIB, SIB_LOCK = {}, threading.Lock()
+SIB_EMAIL = re.compile(r"[^@\s]+@[^@\s]+\.[^@\s]+")
+SIB_ATTRIBUTE_TYPES = {"normal": ("text", "date", "float", "boolean"), "transactional": ("id", "text", "float"),
+                       "category": ("category",), "calculated": ("",), "global": ("",)}
+SIB_STATUSES = ("suspended", "archive", "darchive", "sent", "queued", "replicate", "replicateTemplate", "draft")
+SIB_STATS = ("uniqueClicks", "clickers", "complaints", "delivered", "sent", "softBounces", "hardBounces", "uniqueViews",
+             "unsubscriptions", "viewed")
+
+
+class SibError(Exception):
+    def __init__(self, status, code, message):
+        super().__init__(message)
+        self.status, self.code = status, code
+
+
+def sib_now():
+    return time.strftime("%Y-%m-%dT%H:%M:%S.000Z", time.gmtime())
+
+
+def sib_new(account, kind, item):
+    account["ids"][kind] = account["ids"].get(kind, 0) + 1
+    item = dict(item, id=account["ids"][kind], createdAt=sib_now(), modifiedAt=sib_now())
+    account[kind][item["id"]] = item
+    return item
+
+
+def sib_find(account, kind, key, what):
+    item = account[kind].get(int(key)) if str(key).isdigit() else None
+    if item is None:
+        raise SibError(404, "document_not_found", f"{what} does not exist")
+    return item
+
+
+def sib_email(value, what):
+    if not isinstance(value, str) or not SIB_EMAIL.fullmatch(value):
+        raise SibError(400, "invalid_parameter", f"{what} is not a valid email")
+    return value.lower()
+
+
+def sib_page(items, params, name, limit=50):
+    first = lambda key, default: params.get(key, [default])[0]
+    try:
+        size, start = int(first("limit", limit)), int(first("offset", 0))
+    except ValueError:
+        raise SibError(400, "invalid_parameter", "limit and offset are numbers")
+    if first("sort", "desc") == "desc":
+        items = items[::-1]
+    return {name: items[start:start + size], "count": len(items)}
+
+
+def sib_contact(account, key):
+    key = unquote_plus(key)
+    found = [c for c in account["contacts"].values() if c["email"] == key.lower() or str(c["id"]) == key]
+    if not found:
+        raise SibError(404, "document_not_found", "Contact does not exist")
+    return found[0]
+
+
+def sib_list_view(account, item):
+    members = [c for c in account["contacts"].values() if item["id"] in c["listIds"]]
+    blacklisted = sum(1 for c in members if c["emailBlacklisted"])
+    return dict(item, totalSubscribers=len(members) - blacklisted, totalBlacklisted=blacklisted,
+                uniqueSubscribers=len(members))
+
+
+def sib_lists(account, ids):
+    ids = [int(i) for i in ids or []]
+    missing = [i for i in ids if i not in account["lists"]]
+    if missing:
+        raise SibError(400, "invalid_parameter", f"List ID does not exist: {missing}")
+    return ids
+
+
+def sib_contacts_save(account, data):
+    email = sib_email(data.get("email"), "email")
+    known = [c for c in account["contacts"].values() if c["email"] == email]
+    lists, unlink = sib_lists(account, data.get("listIds")), sib_lists(account, data.get("unlinkListIds"))
+    names = {a["name"] for a in account["attributes"].values() if a["category"] == "normal"}
+    attributes = {k.upper(): v for k, v in (data.get("attributes") or {}).items() if k.upper() in names}
+    if known and not data.get("updateEnabled"):
+        raise SibError(400, "duplicate_parameter", "Contact already exist")
+    contact = known[0] if known else sib_new(account, "contacts", {"email": email, "listIds": [], "attributes": {}})
+    contact["attributes"].update(attributes)
+    contact["listIds"] = sorted((set(contact["listIds"]) | set(lists)) - set(unlink))
+    contact.update(emailBlacklisted=bool(data.get("emailBlacklisted")), smsBlacklisted=bool(data.get("smsBlacklisted")),
+                   smtpBlacklistSender=data.get("smtpBlacklistSender") or [], modifiedAt=sib_now())
+    return (204, None) if known else (201, {"id": contact["id"]})
+
+
+def sib_members(account, item, data, add):
+    if data.get("all") and not add:
+        chosen = [c for c in account["contacts"].values() if item["id"] in c["listIds"]]
+    elif data.get("ids") or data.get("emails"):
+        keys = [str(i) for i in data.get("ids") or []] or [str(e).lower() for e in data["emails"]]
+        chosen = [c for c in account["contacts"].values() if str(c["id"]) in keys or c["email"] in keys]
+    else:
+        raise SibError(400, "missing_parameter", "ids, emails or all is required")
+    for c in chosen:
+        c["listIds"] = sorted(set(c["listIds"]) | {item["id"]}) if add else [i for i in c["listIds"] if i != item["id"]]
+    done = [c["email"] if data.get("emails") else c["id"] for c in chosen]
+    failed = [k for k in (data.get("emails") or data.get("ids") or []) if (k.lower() if data.get("emails") else k) not in done]
+    return 201, {"contacts": {"success": done, "failure": failed, "total": len(done)}}
+
+
+def sib_attribute(account, category, name, data):
+    types = SIB_ATTRIBUTE_TYPES.get(category)
+    name = unquote_plus(name or "").upper()
+    kind = data.get("type") or ("category" if category == "category" else types and types[0])
+    if types is None or not name or kind not in types:
+        raise SibError(400, "invalid_parameter", "Attribute category, name or type is invalid")
+    if category == "category" and not data.get("enumeration") or category in ("calculated", "global") and not data.get("value"):
+        raise SibError(400, "missing_parameter", "enumeration or value is required for this category")
+    if any(a["name"] == name for a in account["attributes"].values()):
+        raise SibError(400, "duplicate_parameter", "Attribute name already exists")
+    sib_new(account, "attributes", {"name": name, "category": category, "type": kind or None,
+                                    "enumeration": data.get("enumeration") or [], "calculatedValue": data.get("value")})
+    return 201, None
+
+
+def sib_sender_of(account, sender):
+    sender = sender or {}
+    known = [s for s in account["senders"].values() if s["id"] == sender.get("id") or s["email"] == (sender.get("email") or "").lower()]
+    if not known:
+        raise SibError(400, "invalid_parameter", "Sender is invalid / inactive")
+    return {"id": known[0]["id"], "name": sender.get("name") or known[0]["name"], "email": known[0]["email"]}
+
+
+def sib_campaign_fields(account, campaign, data):
+    for key in ("tag", "name", "htmlContent", "htmlUrl", "scheduledAt", "subject", "replyTo", "toField", "attachmentUrl",
+                "inlineImageActivation", "mirrorActive", "recurring", "footer", "header", "utmCampaign", "params",
+                "sendAtBestTime", "abTesting", "subjectA", "subjectB", "splitRule", "winnerCriteria", "winnerDelay",
+                "ipWarmupEnable", "initialQuota", "increaseRate", "templateId"):
+        if key in data:
+            campaign[key] = data[key]
+    if "sender" in data:
+        campaign["sender"] = sib_sender_of(account, data["sender"])
+    if "recipients" in data:
+        recipients = data["recipients"] or {}
+        campaign["recipients"] = {"lists": sib_lists(account, recipients.get("listIds")),
+                                  "exclusionLists": sib_lists(account, recipients.get("exclusionListIds"))}
+    if campaign.get("templateId"):
+        template = sib_find(account, "templates", campaign["templateId"], "Template")
+        campaign.setdefault("htmlContent", template["htmlContent"])
+    if not campaign.get("name") or not campaign.get("sender"):
+        raise SibError(400, "missing_parameter", "name and sender are required")
+    if not (campaign.get("htmlContent") or campaign.get("htmlUrl")):
+        raise SibError(400, "missing_parameter", "htmlContent, htmlUrl or templateId is required")
+    if campaign.get("abTesting"):
+        if not (campaign.get("subjectA") and campaign.get("subjectB") and 1 <= int(campaign.get("splitRule") or 0) <= 50
+                and campaign.get("winnerCriteria") in ("open", "click") and 1 <= int(campaign.get("winnerDelay") or 0) <= 168):
+            raise SibError(400, "invalid_parameter", "subjectA, subjectB, splitRule 1-50, winnerCriteria and winnerDelay 1-168 are required for A/B testing")
+    elif not campaign.get("subject"):
+        raise SibError(400, "missing_parameter", "subject is required")
+    if campaign.get("ipWarmupEnable") and int(campaign.get("initialQuota") or 0) <= 0:
+        raise SibError(400, "invalid_parameter", "initialQuota is required for IP warm-up")
+    campaign["status"] = "queued" if campaign.get("scheduledAt") and campaign["status"] == "draft" else campaign["status"]
+    campaign["modifiedAt"] = sib_now()
+
+
+def sib_campaign_view(account, campaign):
+    view = {k: v for k, v in campaign.items() if k not in ("stats", "listStats", "recipientEmails")}
+    return dict(view, statistics={"globalStats": campaign["stats"], "campaignStats": campaign["listStats"]})
+
+
+def sib_send_now(account, campaign):
+    if campaign["status"] in ("sent", "archive", "inProcess"):
+        raise SibError(400, "not_permitted", "Campaign is already sent or archived")
+    lists, excluded = campaign["recipients"]["lists"], set(campaign["recipients"]["exclusionLists"])
+    if not lists:
+        raise SibError(400, "missing_parameter", "Campaign has no recipients")
+    reached = [c for c in account["contacts"].values() if set(c["listIds"]) & set(lists)
+               and not set(c["listIds"]) & excluded and not c["emailBlacklisted"]]
+    campaign["stats"] = dict(campaign["stats"], sent=len(reached), delivered=len(reached))
+    campaign["listStats"] = [dict({k: 0 for k in SIB_STATS}, listId=i,
+                                  sent=sum(1 for c in reached if i in c["listIds"]),
+                                  delivered=sum(1 for c in reached if i in c["listIds"])) for i in lists]
+    campaign.update(status="sent", sentDate=sib_now(), recipientEmails=[c["email"] for c in reached])
+    return 204, None
+
+
+def sib_transactional(account, data):
+    template = sib_find(account, "templates", data["templateId"], "Template") if data.get("templateId") else None
+    sender = data.get("sender") or (template and template["sender"])
+    subject = data.get("subject") or (template and template["subject"])
+    if not sender or not subject or not (data.get("htmlContent") or data.get("textContent") or template):
+        raise SibError(400, "missing_parameter", "sender, subject and htmlContent, textContent or templateId are required")
+    sib_email(sender.get("email"), "sender.email")
+    versions = data.get("messageVersions") or [{}]
+    ids = []
+    for version in versions:
+        mail = {key: version.get(key, data.get(key)) for key in ("to", "cc", "bcc", "replyTo", "params", "subject")}
+        if not mail["to"]:
+            raise SibError(400, "missing_parameter", "to is required")
+        recipients = [(kind, sib_email(r.get("email"), kind)) for kind in ("to", "cc", "bcc") for r in mail[kind] or []]
+        ids.append(f"<{uuid.uuid4().hex}@smtp-relay.mailin.fr>")
+        account["emails"].append({"messageId": ids[-1], "recipients": recipients, "subject": mail["subject"] or subject,
+                                  "from": sender["email"], "templateId": data.get("templateId"),
+                                  "tags": data.get("tags") or [], "date": sib_now()})
+    return 201, ({"messageIds": ids} if data.get("messageVersions") else {"messageId": ids[0]})
+
+
+def sib_emails(account, params):
+    first = lambda key: params.get(key, [None])[0]
+    found = [{"email": email, "kind": kind, "subject": m["subject"], "messageId": m["messageId"], "uuid": m["messageId"],
+              "from": m["from"], "templateId": m["templateId"], "tags": m["tags"], "date": m["date"]}
+             for m in account["emails"] for kind, email in m["recipients"]
+             if (first("email") in (None, email)) and (first("messageId") in (None, m["messageId"]))]
+    return 200, {"count": len(found), "transactionalEmails": found}
+
+
+def sib_route(account, method, path, params, data):
+    parts = [p for p in path.split("/") if p]
+    route = "/".join(p if not p.isdigit() else "{id}" for p in parts)
+    item = lambda kind, what: sib_find(account, kind, next(p for p in parts if p.isdigit()), what)
+    if route == "contacts":
+        if method == "POST":
+            return sib_contacts_save(account, data)
+        since = params.get("modifiedSince", [""])[0]
+        found = [c for c in account["contacts"].values() if c["modifiedAt"] >= since]
+        return 200, sib_page(found, params, "contacts")
+    if len(parts) == 2 and parts[0] == "contacts" and parts[1] not in ("lists", "attributes", "folders"):
+        contact = sib_contact(account, parts[1])
+        if method == "DELETE":
+            del account["contacts"][contact["id"]]
+            return 204, None
+        return 200, contact
+    if route == "contacts/lists":
+        if method == "POST":
+            if not data.get("name") or not isinstance(data.get("folderId"), int) or data["folderId"] <= 0:
+                raise SibError(400, "invalid_parameter", "name and a folderId above 0 are required")
+            return 201, {"id": sib_new(account, "lists", {"name": data["name"], "folderId": data["folderId"]})["id"]}
+        return 200, sib_page([sib_list_view(account, l) for l in account["lists"].values()], params, "lists", 10)
+    if route == "contacts/folders/{id}/lists":
+        folder = int(parts[2])
+        found = [sib_list_view(account, l) for l in account["lists"].values() if l["folderId"] == folder]
+        return 200, sib_page(found, params, "lists", 10)
+    if route == "contacts/lists/{id}":
+        found = item("lists", "List")
+        if method == "DELETE":
+            del account["lists"][found["id"]]
+            for c in account["contacts"].values():
+                c["listIds"] = [i for i in c["listIds"] if i != found["id"]]
+            return 204, None
+        if method == "PUT":
+            if not data.get("name") and not data.get("folderId"):
+                raise SibError(400, "missing_parameter", "name or folderId is required")
+            found.update({k: data[k] for k in ("name", "folderId") if data.get(k)}, modifiedAt=sib_now())
+            return 204, None
+        return 200, sib_list_view(account, found)
+    if route in ("contacts/lists/{id}/contacts/add", "contacts/lists/{id}/contacts/remove"):
+        return sib_members(account, item("lists", "List"), data, parts[-1] == "add")
+    if route == "contacts/attributes":
+        return 200, {"attributes": list(account["attributes"].values())}
+    if len(parts) == 4 and parts[:2] == ["contacts", "attributes"] and method == "POST":
+        return sib_attribute(account, parts[2], parts[3], data)
+    if route == "senders":
+        if method == "POST":
+            email = sib_email(data.get("email"), "email")
+            if not data.get("name") or any(s["email"] == email for s in account["senders"].values()):
+                raise SibError(400, "invalid_parameter", "name is required and email must be new")
+            sender = sib_new(account, "senders", {"name": data["name"], "email": email, "active": True, "ips": data.get("ips") or []})
+            return 201, {"id": sender["id"], "spfError": False, "dkimError": False}
+        return 200, {"senders": list(account["senders"].values())}
+    if route == "smtp/templates":
+        if method == "POST":
+            if not data.get("templateName") or not data.get("subject") or not data.get("htmlContent"):
+                raise SibError(400, "missing_parameter", "templateName, subject and htmlContent are required")
+            fields = {"name": data["templateName"], "subject": data["subject"], "htmlContent": data["htmlContent"],
+                      "sender": sib_sender_of(account, data.get("sender")), "isActive": bool(data.get("isActive")),
+                      "tag": data.get("tag") or "", "replyTo": data.get("replyTo") or "", "toField": data.get("toField") or "",
+                      "testSent": False}
+            return 201, {"id": sib_new(account, "templates", fields)["id"]}
+        status = params.get("templateStatus", [None])[0]
+        found = [t for t in account["templates"].values() if status is None or str(t["isActive"]).lower() == status.lower()]
+        return 200, sib_page(found, params, "templates")
+    if route == "smtp/email" and method == "POST":
+        return sib_transactional(account, data)
+    if route == "smtp/emails":
+        return sib_emails(account, params)
+    if route == "emailCampaigns":
+        if method == "POST":
+            campaign = {"type": "classic", "status": "draft", "testSent": False, "sentDate": None, "recipients": {"lists": [], "exclusionLists": []},
+                        "stats": {k: 0 for k in SIB_STATS}, "listStats": [], "reports": []}
+            sib_campaign_fields(account, campaign, data)
+            return 201, {"id": sib_new(account, "campaigns", campaign)["id"]}
+        first = lambda key: params.get(key, [None])[0]
+        found = [sib_campaign_view(account, c) for c in account["campaigns"].values()
+                 if first("status") in (None, c["status"]) and first("type") in (None, c["type"])]
+        return 200, sib_page(found, params, "campaigns")
+    if route.startswith("emailCampaigns/{id}"):
+        campaign = item("campaigns", "Campaign")
+        action = parts[2] if len(parts) > 2 else ""
+        if action == "" and method == "GET":
+            return 200, sib_campaign_view(account, campaign)
+        if action == "" and method == "DELETE":
+            del account["campaigns"][campaign["id"]]
+            return 204, None
+        if action == "" and method == "PUT":
+            if campaign["status"] in ("sent", "archive"):
+                raise SibError(400, "not_permitted", "Campaign is already sent or archived")
+            changed = dict(campaign)
+            sib_campaign_fields(account, changed, data)
+            campaign.update(changed)
+            return 204, None
+        if action == "status" and method == "PUT":
+            if data.get("status") not in SIB_STATUSES:
+                raise SibError(400, "invalid_parameter", f"status must be one of {', '.join(SIB_STATUSES)}")
+            campaign.update(status=data["status"], modifiedAt=sib_now())
+            return 204, None
+        if action == "sendNow" and method == "POST":
+            return sib_send_now(account, campaign)
+        if action == "sendReport" and method == "POST":
+            email = data.get("email") or {}
+            if campaign["status"] != "sent" or not email.get("to") or not email.get("body"):
+                raise SibError(400, "invalid_parameter", "a sent campaign and email.to and email.body are required")
+            campaign["reports"].append({"to": [sib_email(t, "email.to") for t in email["to"]], "body": email["body"],
+                                        "language": data.get("language") or "fr"})
+            return 204, None
+    raise SibError(404 if method == "GET" else 405, "method_not_allowed" if method != "GET" else "document_not_found", f"{method} {path}")
+
+
+def sendinblue(method, path, params, body, headers):
+    key = (headers.get("api-key") or "").strip()
+    if not key.startswith("xkeysib-"):
+        return 401, {"code": "unauthorized", "message": "Key not found"}
+    try:
+        data = json.loads(body) if body.strip() and method in ("POST", "PUT") else {}
+        if not isinstance(data, dict):
+            raise ValueError
+    except ValueError:
+        return 400, {"code": "bad_request", "message": "The body is not a JSON object"}
+    with SIB_LOCK:
+        account = SIB.setdefault(key, {"ids": {}, "contacts": {}, "lists": {}, "attributes": {}, "senders": {},
+                                       "templates": {}, "campaigns": {}, "emails": []})
+        try:
+            return sib_route(account, method, path or "/", params, data)
+        except SibError as e:
+            return e.status, {"code": e.code, "message": str(e)}
+        except (TypeError, ValueError, AttributeError) as e:
+            return 400, {"code": "invalid_parameter", "message": str(e)}
+
+
 
 class Handler(BaseHTTPRequestHandler):
     def answer(self, extra=""):
@@ -341,15 +700,23 @@ class Handler(BaseHTTPRequestHandler):
         route = next((r for p, r in ROUTES.items() if url.path.rstrip("/").endswith(p)), None)
         match = POWERBI.search(url.path.rstrip("/"))
         sign_in = OAUTH.search(url.path.rstrip("/"))
+        sib = SENDINBLUE.search(url.path.rstrip("/"))
         if match:
             status, body = powerbi(match, self.headers)
         elif sign_in:
             status, body = oauth(sign_in, params, self.headers)
+        elif sib:
+            status, body = sendinblue(self.command, sib.group(1), parse_qs(url.query), extra, self.headers)
         else:
             status, body = route(params) if route else (404, {"error": {"code": 404, "message": url.path}})
         if status == 302:
             self.send_response(302)
             self.send_header("Location", body["location"])
+            self.send_header("Content-Length", "0")
+            self.end_headers()
+            return
+        if body is None:
+            self.send_response(status)
             self.send_header("Content-Length", "0")
             self.end_headers()
             return
@@ -376,6 +743,8 @@ class Handler(BaseHTTPRequestHandler):
             self.wfile.write(data)
             return
         self.answer(body)
+
+    do_PUT = do_DELETE = do_POST
 
     def log_message(self, *args):
         pass

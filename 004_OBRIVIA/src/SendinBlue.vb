@@ -4,6 +4,7 @@ Imports OBRIVIA.Localization
 Imports OBRIVIA.Processing.ProcessManager
 Imports OBRIVIA.SendinBlueResourcesTypes
 Imports OBRIVIA.Utilities.General
+Imports OBRIVIA.Utilities.General.Util
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports RestSharp
@@ -1125,8 +1126,8 @@ Public Class SendinBlue
                 ApiParam.Value = stringJsonObject.ToString
                 Params.Add(ApiParam)
 
-                ' The HTTP method used here is POST.
-                response = APIActions(String.Format(API_URL, emailCampaignId), headers, Params, "POST")
+                ' The HTTP method used here is PUT, the one the service updates a campaign with.
+                response = APIActions(String.Format(API_URL, emailCampaignId), headers, Params, "PUT")
 
             Else
 
@@ -1503,6 +1504,8 @@ Public Class SendinBlue
         ' A new client is built for every call, using the full endpoint URL as its base. The
         ' request itself carries no resource path, so any path or query in API_URL is used as
         ' given.
+        ' The setting SendinBlue_Sync_ApiUrl, where present, replaces the service's address (the stand-in here).
+        If Config.AppSettings.Contains("SendinBlue_Sync_ApiUrl") Then API_URL = API_URL.Replace("https://api.sendinblue.com/v3", Config.AppSettings("SendinBlue_Sync_ApiUrl").Value)
         Dim nClient As New RestClient(API_URL)
         Dim nRequest As New RestRequest()
 

@@ -33,6 +33,8 @@
   version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
   latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
   outcome of its last operation; a request it cannot carry out gets a SOAP fault.
+- The MailChimp Marketing API v3 (.../mailchimp/{dc}/3.0/, the setting MailChimpApiUrl): lists, members, templates,
+  campaigns with their content and actions, reports and the API root, kept per key; see the MailChimp section below.
 """
 import argparse
 import base64
@@ -379,6 +381,307 @@ class Handler(BaseHTTPRequestHandler):
 
     def log_message(self, *args):
         pass
+
+
+
+# --- MailChimp Marketing API v3 (for 004's ElvavelMailChimp through the MailChimp.Net stand-in of stubs/MailChimp/) ---
+# Under .../mailchimp/{dc}/3.0/, the setting MailChimpApiUrl. The key is the password of Basic authentication: 32 hex
+# characters, '-', the datacenter of the URL; any other key gets 401. Each key is an account of its own, which keeps
+# what it is sent: lists and their members (PUT on the MD5 of the lower-case address), templates, campaigns with their
+# content and actions (send: "sending", then "sent" after a minute; cancel-send while sending; schedule on a future
+# quarter hour; unschedule: "paused"; test mails kept in "_tests"; replicate), and reports of the sent campaigns.
+import datetime
+
+MAILCHIMP = re.compile(r"/mailchimp/([a-z]+[0-9]+)/3\.0(/.*)?$")
+MC_KEY = re.compile(r"^[0-9a-f]{32}-([a-z]+[0-9]+)$")
+MC_ACCOUNTS, MC_LOCK = {}, threading.Lock()
+
+
+def mc_error(status, title, detail, errors=None):
+    body = {"type": "https://mailchimp.com/developer/marketing/docs/errors/", "title": title, "status": status,
+            "detail": detail, "instance": str(uuid.uuid4())}
+    if errors:
+        body["errors"] = [{"field": f, "message": m} for f, m in errors]
+    return status, body
+
+
+def mc_now():
+    return time.strftime("%Y-%m-%dT%H:%M:%S+00:00", time.gmtime())
+
+
+def mc_missing(body, fields):
+    errors = []
+    for field in fields:
+        value = body
+        for part in field.split("."):
+            value = value.get(part) if isinstance(value, dict) else None
+        if value in (None, ""):
+            errors.append((field, "This value should not be blank."))
+    return errors
+
+
+def mc_member(account, list_id, m):
+    address = m.get("merge_fields", {}).get("ADDRESS") or ""
+    return {"id": hashlib.md5(m["email_address"].lower().encode()).hexdigest(), "email_address": m["email_address"],
+            "status": m["status"], "language": m.get("language") or "", "vip": bool(m.get("vip")), "list_id": list_id,
+            "merge_fields": {"FNAME": m["merge_fields"].get("FNAME") or "", "LNAME": m["merge_fields"].get("LNAME") or "",
+                             "ADDRESS": address}}
+
+
+def mc_campaign(c):
+    if c["status"] == "sending" and time.time() - c["_sending_since"] > 60:
+        c["status"] = "sent"
+    return {k: v for k, v in c.items() if not k.startswith("_sending")}
+
+
+def mc_report(c):
+    return {"id": c["id"], "campaign_title": c["settings"].get("title", ""), "emails_sent": c["emails_sent"],
+            "abuse_reports": 0, "unsubscribed": 0, "send_time": c["send_time"],
+            "opens": {"opens_total": 0, "unique_opens": 0, "open_rate": 0.0, "last_open": ""},
+            "clicks": {"clicks_total": 0, "unique_clicks": 0, "click_rate": 0.0, "last_click": ""},
+            "facebook_likes": {"recipient_likes": 0, "unique_likes": 0, "facebook_likes": 0}}
+
+
+def mc_schedule_time(value):
+    try:
+        when = datetime.datetime.fromisoformat(str(value).replace("Z", "+00:00"))
+    except ValueError:
+        return None
+    if when.tzinfo is None or when.minute % 15 or when.second or when <= datetime.datetime.now(datetime.timezone.utc):
+        return None
+    return when
+
+
+def mailchimp(method, path, query, body, headers):
+    match = MAILCHIMP.search(path)
+    dc, rest = match.group(1), [p for p in (match.group(2) or "").split("/") if p]
+    auth = headers.get("Authorization") or ""
+    try:
+        key = base64.b64decode(auth[6:]).decode().split(":", 1)[1] if auth.startswith("Basic ") else ""
+    except Exception:
+        key = ""
+    key_match = MC_KEY.match(key)
+    if not key_match or key_match.group(1) != dc:
+        return mc_error(401, "API Key Invalid", "Your API key may be invalid, or you've attempted to access the wrong datacenter.")
+    with MC_LOCK:
+        a = MC_ACCOUNTS.setdefault(key, {"lists": {}, "members": {}, "templates": {}, "campaigns": {}, "next": 1})
+        return mc_route(a, key, method, rest, query, body)
+
+
+def mc_route(a, key, method, rest, query, body):
+    count = int((query.get("count") or ["10"])[0])
+    if not rest:
+        return 200, {"account_id": key[:12], "account_name": "Account " + key[:6], "email": "owner@example.org"}
+    kind, ident, sub = rest[0], rest[1] if len(rest) > 1 else None, rest[2:]
+    if kind == "lists" and ident and sub[:1] == ["members"]:
+        if ident not in a["lists"]:
+            return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+        members = a["members"].setdefault(ident, {})
+        if method == "GET" and len(sub) == 1:
+            return 200, {"members": [mc_member(a, ident, m) for m in list(members.values())[:count]], "list_id": ident,
+                         "total_items": len(members)}
+        hashed = sub[1] if len(sub) > 1 else ""
+        if method == "PUT":
+            address = (body.get("email_address") or "").strip()
+            if not re.match(r"^[^@\s]+@[^@\s]+\.[^@\s]+$", address) or hashlib.md5(address.lower().encode()).hexdigest() != hashed:
+                return mc_error(400, "Invalid Resource", "Please provide a valid email address.", [("email_address", "Invalid address.")])
+            old = members.get(hashed)
+            status = body.get("status") or (old or {}).get("status") or body.get("status_if_new")
+            if status not in ("subscribed", "unsubscribed", "cleaned", "pending", "transactional"):
+                return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.", [("status", "Invalid status.")])
+            members[hashed] = {"email_address": address, "status": status, "language": body.get("language"),
+                               "vip": body.get("vip"), "merge_fields": dict(body.get("merge_fields") or {})}
+            a["lists"][ident]["stats"]["member_count"] = len(members)
+            return 200, mc_member(a, ident, members[hashed])
+        if method == "DELETE":
+            if members.pop(hashed, None) is None:
+                return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+            a["lists"][ident]["stats"]["member_count"] = len(members)
+            return 204, None
+    if kind == "lists":
+        if method == "GET" and not ident:
+            return 200, {"lists": list(a["lists"].values())[:count], "total_items": len(a["lists"])}
+        if method in ("POST", "PATCH"):
+            current = a["lists"].get(ident) if ident else None
+            if ident and current is None:
+                return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+            merged = {**(current or {}), **{k: v for k, v in body.items() if k not in ("id", "web_id", "stats", "date_created")}}
+            errors = mc_missing(merged, ["name", "contact.company", "contact.address1", "contact.city", "contact.state",
+                                         "contact.zip", "contact.country", "permission_reminder", "campaign_defaults.from_name",
+                                         "campaign_defaults.from_email", "campaign_defaults.subject", "campaign_defaults.language"])
+            if errors:
+                return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.", errors)
+            if not current:
+                a["next"] += 1
+                merged.update(id=uuid.uuid4().hex[:10], web_id=a["next"], date_created=mc_now(),
+                              stats={"member_count": 0, "campaign_count": 0}, visibility=merged.get("visibility") or "pub")
+            a["lists"][merged["id"]] = merged
+            return 200, merged
+        if method == "DELETE" and ident in a["lists"]:
+            a["lists"].pop(ident)
+            a["members"].pop(ident, None)
+            return 204, None
+        return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+    if kind == "templates":
+        if method == "GET" and not ident:
+            return 200, {"templates": list(a["templates"].values())[:count], "total_items": len(a["templates"])}
+        template = a["templates"].get(int(ident)) if ident and ident.isdigit() else None
+        if method == "POST" and not ident:
+            errors = mc_missing(body, ["name", "html"])
+            if errors:
+                return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.", errors)
+            a["next"] += 1
+            template = {"id": a["next"], "type": "user", "name": body["name"], "drag_and_drop": False, "responsive": False,
+                        "category": "", "date_created": mc_now(), "created_by": "Account " + key[:6], "active": True,
+                        "folder_id": body.get("folder_id") or "", "thumbnail": "", "_html": body["html"],
+                        "share_url": f"https://us1.campaign-archive.com/?u={key[:8]}&id={a['next']}"}
+            a["templates"][template["id"]] = template
+            return 200, template
+        if template is None:
+            return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+        if method == "PATCH":
+            template.update({k: v for k, v in (("name", body.get("name")), ("folder_id", body.get("folder_id")),
+                                               ("_html", body.get("html"))) if v is not None})
+            return 200, template
+        if method == "DELETE":
+            a["templates"].pop(template["id"])
+            return 204, None
+    if kind == "campaigns":
+        if method == "GET" and not ident:
+            return 200, {"campaigns": [mc_campaign(c) for c in list(a["campaigns"].values())[:count]],
+                         "total_items": len(a["campaigns"])}
+        if method == "POST" and not ident:
+            return mc_save_campaign(a, None, body)
+        c = a["campaigns"].get(ident)
+        if c is None:
+            return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+        if method == "GET" and not sub:
+            return 200, mc_campaign(c)
+        if method == "PATCH" and not sub:
+            return mc_save_campaign(a, c, body)
+        if method == "DELETE" and not sub:
+            a["campaigns"].pop(ident)
+            return 204, None
+        if method == "PUT" and sub == ["content"]:
+            c["_content"] = {"plain_text": body.get("plain_text") or "", "html": body.get("html") or ""}
+            c["content_type"] = "html"
+            return 200, c["_content"]
+        if method == "POST" and sub[:1] == ["actions"] and len(sub) == 2:
+            return mc_action(a, mc_campaign(c) and c, sub[1], body)
+    if kind == "reports":
+        sent = [c for c in a["campaigns"].values() if mc_campaign(c)["status"] in ("sending", "sent", "canceled")]
+        if not ident:
+            return 200, {"reports": [mc_report(c) for c in sent[:count]], "total_items": len(sent)}
+        c = next((c for c in sent if c["id"] == ident), None)
+        if c is None:
+            return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+        if not sub:
+            return 200, mc_report(c)
+        if sub == ["sent-to"]:
+            return 200, {"sent_to": [{"email_address": m, "status": "sent", "open_count": 0, "last_open": "",
+                                      "campaign_id": c["id"], "list_id": c["recipients"]["list_id"]} for m in c["_sent_to"]],
+                         "campaign_id": c["id"], "total_items": len(c["_sent_to"])}
+        if sub == ["open-details"]:
+            return 200, {"members": [], "campaign_id": c["id"], "total_items": 0}
+        if sub[:1] == ["click-details"]:
+            return 200, ({"urls_clicked": [], "campaign_id": c["id"], "total_items": 0} if len(sub) == 1
+                         else {"members": [], "campaign_id": c["id"], "total_items": 0})
+    return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+
+
+def mc_save_campaign(a, c, body):
+    if c is not None and c["status"] not in ("save", "paused"):
+        return mc_error(400, "Bad Request", "This campaign cannot be changed after it is scheduled or sent.")
+    merged = json.loads(json.dumps(c or {"settings": {}, "recipients": {}}))
+    for part in ("settings", "recipients"):
+        merged[part].update(body.get(part) or {})
+    merged["type"] = body.get("type") or merged.get("type")
+    if merged["type"] not in ("regular", "plaintext", "absplit", "rss", "variate"):
+        return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.", [("type", "Invalid campaign type.")])
+    list_id = merged["recipients"].get("list_id")
+    if list_id and list_id not in a["lists"]:
+        return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.",
+                        [("recipients.list_id", "The list does not exist.")])
+    if c is None:
+        a["next"] += 1
+        merged.update(id=uuid.uuid4().hex[:10], web_id=a["next"], create_time=mc_now(), status="save", emails_sent=0,
+                      send_time="", content_type="template" if merged["settings"].get("template_id") else "html",
+                      _tests=[], _sent_to=[])
+    a["campaigns"][merged["id"]] = merged
+    return 200, mc_campaign(merged)
+
+
+def mc_action(a, c, action, body):
+    status = c["status"]
+    if action == "replicate":
+        copy = json.loads(json.dumps(c))
+        a["next"] += 1
+        copy.update(id=uuid.uuid4().hex[:10], web_id=a["next"], create_time=mc_now(), status="save", emails_sent=0,
+                    send_time="", _tests=[], _sent_to=[])
+        copy["settings"]["title"] = (c["settings"].get("title") or "") + " (copy)"
+        a["campaigns"][copy["id"]] = copy
+        return 200, mc_campaign(copy)
+    if action == "test":
+        emails, kind = body.get("test_emails") or [], body.get("send_type")
+        if not emails or kind not in ("html", "plaintext"):
+            return mc_error(400, "Invalid Resource", "The resource submitted could not be validated.",
+                            [("test_emails" if not emails else "send_type", "This value is not valid.")])
+        c["_tests"].append({"test_emails": emails, "send_type": kind, "sent_at": mc_now()})
+        return 204, None
+    if action == "send":
+        missing = mc_missing(c, ["recipients.list_id", "settings.subject_line", "settings.from_name", "settings.reply_to"])
+        if status not in ("save", "paused") or missing:
+            return mc_error(400, "Bad Request", "Your Campaign is not ready to send.", missing)
+        members = a["members"].get(c["recipients"]["list_id"], {}).values()
+        wanted = {str(x.get("value")).lower() for x in (c["recipients"].get("segment_opts") or {}).get("conditions") or []}
+        sent_to = [m["email_address"] for m in members if m["status"] == "subscribed"
+                   and (not wanted or m["email_address"].lower() in wanted)]
+        c.update(status="sending", _sending_since=time.time(), send_time=mc_now(), emails_sent=len(sent_to), _sent_to=sent_to)
+        return 204, None
+    if action == "cancel-send":
+        if status != "sending":
+            return mc_error(400, "Bad Request", "This campaign is not being sent and cannot be canceled.")
+        c["status"] = "canceled"
+        return 204, None
+    if action == "schedule":
+        when = mc_schedule_time(body.get("schedule_time"))
+        if status not in ("save", "paused") or when is None:
+            return mc_error(400, "Bad Request", "The campaign cannot be scheduled for that time: it must be in the future, on the quarter hour.")
+        c.update(status="schedule", send_time=when.strftime("%Y-%m-%dT%H:%M:%S+00:00"))
+        return 204, None
+    if action == "unschedule":
+        if status != "schedule":
+            return mc_error(400, "Bad Request", "This campaign is not scheduled.")
+        c.update(status="paused", send_time="")
+        return 204, None
+    return mc_error(404, "Resource Not Found", "The requested resource could not be found.")
+
+
+def mc_handler(old, method):
+    def handle(self):
+        url = urlparse(self.path)
+        if not MAILCHIMP.search(url.path.rstrip("/")):
+            return old(self) if old else self.send_error(405)
+        length = int(self.headers.get("Content-Length") or 0)
+        raw = self.rfile.read(length).decode() if length else ""
+        try:
+            body = json.loads(raw) if raw.strip() else {}
+        except ValueError:
+            body = None
+        status, answer = (mc_error(400, "JSON Parse Error", "We encountered an unspecified JSON parsing error.")
+                          if not isinstance(body, dict) else
+                          mailchimp(method, url.path.rstrip("/"), parse_qs(url.query), body, self.headers))
+        data = b"" if answer is None else json.dumps(answer).encode()
+        self.send_response(status)
+        self.send_header("Content-Type", "application/problem+json" if status >= 400 else "application/json; charset=utf-8")
+        self.send_header("Content-Length", str(len(data)))
+        self.end_headers()
+        self.wfile.write(data)
+    return handle
+
+
+for _method in ("GET", "POST", "PUT", "PATCH", "DELETE"):
+    setattr(Handler, "do_" + _method, mc_handler(getattr(Handler, "do_" + _method, None), _method))
 
 
 if __name__ == "__main__":

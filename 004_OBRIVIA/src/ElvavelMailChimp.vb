@@ -352,7 +352,8 @@ Public Class ElvavelMailChimp
                         'update                                
                         Entity.DataManager.ExecuteSql(fg.c_f_ & EscapeSql(ListID) & fg.c_G & EscapeSql(m.EmailAddress) & fg.c_g_)
                         ent(fg.c_H) = 1
-                        ent(fg.a_d_) = m.Status
+                        ent(fg.c_v_) = ListID ' the row read before the update above is written back whole
+                        ent(fg.a_d_) = m.Status.ToString() ' by name, as the status cases below and the member import keep it
                         ent.Update()
                         ' If this CONTACT gets into our system we must eliminate it from the TempContacts table to ensure its enabled again to change information
                         Entity.DataManager.ExecuteSql(String.Format(fg.c_h_, EscapeSql(ent(fg.CX))))
@@ -368,7 +369,7 @@ Public Class ElvavelMailChimp
                 ' two parts (the text and a trailing empty part). More than two parts means a
                 ' second entry, or one entry that spans several lines such as an exception's full
                 ' text. Those go to the script callback; a single line becomes a plain warning.
-                If strErrors.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If strErrors.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = strErrors.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -455,7 +456,7 @@ Public Class ElvavelMailChimp
 
             'App callback
             If apierrorStr.Length <> 0 Then
-                If apierrorStr.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If apierrorStr.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = apierrorStr.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -508,7 +509,7 @@ Public Class ElvavelMailChimp
 
             'app callback and end
             If apierrorStr.Length <> 0 Then
-                If apierrorStr.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If apierrorStr.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = apierrorStr.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -553,7 +554,7 @@ Public Class ElvavelMailChimp
 
             'app callback and end
             If apierrorStr.Length <> 0 Then
-                If apierrorStr.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If apierrorStr.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = apierrorStr.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -1485,7 +1486,7 @@ Public Class ElvavelMailChimp
 
             'app callback and end
             If apierrorStr.Length <> 0 Then
-                If apierrorStr.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If apierrorStr.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = apierrorStr.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -1700,7 +1701,7 @@ Public Class ElvavelMailChimp
 
             'app callback and end
             If apierrorStr.Length <> 0 Then
-                If apierrorStr.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If apierrorStr.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = apierrorStr.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else
@@ -1958,14 +1959,15 @@ Public Class ElvavelMailChimp
                 'update                                
                 Entity.DataManager.ExecuteSql(fg.c_f_ & EscapeSql(ListID) & fg.c_G & EscapeSql(aMember.EmailAddress) & fg.c_g_)
                 Entity(fg.c_H) = 1
+                Entity(fg.c_v_) = ListID ' the row read before the update above is written back whole
                 Entity(fg.c_c_) = 0
-                Entity(fg.a_d_) = aMember.Status
+                Entity(fg.a_d_) = aMember.Status.ToString() ' by name, as the status cases below and the member import keep it
                 Entity.Update()
             End If
 
             'app callback and end
             If strErrors.Length <> 0 Then
-                If strErrors.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
+                If strErrors.ToString.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None).Length > 2 Then
                     Dim strErrorsEscaped As String = strErrors.ToString.Replace(fg.c_i_, fg.c_J).Replace(fg.c_j_, fg.c_K)
                     Ret.JSCode = fg.c_k_ & strErrorsEscaped & fg.c_L
                 Else

@@ -63,6 +63,11 @@ Namespace Objects
             End Get
         End Property
 
+        ''' <summary>Whether the user may update the rows of the collection (the right on its child object).</summary>
+        Public Function CanUpdate() As Boolean
+            Return _token.UserSecurity.CanUpdateObject(ChildConfiguration, _where, _dm)
+        End Function
+
         ''' <summary>
         ''' Deletes the rows that meet the where clause (all of them, so a blank where is refused), when checkSecurity
         ''' the user's delete right on the child object first; a failure stays in the data manager's LastException.

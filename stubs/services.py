@@ -33,6 +33,20 @@
   version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
   latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
   outcome of its last operation; a request it cannot carry out gets a SOAP fault.
+- Azure Blob storage under .../blob/{account} (the setting AzureCOGBlobHost): PUT .../{container}/{blob} (x-ms-blob-type
+  BlockBlob) keeps the blob, 201; GET (HEAD) .../{container}/{blob} answers it (its properties); DELETE removes it, 202;
+  GET .../{container}?restype=container&comp=list lists the blobs of a container and GET ...?comp=list the containers
+  (XML). Each request is signed with Shared Key (the account key, --storage-key) and an x-ms-date within 15 minutes, or
+  a GET with a read service SAS (sr=b or c, sig) in force; else 403 AuthenticationFailed. Unknown blob: 404.
+- Azure Form Recognizer under .../formrecognizer/{v2.0|v2.1|v2.1-preview.N}/, header Ocp-Apim-Subscription-Key (none:
+  401): POST layout/analyze, prebuilt/invoice/analyze and custom/models/{id}/analyze (also .../asyncBatchAnalyze) with
+  {"source": a SAS URL of the blob stand-in} read the PDF there (text lines shown by its pages) and answer 202 with
+  Operation-Location; GET .../analyzeResults/{id} answers "running" once, then "succeeded" with the analyzeResult
+  (readResults; for an invoice the InvoiceId, InvoiceDate, InvoiceTotal... of its "Label: value" lines; for a custom
+  model the fields of the model's keys). POST custom/models {"source", "sourceFilter", "useLabelFile"} trains a model
+  on the PDFs there (its keys: the labels of their lines), 201 with Location; GET custom/models lists the models of the
+  subscription key, GET (DELETE) custom/models/{id} answers (removes) one. A body that is not JSON: 400; a source that
+  can't be read or is not a PDF: 400; an unknown model: 404.
 """
 import argparse
 import base64
@@ -381,10 +395,299 @@ class Handler(BaseHTTPRequestHandler):
         pass
 
 
+# Azure Blob storage (REST, Shared Key and service SAS) and Azure Form Recognizer (v2.0, v2.1), for 004's FormRecognizer.
+# Blobs by (account, container, name); analyses (their operation ids) and custom models (by subscription key).
+import email.utils
+import zlib
+from urllib.parse import unquote
+
+AZURE = {"key": "dGVzdC1zdG9yYWdlLWtleQ==", "blobs": {}, "operations": {}, "models": {}}
+AZURE_LOCK = threading.Lock()
+BLOB = re.compile(r"/blob/(?P<account>[^/]+)(?:/(?P<container>[^/]+)(?:/(?P<blob>.+))?)?$")
+FORMS = re.compile(r"/formrecognizer/(?P<version>v2\.0|v2\.1(?:-preview\.\d+)?)/(?P<route>.+)$")
+INVOICE_FIELDS = {"invoice": "InvoiceId", "invoice no": "InvoiceId", "invoice number": "InvoiceId", "invoice id": "InvoiceId",
+                  "date": "InvoiceDate", "invoice date": "InvoiceDate", "due date": "DueDate", "vendor": "VendorName",
+                  "customer": "CustomerName", "subtotal": "SubTotal", "tax": "TotalTax", "total": "InvoiceTotal"}
+
+
+def blob_error(status, code, message):
+    return status, {"Content-Type": "application/xml"}, (f'<?xml version="1.0" encoding="utf-8"?><Error><Code>{code}</Code>'
+                                                         f'<Message>{escape(message)}</Message></Error>').encode()
+
+
+def blob_shared_key(handler, method, raw_path, query, length):
+    """None when the Authorization header is the Shared Key signature of this request with the account key, else why not."""
+    auth = re.fullmatch(r"SharedKey ([^:]+):(.+)", handler.headers.get("Authorization") or "")
+    if not auth or auth.group(1) != raw_path.split("/")[2]:
+        return "No Shared Key of this account."
+    try:
+        sent = email.utils.parsedate_to_datetime(handler.headers.get("x-ms-date") or "")
+    except (TypeError, ValueError):
+        sent = None
+    if sent is None or abs(time.time() - sent.timestamp()) > 900:
+        return "x-ms-date is missing, or more than 15 minutes from now."
+    h = lambda name: handler.headers.get(name) or ""
+    ms = sorted((k.lower(), v.strip()) for k, v in handler.headers.items() if k.lower().startswith("x-ms-"))
+    resource = raw_path[len("/blob"):] + "".join(f"\n{k.lower()}:{','.join(sorted(v))}" for k, v in sorted(parse_qs(query).items()))
+    text = "\n".join([method, h("Content-Encoding"), h("Content-Language"), str(length or ""), h("Content-MD5"), h("Content-Type"),
+                      h("Date"), h("If-Modified-Since"), h("If-Match"), h("If-None-Match"), h("If-Unmodified-Since"), h("Range")]
+                     + [f"{k}:{v}" for k, v in ms] + [resource])
+    signed = base64.b64encode(hmac.new(base64.b64decode(AZURE["key"]), text.encode(), hashlib.sha256).digest()).decode()
+    return None if hmac.compare_digest(signed, auth.group(2)) else "The signature is not the one of the request (string to sign: %r)." % text
+
+
+def blob_sas(params, account, container, blob):
+    """None when params are a service SAS with read permission, in force now, signed with the account key for the blob
+    (sr=b) or its container (sr=c), else why not."""
+    first = lambda key: params.get(key, [""])[0]
+    sr = first("sr")
+    if sr not in ("b", "c") or not first("sig") or (sr == "b" and not blob):
+        return "No signed resource (sr) or signature (sig)."
+    text = "\n".join([first("sp"), first("st"), first("se"), f"/blob/{account}/{container}" + (f"/{blob}" if sr == "b" else ""),
+                      first("si"), first("sip"), first("spr"), first("sv"), sr, first("sst"), first("rscc"), first("rscd"),
+                      first("rsce"), first("rscl"), first("rsct")])
+    signed = base64.b64encode(hmac.new(base64.b64decode(AZURE["key"]), text.encode(), hashlib.sha256).digest()).decode()
+    now = time.strftime("%Y-%m-%dT%H:%M:%SZ", time.gmtime())
+    if not hmac.compare_digest(signed, first("sig")):
+        return "The SAS signature does not match."
+    if "r" not in first("sp") or not (first("st") or now) <= now <= first("se"):
+        return "The SAS grants no read now."
+    return None
+
+
+def blob_call(handler, method, url, body):
+    """Put, get (or its properties), delete a blob; list the blobs of a container or the containers of the account."""
+    raw = url.path.rstrip("/")
+    m = BLOB.match(raw)
+    params = parse_qs(url.query)
+    account, container = m.group("account"), m.group("container")
+    blob = unquote(m.group("blob") or "")
+    why = blob_sas(params, account, container, blob) if "sig" in params and method in ("GET", "HEAD") else \
+        blob_shared_key(handler, method, raw, url.query, len(body))
+    if why:
+        return blob_error(403, "AuthenticationFailed", why)
+    with AZURE_LOCK:
+        blobs = AZURE["blobs"]
+        if method == "GET" and params.get("comp") == ["list"] and not container:
+            names = sorted({c for (a, c, _) in blobs if a == account})
+            return 200, {"Content-Type": "application/xml"}, (
+                f'<?xml version="1.0" encoding="utf-8"?><EnumerationResults ServiceEndpoint="/blob/{account}"><Containers>'
+                + "".join(f"<Container><Name>{escape(c)}</Name></Container>" for c in names) + "</Containers></EnumerationResults>").encode()
+        if method == "GET" and params.get("comp") == ["list"] and params.get("restype") == ["container"] and not blob:
+            kept = sorted((n, b) for (a, c, n), b in blobs.items() if a == account and c == container)
+            if not kept:
+                return blob_error(404, "ContainerNotFound", f"The container {container} holds no blob.")
+            return 200, {"Content-Type": "application/xml"}, (
+                f'<?xml version="1.0" encoding="utf-8"?><EnumerationResults ServiceEndpoint="/blob/{account}" '
+                f'ContainerName="{escape(container)}"><Blobs>' + "".join(
+                    f"<Blob><Name>{escape(n)}</Name><Properties><Last-Modified>{b['modified']}</Last-Modified>"
+                    f"<Content-Length>{len(b['data'])}</Content-Length><Content-Type>{escape(b['type'])}</Content-Type>"
+                    f"<BlobType>BlockBlob</BlobType></Properties></Blob>" for n, b in kept) + "</Blobs><NextMarker/></EnumerationResults>").encode()
+        if not container or not blob:
+            return blob_error(400, "InvalidUri", "A blob is named by account, container and blob.")
+        key = (account, container, blob)
+        if method == "PUT":
+            if handler.headers.get("x-ms-blob-type") != "BlockBlob":
+                return blob_error(400, "MissingRequiredHeader", "x-ms-blob-type BlockBlob is needed.")
+            blobs[key] = {"data": body, "type": handler.headers.get("Content-Type") or "application/octet-stream",
+                          "modified": email.utils.formatdate(usegmt=True)}
+            return 201, {"ETag": '"%s"' % hashlib.md5(body).hexdigest(), "Last-Modified": blobs[key]["modified"]}, b""
+        if key not in blobs:
+            return blob_error(404, "BlobNotFound", f"No blob {blob} in {container}.")
+        if method == "DELETE":
+            del blobs[key]
+            return 202, {}, b""
+        b = blobs[key]
+        return 200, {"Content-Type": b["type"], "Last-Modified": b["modified"], "x-ms-blob-type": "BlockBlob"}, b["data"]
+
+
+def forms_read(data):
+    """The pages of a PDF, each the list of its text lines (the strings its content streams show with Tj or TJ, a stream
+    a page); None for what is not a PDF."""
+    if not data.startswith(b"%PDF-"):
+        return None
+    pages = []
+    for head, raw in re.findall(rb"<<((?:[^<>]|<<[^<>]*>>)*)>>\s*stream\r?\n(.*?)\r?\nendstream", data, re.S):
+        if b"/FlateDecode" in head:
+            try:
+                raw = zlib.decompress(raw)
+            except zlib.error:
+                continue
+        shown = re.findall(rb"\(((?:\\.|[^\\)])*)\)\s*Tj|\[((?:\\.|[^\\\]])*)\]\s*TJ", raw)
+        text = lambda s: re.sub(rb"\\([()\\])", rb"\1", s).decode("latin-1")
+        lines = [text(tj) if tj else "".join(text(p) for p in re.findall(rb"\(((?:\\.|[^\\)])*)\)", arr)) for tj, arr in shown]
+        if lines:
+            pages.append(lines)
+    count = len(re.findall(rb"/Type\s*/Page(?!s)", data))
+    return pages + [[] for _ in range(count - len(pages))] or [[]]
+
+
+def forms_field(text, page):
+    value = text.split(":", 1)[1].strip() if ":" in text else ""
+    try:
+        return {"type": "number", "valueNumber": float(value.replace(",", "")), "text": value, "page": page, "confidence": 1.0}
+    except ValueError:
+        return {"type": "string", "valueString": value, "text": value, "page": page, "confidence": 1.0}
+
+
+def forms_source(url):
+    """The document behind a SAS URL of this storage stand-in: (bytes, None), or (None, why not)."""
+    parsed = urlparse(url or "")
+    m = BLOB.search(parsed.path)
+    if not m or not m.group("blob"):
+        return None, "The source is not a blob URL of this storage."
+    blob = unquote(m.group("blob"))
+    why = blob_sas(parse_qs(parsed.query), m.group("account"), m.group("container"), blob)
+    kept = AZURE["blobs"].get((m.group("account"), m.group("container"), blob))
+    return (None, why) if why else ((kept["data"], None) if kept else (None, f"No blob {blob}."))
+
+
+def forms_analyze(kind, data, model=None):
+    """The analyzeResult of a document read as layout, prebuilt invoice or by a custom model."""
+    pages = forms_read(data)
+    result = {"version": "2.1.0", "readResults": [{"page": n, "angle": 0, "width": 8.5, "height": 11, "unit": "inch", "lines": [
+        {"text": t, "boundingBox": [1, 1 + 0.3 * i, 1 + 0.1 * len(t), 1 + 0.3 * i, 1 + 0.1 * len(t), 1.2 + 0.3 * i, 1, 1.2 + 0.3 * i],
+         "words": [{"text": w, "confidence": 1.0} for w in t.split()]} for i, t in enumerate(lines)]}
+        for n, lines in enumerate(pages, 1)], "pageResults": [{"page": n, "tables": []} for n in range(1, len(pages) + 1)]}
+    labelled = [(t.split(":", 1)[0].strip(), t, n) for n, lines in enumerate(pages, 1) for t in lines if ":" in t]
+    if kind == "invoice":
+        fields = {INVOICE_FIELDS[k.lower()]: forms_field(t, n) for k, t, n in reversed(labelled) if k.lower() in INVOICE_FIELDS}
+        result["documentResults"] = [{"docType": "prebuilt:invoice", "pageRange": [1, len(pages)], "fields": fields}]
+    elif kind == "custom":
+        found = {k: forms_field(t, n) for k, t, n in reversed(labelled)}
+        result["documentResults"] = [{"docType": "custom:" + model["modelInfo"]["modelId"], "modelId": model["modelInfo"]["modelId"],
+                                      "pageRange": [1, len(pages)], "fields": {k: found.get(k) for k in model["keys"]["clusters"]["0"]}}]
+    return result
+
+
+def forms_train(key, request, base):
+    """A custom model learnt from the PDFs behind the source SAS URL (a blob, or a container filtered by prefix): its keys
+    are the labels ("Label: value") of their lines."""
+    parsed = urlparse(request.get("source") if isinstance(request.get("source"), str) else "")
+    m = BLOB.search(parsed.path)
+    params, docs, errors = parse_qs(parsed.query), [], []
+    if not m or not m.group("container"):
+        return 400, {}, {"error": {"code": "InvalidArgument", "message": "source is not a container or blob URL of this storage."}}
+    account, container, blob = m.group("account"), m.group("container"), unquote(m.group("blob") or "")
+    why = blob_sas(params, account, container, blob)
+    prefix = blob or (request.get("sourceFilter") or {}).get("prefix") or ""
+    names = sorted(n for (a, c, n) in AZURE["blobs"] if (a, c) == (account, container) and n.startswith(prefix)) if not why else []
+    labels = set()
+    for name in names:
+        pages = forms_read(AZURE["blobs"][(account, container, name)]["data"])
+        if pages is None:
+            docs.append({"documentName": name, "pages": 0, "status": "failed", "errors": [{"code": "2014", "message": "Not a PDF."}]})
+            continue
+        labels.update(t.split(":", 1)[0].strip() for lines in pages for t in lines if ":" in t)
+        docs.append({"documentName": name, "pages": len(pages), "status": "succeeded", "errors": []})
+    if why or not labels:
+        errors.append({"code": "2001", "message": why or "No document of the source has a labelled line."})
+    model_id, now = str(uuid.uuid4()), time.strftime("%Y-%m-%dT%H:%M:%SZ", time.gmtime())
+    AZURE["models"].setdefault(key, {})[model_id] = {
+        "modelInfo": {"modelId": model_id, "status": "invalid" if errors else "ready", "createdDateTime": now, "lastUpdatedDateTime": now},
+        "keys": {"clusters": {"0": sorted(labels)}}, "polled": 0,
+        "trainResult": {"trainingDocuments": docs, "errors": errors, "useLabelFile": str(request.get("useLabelFile")).lower() == "true"}}
+    return 201, {"Location": f"{base}/custom/models/{model_id}"}, {}
+
+
+def forms_call(handler, method, url, body):
+    """The Form Recognizer routes of one request: (status, headers, JSON body)."""
+    m = FORMS.search(url.path.rstrip("/"))
+    version, route = m.group("version"), m.group("route")
+    key = handler.headers.get("Ocp-Apim-Subscription-Key") or ""
+    if not key:
+        return 401, {}, {"error": {"code": "401", "message": "Access denied: a subscription key is needed."}}
+    base = f"http://{handler.headers.get('Host')}{url.path[:url.path.index('/formrecognizer/')]}/formrecognizer/{version}"
+    models = AZURE["models"].setdefault(key, {})
+    with AZURE_LOCK:
+        if method == "GET" and route == "custom/models":
+            infos = [mo["modelInfo"] for mo in models.values()]
+            return 200, {}, {"summary": {"count": len(infos), "limit": 5000, "lastUpdatedDateTime": max(
+                [i["lastUpdatedDateTime"] for i in infos] or [""])}, "modelList": infos, "nextLink": ""}
+        got = re.fullmatch(r"custom/models/([^/]+)", route)
+        if got and method in ("GET", "DELETE"):
+            model = models.get(got.group(1)) if method == "GET" else models.pop(got.group(1), None)
+            if not model:
+                return 404, {}, {"error": {"code": "1022", "message": f"Model with 'id={got.group(1)}' not found."}}
+            if method == "DELETE":
+                return 204, {}, None
+            model["polled"] += 1
+            info = dict(model["modelInfo"], status="creating") if model["polled"] == 1 and model["modelInfo"]["status"] == "ready" else model["modelInfo"]
+            return 200, {}, {"modelInfo": info, "keys": model["keys"], "trainResult": model["trainResult"]}
+        op = AZURE["operations"].get(route.rsplit("/", 1)[-1]) if "/analyzeResults/" in route and method == "GET" else None
+        if op and op["key"] == key:
+            op["polled"] += 1
+            status = "running" if op["polled"] == 1 else "succeeded"
+            answer = {"status": status, "createdDateTime": op["created"], "lastUpdatedDateTime": op["created"]}
+            return 200, {}, dict(answer, analyzeResult=op["result"]) if status == "succeeded" else answer
+        if method != "POST":
+            return 404, {}, {"error": {"code": "404", "message": f"No {method} {route}."}}
+        try:
+            request = json.loads(body or b"{}")
+        except ValueError:
+            return 400, {}, {"error": {"code": "BadArgument", "message": "The request body is not JSON."}}
+        if route == "custom/models":
+            return forms_train(key, request, base)
+        got = re.fullmatch(r"(layout|prebuilt/invoice|custom/models/([^/]+))/(analyze|asyncBatchAnalyze)", route)
+        if not got:
+            return 404, {}, {"error": {"code": "404", "message": f"No route {route}."}}
+        model = models.get(got.group(2)) if got.group(2) else None
+        if got.group(2) and (not model or model["modelInfo"]["status"] != "ready"):
+            return 404, {}, {"error": {"code": "1022", "message": f"Model with 'id={got.group(2)}' not found or not ready."}}
+        data, why = forms_source(request.get("source"))
+        if data is None or forms_read(data) is None:
+            return 400, {}, {"error": {"code": "FailedToDownloadImage" if data is None else "InvalidImage",
+                                       "message": why or "The document is not a PDF."}}
+        kind = "custom" if model else got.group(1).split("/")[-1]
+        op_id = str(uuid.uuid4())
+        AZURE["operations"][op_id] = {"key": key, "polled": 0, "created": time.strftime("%Y-%m-%dT%H:%M:%SZ", time.gmtime()),
+                                      "result": forms_analyze(kind, data, model)}
+        return 202, {"Operation-Location": f"{base}/{got.group(1)}/analyzeResults/{op_id}"}, None
+
+
+def azure_answer(handler, method):
+    """Answers a Blob storage or Form Recognizer request; False when the path is neither's."""
+    url = urlparse(handler.path)
+    length = int(handler.headers.get("Content-Length") or 0)
+    if BLOB.match(url.path.rstrip("/")):
+        body = handler.rfile.read(length) if length else b""
+        status, headers, data = blob_call(handler, method, url, body)
+    elif FORMS.search(url.path.rstrip("/")):
+        body = handler.rfile.read(length) if length else b""
+        status, headers, answer = forms_call(handler, method, url, body)
+        data = b"" if answer is None else json.dumps(answer).encode()
+        headers = dict(headers, **({"Content-Type": "application/json; charset=utf-8"} if data else {}))
+    else:
+        return False
+    handler.send_response(status)
+    for name, value in headers.items():
+        handler.send_header(name, value)
+    handler.send_header("Content-Length", str(len(data)))
+    handler.end_headers()
+    if method != "HEAD":
+        handler.wfile.write(data)
+    return True
+
+
+
+def azure_or(plain, method):
+    """The handler of method: Azure's routes first, then plain (the other services), else 404."""
+    def do(self):
+        if not azure_answer(self, method):
+            plain(self) if plain else self.send_error(404)
+    return do
+
+
+for _method in ("GET", "POST", "PUT", "DELETE", "HEAD"):
+    setattr(Handler, "do_" + _method, azure_or(getattr(Handler, "do_" + _method, None), _method))
+
+
 if __name__ == "__main__":
     parser = argparse.ArgumentParser()
     parser.add_argument("--port", type=int, default=18600)
     parser.add_argument("--push-dir", default="/tmp/push-sink")
+    parser.add_argument("--storage-key", default=AZURE["key"])
     args = parser.parse_args()
     PUSH["dir"] = args.push_dir
+    AZURE["key"] = args.storage_key
     ThreadingHTTPServer(("127.0.0.1", args.port), Handler).serve_forever()

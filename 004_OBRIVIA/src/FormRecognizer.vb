@@ -113,9 +113,7 @@ Public Class FormRecognizer
         End If
 
         Try
-            Call GetJsonDocument(Files, ModelId, Response, Endpoint, SubscriptionKey, StorageName, StorageKey, ContainerName, apiVersion, Ret)
-
-            Ret.Success = True
+            Ret.Success = GetJsonDocument(Files, ModelId, Response, Endpoint, SubscriptionKey, StorageName, StorageKey, ContainerName, apiVersion, Ret)
         Catch ex As Exception
             Ret.Success = False
             Ret.LastException = ex
@@ -197,7 +195,7 @@ Public Class FormRecognizer
                             End If
 
                             SasUrl = String.Format(
-                                "https://{0}.blob.core.windows.net/{1}/{2}?{3}", storageName,
+                                BlobHost & "/{1}/{2}?{3}", storageName,
                                 containerName, Content, GetSASToken(storageKey, storageName, containerName, Content))
 
                             ' The delete response goes into this separate variable so that
@@ -330,7 +328,7 @@ Public Class FormRecognizer
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
             ' The SAS URL is sent in the "source" field. A "+" in it is sent as %20.
-            Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+            Param1 = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
             Params1.Add(Param1)
@@ -339,7 +337,7 @@ Public Class FormRecognizer
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+            Param1 = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
             Params1.Add(Param1)
@@ -430,7 +428,7 @@ Public Class FormRecognizer
 
             If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+                Param1 = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
                 Params1.Add(Param1)
@@ -439,7 +437,7 @@ Public Class FormRecognizer
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+                Param1 = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
                 Params1.Add(Param1)
@@ -486,9 +484,8 @@ Public Class FormRecognizer
 
                 Ret.LastException = New LocalizedException("Error: " & Response.Content, LocalizedException.SeverityTypes.Error, Nothing)
                 Ret.Success = False
-                Ret.Success = True
 
-                Return True
+                Return False
 
             End If
 
@@ -523,7 +520,7 @@ Public Class FormRecognizer
 
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+            Param1 = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
             Params1.Add(Param1)
@@ -532,7 +529,7 @@ Public Class FormRecognizer
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+            Param1 = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
             Params1.Add(Param1)
@@ -607,12 +604,12 @@ Public Class FormRecognizer
 
                 If UseLabelFile = True Then
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
-                    "{ ""source"": """ & Replace(SasUrl, "+", "%20") & ""","" & ""useLabelFile"": ""true""}"}
+                    Param1 = New ParamApi With {.Name = "application/json", .Value =
+                    "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """, ""useLabelFile"": ""true""}"}
 
                 Else
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
+                    Param1 = New ParamApi With {.Name = "application/json", .Value =
                        "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
                 End If
@@ -623,8 +620,8 @@ Public Class FormRecognizer
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value = "application/json; charset=utf-8" &
-                "{ ""source"":  { ""urlSource"": """ & Replace(SasUrl, "+", "%20") & """ }"}
+                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                "{ ""source"":  { ""urlSource"": """ & Replace(SasUrl, "+", "%20") & """ } }"}
 
                 Params1.Add(Param1)
 
@@ -745,7 +742,7 @@ Public Class FormRecognizer
 
         Dim BlobName = FileName
         Dim Version = "2019-12-12"
-        Dim [Date] = ExpiryDate.GetDateTimeFormats()(125)
+        Dim [Date] = Date.UtcNow.ToString("R")
         ' Put Blob requires x-ms-blob-type, and it is also part of the signed headers.
         Dim BlobType = "BlockBlob"
         Dim UrlResource = String.Format("/{0}/{1}/{2}", StorageName, ContainerName, Replace(BlobName, "+", "%20"))
@@ -774,7 +771,7 @@ Public Class FormRecognizer
         Param = New ParamApi With {.Name = "application/octet-stream", .ValueBytes = FileContents}
         Params.Add(Param)
 
-        Response = APIActions(String.Format("https://{0}.blob.core.windows.net/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, "PUT")
+        Response = APIActions(String.Format(BlobHost & "/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, "PUT")
 
         If Convert.ToInt32(Response.StatusCode) = 201 Then
             If Response.StatusCode.ToString = "Created" Then
@@ -803,7 +800,7 @@ Public Class FormRecognizer
         Dim Params As New List(Of ParamApi)
 
         Dim BlobName = FileName
-        Dim [Date] = ExpiryDate.GetDateTimeFormats()(125)
+        Dim [Date] = Date.UtcNow.ToString("R")
         Dim Version = "2019-12-12"
         Dim UrlResource = String.Format("/{0}/{1}/{2}", StorageName, ContainerName, Replace(BlobName, "+", "%20"))
         ' Sorted canonical headers: x-ms-date, x-ms-delete-snapshots, x-ms-version.
@@ -818,10 +815,10 @@ Public Class FormRecognizer
 
         Header = New HeaderApi With {.Name = "Authorization",
                 .Value = String.Format("SharedKey {0}:{1}", StorageName,
-               GetSharedKey(StorageKey, "DELETE", "", "application/json", HeaderResource, UrlResource))}
+               GetSharedKey(StorageKey, "DELETE", "", "", HeaderResource, UrlResource))}
         Headers.Add(Header)
 
-        Response = APIActions(String.Format("https://{0}.blob.core.windows.net/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, "DELETE")
+        Response = APIActions(String.Format(BlobHost & "/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, "DELETE")
 
         If Convert.ToInt32(Response.StatusCode) = 202 Then
             If Response.StatusCode.ToString = "Accepted" Then
@@ -851,11 +848,11 @@ Public Class FormRecognizer
 
         Try
 
-            Dim [Date] = ExpiryDate.GetDateTimeFormats()(125)
+            Dim [Date] = Date.UtcNow.ToString("R")
             Dim Version = "2019-12-12"
             ' Query parameters appear in the canonical resource as "name:value" lines after
             ' the path, e.g. "/acct/box" + LF + "restype:container".
-            Dim UrlResource = String.Format("/{0}/{1}", StorageName, ContainerName) & vbLf & "restype:container"
+            Dim UrlResource = String.Format("/{0}/{1}", StorageName, ContainerName) & vbLf & "comp:list" & vbLf & "restype:container"
             Dim HeaderResource = String.Format("x-ms-date:{0}" & vbLf & "x-ms-version:{1}", [Date], Version)
 
             Header = New HeaderApi With {.Name = "x-ms-date", .Value = [Date]}
@@ -867,12 +864,12 @@ Public Class FormRecognizer
                                          .Value =
                                          String.Format("SharedKey {0}:{1}", StorageName,
                                                        GetSharedKey(StorageKey, "GET", "",
-                                                                    "application/json", HeaderResource,
+                                                                    "", HeaderResource,
                                                                     UrlResource))}
             Headers.Add(Header)
 
             Response =
-                APIActions(String.Format("https://{0}.blob.core.windows.net/{1}", StorageName, ContainerName),
+                APIActions(String.Format(BlobHost & "/{1}?restype=container&comp=list", StorageName, ContainerName),
                            Headers, Params, "GET")
 
             If Convert.ToInt32(Response.StatusCode) = 200 Then
@@ -908,7 +905,7 @@ Public Class FormRecognizer
 
         Try
 
-            Dim [Date] = ExpiryDate.GetDateTimeFormats()(125)
+            Dim [Date] = Date.UtcNow.ToString("R")
             Dim Version = "2019-12-12"
             ' Canonical resource for an account-level listing: "/account" followed by the
             ' comp:list line.
@@ -924,12 +921,12 @@ Public Class FormRecognizer
                                          .Value =
                                          String.Format("SharedKey {0}:{1}", StorageName,
                                                        GetSharedKey(StorageKey, "GET", "",
-                                                                    "application/json", HeaderResource,
+                                                                    "", HeaderResource,
                                                                     UrlResource))}
             Headers.Add(Header)
 
             Response =
-                APIActions(String.Format("https://{0}.blob.core.windows.net", StorageName),
+                APIActions(String.Format(BlobHost & "?comp=list", StorageName),
                            Headers, Params, "GET")
 
             If Convert.ToInt32(Response.StatusCode) = 200 Then
@@ -972,7 +969,7 @@ Public Class FormRecognizer
         Try
 
             Dim BlobType = "BlockBlob"
-            Dim [Date] = ExpiryDate.GetDateTimeFormats()(125)
+            Dim [Date] = Date.UtcNow.ToString("R")
             Dim Version = "2019-12-12"
             Dim UrlResource = String.Format("/{0}/{1}/{2}", StorageName, ContainerName, Replace(BlobName, "+", "%20"))
             Dim HeaderResource = String.Format("x-ms-blob-type:{0}" & vbLf & "x-ms-date:{1}" & vbLf & "x-ms-version:{2}", BlobType, [Date], Version)
@@ -986,10 +983,10 @@ Public Class FormRecognizer
 
             Header = New HeaderApi With {.Name = "Authorization",
                     .Value = String.Format("SharedKey {0}:{1}", StorageName,
-                   GetSharedKey(StorageKey, Method, "", "application/json", HeaderResource, UrlResource))}
+                   GetSharedKey(StorageKey, Method, "", "", HeaderResource, UrlResource))}
             Headers.Add(Header)
 
-            Response = APIActions(String.Format("https://{0}.blob.core.windows.net/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, Method)
+            Response = APIActions(String.Format(BlobHost & "/{1}/{2}", StorageName, ContainerName, BlobName), Headers, Params, Method)
 
             If Convert.ToInt32(Response.StatusCode) = 200 Then
                 Ret.Success = True
@@ -1045,14 +1042,22 @@ Public Class FormRecognizer
     End Function
 
     ''' <summary>
+    ''' The blob host, "https://{0}.blob.core.windows.net" ({0} the account), unless the setting AzureCOGBlobHost
+    ''' names another (a stand-in on this machine).
+    ''' </summary>
+    Private Shared Function BlobHost() As String
+        Return If(Config.AppSettings.Contains("AzureCOGBlobHost"), Config.AppSettings("AzureCOGBlobHost").Value, "https://{0}.blob.core.windows.net")
+    End Function
+
+    ''' <summary>
     ''' Builds the query string appended to the blob URL. sp=r grants read only, and the window
     ''' runs from now to one day later.
     ''' </summary>
     Public Shared Function GetSASToken(StorageKey As String, StorageAccount As String,
                                                ContainerName As String, BlobName As String) As String
 
-        Dim StartTime = DateTime.Now
-        Dim EndTime = DateTime.Now.AddDays(1)
+        Dim StartTime = DateTime.UtcNow
+        Dim EndTime = DateTime.UtcNow.AddDays(1)
         Dim Version = "2019-12-12"
 
         ' Colons are written as %3A because the times go straight into the query string.
@@ -1060,7 +1065,15 @@ Public Class FormRecognizer
                            StartTime.ToString("yyyy-MM-ddTHH\%3Amm\%3ass\Z"),
                            EndTime.ToString("yyyy-MM-ddTHH\%3Amm\%3ass\Z"), Version)
 
-        Return SasToken
+        ' Signed as a blob (sr=b) service SAS: permissions, start, expiry, canonical resource, identifier, IP,
+        ' protocol, version, resource, snapshot time and the five response headers, one per line.
+        Dim StringToSign = String.Join(vbLf, "r", Uri.UnescapeDataString(StartTime.ToString("yyyy-MM-ddTHH\%3Amm\%3ass\Z")),
+                                       Uri.UnescapeDataString(EndTime.ToString("yyyy-MM-ddTHH\%3Amm\%3ass\Z")),
+                                       String.Format("/blob/{0}/{1}/{2}", StorageAccount, ContainerName, BlobName),
+                                       "", "", "", Version, "b", "", "", "", "", "", "")
+        Dim Signature = Convert.ToBase64String(New HMACSHA256(Convert.FromBase64String(StorageKey)).ComputeHash(Encoding.UTF8.GetBytes(StringToSign)))
+
+        Return SasToken & "&sr=b&sig=" & Uri.EscapeDataString(Signature)
 
     End Function
 

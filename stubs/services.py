@@ -33,6 +33,15 @@
   version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
   latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
   outcome of its last operation; a request it cannot carry out gets a SOAP fault.
+- Microsoft identity platform, besides the above: token with grant_type client_credentials (client_id and
+  client_secret) answers an application token; authorize with prompt=consent answers a consent page (200) whose link
+  carries a new code and the state back to redirect_uri.
+- Microsoft Graph (.../graph/{version}/..., header Authorization with a token of the Microsoft token route, with or
+  without "Bearer "), kept per user: me/contacts (GET, with $top, $skip and $count=true: @odata.count, and
+  @odata.nextLink while more remain; POST), me/contacts/$count (the number as text), me/contacts/{id} (GET, PATCH,
+  DELETE), me/calendar/events and me/events (GET, POST), me/calendar/events/{id} (GET, PATCH, DELETE); $batch (POST,
+  at most 20 requests, each run as above, answered by id with status and body); applications/{id} (GET, PATCH merging
+  the JSON sent, e.g. web.redirectUris; an application token only). An unknown token: 401; an unknown id: 404.
 """
 import argparse
 import base64
@@ -172,6 +181,10 @@ def oauth_authorize(issuer, first):
         OAUTH_CODES[code] = {"issuer": issuer, "client_id": client, "redirect_uri": redirect, "scope": first("scope"),
                              "user": oauth_user(first("login_hint") or "openid.user@example.org")}
     query = {"code": code, "state": first("state")} if first("state") else {"code": code}
+    if first("prompt") == "consent" and issuer.startswith("oauth/microsoft/"):  # the consent page, its link the grant
+        accept = escape(redirect + ("&" if "?" in redirect else "?") + urlencode(query), {'"': "&quot;"})
+        return 200, (f"<html><body><p>{escape(client)} asks for {escape(first('scope'))}</p>"
+                     f"<a href=\"{accept}\">Accept</a></body></html>")
     if issuer == "oauth/google" and first("scope"):
         query["scope"] = first("scope")  # Google sends the granted scope back with the code
     return 302, {"location": redirect + ("&" if "?" in redirect else "?") + urlencode(query)}
@@ -184,10 +197,17 @@ def oauth_token(issuer, first):
             given = OAUTH_CODES.pop(first("code"), None)
         elif grant == "refresh_token":
             given = OAUTH_REFRESH.pop(first("refresh_token"), None)
+        elif grant == "client_credentials" and issuer.startswith("oauth/microsoft/") and client and first("client_secret"):
+            given = {"issuer": issuer, "client_id": client, "redirect_uri": "", "scope": first("scope"), "user": None}
         else:
             return oauth_error(400, "unsupported_grant_type", f"grant_type {grant or '(none)'} is not served.")
     if not given or given["issuer"] != issuer:
         return oauth_error(400, "invalid_grant", "The code or refresh token is unknown, used or of another issuer.")
+    if given["user"] is None:  # client credentials: an application token, without refresh token
+        answer = {"access_token": uuid.uuid4().hex, "token_type": "Bearer", "expires_in": 3600, "scope": given["scope"]}
+        with OAUTH_LOCK:
+            OAUTH_TOKENS[answer["access_token"]] = given
+        return 200, answer
     if given["client_id"] != client or not first("client_secret"):
         return oauth_error(401, "invalid_client", "The client is not the one the grant was given to, or has no secret.")
     if grant == "authorization_code" and first("redirect_uri") != given["redirect_uri"]:
@@ -332,6 +352,104 @@ def autoupdater(xml):
                  f'{inner}</{op}Response></s:Body></s:Envelope>').encode()
 
 
+# Microsoft Graph: contacts and events per user (the sub of the token's user), applications by id.
+GRAPH = re.compile(r"/graph/(?:v1\.0|beta)(?P<path>/.*)$")
+GRAPH_DATA, GRAPH_APPS, GRAPH_LOCK = {}, {}, threading.Lock()
+GRAPH_KINDS = {"me/contacts": "contacts", "me/calendar/events": "events", "me/events": "events"}
+
+
+def graph_error(status, code, message):
+    return status, {"error": {"code": code, "message": message}}
+
+
+def graph_call(grant, method, path, query, body):
+    """One Graph request of the token's grant; path without the version, query as parse_qs gives it."""
+    path = path.strip("/")
+    first = lambda key, default="": query.get(key, [default])[0]
+    app = re.fullmatch(r"applications/([^/]+)", path)
+    if app:
+        if grant["user"] is not None:
+            return graph_error(403, "Authorization_RequestDenied", "An application token is needed.")
+        found = GRAPH_APPS.setdefault(app.group(1), {"id": app.group(1), "appId": grant["client_id"],
+                                                      "web": {"redirectUris": []}})
+        if method == "GET":
+            return 200, found
+        if method != "PATCH" or not isinstance(body, dict):
+            return graph_error(400, "BadRequest", "PATCH with a JSON object is needed.")
+        for key, value in body.items():
+            found[key] = dict(found.get(key) or {}, **value) if isinstance(value, dict) else value
+        return 204, None
+    if grant["user"] is None:
+        return graph_error(403, "Authorization_RequestDenied", "A user's token is needed for me/.")
+    count = path.endswith("/$count")
+    kind_path, _, item = path[:-7].partition("?") if count else (path, "", "")
+    kind = GRAPH_KINDS.get(kind_path)
+    if kind is None and "/" in path:
+        kind_path, _, item = path.rpartition("/")
+        kind = GRAPH_KINDS.get(kind_path)
+    if kind is None:
+        return graph_error(404, "ResourceNotFound", f"No resource {path}.")
+    items = GRAPH_DATA.setdefault((grant["user"]["sub"], kind), {})
+    if count:
+        return 200, str(len(items))
+    if item:
+        if item not in items:
+            return graph_error(404, "ErrorItemNotFound", f"No item {item}.")
+        if method == "DELETE":
+            del items[item]
+            return 204, None
+        if method == "PATCH" and isinstance(body, dict):
+            items[item].update({k: v for k, v in body.items() if k != "id"})
+        elif method != "GET":
+            return graph_error(405, "MethodNotAllowed", method)
+        return 200, items[item]
+    if method == "POST":
+        if not isinstance(body, dict):
+            return graph_error(400, "BadRequest", "A JSON object is needed.")
+        new = dict(body, id=uuid.uuid4().hex, createdDateTime=time.strftime("%Y-%m-%dT%H:%M:%SZ", time.gmtime()))
+        items[new["id"]] = new
+        return 201, new
+    if method != "GET":
+        return graph_error(405, "MethodNotAllowed", method)
+    try:
+        top, skip = int(first("$top", "10")), int(first("$skip", "0"))
+    except ValueError:
+        return graph_error(400, "BadRequest", "$top and $skip are numbers.")
+    values = list(items.values())
+    answer = {"value": values[skip:skip + top]}
+    if first("$count") == "true":
+        answer["@odata.count"] = len(values)
+    if skip + top < len(values):
+        answer["@odata.nextLink"] = f"/{kind_path}?" + urlencode({"$top": top, "$skip": skip + top})
+    return 200, answer
+
+
+def graph(match, method, query, headers, text):
+    auth = (headers.get("Authorization") or "").strip()
+    token = auth[7:].strip() if auth.startswith("Bearer ") else auth
+    with OAUTH_LOCK:
+        grant = OAUTH_TOKENS.get(token)
+    if not grant or not grant["issuer"].startswith("oauth/microsoft/"):
+        return graph_error(401, "InvalidAuthenticationToken", "The access token is unknown.")
+    try:
+        body = json.loads(text) if text.strip() else None
+    except ValueError:
+        return graph_error(400, "BadRequest", "The body is not JSON.")
+    path = match.group("path")
+    with GRAPH_LOCK:
+        if path.rstrip("/") != "/$batch":
+            return graph_call(grant, method, path, query, body)
+        requests = (body or {}).get("requests") if isinstance(body, dict) else None
+        if not requests or len(requests) > 20:
+            return graph_error(400, "BadRequest", "A batch holds 1 to 20 requests.")
+        responses = []
+        for r in requests:
+            url = urlparse(r.get("url", ""))
+            status, answer = graph_call(grant, r.get("method", "GET").upper(), url.path, parse_qs(url.query), r.get("body"))
+            responses.append({"id": r.get("id"), "status": status, "body": answer})
+        return 200, {"responses": responses}
+
+
 class Handler(BaseHTTPRequestHandler):
     def answer(self, extra=""):
         url = urlparse(self.path)
@@ -341,7 +459,10 @@ class Handler(BaseHTTPRequestHandler):
         route = next((r for p, r in ROUTES.items() if url.path.rstrip("/").endswith(p)), None)
         match = POWERBI.search(url.path.rstrip("/"))
         sign_in = OAUTH.search(url.path.rstrip("/"))
-        if match:
+        office = GRAPH.search(url.path)
+        if office:
+            status, body = graph(office, self.command, parse_qs(url.query), self.headers, extra)
+        elif match:
             status, body = powerbi(match, self.headers)
         elif sign_in:
             status, body = oauth(sign_in, params, self.headers)
@@ -353,9 +474,11 @@ class Handler(BaseHTTPRequestHandler):
             self.send_header("Content-Length", "0")
             self.end_headers()
             return
-        data = json.dumps(body).encode()
+        text = isinstance(body, str)
+        data = b"" if body is None else body.encode() if text else json.dumps(body).encode()
         self.send_response(status)
-        self.send_header("Content-Type", "application/json; charset=utf-8")
+        self.send_header("Content-Type", ("text/html" if body.startswith("<") else "text/plain") + "; charset=utf-8"
+                         if text else "application/json; charset=utf-8")
         self.send_header("Content-Length", str(len(data)))
         self.end_headers()
         self.wfile.write(data)
@@ -376,6 +499,8 @@ class Handler(BaseHTTPRequestHandler):
             self.wfile.write(data)
             return
         self.answer(body)
+
+    do_PATCH = do_POST
 
     def log_message(self, *args):
         pass

@@ -1,7 +1,7 @@
 Imports RestSharp
 Imports Newtonsoft.Json
 Imports System.Net
-Imports Config
+Imports OBRIVIA.Config
 Imports OBRIVIA.Objects
 Imports OBRIVIA.Processing
 Imports OBRIVIA.Configuration.Tokens
@@ -19,23 +19,23 @@ Public Class Office
         Dim tnsl As New Translator
         Try
             Dim cftfn As String = AppSettings(La.le.EL()).Value
-            Dim cfc As String = AppSettings(La.le.El()).Value
+            Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim cfsn As String = AppSettings(La.le.EM()).Value
             Dim jd As Dictionary(Of String, Object)
             Dim ra As String = La.le.i()
-            Dim rqc As New RestClient(String.Format(La.le.Em(), cftfn))
+            Dim rqc As New RestClient(OfficeUrl(String.Format(La.le.Em_(), cftfn)))
             Dim rqar As New RestRequest(Method.POST)
             rqar.AddHeader(La.le.ba(), La.le.bB())
             rqar.AddParameter(La.le.Ci(), cfc)
-            rqar.AddParameter(La.le.EN(), La.le.En())
-            rqar.AddParameter(La.le.CK(), cfsn)
-            rqar.AddParameter(La.le.Cj(), La.le.EO())
+            rqar.AddParameter(La.le.EN(), La.le.En_())
+            rqar.AddParameter(La.le.CK_(), cfsn)
+            rqar.AddParameter(La.le.Cj_(), La.le.EO_())
             Dim rp As IRestResponse = rqc.Execute(rqar)
             If rp.StatusCode = HttpStatusCode.OK Then
                 jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rp.Content)
                 If jd.ContainsKey(La.le.Ck()) Then
                     ra = jd(La.le.Ck()).ToString()
-                    Dim rq As New RestClient(String.Format(La.le.Eo(), La.le.EP()))
+                    Dim rq As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
                     Dim rqa As New RestRequest(Method.GET)
                     rqa.AddHeader(La.le.bf(), ra)
                     Dim rpa As IRestResponse = rq.Execute(rqa)
@@ -43,16 +43,16 @@ Public Class Office
                         jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rpa.Content)
                         If rpa.Content.ToString().IndexOf(Ret.ConfToken.AppFullPath + La.le.Ep(), StringComparison.CurrentCultureIgnoreCase) <> -1 Then
                             Ret.Success = True
-                            Ret.WarningMessage = tnsl.Translate(La.le.EQ())
+                            Ret.WarningMessage = tnsl.Translate(La.le.EQ_())
                             Return True
                         Else
-                            CallByName(jd(La.le.Eq())(La.le.ER()), La.le.Er(), CallType.Method, Ret.ConfToken.AppFullPath + La.le.Ep())
+                            CallByName(jd(La.le.Eq())(La.le.ER()), La.le.Er_(), CallType.Method, Ret.ConfToken.AppFullPath + La.le.Ep())
                             Dim v As String = jd(La.le.Eq())(La.le.ER()).ToString()
-                            Dim rq2 As New RestClient(String.Format(La.le.Eo(), La.le.EP()))
+                            Dim rq2 As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
                             Dim rqa2 As New RestRequest(Method.PATCH)
                             rqa2.AddHeader(La.le.bf(), ra)
                             rqa2.AddHeader(La.le.ba(), La.le.bk())
-                            rqa2.AddParameter(La.le.bk(), La.le.ES() + v + La.le.Es(), ParameterType.RequestBody)
+                            rqa2.AddParameter(La.le.bk(), La.le.ES() + v + La.le.Es_(), ParameterType.RequestBody)
                             Dim rp2 As IRestResponse = rq2.Execute(rqa2)
                             If rp2.StatusCode = HttpStatusCode.OK OrElse rp2.StatusCode = HttpStatusCode.NoContent Then
                                 Ret.Success = True
@@ -87,35 +87,35 @@ Public Class Office
     Public Shared Function GetConsent(ByVal Entity As EntityObject, ByRef Ret As ProcessManager.ProcessHelper, ByVal Service As String) As Boolean
         Try
             Dim cftfn As String = AppSettings(La.le.EL()).Value
-            Dim cfc As String = AppSettings(La.le.El()).Value
+            Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim stateID As String = RandomNumber().ToString()
             Dim ra As String = La.le.i()
             Dim errMsg As String = La.le.i()
             ReadToken(La.le.ET() + Service, Nothing, errMsg, ra, Ret.ConfToken)
             If IsBlank(ra) Then
-                Dim rte As String = La.le.Et()
+                Dim rte As String = La.le.Et_()
                 If Not IsBlank(AppSettings(La.le.EU()).Value) Then
-                    rte = AppSettings(La.le.EU()).Value.Replace(La.le.Eu(), cftfn)
+                    rte = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)
                 End If
                 Dim rq As New RestClient(rte) 'URL App
                 Dim rqa As New RestRequest(Method.GET)
                 rqa.AddParameter(La.le.Ci(), cfc)
-                rqa.AddParameter(La.le.EV(), La.le.bC())
+                rqa.AddParameter(La.le.EV_(), La.le.bC())
                 rqa.AddParameter(La.le.Ev(), Ret.ConfToken.AppFullPath + La.le.Ep())
                 If Service = La.le.By() Then
-                    rqa.AddParameter(La.le.EN(), La.le.EW())
+                    rqa.AddParameter(La.le.EN(), La.le.EW_())
                 ElseIf Service = La.le.Bz() Then
                     rqa.AddParameter(La.le.EN(), La.le.Ew())
                 End If
-                rqa.AddParameter(La.le.EX(), La.le.Ex())
-                rqa.AddParameter(La.le.EB(), Service + La.le.EY() + stateID)
-                If Not WriteToLog(La.le.Ey(), Ret.ConfToken.AppFullPath + La.le.Ep(), La.le.EZ(), La.le.Ez(), La.le.eA()) Then
-                    LogError(La.le.ea(), AppSettings(La.le.eB()).Value)
+                rqa.AddParameter(La.le.EX(), La.le.Ex_())
+                rqa.AddParameter(La.le.EB_(), Service + La.le.EY_() + stateID)
+                If Not WriteToLog(La.le.Ey(), Ret.ConfToken.AppFullPath + La.le.Ep(), La.le.EZ(), La.le.Ez_(), La.le.eA()) Then
+                    LogError(La.le.e_a_(), AppSettings(La.le.e_B()).Value)
                 End If
                 AppSettings.Reload()
                 Dim rp As IRestResponse = rq.Execute(rqa)
                 If rp.StatusCode = HttpStatusCode.OK Then
-                    Ret.JSCode = La.le.bE() + rp.ResponseUri.ToString() + La.le.be()
+                    Ret.JSCode = La.le.bE() + rp.ResponseUri.ToString() + La.le.b_e_()
                 Else
                     Ret.Success = False
                     Ret.LastException = New ArgumentException(rp.ErrorMessage)
@@ -142,7 +142,7 @@ Public Class Office
             'Read access token
             If ReadResult Then
                 'Get Root Information
-                Dim rq As New RestClient(String.Format(La.le.eC()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.e_C())))
                 Dim rqa As New RestRequest(Method.GET)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 response = rq.Execute(rqa)
@@ -181,18 +181,18 @@ Public Class Office
                         Dim routeCa As String = La.le.i()
                         'First request Max page size value = 999
                         If Not IsBlank(skipNumber) Then
-                            routeCa = String.Format(La.le.eD(), pageNumber + 1, skipNumber)
+                            routeCa = String.Format(La.le.e_D(), pageNumber + 1, skipNumber)
                         Else
-                            routeCa = String.Format(La.le.ed(), pageNumber + 1)
+                            routeCa = String.Format(La.le.e_d_(), pageNumber + 1)
                         End If
-                        Dim rqm As New RestClient(routeCa)
+                        Dim rqm As New RestClient(OfficeUrl(routeCa))
                         Dim rqama As New RestRequest(Method.GET)
                         rqama.AddHeader(La.le.bf(), AccessToken)
                         response = rqm.Execute(rqama)
                         count = CallByName(response, La.le.bJ(), CallType.Get)
                     End If
                 End If
-                Ret.JSCode = La.le.eE() + JsonConvert.SerializeObject(count) + La.le.bj()
+                Ret.JSCode = La.le.e_E() + JsonConvert.SerializeObject(count) + La.le.b_j_()
             Else
                 Ret.Success = False
                 Ret.LastException = New LocalizedException(OfficeErrorMessage)
@@ -232,28 +232,28 @@ Public Class Office
                 For Each contact In Contacts
                     Dim requestContact As New OfficeRequestContact
                     requestContact.id = (Contacts.IndexOf(contact) + 1).ToString()
-                    requestContact.url = CStr(IIf(IsBlank(contact.id), La.le.eF(), String.Format(La.le.ef(), contact.id)))
-                    requestContact.method = CStr(IIf(IsBlank(contact.id), La.le.bl(), La.le.eG()))
+                    requestContact.url = CStr(IIf(IsBlank(contact.id), La.le.e_F(), String.Format(La.le.ef(), contact.id)))
+                    requestContact.method = CStr(IIf(IsBlank(contact.id), La.le.bl(), La.le.e_G()))
                     requestContact.body = contact
                     requestContact.headers = New OfficeHeader With {.ContentType = La.le.bk()}
                     finalContacts.Add(requestContact)
                 Next
                 If finalContacts.Count = 0 Then
-                    Throw New ArgumentException(La.le.bK())
+                    Throw New ArgumentException(La.le.b_K())
                 End If
                 Ret.Data.Add(La.le.eg(), finalContacts)
                 'create request batch
                 Dim contactsBatch As New requestBatchContactBody()
                 contactsBatch.requests = finalContacts
-                Dim rq As New RestClient(String.Format(La.le.eH()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.eH())))
                 Dim rqa As New RestRequest(Method.POST)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 Dim sc As String = JsonConvert.SerializeObject(contactsBatch, jSettings).Replace(La.le.cs(), La.le.ba())
-                Ret.Data.Add(La.le.eh(), jSettings)
+                Ret.Data.Add(La.le.e_h_(), jSettings)
                 Ret.Data.Add(La.le.eI(), contactsBatch)
-                Ret.Data.Add(La.le.ei(), sc)
+                Ret.Data.Add(La.le.e_i_(), sc)
                 If IsBlank(sc) OrElse sc = La.le.eJ() Then
-                    Throw New ArgumentException(La.le.ej())
+                    Throw New ArgumentException(La.le.e_j_())
                 End If
                 rqa.AddParameter(La.le.bk(), sc, ParameterType.RequestBody)
                 response = rq.Execute(rqa)
@@ -294,27 +294,27 @@ Public Class Office
                     Dim requestContact As New OfficeRequestContact
                     requestContact.id = (Contacts.IndexOf(contact) + 1).ToString()
                     requestContact.url = String.Format(La.le.ef(), contact.id)
-                    requestContact.method = La.le.eK()
+                    requestContact.method = La.le.e_K()
                     requestContact.body = contact
                     requestContact.headers = New OfficeHeader With {.ContentType = La.le.bk()}
                     finalContacts.Add(requestContact)
                 Next
                 If finalContacts.Count = 0 Then
-                    Throw New ArgumentException(La.le.bK())
+                    Throw New ArgumentException(La.le.b_K())
                 End If
                 Ret.Data.Add(La.le.eg(), finalContacts)
                 'create request batch
                 Dim contactsBatch As New requestBatchContactBody()
                 contactsBatch.requests = finalContacts
-                Dim rq As New RestClient(String.Format(La.le.eH()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.eH())))
                 Dim rqa As New RestRequest(Method.POST)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 Dim sc As String = JsonConvert.SerializeObject(contactsBatch, jSettings).Replace(La.le.cs(), La.le.ba())
-                Ret.Data.Add(La.le.eh(), jSettings)
+                Ret.Data.Add(La.le.e_h_(), jSettings)
                 Ret.Data.Add(La.le.eI(), contactsBatch)
-                Ret.Data.Add(La.le.ei(), sc)
+                Ret.Data.Add(La.le.e_i_(), sc)
                 If IsBlank(sc) OrElse sc = La.le.eJ() Then
-                    Throw New ArgumentException(La.le.ej())
+                    Throw New ArgumentException(La.le.e_j_())
                 End If
                 rqa.AddParameter(La.le.bk(), sc, ParameterType.RequestBody)
                 response = rq.Execute(rqa)
@@ -343,11 +343,11 @@ Public Class Office
             'Read access token
             If ReadResult Then
                 'Get Calendar
-                Dim rq As New RestClient(String.Format(La.le.eL()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.e_L())))
                 Dim rqa As New RestRequest(Method.GET)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 response = rq.Execute(rqa)
-                Ret.JSCode = La.le.el() + JsonConvert.SerializeObject(CallByName(response, La.le.bJ(), CallType.Get)) + La.le.bj()
+                Ret.JSCode = La.le.e_l_() + JsonConvert.SerializeObject(CallByName(response, La.le.bJ(), CallType.Get)) + La.le.b_j_()
             Else
                 Ret.Success = False
                 Ret.LastException = New LocalizedException(OfficeErrorMessage)
@@ -375,8 +375,8 @@ Public Class Office
                 For Each evt In Events
                     Dim rEvent As New OfficeRequestEvent
                     rEvent.id = (Events.IndexOf(evt) + 1).ToString()
-                    rEvent.url = CStr(IIf(IsBlank(evt.id), La.le.eM(), String.Format(La.le.em(), evt.id)))
-                    rEvent.method = CStr(IIf(IsBlank(evt.id), La.le.bl(), La.le.eG()))
+                    rEvent.url = CStr(IIf(IsBlank(evt.id), La.le.e_M(), String.Format(La.le.e_m_(), evt.id)))
+                    rEvent.method = CStr(IIf(IsBlank(evt.id), La.le.bl(), La.le.e_G()))
                     rEvent.body = evt
                     rEvent.headers = New OfficeHeader With {.ContentType = La.le.bk()}
                     finalEvents.Add(rEvent)
@@ -388,15 +388,15 @@ Public Class Office
                 'create request batch
                 Dim eventsBatch As New requestBatchEventBody()
                 eventsBatch.requests = finalEvents
-                Dim rq As New RestClient(String.Format(La.le.eH()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.eH())))
                 Dim rqa As New RestRequest(Method.POST)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 Dim sc As String = JsonConvert.SerializeObject(eventsBatch, jSettings).Replace(La.le.cs(), La.le.ba())
                 Ret.Data.Add(La.le.eI(), eventsBatch)
-                Ret.Data.Add(La.le.ei(), sc)
-                Ret.Data.Add(La.le.eN(), jSettings)
+                Ret.Data.Add(La.le.e_i_(), sc)
+                Ret.Data.Add(La.le.e_N(), jSettings)
                 If IsBlank(sc) OrElse sc = La.le.eJ() Then
-                    Throw New ArgumentException(La.le.ej())
+                    Throw New ArgumentException(La.le.e_j_())
                 End If
                 rqa.AddParameter(La.le.bk(), sc, ParameterType.RequestBody)
                 response = rq.Execute(rqa)
@@ -429,8 +429,8 @@ Public Class Office
                 For Each evt In Events
                     Dim rEvent As New OfficeRequestEvent
                     rEvent.id = (Events.IndexOf(evt) + 1).ToString()
-                    rEvent.url = String.Format(La.le.em(), evt.id)
-                    rEvent.method = La.le.eK()
+                    rEvent.url = String.Format(La.le.e_m_(), evt.id)
+                    rEvent.method = La.le.e_K()
                     rEvent.body = evt
                     rEvent.headers = New OfficeHeader With {.ContentType = La.le.bk()}
                     finalEvents.Add(rEvent)
@@ -442,15 +442,15 @@ Public Class Office
                 'create request batch
                 Dim eventsBatch As New requestBatchEventBody()
                 eventsBatch.requests = finalEvents
-                Dim rq As New RestClient(String.Format(La.le.eH()))
+                Dim rq As New RestClient(OfficeUrl(String.Format(La.le.eH())))
                 Dim rqa As New RestRequest(Method.POST)
                 rqa.AddHeader(La.le.bf(), AccessToken)
                 Dim sc As String = JsonConvert.SerializeObject(eventsBatch, jSettings).Replace(La.le.cs(), La.le.ba())
                 Ret.Data.Add(La.le.eI(), eventsBatch)
-                Ret.Data.Add(La.le.ei(), sc)
-                Ret.Data.Add(La.le.eN(), jSettings)
+                Ret.Data.Add(La.le.e_i_(), sc)
+                Ret.Data.Add(La.le.e_N(), jSettings)
                 If IsBlank(sc) OrElse sc = La.le.eJ() Then
-                    Throw New ArgumentException(La.le.ej())
+                    Throw New ArgumentException(La.le.e_j_())
                 End If
                 rqa.AddParameter(La.le.bk(), sc, ParameterType.RequestBody)
                 response = rq.Execute(rqa)
@@ -473,16 +473,16 @@ Public Class Office
         Try
             If Not IsBlank(rp.Content) Then
                 Dim jd As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rp.Content)
-                If jd.ContainsKey(La.le.en()) Then
-                    Return jd(La.le.en())(La.le.eO()).ToString()
+                If jd.ContainsKey(La.le.e_n_()) Then
+                    Return jd(La.le.e_n_())(La.le.e_O()).ToString()
                 Else
-                    Return La.le.eo()
+                    Return La.le.e_o_()
                 End If
             Else
                 If Not IsBlank(rp.ErrorMessage) Then
                     Return rp.ErrorMessage.ToString()
                 Else
-                    Return La.le.eo()
+                    Return La.le.e_o_()
                 End If
             End If
         Catch ex As Exception
@@ -496,17 +496,17 @@ Public Class Office
         Dim tnsl As New Translator
         Try
             Dim cftfn As String = AppSettings(La.le.EL()).Value
-            Dim cfc As String = AppSettings(La.le.El()).Value
+            Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim cfsn As String = AppSettings(La.le.EM()).Value
             If IsBlank(userId) Then
                 userId = aConfToken.UserSecurity.UserId
             End If
             If userId = aConfToken.UserSecurity.UserId OrElse aConfToken.UserSecurity.RoleId = La.le.Cf() Then
                 'Check if Access token and refresh tokens already exists in database
-                token = dm.GetValue(String.Format(La.le.eP(), userId, tokenType))
-                Dim expiresAt As Date = dm.GetValue(String.Format(La.le.ep(), userId, tokenType))
+                token = dm.GetValue(La.le.e_P(), New List(Of Global.System.Data.Common.DbParameter) From {dm.Parameter(La.le.F(), userId), dm.Parameter(La.le.CL(), tokenType)})
+                Dim expiresAt As Date = dm.GetValue(La.le.e_p_(), New List(Of Global.System.Data.Common.DbParameter) From {dm.Parameter(La.le.F(), userId), dm.Parameter(La.le.CL(), tokenType)})
                 Dim jsnd As Dictionary(Of String, Object)
-                Dim refreshToken As Object = dm.GetValue(String.Format(La.le.eQ(), userId, tokenType))
+                Dim refreshToken As Object = dm.GetValue(La.le.e_Q(), New List(Of Global.System.Data.Common.DbParameter) From {dm.Parameter(La.le.F(), userId), dm.Parameter(La.le.CL(), tokenType)})
                 'Exist?
                 If Not IsBlank(token) AndAlso Not IsBlank(refreshToken) Then
                     'Not expired?
@@ -514,9 +514,9 @@ Public Class Office
                     If expiresAt >= Date.Now Then
                         Return True
                     Else
-                        Dim rqa As String = La.le.eq()
-                        If Not IsBlank(AppSettings(La.le.eR()).Value) Then
-                            rqa = AppSettings(La.le.eR()).Value.Replace(La.le.Eu(), cftfn)
+                        Dim rqa As String = La.le.e_q_()
+                        If Not IsBlank(AppSettings(La.le.e_R()).Value) Then
+                            rqa = AppSettings(La.le.e_R()).Value.Replace(La.le.Eu_(), cftfn)
                         End If
                         'Expired?
                         '-. Get new access and refresh tokens 
@@ -527,7 +527,7 @@ Public Class Office
                         rqr.AddParameter(La.le.Ci(), cfc)
 
                         If tokenType = La.le.eb() Then
-                            rqr.AddParameter(La.le.EN(), La.le.EW())
+                            rqr.AddParameter(La.le.EN(), La.le.EW_())
                         ElseIf tokenType = La.le.ek() Then
                             rqr.AddParameter(La.le.EN(), La.le.Ew())
                         End If
@@ -535,8 +535,8 @@ Public Class Office
                         rqr.AddParameter(La.le.CJ(), refreshToken)
 
                         rqr.AddParameter(La.le.Ev(), GetOfficePath())
-                        rqr.AddParameter(La.le.Cj(), La.le.CJ())
-                        rqr.AddParameter(La.le.CK(), cfsn)
+                        rqr.AddParameter(La.le.Cj_(), La.le.CJ())
+                        rqr.AddParameter(La.le.CK_(), cfsn)
                         Dim rp As IRestResponse = rq.Execute(rqr) 'Get RestResponse
                         jsnd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rp.Content)
                         If jsnd.ContainsKey(La.le.Ck()) Then
@@ -546,24 +546,24 @@ Public Class Office
                             Dim Params As New BaseCollection
                             Params.Add(La.le.F(), userId)
                             Params.Add(La.le.CL(), tokenType)
-                            Params.Add(La.le.Cl(), jsnd(La.le.Ck()).ToString())
-                            Params.Add(La.le.CM(), jsnd(La.le.CJ()).ToString())
+                            Params.Add(La.le.Cl_(), jsnd(La.le.Ck()).ToString())
+                            Params.Add(La.le.CM_(), jsnd(La.le.CJ()).ToString())
                             If tokenType = La.le.eb() Then
-                                Params.Add(La.le.Cm(), La.le.er())
+                                Params.Add(La.le.Cm(), La.le.e_r_())
                             ElseIf tokenType = La.le.ek() Then
                                 Params.Add(La.le.Cm(), La.le.Ew())
                             End If
 
-                            Params.Add(La.le.CN(), DateAdd(DateInterval.Second, CDbl(jsnd(La.le.Cn())), Date.Now))
+                            Params.Add(La.le.CN(), DateAdd(DateInterval.Second, CDbl(jsnd(La.le.Cn_())), Date.Now))
                             Params.Add(La.le.CO(), DBNull.Value)
-                            If dm.ExecuteStored(La.le.Co(), Params) Then
+                            If dm.ExecuteStored(La.le.Co_(), Params) Then
                                 Return True
                             Else
                                 errorMsg = tnsl.Translate(La.le.CP())
                                 Return False
                             End If
                         Else
-                            errorMsg = tnsl.Translate(La.le.Cp())
+                            errorMsg = tnsl.Translate(La.le.Cp_())
                             token = La.le.i()
                             Return False
                         End If
@@ -574,7 +574,7 @@ Public Class Office
                     Return False
                 End If
             Else
-                errorMsg = tnsl.Translate(La.le.Cq())
+                errorMsg = tnsl.Translate(La.le.Cq_())
                 token = La.le.i()
                 Return False
             End If
@@ -595,16 +595,22 @@ Public Class Office
             Return HttpContextManager.Current.Request.Url.GetLeftPart(UriPartial.Authority) + IIf(HttpContextManager.Current.Request.ApplicationPath = La.le.aI(), La.le.i(), HttpContextManager.Current.Request.ApplicationPath).ToString() + La.le.Ep()
         End If
     End Function
+    'The Graph and login hosts, or the ones the settings point them at
+    Private Shared Function OfficeUrl(ByVal url As String) As String
+        If AppSettings.Contains(La.le.FA()) Then url = url.Replace(La.le.FB(), AppSettings(La.le.FA()).Value)
+        If AppSettings.Contains(La.le.FC()) Then url = url.Replace(La.le.FD(), AppSettings(La.le.FC()).Value)
+        Return url
+    End Function
     Private Shared Function WriteToLog(ByVal t As String, ByVal rr As String, ByVal p As String, ByVal m As String, ByVal at As String) As Boolean
         Dim dm As New Data.DataManager(La.le.C(), False)
         Try
             Dim bc As New BaseCollection
-            bc.Add(La.le.eS(), t)
-            bc.Add(La.le.es(), rr)
-            bc.Add(La.le.eT(), p)
-            bc.Add(La.le.et(), m)
-            bc.Add(La.le.eU(), at)
-            dm.ExecuteStored(La.le.eu(), bc)
+            bc.Add(La.le.e_S(), t)
+            bc.Add(La.le.e_s_(), rr)
+            bc.Add(La.le.e_T(), p)
+            bc.Add(La.le.e_t_(), m)
+            bc.Add(La.le.e_U(), at)
+            dm.ExecuteStored(La.le.e_u_(), bc)
             Return True
         Catch ex As Exception
             Return False

@@ -176,10 +176,10 @@ Namespace Global.OBRIVIA.Configuration.Tokens
             Get
                 If HttpContextManager.Current.Request.UrlReferrer Is Nothing Then
                     Return HttpContextManager.Current.Request.Url.GetLeftPart(System.UriPartial.Authority) + _
-                        IIf(HttpContextManager.Current.Request.ApplicationPath = "/", "~", HttpContextManager.Current.Request.ApplicationPath).ToString()
+                        IIf(HttpContextManager.Current.Request.ApplicationPath = "/", "", HttpContextManager.Current.Request.ApplicationPath).ToString()
                 Else
                     Return HttpContextManager.Current.Request.UrlReferrer.GetLeftPart(System.UriPartial.Authority) + _
-                    IIf(HttpContextManager.Current.Request.ApplicationPath = "/", "~", HttpContextManager.Current.Request.ApplicationPath).ToString()
+                    IIf(HttpContextManager.Current.Request.ApplicationPath = "/", "", HttpContextManager.Current.Request.ApplicationPath).ToString()
                 End If
             End Get
         End Property

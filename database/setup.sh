@@ -23,3 +23,4 @@ SQL
 for f in *.sql; do
   mariadb backend < "$f"
 done
+for f in ../stubs/erp/*.sql; do mariadb backend < "$f"; done

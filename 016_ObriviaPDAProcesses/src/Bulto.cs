@@ -57,7 +57,7 @@ namespace ObriviaPDA_Processes
 
                 terminalCollection.Add("IdBulto", IdBulto);
                 terminalCollection.Add("CodigoBulto", CodigoBulto.ToString());
-                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 terminalCollection.Add("IdUbicacion", IdUbicacion.ToString());
                 terminalCollection.Add("IdArticulo", IdArticulo.ToString());
                 terminalCollection.Add("IdEmbalaje", IdEmbalaje.ToString());
@@ -106,7 +106,7 @@ namespace ObriviaPDA_Processes
                 DataSet ds = new DataSet();
 
                 terminalCollection.Add("CodBulto", CodBulto.ToString());
-                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 if (dataManager.ExecuteStoredResult("PDA_Bulto_Validar", terminalCollection, ref ds, "SQLInstruction,ErrorMsg"))
                 {
                     ret.Success = true;

@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using System.Data.SqlClient;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 using OBRIVIA.Data;
 using OBRIVIA.Objects;
 using OBRIVIA.Processing;
@@ -29,7 +29,7 @@ namespace ObriviaPDA_Processes
 
 
                 //Ejecutar código
-                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IDTERMINAL = " + ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal"));
+                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IDTERMINAL = " + ret.ConfToken.UserSecurity["currentTerminal"]);
 
                 ret.Success = true;
                 ret.Data = oColl;
@@ -62,8 +62,8 @@ namespace ObriviaPDA_Processes
                 {
                     oColl.Add("IdBulto", IdBulto);
                     oColl.Add("DevolverMercancia", false);
-                    oColl.Add("IdTerminal", ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal"));
-                    oColl.Add("IdEmpleado", ret.ConfToken.UserSecurity.get_DefaultVar("currentReference"));
+                    oColl.Add("IdTerminal", ret.ConfToken.UserSecurity["currentTerminal"]);
+                    oColl.Add("IdEmpleado", ret.ConfToken.UserSecurity["currentReference"]);
                     oColl.Add("Completo", Completo);
                     oColl.Add("IdTrabajo", 0);
                     if (oDM.ExecuteStoredResult("PDA_Manipular_Bultos_Despreparar", oColl, ref mRetDS, "SQLInstruction,ErrorMsg"))
@@ -109,7 +109,7 @@ namespace ObriviaPDA_Processes
                 // Ejecutar código
                 if ((IdBultoOrigen != 0) && (IdBultoDestino != 0)) //Campo obligatorio no vacío
                 {
-                    oColl.Add("IdTerminal", ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal"));
+                    oColl.Add("IdTerminal", ret.ConfToken.UserSecurity["currentTerminal"]);
                     oColl.Add("IdBultoO", IdBultoOrigen);
                     oColl.Add("IdBultoD", IdBultoDestino);
                     oColl.Add("Completo", BultoCompleto);
@@ -267,7 +267,7 @@ namespace ObriviaPDA_Processes
                 if (IdArticulo != "")
                 {
                     oColl.Add("IdArticulo", IdArticulo);
-                    oColl.Add("IdEmpleado", ret.ConfToken.UserSecurity.get_DefaultVar("currentReference"));
+                    oColl.Add("IdEmpleado", ret.ConfToken.UserSecurity["currentReference"]);
                     if (oDM.ExecuteStoredResult("pSGA_PDA_Valida_RellenaTablaTempProp", oColl, ref mRetDS, "SQLInstruction,ErrorMsg"))
                     {
                         ret.Success = true;
@@ -459,7 +459,7 @@ namespace ObriviaPDA_Processes
 
                 if (IdArticulo != "") //Campo obligatorio no vacío
                 {
-                    oColl.Add("IdAlmacen", ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen"));
+                    oColl.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
                     oColl.Add("IdBultoOrigen", IdBultoOrigen);
                     oColl.Add("CodBarras", CodBarras);
                     oColl.Add("IdArticulo", IdArticulo);
@@ -515,7 +515,7 @@ namespace ObriviaPDA_Processes
                 ArrayList mDataContext = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
                 
 
-                DataTable mTable = oDM.DataTable("SELECT COUNT(IdTerminal) as Cuenta FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal"));
+                DataTable mTable = oDM.DataTable("SELECT COUNT(IdTerminal) as Cuenta FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity["currentTerminal"]);
                 
 
                 //Ejecutar código
@@ -548,7 +548,7 @@ namespace ObriviaPDA_Processes
 
 
                 //Ejecutar código
-                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal"));
+                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity["currentTerminal"]);
 
                 ret.Success = true;
                 ret.Data = oColl;
@@ -577,7 +577,7 @@ namespace ObriviaPDA_Processes
 
 
                 //Ejecutar código
-                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity.get_DefaultVar("currentTerminal") + " AND IdBultoOrigen = " + IdBulto + " AND IdDetalle = " + IdDetalle);
+                oDM.ExecuteSql(@"DELETE FROM Terminal_Consolidar_Bultos WHERE IdTerminal = " + ret.ConfToken.UserSecurity["currentTerminal"] + " AND IdBultoOrigen = " + IdBulto + " AND IdDetalle = " + IdDetalle);
 
                 ret.Success = true;
                 ret.Data = oColl;

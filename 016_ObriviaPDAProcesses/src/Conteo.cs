@@ -96,10 +96,10 @@ namespace ObriviaPDA_Processes
             {
                 DataManager dataManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
 
-                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 terminalCollection.Add("CodigoUbic", CodigoUbicacion);
-                terminalCollection.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentReference")));
-                terminalCollection.Add("IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"));
+                terminalCollection.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity["currentReference"]));
+                terminalCollection.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);
 
 
                 if (dataManager.ExecuteStoredResult("PDA_GeneraConteoUbic", terminalCollection, ref ds, "SQLInstruction,ErrorMsg"))
@@ -283,7 +283,7 @@ namespace ObriviaPDA_Processes
             {
                 DataManager dataManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 terminalCollection.Add("CodBulto", CodBulto);
-                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
 
 
                 if (dataManager.ExecuteStoredResult("pSGA_PDA_Bulto_BuscarPorCodigoBarras", terminalCollection, ref ds, "SQLInstruction,ErrorMsg"))

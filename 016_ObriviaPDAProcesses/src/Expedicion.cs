@@ -7,7 +7,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using System.Data.SqlClient;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 
 namespace ObriviaPDA_Processes
 {
@@ -23,7 +23,7 @@ namespace ObriviaPDA_Processes
                 ArrayList al = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 terminalCollection.Add("IdOrden", IdOrden);
-                terminalCollection.Add("IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"));
+                terminalCollection.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);
                 terminalCollection.Add("IdTrabajo", IdTrabajo);
                 terminalCollection.Add("IdDocDetalle", IdDocDetalle);
 
@@ -57,12 +57,12 @@ namespace ObriviaPDA_Processes
                 ArrayList al = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 terminalCollection.Add("IdTrabajo", IdTrabajo);
-                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                terminalCollection.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 terminalCollection.Add("CodUbicDestino", CodUbicDestino);
 
                 if (dataManager.ExecuteStoredResult("PDA_Trabajo_Validar", terminalCollection, ref ds, "SQLInstruction,ErrorMsg"))
                 {
-                    object idMaquina = ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina");
+                    object idMaquina = ret.ConfToken.UserSecurity["currentMaquina"];
                     List<DbParameter> parameters = new List<DbParameter>
                     {
                         new SqlParameter("@IdExpedicion", IdExpedicion),

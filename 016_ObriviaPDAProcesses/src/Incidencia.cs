@@ -4,12 +4,10 @@ using System.Data;
 
 using OBRIVIA.Configuration;
 using OBRIVIA.Data;
-using OBRIVIA.Interfaces;
 using OBRIVIA.Objects;
-using OBRIVIA.Processing.ProcessManager;
+using static OBRIVIA.Processing.ProcessManager;
 using OBRIVIA.Security;
 using OBRIVIA.Utilities.General;
-using OBRIVIA.Utilities.Helpers;
 
 namespace ObriviaPDA_Processes
 {
@@ -62,8 +60,8 @@ namespace ObriviaPDA_Processes
                 DataSet dsResult = new DataSet();
                 ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
 
-                bc.Add("IdAlmacen", ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen"));
-                bc.Add("IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"));
+                bc.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
+                bc.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);
                 bc.Add("CodUbicacion", CodUbicacion);
                 bc.Add("CodBulto", CodBulto.ToString());
                 bc.Add("TipoIncidencia", TipoIncidencia);

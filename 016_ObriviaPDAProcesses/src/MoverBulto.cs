@@ -5,12 +5,10 @@ using System.Data.Common;
 
 using OBRIVIA.Configuration;
 using OBRIVIA.Data;
-using OBRIVIA.Interfaces;
 using OBRIVIA.Objects;
-using OBRIVIA.Processing.ProcessManager;
+using static OBRIVIA.Processing.ProcessManager;
 using OBRIVIA.Security;
 using OBRIVIA.Utilities.General;
-using OBRIVIA.Utilities.Helpers;
 
 namespace ObriviaPDA_Processes
 {
@@ -54,7 +52,7 @@ namespace ObriviaPDA_Processes
 
                     else if (Convert.ToInt32(dtTrabajoAlm.Rows[0]["IdEstado"]) == 2)
                     {
-                        if (Convert.ToString(dtTrabajoAlm.Rows[0]["IdMaquina"]) != Convert.ToString(ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina")))
+                        if (Convert.ToString(dtTrabajoAlm.Rows[0]["IdMaquina"]) != Convert.ToString(ret.ConfToken.UserSecurity["currentMaquina"]))
                         {
                             throw new InvalidOperationException("El bulto leido está en un trabajo en curso de otra máquina.", dm.LastException);
                         }
@@ -135,10 +133,10 @@ namespace ObriviaPDA_Processes
                 DataSet dsResult = new DataSet();
                 ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
 
-                bc.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                bc.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 bc.Add("CodUbicDestino", CodUbicDestino);
-                bc.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentReference")));
-                bc.Add("IdMaquina", Convert.ToString(ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina")));
+                bc.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity["currentReference"]));
+                bc.Add("IdMaquina", Convert.ToString(ret.ConfToken.UserSecurity["currentMaquina"]));
                 bc.Add("Trabajo", Trabajo);
 
                 if (dm.ExecuteStoredResult("PSGA_PDA_Trabajo_Validar_ALL", bc, ref dsResult, "SQLInstruction,ErrorMsg"))

@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data.Common;
-using System.Data.SqlClient;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 using OBRIVIA.Processing;
 using OBRIVIA.Objects;
 using System.Data;
@@ -72,7 +72,7 @@ namespace ObriviaPDA_Processes
                 }
                 var dm = new OBRIVIA.Data.DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 var ds = new DataSet();
-                var sql = string.Format("SELECT ISNULL(Stock, 0) AS Stock, Numlote, P1, P2 FROM dbo.funAlmacenes_Stock_Articulos('{0}',NULL,@IdArticulo,{1}, ", sql_tabla, Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                var sql = string.Format("SELECT ISNULL(Stock, 0) AS Stock, Numlote, P1, P2 FROM dbo.funAlmacenes_Stock_Articulos('{0}',NULL,@IdArticulo,{1}, ", sql_tabla, Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 var parameters = new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? ""), new SqlParameter("@IdUbicacion", IdUbicacion ?? "") };
 
                 
@@ -155,7 +155,7 @@ namespace ObriviaPDA_Processes
                 ArrayList sqlcontext = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
                 if (CheckStockDisponible)
                 {
-                    data.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                    data.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                     data.Add("CodUbicacion", CodUbicacion);
                     data.Add("CodBarras", CodBarras);
                     data.Add("IdArticulo", IdArticulo);
@@ -178,9 +178,9 @@ namespace ObriviaPDA_Processes
                         ;//ok
                     else
                         throw new InvalidOperationException(!string.IsNullOrEmpty(dm.ErrorMessage) ? dm.ErrorMessage : dm.LastException.InnerException.Message, dm.LastException);
-                    if ((bool)data["StockOk"])
+                    if (Convert.ToBoolean(data["StockOk"]))
                     {
-                        var fs = ProcesarLecturaPicking(IdTrabajo, IdArticulo, CodBarras, Cantidad, CodUbicacion, Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")), ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"), Lote, P1, P2, sqlcontext);
+                        var fs = ProcesarLecturaPicking(IdTrabajo, IdArticulo, CodBarras, Cantidad, CodUbicacion, Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]), ret.ConfToken.UserSecurity["currentMaquina"], Lote, P1, P2, sqlcontext);
                         ret.Success = true;
                         ret.Data = fs;
                         return true;
@@ -194,7 +194,7 @@ namespace ObriviaPDA_Processes
                 }
                 else
                 {
-                    var fs = ProcesarLecturaPicking(IdTrabajo, IdArticulo, CodBarras, Cantidad, CodUbicacion, Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")), ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"), Lote, P1, P2, sqlcontext);
+                    var fs = ProcesarLecturaPicking(IdTrabajo, IdArticulo, CodBarras, Cantidad, CodUbicacion, Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]), ret.ConfToken.UserSecurity["currentMaquina"], Lote, P1, P2, sqlcontext);
                     ret.Success = true;
                     ret.Data = fs;
                     return true;
@@ -258,7 +258,7 @@ namespace ObriviaPDA_Processes
             try
             {
                
-                dt = dm.DataTable("SELECT IdTrabajoAlm FROM Trabajos_Almacen WHERE IdTipoMov=0 AND IdTipoTrabajo=1 AND IdMaquina =@IdMaquina AND IdEstado=2" , new List<DbParameter> { new SqlParameter("@IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina") ?? "") });
+                dt = dm.DataTable("SELECT IdTrabajoAlm FROM Trabajos_Almacen WHERE IdTipoMov=0 AND IdTipoTrabajo=1 AND IdMaquina =@IdMaquina AND IdEstado=2" , new List<DbParameter> { new SqlParameter("@IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"] ?? "") });
                 if (dt.Rows.Count == 0)
                 {
                     ret.Success = true;
@@ -348,7 +348,7 @@ namespace ObriviaPDA_Processes
 
                 int _idbulto = DameIdBultoDetalle(IdDocDetalle, dm);
                 
-                data.Add("IdAlmacen",Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                data.Add("IdAlmacen",Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 data.Add("CodUbicacion",CodUbicacion);
                 data.Add("IdDocDetalle", IdDocDetalle);
                 data.Add("IdBulto", _idbulto);
@@ -381,7 +381,7 @@ namespace ObriviaPDA_Processes
                     "FROM Trabajos_Almacen_Detalle TAD " +
                     "INNER JOIN Trabajos_Almacen TA ON TAD.IdTrabajoAlm = TA.IdTrabajoAlm " +
                     "INNER JOIN Trabajos_Almacen TAH ON TA.IdTrabajoAlm = TAH.IdTrabajoPadre " +
-                    "WHERE TAD.IdDoc = 208", null);
+                    "WHERE TAD.IdDoc = @IdDocDetalle", new List<DbParameter> { new SqlParameter("@IdDocDetalle", IdDocDetalle) });
                 return (int)dt.Rows[0][0];
             }
             catch (Exception)
@@ -400,7 +400,7 @@ namespace ObriviaPDA_Processes
                 OBRIVIA.Utilities.General.BaseCollection data2 = new OBRIVIA.Utilities.General.BaseCollection();
 
                 data.Add("IdDocDetalle", IdDocDetalle);
-                data.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                data.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 data.Add("CodUbicLectura",CodUbicLectura);
                 data.Add("ArticuloBultoLectura",ArticuloBultoLectura);
                 data.Add("LoteLectura",LoteLectura);

@@ -5,18 +5,16 @@ using System.Data;
 using System.Data.Common;
 using System.Runtime.Remoting.Messaging;
 
-using System.Data.SqlClient;
+using SqlConnection = MySql.Data.MySqlClient.MySqlConnection;
+using SqlCommand = MySql.Data.MySqlClient.MySqlCommand;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 
 using OBRIVIA.Data;
 using OBRIVIA.Utilities;
-using OBRIVIA.Utilities.Datasets;
 using OBRIVIA.Security;
-using OBRIVIA.Settings;
-using OBRIVIA.Settings.ObjectConfiguration;
 using OBRIVIA.Objects;
 using OBRIVIA.Processing;
 
-using OBRIVIA.DataRequesting;
 using OBRIVIA.Utilities.General;
 
 
@@ -808,7 +806,7 @@ Params.Add("TodosRecogidos", 0);
 Params.Add("IdTrabajoAlm", IdTrabajoAlm);
 Params.Add("IdDoc", IdDoc);
 Params.Add("IdDocSiguiente", IdDocSiguiente);
-Params.Add("CodigoUbic", "");
+Params.Add("CodigoUbic", CodigoUbic);
 				if (MyDMan.ExecuteStoredResult("pda_siguientes_pickingsalida", Params, ref ds,"SQLInstruction,ErrorMsg"))
 				{
 					ret.Success = true;
@@ -884,7 +882,7 @@ Params.Add("CodigoUbic", "");
 				
 				
 				SqlParameter Param_DescUbicResult = cmd.Parameters.AddWithValue("@DescUbicResult", ""); 
-				Param_DescUbicResult.SqlDbType = SqlDbType.VarChar;
+				Param_DescUbicResult.MySqlDbType = MySql.Data.MySqlClient.MySqlDbType.VarChar;
 				Param_DescUbicResult.Size = 255;
 				Param_DescUbicResult.Direction = ParameterDirection.Output; 
 

@@ -3,14 +3,11 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using System.Data.SqlClient;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 using OBRIVIA.Utilities.General;
 using OBRIVIA.Objects;
 using OBRIVIA.Data;
-using OBRIVIA.Schema;
-using OBRIVIA.Processing.ProcessManager;
-using OBRIVIA.Objects.Workflow.Processes.Workflow;
-using OBRIVIA.Objects.Workflow.Processes.Workflow.Objects;
+using static OBRIVIA.Processing.ProcessManager;
 
 namespace ObriviaPDA_Processes
 {
@@ -31,7 +28,7 @@ namespace ObriviaPDA_Processes
                 dicData.Add("GenerarOrdenRecep", GenerarOrdenRecep);
                 dicData.Add("Actualizar_Albaranes", Actualizar_Albaranes);
                 dicData.Add("IdOrdenRecepcion", IdOrdenRecepcion == 0 || IdOrdenRecepcion == null ? null : IdOrdenRecepcion);
-                dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen"));
+                dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
                 if (tmpManager.ExecuteStoredResult("PDA_Asistente_Recepcion_Cabecera_Crear", dicData, ref retDataSet, "SQLInstruction,ErrorMsg"))
                 {
                     ret.Success = true;
@@ -105,7 +102,7 @@ namespace ObriviaPDA_Processes
                 DataManager tmpManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet retDataSet = new DataSet();
 
-                dicData.Add("IdAsisntente", IdAsistente);
+                dicData.Add("IdAsistente", IdAsistente);
                 dicData.Add("IdLinea", IdLinea == 0 ? null : IdLinea);
                 dicData.Add("IdDetalle", IdDetalle == 0 ? null : IdDetalle);
                 

@@ -3,15 +3,13 @@ using System.Data;
 using System.Collections.Generic;
 using System.Collections;
 using System.Data.Common;
-using System.Data.SqlClient;
-using OBRIVIA.Processing.ProcessManager;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using static OBRIVIA.Processing.ProcessManager;
 using OBRIVIA.Objects;
-using OBRIVIA.Implements;
 using OBRIVIA.Utilities.General;
 using System.Linq;
 using OBRIVIA.Data;
-using OBRIVIA.Config;
-using OBRIVIA.Processing.QueryManager;
+using static OBRIVIA.Config;
 
 namespace ObriviaPDA_Processes
 {
@@ -32,7 +30,7 @@ namespace ObriviaPDA_Processes
             Int32? idSubtipoMaquina = null;
             try
             {
-                if (ret.ConfToken.UserSecurity.GetDefaultVar("currentUserLogin").ToString().ToLower() != "guest")
+                if (ret.ConfToken.UserSecurity["currentUserLogin"].ToString().ToLower() != "guest")
                 {
                     // Obtener la cadena de conexión a datos y los datos de conexión de ERP.
                     // En las variables de seguridad de Obrivia deben existir las variables de seguridad currentReference con el IdEmpleado usado por ERP y currentSubReference con el
@@ -43,12 +41,12 @@ namespace ObriviaPDA_Processes
 
                     //SQL Stored Procedure pSGA_PDA_Sesion /IdAplicacion, IdEmpleado, IdDelegacion, IdTerminal, IdMaquina, IdAlmacen/ - Conexión con ERP.
                     BaseCollection coll = new BaseCollection();
-                    if (Util.IsBlank(ret.ConfToken.UserSecurity.GetDefaultVar("currentReference")))
+                    if (Util.IsBlank(ret.ConfToken.UserSecurity["currentReference"]))
                     {
                         throw new System.ArgumentException("Error creando Ahora Sesion. El campo reference debe incluir el IdEmpleado");
                     }
 
-                    if (Util.IsBlank(ret.ConfToken.UserSecurity.GetDefaultVar("currentSubReference")))
+                    if (Util.IsBlank(ret.ConfToken.UserSecurity["currentSubReference"]))
                     {
                         throw new System.ArgumentException("Error creando Ahora Sesion. El campo subReference debe incluir el IdDelegacion");
                     }
@@ -58,14 +56,14 @@ namespace ObriviaPDA_Processes
                         throw new System.ArgumentException("Error creando PDA Sesion. El IdTerminal no puede ser nulo");
                     }
 
-                    coll.Add("IdAplicacion", "AhoraPDA");
-                    coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentReference"))); 
-                    coll.Add("IdDelegacion", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentSubReference"))); 
+                    coll.Add("IdAplicacion", AppSettings["ProjectName"].Value);
+                    coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity["currentReference"])); 
+                    coll.Add("IdDelegacion", Convert.ToInt32(ret.ConfToken.UserSecurity["currentSubReference"])); 
                     coll.Add("IdTerminal", IdTerminal);
                     coll.Add("IdMaquina", IdMaquina);
                     coll.Add("IdAlmacen", IdAlmacen);
 
-                    if (dm.ExecuteStoredResult("pSGA_PDA_Sesion", coll, out ds, "SQLInstruction,ErrorMsg"))
+                    if (dm.ExecuteStoredResult("pSGA_PDA_Sesion", coll, ref ds, "SQLInstruction,ErrorMsg"))
                     {
                         foreach (DataRow row in ds.Tables[0].Rows)
                         {
@@ -200,7 +198,7 @@ namespace ObriviaPDA_Processes
         {
             try
             {
-                if (ret.ConfToken.UserSecurity.GetDefaultVar("currentUserLogin").ToString().ToLower() != "guest")
+                if (ret.ConfToken.UserSecurity["currentUserLogin"].ToString().ToLower() != "guest")
                 {
                     // Obtener la cadena de conexión a datos y los datos de conexión de ERP.
                     // En las variables de seguridad de Obrivia deben existir las variables de seguridad currentReference con el IdEmpleado usado por ERP y currentSubReference con el
@@ -211,21 +209,21 @@ namespace ObriviaPDA_Processes
 
                     //SQL Stored Procedure pSGA_PDA_Sesion_LogOut /IdAplicacion, IdEmpleado, IdDelegacion/ - Conexión con ERP.
                     BaseCollection coll = new BaseCollection();
-                    if (Util.IsBlank(ret.ConfToken.UserSecurity.GetDefaultVar("currentReference")))
+                    if (Util.IsBlank(ret.ConfToken.UserSecurity["currentReference"]))
                     {
                         throw new System.ArgumentException("Error creando Ahora Sesion. El campo reference debe incluir el IdEmpleado");
                     }
 
-                    if (Util.IsBlank(ret.ConfToken.UserSecurity.GetDefaultVar("currentSubReference")))
+                    if (Util.IsBlank(ret.ConfToken.UserSecurity["currentSubReference"]))
                     {
                         throw new System.ArgumentException("Error creando Ahora Sesion. El campo subReference debe incluir el IdDelegacion");
                     }
 
                     coll.Add("IdAplicacion", AppSettings["ProjectName"].Value);
-                    coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentReference"))); 
-                    coll.Add("IdDelegacion", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentSubReference"))); 
+                    coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity["currentReference"])); 
+                    coll.Add("IdDelegacion", Convert.ToInt32(ret.ConfToken.UserSecurity["currentSubReference"])); 
 
-                    if (dm.ExecuteStoredResult("pSGA_PDA_Sesion_LogOut", coll, out ds, "SQLInstruction,ErrorMsg"))
+                    if (dm.ExecuteStoredResult("pSGA_PDA_Sesion_LogOut", coll, ref ds, "SQLInstruction,ErrorMsg"))
                     {
                         foreach (DataRow row in ds.Tables[0].Rows)
                         {
@@ -276,7 +274,7 @@ namespace ObriviaPDA_Processes
 
                 int idDocSesion;
                 int? idDocSesionGeneral = null;
-                if (int.TryParse(ret.ConfToken.UserSecurity.GetDefaultVar("currentIdDocSesion").ToString(), out idDocSesion))
+                if (int.TryParse(ret.ConfToken.UserSecurity["currentIdDocSesion"].ToString(), out idDocSesion))
                 {
                     idDocSesionGeneral = idDocSesion; 
                 }
@@ -300,12 +298,12 @@ namespace ObriviaPDA_Processes
                 //SQL Stored Procedure pSGA_PDA_Sesion_Check /IdDocSesion, IdAplicacion, IdEmpleado, IdTerminal, IdMaquina, IdAlmacen/ - Conexión con ERP.
                 coll.Add("IdDocSesion", IdDocSesionJS);
                 coll.Add("IdAplicacion", AppSettings["ProjectName"].Value);
-                coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentReference")));
-                coll.Add("IdTerminal", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentTerminal")));
-                coll.Add("IdMaquina", ret.ConfToken.UserSecurity.GetDefaultVar("currentMaquina").ToString());
-                coll.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.GetDefaultVar("currentAlmacen")));
+                coll.Add("IdEmpleado", Convert.ToInt32(ret.ConfToken.UserSecurity["currentReference"]));
+                coll.Add("IdTerminal", Convert.ToInt32(ret.ConfToken.UserSecurity["currentTerminal"]));
+                coll.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"].ToString());
+                coll.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
 
-                if (dm.ExecuteStoredResult("pSGA_PDA_Sesion_Check", coll, out ds, "SQLInstruction,ErrorMsg"))
+                if (dm.ExecuteStoredResult("pSGA_PDA_Sesion_Check", coll, ref ds, "SQLInstruction,ErrorMsg"))
                 {
                     if (string.IsNullOrEmpty(coll["Mensaje"].ToString()) == false)
                     {

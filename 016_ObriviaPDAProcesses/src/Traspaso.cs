@@ -5,10 +5,7 @@ using System.Data.Common;
 using OBRIVIA.Utilities.General;
 using OBRIVIA.Objects;
 using OBRIVIA.Data;
-using OBRIVIA.Schema;
-using OBRIVIA.Processing.ProcessManager;
-using OBRIVIA.Objects.Workflow.Processes.Workflow;
-using OBRIVIA.Objects.Workflow.Processes.Workflow.Objects;
+using static OBRIVIA.Processing.ProcessManager;
 
 namespace ObriviaPDA_Processes
 {
@@ -24,7 +21,7 @@ namespace ObriviaPDA_Processes
                 ArrayList DatabaseContext = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
                 if (IdTrabajoAlm != 0)
                 {
-                    dicData.Add("IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"));
+                    dicData.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);
                     dicData.Add("IdTrabajo", IdTrabajoAlm);
                     dicData.Add("IdDocDetalle", IdDocDetalle);
                     dicData.Add("IdEstado", 0);
@@ -62,7 +59,7 @@ namespace ObriviaPDA_Processes
                 {
                     dicData.Add("IdDocDetalle", IdDocDetalle);
                     dicData.Add("CodBulto", CodBultoLect);
-                    dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen"));
+                    dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
                     dicData.Add("CodUbicacion", CodUbicLect);
                     if (tmpManager.ExecuteStoredResult("PDA_Trabajo_Traspaso_ConfirmaLecturaBulto", dicData, ref retDataSet, "SQLInstruction,ErrorMsg"))
                     {
@@ -93,8 +90,8 @@ namespace ObriviaPDA_Processes
                 ArrayList DatabaseContext = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
                 if (idTrabajo != 0)
                 {
-                    dicData.Add("IdMaquina", ret.ConfToken.UserSecurity.get_DefaultVar("currentMaquina"));
-                    dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen"));
+                    dicData.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);
+                    dicData.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
                     dicData.Add("CodUbicacion", CodUbicLect);
                     dicData.Add("IdTrabajo", idTrabajo);
                     if (tmpManager.ExecuteStoredResult("PDA_Trabajo_Traspaso_Validar", dicData, ref retDataSet, "SQLInstruction,ErrorMsg"))
@@ -124,7 +121,7 @@ namespace ObriviaPDA_Processes
             {
                 DataManager tmpManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 dicData.Add("CodBulto", CodBulto);
-                dicData.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity.get_DefaultVar("currentAlmacen")));
+                dicData.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 dicData.Add("IdBulto", 0);
                 if (tmpManager.ExecuteStoredResult("pSGA_PDA_Bulto_BuscarPorCodigoBarras", dicData, ref retDataSet, "SQLInstruction,ErrorMsg"))
                 {

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.Common;
-using System.Data.SqlClient;
+using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
 #region UsingDirectives
 using OBRIVIA.Security;
 using OBRIVIA.Data;
@@ -9,7 +9,7 @@ using OBRIVIA.Processing;
 using OBRIVIA.Utilities;
 using OBRIVIA.Utilities.General;
 using OBRIVIA.Objects;
-using OBRIVIA.Processing.ProcessManager;
+using static OBRIVIA.Processing.ProcessManager;
 
 #endregion
 

@@ -27,12 +27,21 @@
 - Google and Microsoft OAuth (.../oauth/google/authorize and token, .../oauth/microsoft/{tenant}/oauth2/v2.0/authorize
   and token), for the calendar, contacts and mail tokens: authorize and token as above, without id_token; the scope
   answered is the one of the token request, else the one authorized.
+  Google's authorize with prompt=consent first answers its consent screen (200: what is asked, and the "approve"
+  address that grants it as above); Google's refresh tokens stay good after a refresh.
 - The AutoUpdater WCF service (basicHttp SOAP 1.1, POST .../autoupdater, contract IAutoUpdaterService of
   http://OBRIVIA.ObriviaServices): keeps the versions of a package installed in each site of a project as it is told
   about them (InstallApplication, UpdateNewVersion, setCurrentVersion, deleteVersion, UninstallApplication; the running
   version a call names is recorded as installed and current), answers getInstalledVersions and checkVersion (the
   latest version it knows of the package, pre-releases only when asked) from them and checkUpdateProgress with the
   outcome of its last operation; a request it cannot carry out gets a SOAP fault.
+- Google People and Calendar (.../google/people/v1/..., .../google/calendar/v3/..., .../google/batch/calendar/v3; the
+  settings GooglePeopleUrl and GoogleApisUrl), for the bearer tokens of the Google OAuth above whose scope names
+  contacts or calendar (else 401/403): each user's contacts (GET people/me/connections and people/{id} with
+  personFields; POST people:batchCreateContacts with readMask, people:batchUpdateContacts with updateMask and each
+  person's current etag, people:batchDeleteContacts) and calendar (GET users/me/calendarList: the primary calendar,
+  named by the user's e-mail; GET calendars/{id}/events; POST batch: a multipart/mixed body of POST, PATCH and
+  DELETE .../calendars/{id}/events[/{event}] parts, answered part by part in a multipart/mixed reply), kept as sent.
 """
 import argparse
 import base64
@@ -47,7 +56,7 @@ import os
 import xml.etree.ElementTree as ET
 from xml.sax.saxutils import escape
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
-from urllib.parse import parse_qs, urlencode, urlparse
+from urllib.parse import parse_qs, unquote, urlencode, urlparse
 
 
 def translate(params):
@@ -167,6 +176,11 @@ def oauth_authorize(issuer, first):
         return oauth_error(400, "invalid_request", "client_id and redirect_uri are needed.")
     if first("response_type") != "code":
         return oauth_error(400, "unsupported_response_type", "Only response_type=code is served.")
+    if issuer == "oauth/google" and first("prompt") == "consent" and first("approve") != "1":
+        # Google's consent screen: what the client asks for, and the address that grants it
+        asked = {k: first(k) for k in ("client_id", "redirect_uri", "response_type", "scope", "state", "login_hint",
+                                       "access_type", "prompt") if first(k)}
+        return 200, {"consent": asked, "approve": "authorize?" + urlencode(dict(asked, approve="1"))}
     code = uuid.uuid4().hex
     with OAUTH_LOCK:
         OAUTH_CODES[code] = {"issuer": issuer, "client_id": client, "redirect_uri": redirect, "scope": first("scope"),
@@ -182,8 +196,8 @@ def oauth_token(issuer, first):
     with OAUTH_LOCK:
         if grant == "authorization_code":
             given = OAUTH_CODES.pop(first("code"), None)
-        elif grant == "refresh_token":
-            given = OAUTH_REFRESH.pop(first("refresh_token"), None)
+        elif grant == "refresh_token":  # Google's refresh tokens stay good; the others are swapped for new ones
+            given = (OAUTH_REFRESH.get if issuer == "oauth/google" else OAUTH_REFRESH.pop)(first("refresh_token"), None)
         else:
             return oauth_error(400, "unsupported_grant_type", f"grant_type {grant or '(none)'} is not served.")
     if not given or given["issuer"] != issuer:
@@ -193,8 +207,9 @@ def oauth_token(issuer, first):
     if grant == "authorization_code" and first("redirect_uri") != given["redirect_uri"]:
         return oauth_error(400, "invalid_grant", "redirect_uri is not the one the code was given for.")
     grant_now = dict(given, scope=first("scope") or given["scope"])
-    answer = {"access_token": uuid.uuid4().hex, "refresh_token": uuid.uuid4().hex, "token_type": "Bearer",
-              "expires_in": 3600, "scope": grant_now["scope"]}
+    kept = grant == "refresh_token" and issuer == "oauth/google"
+    answer = {"access_token": uuid.uuid4().hex, "refresh_token": first("refresh_token") if kept else uuid.uuid4().hex,
+              "token_type": "Bearer", "expires_in": 3600, "scope": grant_now["scope"]}
     with OAUTH_LOCK:
         OAUTH_TOKENS[answer["access_token"]] = grant_now
         OAUTH_REFRESH[answer["refresh_token"]] = grant_now
@@ -332,6 +347,164 @@ def autoupdater(xml):
                  f'{inner}</{op}Response></s:Body></s:Envelope>').encode()
 
 
+# Google People and Calendar: each user's (by the e-mail of the Google token's user) contacts and events, as sent.
+GOOGLE_API = re.compile(r"/google/(?P<api>people/v1|calendar/v3|batch/calendar/v3)(?:/(?P<rest>.*))?$")
+GOOGLE = {"people": {}, "events": {}, "next": 0}
+GOOGLE_LOCK = threading.Lock()
+PERSON_FIELDS = ("addresses", "biographies", "birthdays", "emailAddresses", "genders", "names", "nicknames",
+                 "occupations", "organizations", "phoneNumbers")
+GOOGLE_STATUS = {400: "INVALID_ARGUMENT", 401: "UNAUTHENTICATED", 403: "PERMISSION_DENIED", 404: "NOT_FOUND"}
+
+
+def google_error(status, message):
+    return status, {"error": {"code": status, "message": message,
+                              "status": GOOGLE_STATUS.get(status, "FAILED_PRECONDITION")}}
+
+
+def google_person(person, mask):
+    fields = [f for f in (mask or "").split(",") if f in person]
+    return dict({"resourceName": person["resourceName"], "etag": person["etag"]}, **{f: person[f] for f in fields})
+
+
+def google_people(user, method, rest, params, body):
+    people = GOOGLE["people"].setdefault(user, {})
+    first = lambda key: params.get(key, [""])[0]
+    if method == "GET":
+        if not first("personFields"):
+            return google_error(400, "personFields mask is required.")
+        if rest == "people/me/connections":
+            found = [google_person(p, first("personFields")) for p in people.values()]
+            return 200, {"connections": found, "totalPeople": len(found), "totalItems": len(found)}
+        return (200, google_person(people[rest], first("personFields"))) if rest in people else google_error(404, rest)
+    request = json.loads(body or "{}")
+    if rest == "people:batchCreateContacts":
+        contacts = request.get("contacts") or []
+        if not request.get("readMask") or not contacts or \
+                not all(isinstance(c.get("contactPerson"), dict) for c in contacts):
+            return google_error(400, "contacts (each with contactPerson) and readMask are required.")
+        created = []
+        for contact in contacts:
+            GOOGLE["next"] += 1
+            name = f"people/c{GOOGLE['next']}"
+            person = {f: v for f, v in contact["contactPerson"].items() if f in PERSON_FIELDS}
+            people[name] = dict(person, resourceName=name, etag=uuid.uuid4().hex)
+            created.append({"requestedResourceName": name, "httpStatusCode": 200,
+                            "person": google_person(people[name], request["readMask"])})
+        return 200, {"createdPeople": created}
+    if rest == "people:batchUpdateContacts":
+        contacts, mask = request.get("contacts") or {}, [f for f in (request.get("updateMask") or "").split(",") if f]
+        if not contacts or not mask or any(f not in PERSON_FIELDS for f in mask):
+            return google_error(400, "contacts and an updateMask of person fields are required.")
+        for name, person in contacts.items():
+            if name not in people:
+                return google_error(404, name)
+            if person.get("etag") != people[name]["etag"]:
+                return google_error(400, f"The etag of {name} is missing or not the current one.")
+        result = {}
+        for name, person in contacts.items():
+            for f in mask:
+                people[name].pop(f, None)
+                if f in person:
+                    people[name][f] = person[f]
+            people[name]["etag"] = uuid.uuid4().hex
+            result[name] = {"httpStatusCode": 200,
+                            "person": google_person(people[name], request.get("readMask") or ",".join(mask))}
+        return 200, {"updateResult": result}
+    if rest == "people:batchDeleteContacts":
+        names = request.get("resourceNames") or []
+        missing = [n for n in names if n not in people]
+        if not names or missing:
+            return google_error(404 if missing else 400, ", ".join(missing) or "resourceNames are required.")
+        for name in names:
+            del people[name]
+        return 200, {}
+    return google_error(404, rest)
+
+
+def google_event(user, method, path, body):
+    """One Calendar request (also a batch part): (status, reply) for method and path .../calendars/{id}/events[/{e}]."""
+    match = re.search(r"/calendars/([^/]+)/events(?:/([^/?]+))?/?$", path)
+    if not match or unquote(match.group(1)) not in (user, "primary"):
+        return google_error(404, "Not Found")
+    events, event_id = GOOGLE["events"].setdefault(user, {}), match.group(2)
+    if method == "GET" and not event_id:
+        items = sorted(events.values(), key=lambda e: json.dumps(e.get("start")))
+        return 200, {"kind": "calendar#events", "summary": user, "items": items}
+    if event_id and event_id not in events:
+        return google_error(404, "Not Found")
+    if method == "GET":
+        return 200, events[event_id]
+    if method == "DELETE":
+        del events[event_id]
+        return 204, None
+    sent = {k: v for k, v in json.loads(body or "{}").items() if k not in ("id", "etag", "kind", "created", "updated",
+                                                                          "htmlLink", "iCalUID")}
+    now = time.strftime("%Y-%m-%dT%H:%M:%S.000Z", time.gmtime())
+    if method == "PATCH":
+        events[event_id].update(sent, etag=f'"{uuid.uuid4().int % 10**16}"', updated=now)
+        return 200, events[event_id]
+    if method != "POST" or event_id or not sent.get("start") or not sent.get("end"):
+        return google_error(400, "An event needs its start and end.")
+    event_id = uuid.uuid4().hex
+    events[event_id] = dict(sent, kind="calendar#event", id=event_id, etag=f'"{uuid.uuid4().int % 10**16}"',
+                            status=sent.get("status") or "confirmed", created=now, updated=now,
+                            htmlLink=f"https://calendar.google.com/event?eid={event_id}",
+                            iCalUID=f"{event_id}@google.com",
+                            creator={"email": user, "self": True}, organizer={"email": user, "self": True})
+    return 200, events[event_id]
+
+
+def google_batch(user, headers, body):
+    """The Calendar batch: each part an HTTP request, answered in a part of the same Content-ID."""
+    boundary = re.search(r'boundary="?([^";]+)"?', headers.get("Content-Type") or "")
+    if not boundary:
+        return 400, "text/plain", b"A multipart/mixed body with its boundary is needed."
+    answer = "batch_" + uuid.uuid4().hex
+    out = []
+    for part in body.split("--" + boundary.group(1))[1:]:
+        if part.startswith("--"):
+            break
+        outer, _, inner = part.strip("\r\n").replace("\r\n", "\n").partition("\n\n")
+        content_id = re.search(r"(?im)^Content-ID:\s*<?([^>\n]*)>?", outer)
+        head, _, content = inner.partition("\n\n")
+        line = (head.split("\n") or [""])[0].split()
+        status, reply = (google_event(user, line[0].upper(), line[1], content) if len(line) >= 2
+                         else google_error(400, "A part holds no request line."))
+        text = "" if reply is None else json.dumps(reply)
+        out.append(f"--{answer}\r\nContent-Type: application/http\r\nContent-ID: <response-"
+                   f"{content_id.group(1) if content_id else ''}>\r\n\r\nHTTP/1.1 {status} "
+                   f"{ {200: 'OK', 204: 'No Content'}.get(status, 'Error') }\r\nContent-Type: application/json; "
+                   f"charset=UTF-8\r\n\r\n{text}\r\n")
+    if not out:
+        return 400, "text/plain", b"The batch holds no request."
+    return 200, f"multipart/mixed; boundary={answer}", ("".join(out) + f"--{answer}--\r\n").encode()
+
+
+def google_api(method, match, params, headers, body):
+    api, rest = match.group("api"), unquote(match.group("rest") or "")
+    auth = headers.get("Authorization") or ""
+    with OAUTH_LOCK:
+        given = OAUTH_TOKENS.get(auth[7:].strip()) if auth.startswith("Bearer ") else None
+    if not given or given["issuer"] != "oauth/google":
+        status, reply = google_error(401, "Request had invalid authentication credentials.")
+    elif ("/auth/contacts" if api == "people/v1" else "/auth/calendar") not in (given["scope"] or ""):
+        status, reply = google_error(403, "Request had insufficient authentication scopes.")
+    else:
+        user = given["user"]["email"]
+        with GOOGLE_LOCK:
+            if api == "batch/calendar/v3":
+                return google_batch(user, headers, body)
+            if api == "people/v1":
+                status, reply = google_people(user, method, rest, params, body)
+            elif rest == "users/me/calendarList" and method == "GET":
+                status, reply = 200, {"kind": "calendar#calendarList", "items": [
+                    {"kind": "calendar#calendarListEntry", "id": user, "summary": user, "primary": True,
+                     "accessRole": "owner", "timeZone": "UTC"}]}
+            else:
+                status, reply = google_event(user, method, "/" + rest, body)
+    return status, "application/json; charset=UTF-8", b"" if reply is None else json.dumps(reply).encode()
+
+
 class Handler(BaseHTTPRequestHandler):
     def answer(self, extra=""):
         url = urlparse(self.path)
@@ -360,13 +533,27 @@ class Handler(BaseHTTPRequestHandler):
         self.end_headers()
         self.wfile.write(data)
 
+    def google(self, body=""):
+        url = urlparse(self.path)
+        status, ctype, data = google_api(self.command, GOOGLE_API.search(url.path.rstrip("/")), parse_qs(url.query),
+                                         self.headers, body)
+        self.send_response(status)
+        self.send_header("Content-Type", ctype)
+        self.send_header("Content-Length", str(len(data)))
+        self.end_headers()
+        self.wfile.write(data)
+
     def do_GET(self):
+        if GOOGLE_API.search(urlparse(self.path).path.rstrip("/")):
+            return self.google()
         self.answer()
 
     def do_POST(self):
         length = int(self.headers.get("Content-Length") or 0)
         body = self.rfile.read(length).decode() if length else ""
         path = urlparse(self.path).path.rstrip("/")
+        if GOOGLE_API.search(path):
+            return self.google(body)
         if path.endswith("/AhoraPushServiceFCM.svc") or path.endswith("/autoupdater"):
             status, data = (200, soap_reply(send_message_fcm(body))) if path.endswith(".svc") else autoupdater(body)
             self.send_response(status)

@@ -186,7 +186,7 @@ Public Class Google
         Params.Add(param)
 
         response = APIActions(ConstGoogle.ContactGetUrl, Headers, Params)
-        Ret.JSCode = ConstGoogle.elvavelFentaVo_Contactos & JsonConvert.SerializeObject(response.Data) & ConstGoogle.clouseFentaVo
+        Ret.JSCode = ConstGoogle.elvavelFentaVo_Contactos & JsonConvert.SerializeObject(JsonConvert.DeserializeObject(response.Content)) & ConstGoogle.clouseFentaVo
 
       Else
         Ret.Success = False
@@ -377,7 +377,7 @@ Public Class Google
         Headers.Add(header)
 
         response = APIActions(String.Format(ConstGoogle.UrlGetGoogleCalendar, calendarID), Headers, Params)
-        Ret.JSCode = ConstGoogle.elvavelFentaVo_Calendar & JsonConvert.SerializeObject(response.Data) & ConstGoogle.clouseFentaVo
+        Ret.JSCode = ConstGoogle.elvavelFentaVo_Calendar & JsonConvert.SerializeObject(JsonConvert.DeserializeObject(response.Content)) & ConstGoogle.clouseFentaVo
 
       Else
         Ret.Success = False
@@ -413,7 +413,7 @@ Public Class Google
       ' The token read applies the same own-user-or-super-role check before the stored id is read.
       If ReadToken(ConstGoogle.GoogleCalendarToken, userId, errorMsg, access_token, Ret.ConfToken) Then
 
-        Dim DbParams = New List(Of System.Data.Common.DbParameter) From {New SqlClient.SqlParameter(ConstGoogle.UserId, SqlDbType.NVarChar, 128) With {.Value = userId}}
+        Dim DbParams = New List(Of System.Data.Common.DbParameter) From {dm.Parameter(ConstGoogle.UserId, userId)}
         Dim storedCalendarId As Object = dm.GetValue(ConstGoogle.ValueCalendarId, DbParams)
 
         If Not General.Util.IsBlank(storedCalendarId) Then
@@ -421,7 +421,7 @@ Public Class Google
         Else
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
-          DeserialCalendars = JsonConvert.DeserializeObject(CStr(CObj(APIActions(ConstGoogle.GoogleCalendarApi, Headers, Params)).Data))
+          DeserialCalendars = JsonConvert.DeserializeObject(CStr(CObj(APIActions(ConstGoogle.GoogleCalendarApi, Headers, Params)).Content))
           ' If no entry is primary, calendarId keeps the value it came in with, and that value is
           ' stored.
           For Each item In DeserialCalendars(ConstGoogle.itemsList)
@@ -432,8 +432,8 @@ Public Class Google
           Next
 
           Dim paramsWriteCalendar As New List(Of System.Data.Common.DbParameter) From {
-               New SqlClient.SqlParameter(ConstGoogle.calendarIdimp, SqlDbType.NVarChar, 255) With {.Value = calendarId},
-              New SqlClient.SqlParameter(ConstGoogle.UserId, SqlDbType.NVarChar, 128) With {.Value = userId}}
+               dm.Parameter(ConstGoogle.calendarIdimp, calendarId),
+              dm.Parameter(ConstGoogle.UserId, userId)}
           dm.ExecuteSql(ConstGoogle.usp_Update_Table_Users, paramsWriteCalendar)
 
 
@@ -449,6 +449,9 @@ Public Class Google
       Ret.Success = False
       Ret.LastException = ex
       Return False
+    Finally
+      dm.Close()
+      dmTicket.Close()
     End Try
   End Function
 
@@ -486,7 +489,7 @@ Public Class Google
         Params.Add(param)
         responseEventsObj = APIActions(String.Format(ConstGoogle.UrlGoogleEventsSend, calendarID), Headers, Params, ConstGoogle.Post)
 
-        response = responseEventsObj.Data
+        response = responseEventsObj.Content
 
       Else
         Ret.Success = False
@@ -560,7 +563,7 @@ Public Class Google
     Dim startIndex As Integer = 0
     Dim endIndex As Integer = 0
     Dim arrayStr() As Char = str.ToArray
-    For Count = 0 To arrayStr.Length
+    For Count = 0 To arrayStr.Length - 1
       If arrayStr(Count) = ConstGoogle.charStarText Then
         startIndex = Count
         ' Setting the loop variable to the length ends the loop after this pass, so the first
@@ -572,7 +575,7 @@ Public Class Google
     ' Searching the reversed array finds the last charStopText. endIndex is its distance from the
     ' end of the string.
     arrayStr = arrayStr.Reverse.ToArray
-    For Count = 0 To arrayStr.Length
+    For Count = 0 To arrayStr.Length - 1
       If arrayStr(Count) = ConstGoogle.charStopText Then
         endIndex = Count
         Count = arrayStr.Length
@@ -673,13 +676,13 @@ Public Class Google
       ' Only the RolSuperId role may read another user's tokens. Everyone else reaches only their
       ' own.
       If userId = aConfToken.UserSecurity.UserId OrElse aConfToken.UserSecurity.RoleId = ConstGoogle.RolSuperId Then
-        Dim DbParams = New List(Of System.Data.Common.DbParameter) From {New SqlClient.SqlParameter(ConstGoogle.UserId, SqlDbType.NVarChar, 128) With {.Value = userId}, New SqlClient.SqlParameter(ConstGoogle.TokenTypeText, SqlDbType.NVarChar, 64) With {.Value = tokenType}}
+        Dim DbParams = New List(Of System.Data.Common.DbParameter) From {dm.Parameter(ConstGoogle.UserId, userId), dm.Parameter(ConstGoogle.TokenTypeText, tokenType)}
         token = dm.GetValue(ConstGoogle.ValueToken, DbParams)
 
-        Dim DbParamsExpirationDate = New List(Of System.Data.Common.DbParameter) From {New SqlClient.SqlParameter(ConstGoogle.UserId, SqlDbType.NVarChar, 128) With {.Value = userId}, New SqlClient.SqlParameter(ConstGoogle.TokenTypeText, SqlDbType.NVarChar, 64) With {.Value = tokenType}}
+        Dim DbParamsExpirationDate = New List(Of System.Data.Common.DbParameter) From {dm.Parameter(ConstGoogle.UserId, userId), dm.Parameter(ConstGoogle.TokenTypeText, tokenType)}
         Dim ExpirationDate As Date = dm.GetValue(ConstGoogle.ValueExpirationDate, DbParamsExpirationDate)
 
-        Dim DbParamsRefreshToken = New List(Of System.Data.Common.DbParameter) From {New SqlClient.SqlParameter(ConstGoogle.UserId, SqlDbType.NVarChar, 128) With {.Value = userId}, New SqlClient.SqlParameter(ConstGoogle.TokenTypeText, SqlDbType.NVarChar, 64) With {.Value = tokenType}}
+        Dim DbParamsRefreshToken = New List(Of System.Data.Common.DbParameter) From {dm.Parameter(ConstGoogle.UserId, userId), dm.Parameter(ConstGoogle.TokenTypeText, tokenType)}
         Dim refresh_token = dm.GetValue(ConstGoogle.ValueRefreshToken, DbParamsRefreshToken)
 
         ' Both tokens must be stored. If either is blank, no refresh is tried and the caller gets

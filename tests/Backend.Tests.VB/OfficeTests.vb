@@ -8,14 +8,17 @@ Imports OBRIVIA.Utilities.General
 Public Class OfficeTests
     Inherits ProgramTest
 
-    ''' <summary>A request of the program at http://127.0.0.1:8080/app.</summary>
+    ''' <summary>The program's path for this run: the stand-in keeps the redirect URIs it was given.</summary>
+    Private Shared ReadOnly App As String = "/app" & Guid.NewGuid().ToString("N").Substring(0, 6)
+
+    ''' <summary>A request of the program at http://127.0.0.1:8080 and App.</summary>
     Private Class AppContext
         Inherits Web.HttpContextBase
         Private Class AppRequest
             Inherits Web.HttpRequestBase
-            Public Overrides ReadOnly Property Url As Uri = New Uri("http://127.0.0.1:8080/app/Default.aspx")
+            Public Overrides ReadOnly Property Url As Uri = New Uri("http://127.0.0.1:8080" & App & "/Default.aspx")
             Public Overrides ReadOnly Property UrlReferrer As Uri = Nothing
-            Public Overrides ReadOnly Property ApplicationPath As String = "/app"
+            Public Overrides ReadOnly Property ApplicationPath As String = App
         End Class
         Public Overrides ReadOnly Property Request As Web.HttpRequestBase = New AppRequest()
     End Class
@@ -36,7 +39,7 @@ Public Class OfficeTests
     ''' <summary>A grant of the Microsoft stand-in for a mailbox of the test's own, as the consent's token page stores it.</summary>
     Private Shared Sub StoreGrant(userId As String, accountType As String, mailbox As String, expired As Boolean)
         Dim login As String = OBRIVIA.Config.AppSettings("OfficeLoginUri").Value & "common/oauth2/v2.0/"
-        Dim redirect As String = "http://127.0.0.1:8080/app/SOCIAL/ReceiveToken.aspx"
+        Dim redirect As String = "http://127.0.0.1:8080" & App & "/SOCIAL/ReceiveToken.aspx"
         Dim authorize As HttpWebRequest = CType(WebRequest.Create(login & "authorize?client_id=test-contacts&response_type=code&login_hint=" & mailbox & "&redirect_uri=" & Uri.EscapeDataString(redirect)), HttpWebRequest)
         authorize.AllowAutoRedirect = False
         Dim code As String
@@ -66,11 +69,11 @@ Public Class OfficeTests
 
             ' Without a token, consent is asked for in a window of the sign-in page, and the request is logged.
             Database.Execute("DELETE FROM UserMailTokens WHERE UserId = @p0 AND AccountTypeId IN ('ContactsWork', 'ContactsPersonal')", userId)
-            Dim logged As Long = CLng(Database.Scalar("SELECT COUNT(*) FROM OfficeLog WHERE LogValue = 'http://127.0.0.1:8080/app/SOCIAL/ReceiveToken.aspx'"))
+            Dim logged As Long = CLng(Database.Scalar("SELECT COUNT(*) FROM OfficeLog WHERE LogValue = @p0", "http://127.0.0.1:8080" & App & "/SOCIAL/ReceiveToken.aspx"))
             Dim consent As String = Run("OfficeConsent", token, "Service", "Work").JSCode
             Assert.StartsWith("window.open('http://127.0.0.1:", consent)
             Assert.Contains("state=Work%23", consent)
-            Assert.Equal(logged + 1, CLng(Database.Scalar("SELECT COUNT(*) FROM OfficeLog WHERE LogValue = 'http://127.0.0.1:8080/app/SOCIAL/ReceiveToken.aspx'")))
+            Assert.Equal(logged + 1, CLng(Database.Scalar("SELECT COUNT(*) FROM OfficeLog WHERE LogValue = @p0", "http://127.0.0.1:8080" & App & "/SOCIAL/ReceiveToken.aspx")))
 
             ' Contacts: an expired token is refreshed; 3 sent in one batch, counted, read in pages, then deleted.
             StoreGrant(userId, "ContactsWork", mailbox, True)

@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 using OBRIVIA.Data;
 using OBRIVIA.Objects;
 using OBRIVIA.Processing;
@@ -197,11 +197,11 @@ namespace ObriviaPDA_Processes
                         }
 
                         DataTable mTableCount = oDM.DataTable("SELECT ISNULL(COUNT(IdArticulo), 0) AS cuenta FROM Bultos_Detalle WHERE IdBulto = " + IdBultoOrigen.ToString() + " AND IdArticulo = @IdArticulo",
-                            new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? "") });
+                            new List<DbParameter> { oDM.Parameter("@IdArticulo", IdArticulo ?? "") });
                         oColl["cuenta"] = mTableCount.Rows[0]["cuenta"];
                         
                         DataTable mTableLote = oDM.DataTable("SELECT MIN(NumLote) as Lote FROM Bultos_Detalle WHERE IdBulto = " + IdBultoOrigen.ToString() + " AND IdArticulo = @IdArticulo GROUP BY IdBulto,IdArticulo HAVING COUNT(NumLote)=1",
-                            new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? "") });
+                            new List<DbParameter> { oDM.Parameter("@IdArticulo", IdArticulo ?? "") });
                         string LoteInit = "";
                         if (mTableLote.Rows.Count != 0)
                         {
@@ -215,7 +215,7 @@ namespace ObriviaPDA_Processes
                         }
 
                         DataTable mTableCantidad = oDM.DataTable("SELECT SUM(Cantidad) as Cantidad FROM Bultos_Detalle WHERE IdBulto = " + IdBultoOrigen.ToString() + " AND IdArticulo = @IdArticulo AND ISNULL(NumLote,'')= @NumLote",
-                            new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? ""), new SqlParameter("@NumLote", LoteInit) });
+                            new List<DbParameter> { oDM.Parameter("@IdArticulo", IdArticulo ?? ""), oDM.Parameter("@NumLote", LoteInit) });
                         if (mTableCantidad.Rows.Count != 0)
                         {
                             oColl["Cantidad"] = mTableCantidad.Rows[0]["Cantidad"];

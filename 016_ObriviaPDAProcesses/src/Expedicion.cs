@@ -7,7 +7,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 
 namespace ObriviaPDA_Processes
 {
@@ -65,9 +65,9 @@ namespace ObriviaPDA_Processes
                     object idMaquina = ret.ConfToken.UserSecurity["currentMaquina"];
                     List<DbParameter> parameters = new List<DbParameter>
                     {
-                        new SqlParameter("@IdExpedicion", IdExpedicion),
-                        new SqlParameter("@IdDestinatario", IdDestinatario),
-                        new SqlParameter("@IdMaquina", Convert.ToString(idMaquina) ?? string.Empty)
+                        dataManager.Parameter("@IdExpedicion", IdExpedicion),
+                        dataManager.Parameter("@IdDestinatario", IdDestinatario),
+                        dataManager.Parameter("@IdMaquina", Convert.ToString(idMaquina) ?? string.Empty)
                     };
                     DataTable dt = dataManager.DataTable("SELECT MAX(BultosPendientes) FROM VPDA_Ordenes_Carga_Expediciones_Destinatarios WHERE IdExpedicion = @IdExpedicion AND IdDestinatario = @IdDestinatario AND IdMaquina = @IdMaquina", parameters);
 

@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 using OBRIVIA.Processing;
 using OBRIVIA.Objects;
 using System.Data;
@@ -22,7 +22,7 @@ namespace ObriviaPDA_Processes
                 var dm = new OBRIVIA.Data.DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 var ds = new DataSet();
 
-                dt = dm.DataTable("SELECT Lotes FROM Articulos WHERE IdArticulo = @IdArticulo", new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? "") });
+                dt = dm.DataTable("SELECT Lotes FROM Articulos WHERE IdArticulo = @IdArticulo", new List<DbParameter> { dm.Parameter("@IdArticulo", IdArticulo ?? "") });
                 Boolean Lote = false;
                 String LoteP = "";
                 if (dt.Rows.Count != 0)
@@ -30,14 +30,14 @@ namespace ObriviaPDA_Processes
                     Lote = Convert.ToBoolean(dt.Rows[0][0]);
                 }
                 var IdDefProd = "";
-                dt = dm.DataTable("SELECT ISNULL(IdDefProd,'') FROM Articulos WHERE IdArticulo = @IdArticulo", new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? "") });
+                dt = dm.DataTable("SELECT ISNULL(IdDefProd,'') FROM Articulos WHERE IdArticulo = @IdArticulo", new List<DbParameter> { dm.Parameter("@IdArticulo", IdArticulo ?? "") });
                 if (dt.Rows.Count != 0)
                 {
                     IdDefProd = Convert.ToString(dt.Rows[0][0]);
                 }
                 if (!Lote && Convert.ToString(IdDefProd) != "")
                 {
-                    dt = dm.DataTable("SELECT ISNULL(LoteInterno,'') FROM DefinicionProd WHERE IdDefProd = @IdDefProd", new List<DbParameter> { new SqlParameter("@IdDefProd", IdDefProd) });
+                    dt = dm.DataTable("SELECT ISNULL(LoteInterno,'') FROM DefinicionProd WHERE IdDefProd = @IdDefProd", new List<DbParameter> { dm.Parameter("@IdDefProd", IdDefProd) });
                     if (dt.Rows.Count != 0)
                     {
                         if (Convert.ToString(dt.Rows[0][0]) != "")
@@ -73,13 +73,13 @@ namespace ObriviaPDA_Processes
                 var dm = new OBRIVIA.Data.DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 var ds = new DataSet();
                 var sql = string.Format("SELECT ISNULL(Stock, 0) AS Stock, Numlote, P1, P2 FROM dbo.funAlmacenes_Stock_Articulos('{0}',NULL,@IdArticulo,{1}, ", sql_tabla, Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
-                var parameters = new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? ""), new SqlParameter("@IdUbicacion", IdUbicacion ?? "") };
+                var parameters = new List<DbParameter> { dm.Parameter("@IdArticulo", IdArticulo ?? ""), dm.Parameter("@IdUbicacion", IdUbicacion ?? "") };
 
                 
                 if (Convert.ToString(NumLote) != "")
                 {
                     sql = sql + "@NumLote ";
-                    parameters.Add(new SqlParameter("@NumLote", Convert.ToString(NumLote)));
+                    parameters.Add(dm.Parameter("@NumLote", Convert.ToString(NumLote)));
                 }
                 else
                 {
@@ -89,7 +89,7 @@ namespace ObriviaPDA_Processes
                 if (Convert.ToString(P1) != "")
                 {
                     sql = sql + ", NULL, @P1 ";
-                    parameters.Add(new SqlParameter("@P1", Convert.ToString(P1)));
+                    parameters.Add(dm.Parameter("@P1", Convert.ToString(P1)));
                 }
                 else
                 {
@@ -99,7 +99,7 @@ namespace ObriviaPDA_Processes
                 if (Convert.ToString(P2) != "")
                 {
                     sql = sql + ", @P2, NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL,@IdUbicacion)";
-                    parameters.Add(new SqlParameter("@P2", Convert.ToString(P2)));
+                    parameters.Add(dm.Parameter("@P2", Convert.ToString(P2)));
                 }
                 else
                 {
@@ -258,7 +258,7 @@ namespace ObriviaPDA_Processes
             try
             {
                
-                dt = dm.DataTable("SELECT IdTrabajoAlm FROM Trabajos_Almacen WHERE IdTipoMov=0 AND IdTipoTrabajo=1 AND IdMaquina =@IdMaquina AND IdEstado=2" , new List<DbParameter> { new SqlParameter("@IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"] ?? "") });
+                dt = dm.DataTable("SELECT IdTrabajoAlm FROM Trabajos_Almacen WHERE IdTipoMov=0 AND IdTipoTrabajo=1 AND IdMaquina =@IdMaquina AND IdEstado=2" , new List<DbParameter> { dm.Parameter("@IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"] ?? "") });
                 if (dt.Rows.Count == 0)
                 {
                     ret.Success = true;
@@ -381,7 +381,7 @@ namespace ObriviaPDA_Processes
                     "FROM Trabajos_Almacen_Detalle TAD " +
                     "INNER JOIN Trabajos_Almacen TA ON TAD.IdTrabajoAlm = TA.IdTrabajoAlm " +
                     "INNER JOIN Trabajos_Almacen TAH ON TA.IdTrabajoAlm = TAH.IdTrabajoPadre " +
-                    "WHERE TAD.IdDoc = @IdDocDetalle", new List<DbParameter> { new SqlParameter("@IdDocDetalle", IdDocDetalle) });
+                    "WHERE TAD.IdDoc = @IdDocDetalle", new List<DbParameter> { dm.Parameter("@IdDocDetalle", IdDocDetalle) });
                 return (int)dt.Rows[0][0];
             }
             catch (Exception)
@@ -490,7 +490,7 @@ namespace ObriviaPDA_Processes
                 DataTable dt;
                 var dm = new OBRIVIA.Data.DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 var ds = new DataSet();
-                dt = dm.DataTable("SELECT TipoCantidad FROM dbo.funSGA_PDA_DameUnidades_Articulo(@IdArticulo, NULL) WHERE EsUnidadStock = 1  ORDER BY Nivel ", new List<DbParameter> { new SqlParameter("@IdArticulo", IdArticulo ?? "") });
+                dt = dm.DataTable("SELECT TipoCantidad FROM dbo.funSGA_PDA_DameUnidades_Articulo(@IdArticulo, NULL) WHERE EsUnidadStock = 1  ORDER BY Nivel ", new List<DbParameter> { dm.Parameter("@IdArticulo", IdArticulo ?? "") });
                 ret.Success = true;
                 ret.Data["TipoCantidad"] = dt.Rows[0][0].ToString() == "" ? "Un": dt.Rows[0][0];
                 return true;

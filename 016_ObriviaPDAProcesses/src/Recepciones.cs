@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 using OBRIVIA.Utilities.General;
 using OBRIVIA.Objects;
 using OBRIVIA.Data;
@@ -51,7 +51,7 @@ namespace ObriviaPDA_Processes
             {
                 DataManager tmpManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataTable dtDatos;
-                List<DbParameter> parametros = new List<DbParameter> { new SqlParameter("@Objeto", Objeto ?? "") };
+                List<DbParameter> parametros = new List<DbParameter> { tmpManager.Parameter("@Objeto", Objeto ?? "") };
                 dtDatos = tmpManager.DataTable("UPDATE TempAsis_Pda_Recepcion_DocsRecep SET Seleccionado = " + (Seleccionado == true ? 1 : 0) + " WHERE IdDocObjeto = " + IdDocObjeto + " AND IdAsistente = " + IdAsistente + " AND Objeto = @Objeto", parametros);
                 ret.Success = true;
                 return ret.Success;

@@ -3,7 +3,7 @@ using System.Data;
 using System.Collections.Generic;
 using System.Collections;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 using static OBRIVIA.Processing.ProcessManager;
 using OBRIVIA.Objects;
 using OBRIVIA.Utilities.General;
@@ -72,7 +72,7 @@ namespace ObriviaPDA_Processes
                         ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext = context;
 
                         // Obtenemos la descripción de la máquina
-                        DataTable dtTemp = dm.DataTable("SELECT Descrip from Articulos WHERE IdArticulo=@IdMaquina", new List<DbParameter> { new SqlParameter("@IdMaquina", (object)IdMaquina ?? DBNull.Value) });
+                        DataTable dtTemp = dm.DataTable("SELECT Descrip from Articulos WHERE IdArticulo=@IdMaquina", new List<DbParameter> { dm.Parameter("@IdMaquina", (object)IdMaquina ?? DBNull.Value) });
                         nombreMaquina = (String)dtTemp.Rows[0][0];
 
                         // Obtenemos iddocsesion
@@ -80,7 +80,7 @@ namespace ObriviaPDA_Processes
                         idDocSesion = (Int32)dtTemp.Rows[0][0];
 
                         // Obtenemos idTipoMaquina y subtipoMaquina
-                        dtTemp = dm.DataTable("SELECT IdTipoMaquina, IdSubtipoMaq from Articulos_Maquinas WHERE IdArticulo = @IdMaquina", new List<DbParameter> { new SqlParameter("@IdMaquina", (object)IdMaquina ?? DBNull.Value) });
+                        dtTemp = dm.DataTable("SELECT IdTipoMaquina, IdSubtipoMaq from Articulos_Maquinas WHERE IdArticulo = @IdMaquina", new List<DbParameter> { dm.Parameter("@IdMaquina", (object)IdMaquina ?? DBNull.Value) });
                         idTipoMaquina = (Int32)dtTemp.Rows[0][0];
                         if (dtTemp.Rows[0][1] is DBNull)
                         {

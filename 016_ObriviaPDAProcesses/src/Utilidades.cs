@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.Common;
-using SqlParameter = MySql.Data.MySqlClient.MySqlParameter;
+using System.Data.SqlClient;
 #region UsingDirectives
 using OBRIVIA.Security;
 using OBRIVIA.Data;
@@ -31,7 +31,7 @@ namespace ObriviaPDA_Processes
             try
             {
                 dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
-                List<DbParameter> parametros = new List<DbParameter> { new SqlParameter("@Valor", Valor ?? string.Empty) };
+                List<DbParameter> parametros = new List<DbParameter> { dm.Parameter("@Valor", Valor ?? string.Empty) };
                 dt = dm.DataTable("SELECT COUNT(" + Campo + ") FROM " + Tabla + " WHERE " + CampoWhere + " = @Valor", parametros);
             }
             catch (Exception ex)

@@ -6,7 +6,7 @@ using Xunit;
 
 namespace Backend.Tests
 {
-    public class CachingTests
+    public class CachingTests : ProgramTest
     {
         [Fact]
         public void SettingsComeFromTheSettingsFile()

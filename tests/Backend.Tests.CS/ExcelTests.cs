@@ -8,7 +8,7 @@ using Xunit;
 
 namespace Backend.Tests
 {
-    public class ExcelTests : IDisposable
+    public class ExcelTests : ProgramTest, IDisposable
     {
         private readonly string folder = Path.Combine(Path.GetTempPath(), "xlsx_" + Guid.NewGuid().ToString("N"));
 

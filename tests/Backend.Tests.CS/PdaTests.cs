@@ -13,7 +13,7 @@ namespace Backend.Tests
     /// The PDA warehouse processes (016), each run by its process name through ProcessManager as the handheld runs it,
     /// on the ERP warehouse stand-in (stubs/erp) with rows of the test's own warehouse.
     /// </summary>
-    public class PdaTests
+    public class PdaTests : ProgramTest
     {
         static PdaTests()
         {

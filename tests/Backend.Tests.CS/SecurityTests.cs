@@ -5,7 +5,7 @@ using Xunit;
 
 namespace Backend.Tests
 {
-    public class SecurityTests
+    public class SecurityTests : ProgramTest
     {
         [Fact]
         public void OnlyASignedInIdentityIsGiven()

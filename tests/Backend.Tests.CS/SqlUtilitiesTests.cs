@@ -6,7 +6,7 @@ using Xunit;
 
 namespace Backend.Tests
 {
-    public class SqlUtilitiesTests
+    public class SqlUtilitiesTests : ProgramTest
     {
         [Fact]
         public void AddWhereJoinsTheConditionBeforeTheOrderBy()

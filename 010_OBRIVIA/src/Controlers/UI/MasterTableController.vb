@@ -7,7 +7,7 @@ Namespace Controlers.UI
     ''' Insert, Update and Delete also run under read-only session state. They can read session
     ''' values, but any session writes they make are dropped.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class MasterTableController
         Inherits ElvavelController
 

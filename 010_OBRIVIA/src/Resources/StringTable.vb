@@ -3417,6 +3417,150 @@ Namespace Global.Resources
             Return If(DecodedStrings(1057), Decode(1057, 22034, 45))
         End Function
 
+        Public Shared Function CachedString1012() As String
+            Return If(DecodedStrings(1012), Decode(1012, 22079, 35))
+        End Function
+
+        Public Shared Function CachedString1069() As String
+            Return If(DecodedStrings(1069), Decode(1069, 22114, 22))
+        End Function
+
+        Public Shared Function CachedString1070() As String
+            Return If(DecodedStrings(1070), Decode(1070, 22136, 23))
+        End Function
+
+        Public Shared Function CachedString1075() As String
+            Return If(DecodedStrings(1075), Decode(1075, 22159, 31))
+        End Function
+
+        Public Shared Function CachedString1076() As String
+            Return If(DecodedStrings(1076), Decode(1076, 22190, 37))
+        End Function
+
+        Public Shared Function CachedString1088() As String
+            Return If(DecodedStrings(1088), Decode(1088, 22227, 34))
+        End Function
+
+        Public Shared Function CachedString1089() As String
+            Return If(DecodedStrings(1089), Decode(1089, 22261, 44))
+        End Function
+
+        Public Shared Function CachedString1090() As String
+            Return If(DecodedStrings(1090), Decode(1090, 22305, 45))
+        End Function
+
+        Public Shared Function CachedString1091() As String
+            Return If(DecodedStrings(1091), Decode(1091, 22350, 37))
+        End Function
+
+        Public Shared Function CachedString1092() As String
+            Return If(DecodedStrings(1092), Decode(1092, 22387, 37))
+        End Function
+
+        Public Shared Function CachedString1093() As String
+            Return If(DecodedStrings(1093), Decode(1093, 22424, 36))
+        End Function
+
+        Public Shared Function CachedString1094() As String
+            Return If(DecodedStrings(1094), Decode(1094, 22460, 36))
+        End Function
+
+        Public Shared Function CachedString1095() As String
+            Return If(DecodedStrings(1095), Decode(1095, 22496, 38))
+        End Function
+
+        Public Shared Function CachedString1096() As String
+            Return If(DecodedStrings(1096), Decode(1096, 22534, 39))
+        End Function
+
+        Public Shared Function CachedString1097() As String
+            Return If(DecodedStrings(1097), Decode(1097, 22573, 34))
+        End Function
+
+        Public Shared Function CachedString1098() As String
+            Return If(DecodedStrings(1098), Decode(1098, 22607, 41))
+        End Function
+
+        Public Shared Function CachedString1099() As String
+            Return If(DecodedStrings(1099), Decode(1099, 22648, 38))
+        End Function
+
+        Public Shared Function CachedString1100() As String
+            Return If(DecodedStrings(1100), Decode(1100, 22686, 40))
+        End Function
+
+        Public Shared Function CachedString1101() As String
+            Return If(DecodedStrings(1101), Decode(1101, 22726, 51))
+        End Function
+
+        Public Shared Function CachedString1102() As String
+            Return If(DecodedStrings(1102), Decode(1102, 22777, 49))
+        End Function
+
+        Public Shared Function CachedString1103() As String
+            Return If(DecodedStrings(1103), Decode(1103, 22826, 36))
+        End Function
+
+        Public Shared Function CachedString1104() As String
+            Return If(DecodedStrings(1104), Decode(1104, 22862, 36))
+        End Function
+
+        Public Shared Function CachedString1105() As String
+            Return If(DecodedStrings(1105), Decode(1105, 22898, 45))
+        End Function
+
+        Public Shared Function CachedString1106() As String
+            Return If(DecodedStrings(1106), Decode(1106, 22943, 43))
+        End Function
+
+        Public Shared Function CachedString1108() As String
+            Return If(DecodedStrings(1108), Decode(1108, 22986, 27))
+        End Function
+
+        Public Shared Function CachedString1109() As String
+            Return If(DecodedStrings(1109), Decode(1109, 23013, 28))
+        End Function
+
+        Public Shared Function CachedString1110() As String
+            Return If(DecodedStrings(1110), Decode(1110, 23041, 39))
+        End Function
+
+        Public Shared Function CachedString1111() As String
+            Return If(DecodedStrings(1111), Decode(1111, 23080, 42))
+        End Function
+
+        Public Shared Function CachedString1112() As String
+            Return If(DecodedStrings(1112), Decode(1112, 23122, 36))
+        End Function
+
+        Public Shared Function CachedString1113() As String
+            Return If(DecodedStrings(1113), Decode(1113, 23158, 30))
+        End Function
+
+        Public Shared Function CachedString1114() As String
+            Return If(DecodedStrings(1114), Decode(1114, 23188, 39))
+        End Function
+
+        Public Shared Function CachedString1115() As String
+            Return If(DecodedStrings(1115), Decode(1115, 23227, 35))
+        End Function
+
+        Public Shared Function CachedString1116() As String
+            Return If(DecodedStrings(1116), Decode(1116, 23262, 37))
+        End Function
+
+        Public Shared Function CachedString1117() As String
+            Return If(DecodedStrings(1117), Decode(1117, 23299, 31))
+        End Function
+
+        Public Shared Function CachedString1118() As String
+            Return If(DecodedStrings(1118), Decode(1118, 23330, 36))
+        End Function
+
+        Public Shared Function CachedString1138() As String
+            Return If(DecodedStrings(1138), Decode(1138, 23366, 36))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4338,7 +4482,63 @@ Namespace Global.Resources
                 37, 57, 35, 47, 34, 32, 59, 109, 48, 54, 46, 97, 37, 40, 49, 41, 62, 123, 54, 54, 42, 127, 62, 56, _
                 114, 33, 53, 48, 50, 121, 36, 39, 197, 200, 205, 218, 221, 216, 195, 223, 201, 197, 204, 206, 209, 238, 234, 234, _
                 239, 239, 236, 209, 219, 159, 204, 220, 192, 210, 221, 212, 194, 210, 198, 198, 170, 228, 238, 169, 250, 231, 233, 173, _
-                236, 236, 228, 228, 166, 228, 235, 240, 246, 255, 184, 247, 241, 235, 188, 255, 247, 179, 226, 244, 247, 243, 186}
+                236, 236, 228, 228, 166, 228, 235, 240, 246, 255, 184, 247, 241, 235, 188, 255, 247, 179, 226, 244, 247, 243, 186, 193, _
+                130, 142, 200, 130, 143, 129, 142, 140, 140, 195, 130, 142, 135, 149, 128, 197, 153, 148, 141, 149, 154, 223, 146, 146, _
+                134, 211, 146, 148, 214, 133, 145, 148, 174, 229, 141, 187, 188, 160, 190, 237, 176, 182, 174, 175, 175, 169, 163, 229, _
+                174, 179, 189, 249, 170, 186, 175, 169, 151, 161, 162, 190, 164, 247, 179, 176, 94, 95, 65, 71, 73, 15, 88, 69, _
+                71, 3, 84, 68, 85, 83, 87, 113, 82, 94, 24, 77, 87, 82, 89, 81, 91, 93, 85, 17, 85, 88, 65, 89, _
+                110, 43, 102, 102, 122, 47, 110, 104, 34, 113, 101, 96, 98, 41, 80, 109, 127, 59, 108, 112, 115, 122, 112, 116, _
+                124, 118, 48, 120, 98, 114, 121, 102, 74, 8, 7, 28, 2, 11, 76, 3, 13, 23, 64, 3, 3, 71, 22, 0, _
+                27, 31, 86, 45, 22, 26, 92, 24, 22, 26, 4, 81, 16, 24, 6, 24, 106, 40, 39, 60, 34, 43, 108, 35, _
+                45, 55, 96, 35, 35, 103, 40, 42, 59, 63, 61, 61, 112, 11, 52, 56, 114, 33, 53, 33, 57, 37, 32, 114, _
+                217, 139, 216, 200, 220, 206, 193, 200, 214, 198, 210, 210, 134, 196, 203, 208, 214, 223, 152, 215, 209, 203, 156, 223, _
+                215, 147, 220, 222, 215, 211, 209, 209, 164, 223, 224, 236, 174, 255, 254, 226, 225, 230, 243, 242, 161, 244, 164, 245, _
+                251, 233, 249, 244, 251, 235, 249, 239, 225, 179, 243, 254, 227, 251, 240, 181, 132, 132, 156, 201, 140, 138, 204, 129, _
+                141, 130, 132, 132, 130, 201, 176, 141, 159, 219, 155, 150, 147, 157, 147, 218, 129, 211, 148, 144, 130, 150, 212, 150, _
+                165, 190, 164, 173, 238, 161, 163, 185, 226, 161, 165, 225, 170, 168, 165, 161, 191, 191, 246, 141, 182, 186, 252, 190, _
+                189, 190, 178, 190, 241, 164, 244, 161, 79, 83, 92, 9, 77, 64, 89, 65, 70, 3, 78, 78, 82, 7, 70, 64, _
+                26, 87, 87, 88, 90, 90, 88, 19, 102, 91, 85, 17, 70, 69, 91, 69, 111, 121, 124, 96, 107, 124, 44, 110, _
+                109, 118, 108, 101, 38, 105, 107, 113, 58, 121, 125, 57, 108, 122, 111, 116, 104, 118, 116, 63, 66, 127, 113, 53, _
+                25, 14, 24, 8, 28, 14, 24, 2, 16, 67, 3, 14, 19, 11, 0, 69, 20, 20, 12, 89, 28, 26, 92, 20, _
+                28, 0, 21, 3, 2, 18, 16, 91, 30, 35, 45, 105, 62, 35, 45, 46, 39, 43, 47, 45, 34, 34, 54, 101, _
+                57, 52, 45, 53, 58, 127, 50, 50, 38, 115, 50, 52, 118, 62, 58, 38, 207, 217, 220, 204, 202, 129, 248, 197, _
+                199, 131, 206, 196, 209, 135, 212, 215, 213, 203, 221, 203, 202, 214, 217, 206, 146, 208, 223, 196, 218, 211, 148, 219, _
+                229, 255, 168, 235, 235, 175, 224, 226, 227, 231, 229, 229, 168, 211, 236, 224, 186, 245, 253, 238, 190, 249, 245, 248, _
+                254, 247, 227, 177, 245, 248, 225, 249, 142, 203, 134, 134, 154, 207, 142, 136, 194, 130, 132, 133, 131, 131, 202, 177, _
+                146, 158, 216, 157, 155, 139, 157, 158, 154, 150, 148, 209, 134, 133, 155, 133, 175, 185, 188, 176, 238, 172, 163, 184, _
+                174, 167, 224, 175, 169, 179, 228, 167, 191, 251, 185, 189, 186, 186, 184, 243, 134, 187, 181, 241, 184, 178, 163, 245, _
+                90, 89, 71, 89, 75, 93, 88, 68, 71, 80, 0, 66, 73, 82, 72, 65, 26, 85, 87, 77, 30, 93, 89, 29, _
+                83, 87, 84, 84, 82, 25, 96, 93, 111, 43, 108, 108, 126, 106, 98, 105, 103, 109, 99, 104, 99, 116, 36, 102, _
+                117, 110, 116, 125, 62, 113, 115, 105, 50, 113, 117, 49, 102, 101, 123, 118, 15, 24, 27, 12, 10, 65, 56, 5, _
+                7, 67, 16, 19, 9, 23, 1, 23, 14, 2, 95, 10, 94, 27, 25, 13, 23, 29, 20, 20, 24, 20, 29, 16, _
+                57, 107, 43, 38, 59, 35, 40, 109, 44, 44, 52, 97, 36, 34, 100, 53, 40, 52, 59, 60, 45, 44, 57, 57, _
+                124, 7, 56, 52, 118, 49, 61, 57, 222, 206, 218, 142, 221, 143, 200, 200, 210, 198, 206, 197, 195, 201, 199, 204, _
+                223, 200, 152, 218, 209, 202, 208, 217, 146, 221, 223, 197, 150, 213, 209, 149, 250, 249, 231, 234, 235, 252, 255, 232, _
+                230, 173, 212, 233, 227, 167, 244, 247, 245, 235, 253, 235, 234, 230, 188, 254, 253, 230, 252, 245, 182, 249, 251, 225, _
+                202, 137, 141, 201, 152, 142, 128, 132, 134, 130, 148, 132, 130, 201, 176, 141, 159, 219, 156, 156, 142, 154, 146, 153, _
+                151, 157, 147, 152, 147, 132, 212, 150, 165, 190, 164, 173, 238, 161, 163, 185, 226, 161, 165, 225, 181, 166, 178, 160, _
+                190, 245, 140, 177, 187, 255, 186, 180, 190, 167, 181, 163, 241, 164, 244, 177, 79, 91, 77, 71, 74, 74, 66, 78, _
+                75, 70, 83, 1, 69, 72, 81, 73, 94, 27, 86, 86, 74, 31, 94, 88, 18, 64, 81, 71, 83, 83, 26, 97, _
+                98, 110, 40, 108, 106, 102, 120, 45, 97, 108, 110, 103, 111, 96, 113, 119, 123, 111, 113, 118, 112, 63, 127, 114, _
+                103, 127, 116, 49, 120, 120, 96, 53, 8, 14, 72, 5, 1, 14, 8, 8, 6, 77, 52, 9, 3, 71, 8, 12, _
+                9, 15, 88, 26, 17, 10, 16, 25, 82, 29, 31, 5, 86, 21, 17, 85, 56, 46, 41, 45, 96, 27, 36, 40, _
+                98, 48, 37, 32, 52, 36, 44, 101, 57, 52, 45, 53, 58, 127, 50, 50, 38, 115, 50, 52, 118, 37, 33, 59, _
+                132, 255, 192, 204, 142, 223, 205, 202, 199, 131, 207, 199, 134, 211, 204, 192, 154, 215, 209, 202, 202, 159, 223, 210, _
+                199, 223, 212, 145, 216, 216, 192, 149, 232, 238, 168, 251, 235, 238, 232, 163, 214, 235, 229, 161, 244, 232, 243, 246, _
+                186, 244, 254, 185, 234, 247, 249, 189, 254, 250, 227, 229, 182, 244, 251, 224, 134, 143, 200, 135, 129, 155, 204, 143, _
+                135, 195, 131, 142, 147, 137, 144, 128, 158, 213, 172, 145, 155, 223, 143, 152, 158, 150, 147, 133, 159, 152, 154, 213, _
+                168, 170, 175, 233, 173, 160, 185, 161, 166, 227, 174, 174, 178, 231, 166, 160, 250, 169, 189, 184, 186, 241, 136, 181, _
+                183, 243, 182, 184, 186, 163, 177, 167, 89, 11, 75, 70, 91, 67, 72, 13, 76, 76, 84, 1, 68, 66, 4, 87, _
+                95, 90, 92, 23, 123, 77, 78, 82, 64, 19, 87, 84, 66, 67, 93, 91, 109, 43, 124, 97, 107, 47, 97, 108, _
+                113, 119, 101, 115, 38, 115, 101, 103, 118, 126, 56, 106, 123, 107, 104, 116, 124, 116, 99, 84, 100, 101, 123, 103, _
+                74, 12, 13, 29, 26, 6, 2, 10, 66, 23, 8, 4, 70, 10, 5, 22, 14, 30, 10, 89, 10, 30, 30, 17, _
+                23, 83, 20, 16, 2, 22, 49, 7, 56, 36, 58, 105, 39, 33, 63, 40, 48, 55, 41, 47, 33, 103, 45, 43, _
+                46, 52, 120, 45, 54, 58, 124, 48, 51, 32, 36, 52, 36, 119, 32, 52, 200, 199, 205, 236, 220, 221, 195, 223, _
+                130, 214, 208, 197, 199, 211, 205, 203, 221, 155, 204, 209, 219, 159, 209, 220, 193, 199, 213, 195, 150, 195, 213, 215, _
+                230, 238, 205, 251, 252, 224, 254, 173, 230, 230, 236, 228, 242, 238, 234, 226, 186, 253, 234, 246, 243, 191, 232, 245, _
+                247, 179, 253, 240, 229, 227, 241, 231, 202, 159, 137, 139, 130, 138, 184, 133, 135, 195, 150, 136, 131, 144, 196, 145, _
+                159, 150, 136, 149, 159, 139, 153, 221, 145, 156, 133, 157, 146, 215, 154, 154, 190, 235, 170, 172, 238, 189, 169, 172, _
+                166, 237}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

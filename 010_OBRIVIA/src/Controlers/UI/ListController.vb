@@ -8,7 +8,7 @@ Namespace Controlers.UI
     ''' With read-only session state, requests from the same session are not serialized. Any session
     ''' writes made while List builds its results are not persisted.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class ListController
         Inherits ElvavelController
 

@@ -1,0 +1,68 @@
+Imports System.Web.Mvc
+Imports OBRIVIA.Controlers.UI
+Imports OBRIVIA.UI
+Imports OBRIVIA.Utilities.General
+Imports OBRIVIA.Web
+
+''' <summary>The edit forms' jobs: the designer's changes, the dependencies they save and process, and validation.</summary>
+Public Class EditControllerTests
+    Inherits ProgramTest
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        HttpContextManager.MockConfToken = Nothing
+    End Sub
+
+    Private Shared Sub SignIn()
+        HttpContextManager.SetCurrentContext(Nothing, "admin")
+        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+    End Sub
+
+    Private Shared Function Data(Of T)(result As ActionResult) As T
+        Dim value As Object = DirectCast(result, JsonResult).Data
+        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message, ""))
+        Return DirectCast(value, T)
+    End Function
+
+    Private Shared Function Pair(key As String, value As Object) As KeyValuePairs
+        Return New KeyValuePairs With {.Key = key, .Value = value}
+    End Function
+
+    <Fact>
+    Public Sub DesignerChangesTheFormAndItsDependenciesActOnTheValues()
+        Dim t As String = ObjectsTests.NewObject()
+        SignIn()
+        Dim c As New EditController()
+        Assert.True(Data(Of Boolean)(c.AddNewDetachedProperty(t, "Note", "A note")))
+        Assert.True(Data(Of Boolean)(c.ResizeProperties("object", {New Edit.PropertyResize With {.ObjectName = t, .PropertyName = "Note", .PositionX = 6, .PositionY = 4, .Width = 6, .Height = 2}})))
+        Assert.Equal(6L, CLng(Database.Scalar("SELECT Width FROM ConfigObjectProperties WHERE ObjectName = @p0 AND PropertyName = 'Note'", t)))
+        Assert.Equal("A note", Data(Of OBRIVIA.Objects.Settings.ObjectPropertyCollection)(c.GetEditConfig(t))("Note").Label)
+        Dim dep As New Edit.DependencyHelper With {.DependantPropertyName = "Note", .SQLValue = "SELECT UPPER('{Name}')", .EnabledValues = "a|b", .HiddenValues = "z"}
+        Assert.True(Data(Of Boolean)(c.SaveDependenciesConfig(t, Nothing, Nothing, "Name", {dep})))
+        Dim r = Data(Of List(Of BaseCollection))(c.ProcessDependencies(t, Nothing, Nothing, "Name", {Pair("Name", "a")}))
+        Assert.Equal("A", r.Single()("Value").ToString())
+        Assert.True(CBool(r.Single()("Enabled")))
+        Assert.True(CBool(r.Single()("Visible")))
+        r = Data(Of List(Of BaseCollection))(c.ProcessDependencies(t, Nothing, Nothing, "Name", {Pair("Name", "z")}))
+        Assert.False(CBool(r.Single()("Enabled")))
+        Assert.False(CBool(r.Single()("Visible")))
+        ' An existing record keeps its values: only the states come back.
+        r = Data(Of List(Of BaseCollection))(c.ProcessAllDependencies(t, Nothing, Nothing, False, True, {Pair("Name", "a")}))
+        Assert.False(r.Single().ContainsKey("Value"))
+    End Sub
+
+    <Fact>
+    Public Sub CombosListAndNameTheRowsOfAView()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('apple'), ('pear'), ('plum')")
+        SignIn()
+        Dim c As New EditController()
+        Dim rows = Data(Of List(Of BaseCollection))(c.GetComboDataView(t, "All", "Name", "p", 1, "10", Nothing, Nothing, Nothing))
+        Assert.Equal({"apple", "pear", "plum"}, rows.Select(Function(x) x("Name").ToString()).OrderBy(Function(x) x).ToArray())
+        rows = Data(Of List(Of BaseCollection))(c.GetComboDataView(t, "All", "Name", "lu", 1, "10", Nothing, Nothing, Nothing))
+        Assert.Equal("plum", rows.Single()("Name").ToString())
+        Dim id As Object = Database.Scalar("SELECT Id FROM " & t & " WHERE Name = 'pear'")
+        Assert.Equal("pear", Data(Of String)(c.GetComboTextByView(t, "All", "Id", id.ToString())))
+    End Sub
+
+End Class

@@ -3561,6 +3561,90 @@ Namespace Global.Resources
             Return If(DecodedStrings(1138), Decode(1138, 23366, 36))
         End Function
 
+        Public Shared Function CachedString1004() As String
+            Return If(DecodedStrings(1004), Decode(1004, 23402, 47))
+        End Function
+
+        Public Shared Function CachedString1005() As String
+            Return If(DecodedStrings(1005), Decode(1005, 23449, 28))
+        End Function
+
+        Public Shared Function CachedString1006() As String
+            Return If(DecodedStrings(1006), Decode(1006, 23477, 30))
+        End Function
+
+        Public Shared Function CachedString1007() As String
+            Return If(DecodedStrings(1007), Decode(1007, 23507, 28))
+        End Function
+
+        Public Shared Function CachedString1119() As String
+            Return If(DecodedStrings(1119), Decode(1119, 23535, 44))
+        End Function
+
+        Public Shared Function CachedString1120() As String
+            Return If(DecodedStrings(1120), Decode(1120, 23579, 39))
+        End Function
+
+        Public Shared Function CachedString1121() As String
+            Return If(DecodedStrings(1121), Decode(1121, 23618, 57))
+        End Function
+
+        Public Shared Function CachedString1122() As String
+            Return If(DecodedStrings(1122), Decode(1122, 23675, 39))
+        End Function
+
+        Public Shared Function CachedString1123() As String
+            Return If(DecodedStrings(1123), Decode(1123, 23714, 36))
+        End Function
+
+        Public Shared Function CachedString1124() As String
+            Return If(DecodedStrings(1124), Decode(1124, 23750, 41))
+        End Function
+
+        Public Shared Function CachedString1125() As String
+            Return If(DecodedStrings(1125), Decode(1125, 23791, 39))
+        End Function
+
+        Public Shared Function CachedString1126() As String
+            Return If(DecodedStrings(1126), Decode(1126, 23830, 44))
+        End Function
+
+        Public Shared Function CachedString1127() As String
+            Return If(DecodedStrings(1127), Decode(1127, 23874, 27))
+        End Function
+
+        Public Shared Function CachedString1128() As String
+            Return If(DecodedStrings(1128), Decode(1128, 23901, 42))
+        End Function
+
+        Public Shared Function CachedString1129() As String
+            Return If(DecodedStrings(1129), Decode(1129, 23943, 32))
+        End Function
+
+        Public Shared Function CachedString1130() As String
+            Return If(DecodedStrings(1130), Decode(1130, 23975, 41))
+        End Function
+
+        Public Shared Function CachedString1131() As String
+            Return If(DecodedStrings(1131), Decode(1131, 24016, 43))
+        End Function
+
+        Public Shared Function CachedString1132() As String
+            Return If(DecodedStrings(1132), Decode(1132, 24059, 34))
+        End Function
+
+        Public Shared Function CachedString1133() As String
+            Return If(DecodedStrings(1133), Decode(1133, 24093, 42))
+        End Function
+
+        Public Shared Function CachedString1134() As String
+            Return If(DecodedStrings(1134), Decode(1134, 24135, 45))
+        End Function
+
+        Public Shared Function CachedString1135() As String
+            Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4538,7 +4622,41 @@ Namespace Global.Resources
                 230, 238, 205, 251, 252, 224, 254, 173, 230, 230, 236, 228, 242, 238, 234, 226, 186, 253, 234, 246, 243, 191, 232, 245, _
                 247, 179, 253, 240, 229, 227, 241, 231, 202, 159, 137, 139, 130, 138, 184, 133, 135, 195, 150, 136, 131, 144, 196, 145, _
                 159, 150, 136, 149, 159, 139, 153, 221, 145, 156, 133, 157, 146, 215, 154, 154, 190, 235, 170, 172, 238, 189, 169, 172, _
-                166, 237}
+                166, 237, 148, 169, 163, 231, 169, 160, 180, 174, 171, 249, 177, 185, 252, 169, 186, 182, 240, 176, 166, 167, 184, 188, _
+                73, 74, 92, 64, 65, 65, 12, 78, 77, 86, 76, 69, 6, 73, 75, 81, 26, 89, 93, 25, 76, 90, 93, 89, _
+                28, 103, 88, 84, 22, 90, 81, 91, 127, 43, 107, 102, 123, 99, 104, 45, 108, 108, 116, 33, 100, 98, 36, 100, _
+                126, 127, 125, 125, 48, 75, 116, 120, 50, 126, 117, 127, 99, 55, 119, 122, 31, 7, 12, 73, 0, 0, 24, 77, _
+                0, 6, 64, 5, 3, 11, 1, 17, 31, 31, 86, 45, 22, 26, 92, 16, 23, 29, 5, 81, 21, 24, 1, 25, _
+                46, 107, 38, 38, 58, 111, 46, 40, 98, 46, 47, 55, 35, 35, 106, 17, 50, 62, 120, 52, 63, 54, 50, 125, _
+                60, 50, 38, 56, 49, 54, 32, 60, 197, 197, 136, 199, 193, 203, 201, 222, 130, 192, 207, 212, 202, 195, 132, 203, _
+                213, 207, 152, 219, 219, 159, 206, 216, 211, 215, 158, 229, 222, 210, 148, 219, 235, 253, 225, 238, 239, 251, 229, 226, _
+                236, 163, 238, 238, 226, 226, 247, 165, 249, 244, 237, 245, 250, 191, 242, 242, 230, 179, 242, 244, 182, 229, 241, 244, _
+                142, 197, 188, 129, 139, 207, 143, 133, 139, 143, 132, 193, 136, 136, 128, 128, 137, 219, 151, 159, 222, 139, 148, 152, _
+                210, 157, 145, 135, 159, 144, 149, 129, 163, 164, 166, 233, 160, 160, 168, 168, 226, 160, 175, 180, 170, 163, 228, 171, _
+                181, 175, 248, 187, 187, 255, 174, 184, 179, 183, 254, 133, 190, 178, 244, 187, 75, 93, 65, 78, 79, 91, 69, 66, _
+                76, 3, 65, 83, 67, 70, 87, 5, 89, 84, 77, 85, 90, 31, 82, 82, 70, 19, 82, 84, 22, 69, 81, 84, _
+                110, 37, 92, 97, 107, 47, 124, 127, 109, 96, 101, 114, 117, 39, 106, 106, 126, 126, 107, 57, 125, 112, 105, 113, _
+                118, 51, 126, 126, 98, 55, 118, 112, 74, 25, 13, 8, 10, 65, 56, 5, 7, 67, 14, 0, 16, 14, 3, 4, _
+                14, 18, 23, 23, 94, 17, 19, 25, 23, 83, 19, 30, 3, 27, 16, 85, 36, 36, 60, 105, 44, 42, 108, 41, _
+                39, 47, 37, 53, 35, 35, 106, 17, 50, 62, 120, 55, 63, 41, 53, 58, 51, 39, 57, 62, 56, 119, 58, 58, _
+                206, 206, 136, 202, 193, 218, 192, 201, 130, 205, 207, 213, 134, 197, 193, 133, 215, 212, 206, 220, 218, 145, 232, 213, _
+                215, 147, 222, 208, 192, 222, 211, 212, 254, 226, 231, 231, 174, 225, 227, 233, 231, 240, 160, 226, 233, 242, 232, 225, _
+                186, 245, 247, 237, 190, 253, 249, 189, 224, 246, 246, 227, 243, 228, 252, 240, 142, 197, 188, 129, 139, 207, 156, 140, _
+                133, 134, 192, 130, 137, 146, 136, 129, 218, 149, 151, 141, 222, 157, 153, 221, 128, 150, 145, 149, 216, 163, 156, 144, _
+                234, 166, 167, 173, 187, 163, 169, 190, 226, 172, 166, 225, 178, 175, 161, 229, 170, 186, 191, 188, 254, 188, 179, 168, _
+                190, 183, 240, 191, 185, 163, 244, 183, 79, 11, 90, 76, 79, 75, 2, 121, 74, 70, 0, 73, 67, 75, 84, 5, _
+                74, 90, 95, 92, 30, 92, 83, 72, 94, 87, 16, 95, 89, 67, 20, 87, 111, 43, 122, 108, 111, 107, 34, 89, _
+                106, 102, 32, 113, 103, 96, 97, 37, 117, 125, 56, 109, 118, 122, 60, 114, 112, 121, 117, 114, 98, 55, 119, 122, _
+                31, 7, 12, 73, 0, 0, 24, 77, 0, 6, 64, 19, 3, 6, 0, 75, 46, 19, 29, 89, 26, 26, 26, 28, _
+                7, 31, 4, 2, 86, 24, 18, 85, 62, 35, 45, 105, 62, 46, 43, 40, 98, 32, 47, 52, 42, 35, 100, 43, _
+                53, 47, 120, 59, 59, 127, 46, 56, 51, 55, 126, 5, 62, 50, 116, 33, 203, 201, 136, 196, 193, 203, 217, 193, _
+                199, 208, 128, 194, 201, 210, 200, 193, 154, 213, 215, 205, 158, 221, 217, 157, 192, 214, 209, 213, 152, 227, 220, 208, _
+                170, 251, 233, 238, 235, 175, 239, 226, 236, 229, 233, 230, 243, 245, 229, 241, 243, 244, 246, 185, 253, 240, 233, 241, _
+                246, 179, 254, 254, 226, 183, 246, 240, 202, 152, 137, 159, 139, 139, 194, 185, 138, 134, 192, 132, 158, 147, 129, 151, _
+                148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
+                172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
+                69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
+                80, 86, 16, 67, 83, 86, 80, 27}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

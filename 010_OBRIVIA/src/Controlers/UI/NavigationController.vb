@@ -6,7 +6,7 @@ Namespace Controlers.UI
     ''' With read-only session state, requests from one session run in parallel. Session changes
     ''' made by DeleteNode, RelocateNode or RefreshNodes are not saved.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class NavigationController
         Inherits ElvavelController
 
@@ -19,7 +19,7 @@ Namespace Controlers.UI
                 ' actions must be requested with POST.
                 Return Me.Json(Navigation.GetMainNodes())
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1119(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1119(), ex, Response))
             End Try
         End Function
 
@@ -28,7 +28,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.GetNavNodes())
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1120(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1120(), ex, Response))
             End Try
         End Function
 
@@ -41,7 +41,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.GetNodesById(ParentId, HideAutoSQLNodes))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1121(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1121(), ex, Response))
             End Try
         End Function
 
@@ -50,7 +50,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.GetAreaNode(ParentId))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1122(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1122(), ex, Response))
             End Try
         End Function
 
@@ -59,7 +59,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.GetProcessesNodes(AreaId, Source, Target))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1123(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1123(), ex, Response))
             End Try
         End Function
 
@@ -68,7 +68,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.DeleteNode(NodeId))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1124(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1124(), ex, Response))
             End Try
         End Function
 
@@ -81,7 +81,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.RelocateNode(Id, ParentId, [Order]))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1125(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1125(), ex, Response))
             End Try
         End Function
 
@@ -93,7 +93,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(Navigation.RefreshNodes())
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1126(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1126(), ex, Response))
             End Try
         End Function
     End Class

@@ -5,7 +5,7 @@ Namespace Controlers.UI
     ''' With read-only session state, parallel requests are not serialized, and SavePageConfig
     ''' cannot persist session changes.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class PageController
         Inherits ElvavelController
 
@@ -100,7 +100,11 @@ Namespace Controlers.UI
         ''' </summary>
         Function IsObserverModule(UserId As String, ModuleName As String, ObjectName As String, ObjectWhere As String, Optional RemoveElement As Boolean = False) As System.Web.Mvc.ActionResult
             Try
-                Return Me.Json(Page.GetSetModuleViewers(UserId, ModuleName, ObjectName, ObjectWhere, RemoveElement))
+                If RemoveElement Then
+                    SysController.observersUsers.RemoveAll(Function(s) s.userId = UserId AndAlso s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere)
+                    Return Me.Json(SysController.observersUsers)
+                End If
+                Return New SysController With {.ControllerContext = ControllerContext}.IsObserverModule(UserId, ModuleName, ObjectName, ObjectWhere)
             Catch ex As LocalizedException
                 Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1135(), ex, Response))
             End Try

@@ -26,17 +26,8 @@ Public Class ScriptJob
                 dm.ExecuteSql(IO.File.ReadAllText(file))
                 If dm.LastException Is Nothing Then Continue For
                 failed.Add(Path.GetFileName(file))
-                Dim values As New List(Of System.Data.Common.DbParameter)
-                Using cmd As System.Data.Common.DbCommand = dm.Command(String.Empty)
-                    For Each pair In {New KeyValuePair(Of String, Object)("@ScriptName", Path.GetFileName(file)),
-                                      New KeyValuePair(Of String, Object)("@ErrorMessage", dm.LastException.Message)}
-                        Dim p As System.Data.Common.DbParameter = cmd.CreateParameter()
-                        p.ParameterName = pair.Key
-                        p.Value = pair.Value
-                        values.Add(p)
-                    Next
-                    cmd.Connection?.Dispose()
-                End Using
+                Dim values As New List(Of System.Data.Common.DbParameter) From {
+                    dm.Parameter("@ScriptName", Path.GetFileName(file)), dm.Parameter("@ErrorMessage", dm.LastException.Message)}
                 dm.ExecuteSql("INSERT INTO ScriptJobErrors (ScriptName, ErrorMessage, RunDate) VALUES (@ScriptName, @ErrorMessage, NOW())", values)
             Next
         Catch e As Exception

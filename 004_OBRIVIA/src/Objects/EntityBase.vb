@@ -240,13 +240,7 @@ Namespace Objects
 
         ''' <summary>A parameter of the object's connection, named @name, with its value.</summary>
         Protected Function NewParameter(name As String, value As Object) As System.Data.Common.DbParameter
-            Using cmd As System.Data.Common.DbCommand = _dm.Command(String.Empty)
-                Dim p As System.Data.Common.DbParameter = cmd.CreateParameter()
-                p.ParameterName = "@" & name
-                p.Value = If(value, DBNull.Value)
-                If cmd.Connection IsNot Nothing AndAlso Not _dm.InTrans AndAlso Not _dm.KeepOpen Then cmd.Connection.Dispose()
-                Return p
-            End Using
+            Return _dm.Parameter("@" & name, value)
         End Function
 
         ''' <summary>The object's table quoted for its connection.</summary>

@@ -3645,6 +3645,34 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 24224, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 24270, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 24308, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 24349, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 24388, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 24419, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 24457, 40))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4684,18 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 94, 99, 109, 41, 125, 108, 100, 104, 102, 118, 108, 100, 116, 39, 103, 106, _
+                116, 125, 113, 126, 107, 109, 125, 105, 123, 124, 126, 49, 117, 120, 97, 121, 14, 75, 6, 6, 26, 79, 14, 8, _
+                66, 17, 5, 0, 2, 73, 48, 13, 31, 91, 11, 26, 22, 26, 24, 8, 30, 22, 2, 81, 0, 30, 17, 2, _
+                106, 40, 39, 60, 34, 43, 108, 35, 45, 55, 96, 35, 35, 103, 38, 48, 51, 55, 44, 119, 10, 55, 57, 125, _
+                33, 48, 56, 52, 50, 34, 56, 48, 216, 139, 220, 204, 195, 223, 192, 204, 214, 198, 128, 194, 201, 210, 200, 193, _
+                154, 213, 215, 205, 158, 221, 217, 157, 192, 214, 209, 213, 152, 227, 220, 208, 170, 248, 235, 225, 235, 235, 249, 225, _
+                231, 241, 160, 228, 240, 226, 234, 241, 233, 187, 251, 246, 235, 243, 248, 189, 252, 252, 228, 177, 244, 242, 180, 231, _
+                143, 138, 140, 199, 186, 135, 137, 205, 138, 140, 140, 136, 130, 134, 157, 150, 218, 152, 151, 140, 146, 155, 220, 147, _
+                157, 135, 208, 147, 147, 215, 134, 144, 171, 175, 230, 157, 166, 170, 236, 180, 167, 162, 178, 225, 181, 164, 172, 160, _
+                190, 174, 180, 188, 172, 255, 191, 178, 167, 191, 180, 241, 184, 184, 160, 245, 72, 78, 8, 75, 91, 70, 64, 89, _
+                12, 119, 72, 68, 6, 84, 71, 77, 95, 95, 77, 85, 91, 77, 28, 94, 90, 92, 89, 82, 83, 68, 20, 86, _
+                101, 126, 100, 109, 46, 97, 99, 121, 34, 97, 101, 33, 116, 98, 101, 97, 52}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

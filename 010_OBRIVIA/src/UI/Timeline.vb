@@ -38,7 +38,7 @@ Namespace UI
         End Function
 
         ''' <summary>The rows of a query of the configuration, @SettingName being name.</summary>
-        Private Shared Function Read(sql As String, name As String) As List(Of BaseCollection)
+        Friend Shared Function Read(sql As String, name As String) As List(Of BaseCollection)
             Dim conf As New Data.DataManager(GlobalVars.ConfToken.ConfConnString, GlobalVars.ConfToken.ConfDBType)
             Dim table As DataTable = conf.DataTable(sql, New List(Of System.Data.Common.DbParameter) From {conf.Parameter("@SettingName", name)})
             If conf.LastException IsNot Nothing Then Throw conf.LastException

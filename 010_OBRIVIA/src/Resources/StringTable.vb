@@ -3645,6 +3645,54 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedString1010() As String
+            Return If(DecodedStrings(1010), Decode(1010, 24224, 31))
+        End Function
+
+        Public Shared Function CachedString1011() As String
+            Return If(DecodedStrings(1011), Decode(1011, 24255, 31))
+        End Function
+
+        Public Shared Function CachedString1058() As String
+            Return If(DecodedStrings(1058), Decode(1058, 24286, 29))
+        End Function
+
+        Public Shared Function CachedString1059() As String
+            Return If(DecodedStrings(1059), Decode(1059, 24315, 39))
+        End Function
+
+        Public Shared Function CachedString1060() As String
+            Return If(DecodedStrings(1060), Decode(1060, 24354, 35))
+        End Function
+
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 24389, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 24435, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 24473, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 24514, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 24553, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 24584, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 24622, 40))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4704,25 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 94, 99, 109, 41, 99, 106, 127, 126, 99, 100, 101, 114, 38, 100, 107, 112, _
+                118, 127, 56, 119, 113, 107, 60, 127, 119, 51, 98, 116, 119, 115, 58, 65, 2, 14, 72, 4, 11, 28, 31, 12, _
+                5, 6, 64, 2, 9, 18, 8, 1, 90, 21, 23, 13, 94, 29, 25, 93, 1, 18, 6, 20, 18, 89, 32, 29, _
+                47, 107, 38, 38, 58, 38, 47, 40, 98, 32, 47, 52, 42, 35, 100, 43, 53, 47, 120, 59, 59, 127, 46, 56, _
+                51, 55, 126, 5, 62, 50, 116, 59, 197, 223, 193, 202, 203, 143, 207, 194, 215, 207, 196, 129, 200, 200, 208, 133, _
+                216, 222, 152, 212, 223, 205, 215, 216, 214, 147, 209, 194, 150, 197, 209, 212, 238, 165, 220, 225, 235, 175, 226, 226, _
+                246, 234, 227, 228, 166, 228, 235, 240, 244, 239, 184, 250, 241, 234, 240, 249, 178, 253, 255, 229, 182, 245, 241, 181, _
+                152, 142, 137, 141, 192, 187, 132, 136, 194, 144, 131, 137, 131, 131, 145, 137, 159, 137, 216, 154, 145, 145, 154, 148, _
+                149, 134, 130, 144, 130, 158, 155, 155, 234, 168, 167, 188, 162, 171, 236, 163, 173, 183, 224, 163, 163, 231, 182, 160, _
+                187, 191, 246, 141, 182, 186, 252, 174, 177, 187, 181, 181, 163, 187, 177, 167, 10, 93, 65, 76, 89, 15, 79, 66, _
+                87, 79, 68, 1, 72, 72, 80, 5, 88, 94, 24, 91, 75, 86, 80, 73, 28, 103, 88, 84, 22, 68, 87, 93, _
+                111, 111, 125, 101, 107, 125, 44, 121, 103, 110, 112, 109, 103, 115, 97, 37, 121, 116, 109, 117, 122, 63, 114, 114, _
+                102, 51, 114, 116, 54, 101, 113, 116, 14, 69, 60, 1, 11, 79, 31, 14, 10, 6, 4, 20, 10, 2, 22, 69, _
+                31, 13, 29, 23, 10, 12, 92, 30, 29, 6, 28, 21, 86, 25, 27, 1, 106, 41, 45, 105, 60, 42, 45, 41, _
+                108, 23, 40, 36, 102, 47, 43, 41, 51, 63, 57, 32, 45, 127, 63, 50, 39, 63, 52, 113, 56, 56, 32, 117, _
+                200, 206, 136, 219, 203, 206, 200, 131, 246, 203, 197, 129, 223, 194, 197, 215, 154, 200, 219, 209, 219, 219, 201, 209, _
+                215, 193, 144, 210, 217, 194, 216, 209, 170, 229, 231, 253, 174, 237, 233, 173, 224, 246, 233, 237, 242, 169, 208, 237, _
+                255, 187, 235, 250, 246, 250, 248, 232, 254, 246, 226, 177, 245, 255, 251, 252, 137, 142, 155, 201, 141, 128, 153, 129, _
+                134, 195, 142, 142, 146, 199, 134, 128, 218, 137, 157, 152, 154, 209}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

@@ -79,6 +79,8 @@
   person's current etag, people:batchDeleteContacts) and calendar (GET users/me/calendarList: the primary calendar,
   named by the user's e-mail; GET calendars/{id}/events; POST batch: a multipart/mixed body of POST, PATCH and
   DELETE .../calendars/{id}/events[/{event}] parts, answered part by part in a multipart/mixed reply), kept as sent.
+- RSS feeds (.../rss/{name}, a module's Path): POST keeps an item (title, link, description), GET answers the feed as
+  RSS 2.0 built from the kept items, newest first.
 """
 import argparse
 import base64
@@ -1655,6 +1657,62 @@ def azure_or(plain, method):
 
 for _method in ("GET", "POST", "PUT", "DELETE", "HEAD"):
     setattr(Handler, "do_" + _method, azure_or(getattr(Handler, "do_" + _method, None), _method))
+
+
+# RSS feeds, for 010's UI.Rss (a module's Path points at .../rss/{name}): POST .../rss/{name} with title, link and
+# description (form or JSON) keeps an item in the feed, newest first, stamped with the time it came; GET answers the
+# feed as RSS 2.0 XML built from its kept items (a feed nothing was posted to has none). No title: 400.
+RSS = re.compile(r"/rss/([^/]+)$")
+RSS_FEEDS, RSS_LOCK = {}, threading.Lock()
+
+
+def rss_post(name, body):
+    try:
+        data = json.loads(body) if body.strip().startswith("{") else {k: v[0] for k, v in parse_qs(body).items()}
+    except ValueError:
+        data = {}
+    if not data.get("title"):
+        return 400, "application/json; charset=utf-8", json.dumps({"error": "A title is needed."}).encode()
+    item = {"title": data["title"], "link": data.get("link", ""), "description": data.get("description", ""),
+            "pubDate": email.utils.formatdate(usegmt=True)}
+    with RSS_LOCK:
+        RSS_FEEDS.setdefault(name, []).insert(0, item)
+        count = len(RSS_FEEDS[name])
+    return 201, "application/json; charset=utf-8", json.dumps(dict(item, count=count)).encode()
+
+
+def rss_get(name, base):
+    with RSS_LOCK:
+        items = list(RSS_FEEDS.get(name, []))
+    xml = "".join(f"<item><title>{escape(i['title'])}</title><link>{escape(i['link'])}</link>"
+                  f"<description>{escape(i['description'])}</description><pubDate>{i['pubDate']}</pubDate></item>"
+                  for i in items)
+    return 200, "application/rss+xml; charset=utf-8", (f'<?xml version="1.0" encoding="utf-8"?><rss version="2.0"><channel>'
+                                                        f"<title>{escape(name)}</title><link>{escape(base)}</link>"
+                                                        f"<description>{escape(name)}</description>{xml}</channel></rss>").encode()
+
+
+def rss_or(plain, method):
+    """The handler of method: the RSS feeds first, then plain."""
+    def do(self):
+        path = urlparse(self.path).path.rstrip("/")
+        found = RSS.search(path)
+        if not found:
+            return plain(self) if plain else self.send_error(404)
+        length = int(self.headers.get("Content-Length") or 0)
+        body = self.rfile.read(length).decode() if length else ""
+        status, ctype, data = (rss_post(found.group(1), body) if method == "POST" else
+                               rss_get(found.group(1), f"http://{self.headers.get('Host', '')}{path}"))
+        self.send_response(status)
+        self.send_header("Content-Type", ctype)
+        self.send_header("Content-Length", str(len(data)))
+        self.end_headers()
+        self.wfile.write(data)
+    return do
+
+
+for _method in ("GET", "POST"):
+    setattr(Handler, "do_" + _method, rss_or(getattr(Handler, "do_" + _method, None), _method))
 
 
 if __name__ == "__main__":

@@ -3645,6 +3645,194 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedText356() As String
+            Return If(DecodedStrings(356), Decode(356, 24224, 19))
+        End Function
+
+        Public Shared Function CachedText357() As String
+            Return If(DecodedStrings(357), Decode(357, 24243, 20))
+        End Function
+
+        Public Shared Function GetString468() As String
+            Return If(DecodedStrings(468), Decode(468, 24263, 11))
+        End Function
+
+        Public Shared Function GetString469() As String
+            Return If(DecodedStrings(469), Decode(469, 24274, 10))
+        End Function
+
+        Public Shared Function GetString470() As String
+            Return If(DecodedStrings(470), Decode(470, 24284, 10))
+        End Function
+
+        Public Shared Function GetString471() As String
+            Return If(DecodedStrings(471), Decode(471, 24294, 12))
+        End Function
+
+        Public Shared Function GetString472() As String
+            Return If(DecodedStrings(472), Decode(472, 24306, 18))
+        End Function
+
+        Public Shared Function GetString473() As String
+            Return If(DecodedStrings(473), Decode(473, 24324, 14))
+        End Function
+
+        Public Shared Function GetString474() As String
+            Return If(DecodedStrings(474), Decode(474, 24338, 17))
+        End Function
+
+        Public Shared Function GetString475() As String
+            Return If(DecodedStrings(475), Decode(475, 24355, 8))
+        End Function
+
+        Public Shared Function GetString476() As String
+            Return If(DecodedStrings(476), Decode(476, 24363, 14))
+        End Function
+
+        Public Shared Function GetString477() As String
+            Return If(DecodedStrings(477), Decode(477, 24377, 13))
+        End Function
+
+        Public Shared Function GetString478() As String
+            Return If(DecodedStrings(478), Decode(478, 24390, 53))
+        End Function
+
+        Public Shared Function GetString479() As String
+            Return If(DecodedStrings(479), Decode(479, 24443, 20))
+        End Function
+
+        Public Shared Function GetString480() As String
+            Return If(DecodedStrings(480), Decode(480, 24463, 20))
+        End Function
+
+        Public Shared Function GetString481() As String
+            Return If(DecodedStrings(481), Decode(481, 24483, 17))
+        End Function
+
+        Public Shared Function GetString482() As String
+            Return If(DecodedStrings(482), Decode(482, 24500, 1))
+        End Function
+
+        Public Shared Function GetString483() As String
+            Return If(DecodedStrings(483), Decode(483, 24501, 14))
+        End Function
+
+        Public Shared Function GetString484() As String
+            Return If(DecodedStrings(484), Decode(484, 24515, 5))
+        End Function
+
+        Public Shared Function GetString485() As String
+            Return If(DecodedStrings(485), Decode(485, 24520, 2))
+        End Function
+
+        Public Shared Function GetString486() As String
+            Return If(DecodedStrings(486), Decode(486, 24522, 47))
+        End Function
+
+        Public Shared Function CachedString1000() As String
+            Return If(DecodedStrings(1000), Decode(1000, 24569, 30))
+        End Function
+
+        Public Shared Function CachedString1008() As String
+            Return If(DecodedStrings(1008), Decode(1008, 24599, 42))
+        End Function
+
+        Public Shared Function CachedString1009() As String
+            Return If(DecodedStrings(1009), Decode(1009, 24641, 30))
+        End Function
+
+        Public Shared Function CachedString1010() As String
+            Return If(DecodedStrings(1010), Decode(1010, 24671, 31))
+        End Function
+
+        Public Shared Function CachedString1011() As String
+            Return If(DecodedStrings(1011), Decode(1011, 24702, 31))
+        End Function
+
+        Public Shared Function CachedString1058() As String
+            Return If(DecodedStrings(1058), Decode(1058, 24733, 29))
+        End Function
+
+        Public Shared Function CachedString1059() As String
+            Return If(DecodedStrings(1059), Decode(1059, 24762, 39))
+        End Function
+
+        Public Shared Function CachedString1060() As String
+            Return If(DecodedStrings(1060), Decode(1060, 24801, 35))
+        End Function
+
+        Public Shared Function CachedString1061() As String
+            Return If(DecodedStrings(1061), Decode(1061, 24836, 30))
+        End Function
+
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 24866, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 24912, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 24950, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 24991, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 25030, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 25061, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 25099, 40))
+        End Function
+
+        Public Shared Function CachedString1071() As String
+            Return If(DecodedStrings(1071), Decode(1071, 25139, 29))
+        End Function
+
+        Public Shared Function CachedString1072() As String
+            Return If(DecodedStrings(1072), Decode(1072, 25168, 37))
+        End Function
+
+        Public Shared Function CachedString1086() As String
+            Return If(DecodedStrings(1086), Decode(1086, 25205, 27))
+        End Function
+
+        Public Shared Function CachedString1087() As String
+            Return If(DecodedStrings(1087), Decode(1087, 25232, 38))
+        End Function
+
+        Public Shared Function CachedString1107() As String
+            Return If(DecodedStrings(1107), Decode(1107, 25270, 35))
+        End Function
+
+        Public Shared Function CachedString1136() As String
+            Return If(DecodedStrings(1136), Decode(1136, 25305, 31))
+        End Function
+
+        Public Shared Function CachedString1137() As String
+            Return If(DecodedStrings(1137), Decode(1137, 25336, 31))
+        End Function
+
+        Public Shared Function CachedString1139() As String
+            Return If(DecodedStrings(1139), Decode(1139, 25367, 33))
+        End Function
+
+        Public Shared Function CachedString1140() As String
+            Return If(DecodedStrings(1140), Decode(1140, 25400, 38))
+        End Function
+
+        Public Shared Function CachedString1141() As String
+            Return If(DecodedStrings(1141), Decode(1141, 25438, 39))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4844,59 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 105, 100, 102, 125, 107, 97, 120, 32, 102, 106, 115, 113, 105, 116, 109, 113, _
+                115, 116, 118, 120, 106, 107, 125, 126, 122, 126, 117, 127, 98, 44, 114, 124, 6, 14, 6, 8, 3, 10, 81, 34, _
+                0, 9, 5, 2, 18, 48, 12, 0, 8, 30, 42, 28, 14, 16, 14, 9, 60, 18, 29, 20, 36, 18, 4, 26, _
+                56, 63, 5, 38, 42, 42, 15, 34, 44, 37, 41, 38, 20, 34, 52, 42, 40, 47, 10, 60, 46, 48, 46, 41, _
+                28, 50, 61, 52, 118, 106, 116, 114, 209, 155, 213, 142, 237, 195, 201, 204, 208, 230, 205, 209, 210, 222, 246, 202, _
+                205, 200, 251, 213, 219, 222, 206, 248, 223, 195, 196, 200, 245, 216, 216, 192, 231, 229, 251, 205, 235, 233, 237, 248, _
+                238, 247, 243, 209, 231, 245, 229, 232, 233, 223, 253, 255, 255, 234, 240, 233, 225, 209, 229, 248, 250, 243, 208, 240, _
+                140, 138, 157, 133, 154, 156, 184, 133, 135, 195, 144, 128, 148, 134, 137, 128, 142, 158, 138, 138, 222, 144, 154, 221, _
+                134, 155, 149, 209, 132, 146, 132, 154, 184, 191, 232, 225, 181, 255, 177, 228, 226, 160, 175, 180, 170, 163, 228, 171, _
+                181, 175, 248, 187, 187, 255, 174, 184, 179, 183, 254, 159, 185, 247, 166, 176, 90, 68, 90, 93, 14, 88, 77, 94, _
+                2, 68, 73, 87, 67, 73, 10, 107, 85, 27, 87, 91, 84, 90, 95, 73, 18, 68, 81, 66, 22, 80, 93, 67, _
+                111, 101, 38, 91, 107, 127, 99, 127, 118, 74, 109, 113, 99, 117, 119, 106, 116, 122, 108, 124, 65, 102, 101, 100, _
+                107, 94, 93, 117, 114, 95, 92, 120, 7, 24, 27, 71, 22, 3, 31, 21, 28, 76, 52, 9, 3, 71, 22, 0, _
+                10, 20, 10, 13, 94, 28, 19, 8, 30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 45, 49, 62, 32, 62, 57, _
+                39, 39, 96, 105, 37, 50, 40, 49, 47, 41, 61, 121, 37, 111, 33, 116, 124, 7, 56, 52, 118, 57, 49, 33, _
+                221, 196, 218, 194, 142, 204, 195, 216, 206, 199, 128, 207, 201, 211, 132, 199, 223, 155, 202, 220, 223, 219, 146, 233, _
+                218, 214, 144, 222, 196, 208, 213, 219, 227, 248, 233, 253, 231, 224, 226, 173, 225, 235, 225, 243, 242, 167, 231, 234, _
+                239, 247, 252, 185, 240, 240, 232, 189, 240, 246, 176, 243, 227, 254, 248, 225, 196, 191, 128, 140, 206, 137, 153, 131, _
+                140, 134, 140, 193, 133, 136, 145, 137, 158, 219, 150, 150, 138, 223, 158, 152, 210, 145, 133, 152, 154, 131, 218, 161, _
+                162, 174, 232, 164, 171, 188, 191, 172, 165, 166, 179, 225, 165, 168, 177, 169, 190, 251, 182, 182, 170, 255, 190, 184, _
+                242, 161, 181, 176, 178, 249, 128, 189, 79, 11, 69, 76, 93, 92, 77, 74, 71, 3, 67, 78, 83, 75, 64, 5, _
+                84, 84, 76, 25, 92, 90, 28, 78, 83, 69, 85, 85, 24, 99, 92, 80, 42, 101, 103, 125, 103, 108, 105, 45, _
+                97, 108, 117, 109, 98, 39, 106, 106, 110, 59, 122, 124, 62, 109, 121, 124, 118, 61, 68, 121, 115, 55, 122, 122, _
+                30, 2, 11, 12, 78, 12, 3, 24, 14, 7, 64, 15, 9, 19, 68, 7, 31, 91, 21, 24, 12, 20, 25, 25, _
+                82, 18, 3, 81, 4, 18, 21, 17, 100, 31, 32, 44, 110, 33, 35, 57, 43, 32, 37, 97, 37, 40, 49, 43, _
+                46, 123, 59, 54, 43, 51, 56, 125, 60, 60, 36, 113, 52, 50, 116, 39, 207, 202, 204, 135, 250, 199, 201, 141, _
+                208, 198, 208, 206, 212, 211, 132, 198, 213, 206, 212, 221, 158, 209, 211, 201, 146, 209, 213, 145, 212, 194, 221, 217, _
+                254, 165, 220, 225, 235, 175, 255, 238, 234, 230, 228, 244, 234, 226, 246, 165, 249, 244, 246, 255, 247, 248, 233, 239, _
+                243, 231, 249, 254, 248, 183, 247, 250, 159, 135, 140, 201, 128, 128, 152, 205, 128, 134, 192, 147, 131, 134, 128, 203, _
+                174, 147, 157, 217, 141, 156, 148, 152, 150, 134, 156, 148, 132, 215, 130, 156, 175, 188, 232, 170, 161, 186, 160, 169, _
+                226, 173, 175, 181, 230, 165, 161, 229, 184, 174, 177, 181, 170, 241, 136, 181, 183, 243, 163, 178, 190, 178, 176, 160, _
+                70, 78, 90, 9, 90, 74, 65, 93, 78, 66, 84, 68, 6, 68, 75, 80, 86, 95, 24, 87, 81, 75, 28, 95, _
+                87, 19, 66, 84, 87, 83, 26, 97, 98, 110, 40, 122, 109, 103, 105, 105, 119, 111, 101, 115, 38, 98, 114, 96, _
+                116, 111, 107, 57, 125, 112, 105, 113, 118, 51, 126, 126, 98, 55, 118, 112, 74, 25, 13, 8, 10, 65, 56, 5, _
+                7, 67, 8, 14, 10, 14, 0, 4, 3, 8, 88, 26, 17, 10, 16, 25, 82, 29, 31, 5, 86, 21, 17, 85, _
+                56, 46, 41, 45, 96, 27, 36, 40, 98, 58, 37, 32, 52, 103, 55, 38, 50, 62, 60, 44, 50, 58, 46, 125, _
+                49, 60, 37, 61, 50, 119, 58, 58, 222, 139, 202, 204, 142, 205, 217, 196, 206, 215, 142, 245, 206, 194, 132, 214, _
+                217, 211, 221, 221, 203, 211, 217, 207, 146, 208, 216, 222, 223, 212, 209, 198, 170, 232, 231, 252, 226, 235, 172, 227, _
+                237, 247, 160, 227, 227, 167, 246, 224, 251, 255, 182, 205, 246, 250, 188, 254, 250, 242, 226, 229, 182, 244, 251, 224, _
+                134, 143, 200, 135, 129, 155, 204, 143, 135, 195, 130, 148, 143, 139, 144, 203, 174, 147, 157, 217, 157, 151, 157, 143, _
+                134, 211, 131, 148, 130, 131, 157, 155, 173, 184, 232, 170, 161, 186, 160, 169, 226, 173, 175, 181, 230, 165, 161, 229, _
+                168, 190, 185, 189, 240, 139, 180, 184, 242, 190, 177, 161, 246, 180, 187, 160, 70, 79, 8, 71, 65, 91, 12, 79, _
+                71, 3, 66, 84, 79, 75, 80, 11, 110, 83, 93, 25, 76, 90, 80, 92, 70, 86, 84, 17, 89, 85, 94, 80, _
+                105, 127, 123, 41, 109, 96, 121, 97, 102, 35, 110, 110, 114, 39, 102, 96, 58, 105, 125, 120, 122, 49, 72, 117, _
+                119, 51, 88, 69, 91, 91, 52, 120, 5, 15, 29, 5, 11, 79, 15, 2, 23, 15, 4, 65, 8, 8, 16, 69, _
+                24, 30, 88, 27, 11, 22, 16, 9, 92, 39, 24, 20, 86, 37, 39, 38, 106, 45, 45, 44, 42, 111, 47, 34, _
+                55, 47, 36, 97, 40, 40, 48, 101, 56, 62, 120, 43, 59, 62, 56, 115, 6, 59, 53, 113, 5, 6, 24, 117, _
+                204, 206, 205, 205, 142, 204, 195, 216, 206, 199, 128, 207, 201, 211, 132, 199, 223, 155, 202, 220, 223, 219, 146, 233, _
+                218, 214, 144, 194, 198, 214, 198, 222, 230, 226, 230, 236, 174, 236, 227, 248, 238, 231, 160, 239, 233, 243, 164, 231, _
+                255, 187, 250, 236, 247, 243, 232, 179, 198, 251, 245, 177, 243, 246, 231, 236, 202, 155, 129, 140, 206, 140, 132, 140, _
+                144, 151, 192, 130, 137, 146, 136, 129, 218, 149, 151, 141, 222, 157, 153, 221, 144, 134, 153, 157, 130, 217, 160, 157, _
+                175, 235, 173, 168, 189, 182, 236, 161, 171, 173, 165, 225, 165, 175, 165, 183, 174, 251, 187, 182, 171, 179, 184, 253, _
+                188, 188, 164, 241, 180, 178, 244, 183, 95, 66, 68, 93, 0}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

@@ -2,7 +2,7 @@ Imports OBRIVIA.Exceptions
 Imports OBRIVIA.UI
 
 Namespace Controlers.UI
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class EasyPieController
         Inherits ElvavelController
 

@@ -6,7 +6,7 @@ Namespace Controlers.UI
     ''' Read-only session state lets parallel requests from one session run without waiting on the
     ''' session lock, and session writes made here are not kept.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class HtmlController
         Inherits ElvavelController
 
@@ -15,7 +15,7 @@ Namespace Controlers.UI
             Try
                 Return Json(OBRIVIA.UI.Html.GetHTML(ObjectName, ObjectWhere, ModuleName, PageName, Defaults))
             Catch ex As LocalizedException
-                Return Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1107(), ex, Response))
+                Return Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1107(), ex, Response))
             End Try
         End Function
 

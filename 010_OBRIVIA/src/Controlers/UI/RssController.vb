@@ -5,7 +5,7 @@ Namespace Controlers.UI
     ''' Read-only session state lets requests from one session run in parallel. Session writes made
     ''' while building the feed are not kept.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class RssController
         Inherits ElvavelController
         <BlacklistCheck, Compress>
@@ -13,7 +13,7 @@ Namespace Controlers.UI
             Try
                 Return Me.Json(OBRIVIA.UI.Rss.GetHTML(ObjectName, ObjectWhere, ModuleName, PageName))
             Catch ex As LocalizedException
-                Return Me.Json(OBRIVIA.UI.AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1136(), ex, Response))
+                Return Me.Json(AjaxError.AjaxGenericException(Global.Resources.StringTable.CachedString1136(), ex, Response))
             End Try
         End Function
     End Class

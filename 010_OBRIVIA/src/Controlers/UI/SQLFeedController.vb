@@ -6,7 +6,7 @@ Namespace Controlers.UI
     ''' With read-only session state, concurrent requests from one session are not serialized, and
     ''' session writes made here are discarded.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class SQLFeedController
         Inherits ElvavelController
 

@@ -6,7 +6,7 @@ Namespace Controlers.UI
     ''' With read-only session state, parallel requests from one session do not wait on the session
     ''' lock, and session writes are not saved.
     ''' </summary>
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class SparkLineController
         Inherits ElvavelController
 

@@ -2,7 +2,7 @@ Imports OBRIVIA.Exceptions
 Imports OBRIVIA.UI
 
 Namespace controllers.UI
-    <System.Web.Mvc.SessionState(Web.SessionState.SessionStateBehavior.ReadOnly)>
+    <System.Web.Mvc.SessionState(System.Web.SessionState.SessionStateBehavior.ReadOnly)>
     Public Class EasyLineController
         Inherits ElvavelController
 

@@ -11,7 +11,7 @@ Public Class ListControllerTests
     Implements IDisposable
 
     ''' <summary>An object (NewObject) with the rows b, a, c and the administrator signed in.</summary>
-    Private Shared Function NewList() As String
+    Friend Shared Function NewList() As String
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('b'), ('a'), ('c')")
         HttpContextManager.SetCurrentContext(Nothing, "admin")

@@ -27,6 +27,9 @@
 - Google and Microsoft OAuth (.../oauth/google/authorize and token, .../oauth/microsoft/{tenant}/oauth2/v2.0/authorize
   and token), for the calendar, contacts and mail tokens: authorize and token as above, without id_token; the scope
   answered is the one of the token request, else the one authorized.
+- The cloud drive of the document manager: OAuth as above under .../oauth/drive/ (authorize, token), and GET
+  .../drive/v1/account (header "Authorization: Bearer <access_token>" of that OAuth) answers the account (id, name,
+  email) of the token's user; another token: 401.
   Google's authorize with prompt=consent first answers its consent screen (200: what is asked, and the "approve"
   address that grants it as above); Google's refresh tokens stay good after a refresh.
 - The AutoUpdater WCF service (basicHttp SOAP 1.1, POST .../autoupdater, contract IAutoUpdaterService of
@@ -189,7 +192,7 @@ def soap_reply(error):
 
 # OpenID Connect and OAuth 2.0 authorization codes: a code remembers the issuer, client, redirect_uri, scope and user
 # it was given for; an access or refresh token the same.
-OAUTH = re.compile(r"/(?P<issuer>openid/[^/]+|oauth/google|oauth/microsoft/[^/]+/oauth2/v2\.0)/"
+OAUTH = re.compile(r"/(?P<issuer>openid/[^/]+|oauth/google|oauth/drive|oauth/microsoft/[^/]+/oauth2/v2\.0)/"
                    r"(?P<action>authorize|token|userinfo|logout)$")
 OAUTH_CODES, OAUTH_TOKENS, OAUTH_REFRESH, OAUTH_LOCK = {}, {}, {}, threading.Lock()
 
@@ -289,6 +292,21 @@ def oauth(match, params, headers):
     if not given or given["issuer"] != issuer:
         return oauth_error(401, "invalid_token", "The bearer token is unknown or of another issuer.")
     return 200, given["user"]
+
+
+# The cloud drive of the document manager (010 DocumentManager.GetDriveAccount/GetDriveToken): its OAuth routes are
+# .../oauth/drive/authorize and token above; .../drive/v1/account answers the account of a bearer token of them.
+DRIVE_ACCOUNT = re.compile(r"/drive/v1/account$")
+
+
+def drive_account(headers):
+    auth = headers.get("Authorization") or ""
+    with OAUTH_LOCK:
+        given = OAUTH_TOKENS.get(auth[7:].strip()) if auth.startswith("Bearer ") else None
+    if not given or given["issuer"] != "oauth/drive":
+        return oauth_error(401, "invalid_token", "The bearer token is unknown or not of the drive.")
+    user = given["user"]
+    return 200, {"id": user["sub"], "name": user["name"], "email": user["email"], "scope": given["scope"]}
 
 
 # The AutoUpdater WCF service (contract IAutoUpdaterService): the versions of a package installed in each site of a
@@ -1009,7 +1027,9 @@ class Handler(BaseHTTPRequestHandler):
         sign_in = OAUTH.search(url.path.rstrip("/"))
         sib = SENDINBLUE.search(url.path.rstrip("/"))
         office = GRAPH.search(url.path)
-        if office:
+        if DRIVE_ACCOUNT.search(url.path.rstrip("/")):
+            status, body = drive_account(self.headers)
+        elif office:
             status, body = graph(office, self.command, parse_qs(url.query), self.headers, extra)
         elif match:
             status, body = powerbi(match, self.headers)

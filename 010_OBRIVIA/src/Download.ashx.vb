@@ -28,7 +28,7 @@ Public Class Download
                 If Not context.Request.ApplicationPath = context.Request.RawUrl Then
                     returnUrl = "?ReturnUrl=" + HttpUtility.UrlEncode(context.Request.RawUrl)
                 End If
-                context.Response.Redirect("~/Account/Login" + returnUrl)
+                context.Response.Redirect("~/Account/Login" + returnUrl, False)
                 GoTo TokenRefreshDone
             End If
         End If
@@ -70,8 +70,9 @@ TokenRefreshDone:
             downloadSecurityLevel.startImpersonation()
 
             Dim token As String = context.Request.QueryString("token")
-            Dim returnMiniature As Boolean = CBool(If(General.Util.IsBlank(context.Request.QueryString("maxsize")), "False", context.Request.QueryString("maxsize")))
             Dim maxSize As String = context.Request.QueryString("maxsize")
+            ' A maxsize such as "200x150" (or "true": 75x75) asks for a thumbnail.
+            Dim returnMiniature As Boolean = Not General.Util.IsBlank(maxSize) AndAlso Not String.Equals(maxSize, "false", StringComparison.OrdinalIgnoreCase)
 
             If context.Request.QueryString("DocAttached") = "true" Then
                 docAttached = True
@@ -109,6 +110,19 @@ TokenRefreshDone:
                     ' The inner Finally deletes a delete-after-download file whether the transfer
                     ' succeeded or threw.
                     Try
+                        ' The headers go first: Mono sends them with the file's first bytes.
+                        If docAttached Then
+                            ' Only attachments get a MIME type from the file name; inline
+                            ' responses keep application/octet-stream.
+                            contentType = MimeMapping.GetMimeMapping(file.Name)
+                            ' ".aspx" in the name becomes "_", e.g. "report.aspx.pdf" is sent as
+                            ' "report_.pdf".
+                            context.Response.AddHeader("content-disposition", "attachment;filename=" & file.Name.Replace(".aspx", "_"))
+                        Else
+                            context.Response.AddHeader("content-disposition", "inline;filename=" & file.Name.Replace(".aspx", "_"))
+                        End If
+
+                        context.Response.ContentType = contentType
                         If returnMiniature Then
                             Dim widthMax As Integer = 0
                             Dim heightMax As Integer = 0
@@ -131,18 +145,6 @@ TokenRefreshDone:
                         Else
                             context.Response.TransmitFile(downloadItem.Path)
                         End If
-                        If docAttached Then
-                            ' Only attachments get a MIME type from the file name; inline
-                            ' responses keep application/octet-stream.
-                            contentType = MimeMapping.GetMimeMapping(file.Name)
-                            ' ".aspx" in the name becomes "_", e.g. "report.aspx.pdf" is sent as
-                            ' "report_.pdf".
-                            context.Response.AddHeader("content-disposition", "attachment;filename=" & file.Name.Replace(".aspx", "_"))
-                        Else
-                            context.Response.AddHeader("content-disposition", "inline;filename=" & file.Name.Replace(".aspx", "_"))
-                        End If
-
-                        context.Response.ContentType = contentType
                         ' Flushing happens before the inner Finally can delete the file.
                         context.Response.Flush()
                     Finally

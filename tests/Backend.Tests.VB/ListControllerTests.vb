@@ -24,7 +24,7 @@ Public Class ListControllerTests
     End Sub
 
     ''' <summary>What the action answered, as T; an error reply fails the test with its message.</summary>
-    Private Shared Function Data(Of T)(result As ActionResult) As T
+    Friend Shared Function Data(Of T)(result As ActionResult) As T
         Dim reply As Object = CType(result, JsonResult).Data
         If TypeOf reply Is OBRIVIA.Jerror Then Throw New Xunit.Sdk.XunitException(CType(reply, OBRIVIA.Jerror).message)
         Return CType(reply, T)

@@ -3645,6 +3645,274 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedText356() As String
+            Return If(DecodedStrings(356), Decode(356, 24224, 19))
+        End Function
+
+        Public Shared Function CachedText357() As String
+            Return If(DecodedStrings(357), Decode(357, 24243, 20))
+        End Function
+
+        Public Shared Function GetString468() As String
+            Return If(DecodedStrings(468), Decode(468, 24263, 11))
+        End Function
+
+        Public Shared Function GetString469() As String
+            Return If(DecodedStrings(469), Decode(469, 24274, 10))
+        End Function
+
+        Public Shared Function GetString470() As String
+            Return If(DecodedStrings(470), Decode(470, 24284, 10))
+        End Function
+
+        Public Shared Function GetString471() As String
+            Return If(DecodedStrings(471), Decode(471, 24294, 12))
+        End Function
+
+        Public Shared Function GetString472() As String
+            Return If(DecodedStrings(472), Decode(472, 24306, 18))
+        End Function
+
+        Public Shared Function GetString473() As String
+            Return If(DecodedStrings(473), Decode(473, 24324, 14))
+        End Function
+
+        Public Shared Function GetString474() As String
+            Return If(DecodedStrings(474), Decode(474, 24338, 17))
+        End Function
+
+        Public Shared Function GetString475() As String
+            Return If(DecodedStrings(475), Decode(475, 24355, 8))
+        End Function
+
+        Public Shared Function GetString476() As String
+            Return If(DecodedStrings(476), Decode(476, 24363, 14))
+        End Function
+
+        Public Shared Function GetString477() As String
+            Return If(DecodedStrings(477), Decode(477, 24377, 13))
+        End Function
+
+        Public Shared Function GetString478() As String
+            Return If(DecodedStrings(478), Decode(478, 24390, 53))
+        End Function
+
+        Public Shared Function GetString479() As String
+            Return If(DecodedStrings(479), Decode(479, 24443, 20))
+        End Function
+
+        Public Shared Function GetString480() As String
+            Return If(DecodedStrings(480), Decode(480, 24463, 20))
+        End Function
+
+        Public Shared Function GetString481() As String
+            Return If(DecodedStrings(481), Decode(481, 24483, 17))
+        End Function
+
+        Public Shared Function GetString482() As String
+            Return If(DecodedStrings(482), Decode(482, 24500, 1))
+        End Function
+
+        Public Shared Function GetString483() As String
+            Return If(DecodedStrings(483), Decode(483, 24501, 14))
+        End Function
+
+        Public Shared Function GetString484() As String
+            Return If(DecodedStrings(484), Decode(484, 24515, 5))
+        End Function
+
+        Public Shared Function GetString485() As String
+            Return If(DecodedStrings(485), Decode(485, 24520, 2))
+        End Function
+
+        Public Shared Function GetString486() As String
+            Return If(DecodedStrings(486), Decode(486, 24522, 47))
+        End Function
+
+        Public Shared Function CachedString989() As String
+            Return If(DecodedStrings(989), Decode(989, 24569, 29))
+        End Function
+
+        Public Shared Function CachedString990() As String
+            Return If(DecodedStrings(990), Decode(990, 24598, 29))
+        End Function
+
+        Public Shared Function CachedString991() As String
+            Return If(DecodedStrings(991), Decode(991, 24627, 31))
+        End Function
+
+        Public Shared Function CachedString992() As String
+            Return If(DecodedStrings(992), Decode(992, 24658, 31))
+        End Function
+
+        Public Shared Function CachedString993() As String
+            Return If(DecodedStrings(993), Decode(993, 24689, 32))
+        End Function
+
+        Public Shared Function CachedString994() As String
+            Return If(DecodedStrings(994), Decode(994, 24721, 35))
+        End Function
+
+        Public Shared Function CachedString1000() As String
+            Return If(DecodedStrings(1000), Decode(1000, 24756, 30))
+        End Function
+
+        Public Shared Function CachedString1001() As String
+            Return If(DecodedStrings(1001), Decode(1001, 24786, 32))
+        End Function
+
+        Public Shared Function CachedString1002() As String
+            Return If(DecodedStrings(1002), Decode(1002, 24818, 36))
+        End Function
+
+        Public Shared Function CachedString1003() As String
+            Return If(DecodedStrings(1003), Decode(1003, 24854, 34))
+        End Function
+
+        Public Shared Function CachedString1008() As String
+            Return If(DecodedStrings(1008), Decode(1008, 24888, 42))
+        End Function
+
+        Public Shared Function CachedString1009() As String
+            Return If(DecodedStrings(1009), Decode(1009, 24930, 30))
+        End Function
+
+        Public Shared Function CachedString1010() As String
+            Return If(DecodedStrings(1010), Decode(1010, 24960, 31))
+        End Function
+
+        Public Shared Function CachedString1011() As String
+            Return If(DecodedStrings(1011), Decode(1011, 24991, 31))
+        End Function
+
+        Public Shared Function CachedString1058() As String
+            Return If(DecodedStrings(1058), Decode(1058, 25022, 29))
+        End Function
+
+        Public Shared Function CachedString1059() As String
+            Return If(DecodedStrings(1059), Decode(1059, 25051, 39))
+        End Function
+
+        Public Shared Function CachedString1060() As String
+            Return If(DecodedStrings(1060), Decode(1060, 25090, 35))
+        End Function
+
+        Public Shared Function CachedString1061() As String
+            Return If(DecodedStrings(1061), Decode(1061, 25125, 30))
+        End Function
+
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 25155, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 25201, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 25239, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 25280, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 25319, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 25350, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 25388, 40))
+        End Function
+
+        Public Shared Function CachedString1071() As String
+            Return If(DecodedStrings(1071), Decode(1071, 25428, 29))
+        End Function
+
+        Public Shared Function CachedString1072() As String
+            Return If(DecodedStrings(1072), Decode(1072, 25457, 37))
+        End Function
+
+        Public Shared Function CachedString1073() As String
+            Return If(DecodedStrings(1073), Decode(1073, 25494, 36))
+        End Function
+
+        Public Shared Function CachedString1074() As String
+            Return If(DecodedStrings(1074), Decode(1074, 25530, 28))
+        End Function
+
+        Public Shared Function CachedString1077() As String
+            Return If(DecodedStrings(1077), Decode(1077, 25558, 31))
+        End Function
+
+        Public Shared Function CachedString1078() As String
+            Return If(DecodedStrings(1078), Decode(1078, 25589, 36))
+        End Function
+
+        Public Shared Function CachedString1079() As String
+            Return If(DecodedStrings(1079), Decode(1079, 25625, 32))
+        End Function
+
+        Public Shared Function CachedString1080() As String
+            Return If(DecodedStrings(1080), Decode(1080, 25657, 36))
+        End Function
+
+        Public Shared Function CachedString1081() As String
+            Return If(DecodedStrings(1081), Decode(1081, 25693, 34))
+        End Function
+
+        Public Shared Function CachedString1082() As String
+            Return If(DecodedStrings(1082), Decode(1082, 25727, 42))
+        End Function
+
+        Public Shared Function CachedString1083() As String
+            Return If(DecodedStrings(1083), Decode(1083, 25769, 42))
+        End Function
+
+        Public Shared Function CachedString1084() As String
+            Return If(DecodedStrings(1084), Decode(1084, 25811, 40))
+        End Function
+
+        Public Shared Function CachedString1085() As String
+            Return If(DecodedStrings(1085), Decode(1085, 25851, 38))
+        End Function
+
+        Public Shared Function CachedString1086() As String
+            Return If(DecodedStrings(1086), Decode(1086, 25889, 27))
+        End Function
+
+        Public Shared Function CachedString1087() As String
+            Return If(DecodedStrings(1087), Decode(1087, 25916, 38))
+        End Function
+
+        Public Shared Function CachedString1107() As String
+            Return If(DecodedStrings(1107), Decode(1107, 25954, 35))
+        End Function
+
+        Public Shared Function CachedString1136() As String
+            Return If(DecodedStrings(1136), Decode(1136, 25989, 31))
+        End Function
+
+        Public Shared Function CachedString1137() As String
+            Return If(DecodedStrings(1137), Decode(1137, 26020, 31))
+        End Function
+
+        Public Shared Function CachedString1139() As String
+            Return If(DecodedStrings(1139), Decode(1139, 26051, 33))
+        End Function
+
+        Public Shared Function CachedString1140() As String
+            Return If(DecodedStrings(1140), Decode(1140, 26084, 38))
+        End Function
+
+        Public Shared Function CachedString1141() As String
+            Return If(DecodedStrings(1141), Decode(1141, 26122, 39))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4924,88 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 105, 100, 102, 125, 107, 97, 120, 32, 102, 106, 115, 113, 105, 116, 109, 113, _
+                115, 116, 118, 120, 106, 107, 125, 126, 122, 126, 117, 127, 98, 44, 114, 124, 6, 14, 6, 8, 3, 10, 81, 34, _
+                0, 9, 5, 2, 18, 48, 12, 0, 8, 30, 42, 28, 14, 16, 14, 9, 60, 18, 29, 20, 36, 18, 4, 26, _
+                56, 63, 5, 38, 42, 42, 15, 34, 44, 37, 41, 38, 20, 34, 52, 42, 40, 47, 10, 60, 46, 48, 46, 41, _
+                28, 50, 61, 52, 118, 106, 116, 114, 209, 155, 213, 142, 237, 195, 201, 204, 208, 230, 205, 209, 210, 222, 246, 202, _
+                205, 200, 251, 213, 219, 222, 206, 248, 223, 195, 196, 200, 245, 216, 216, 192, 231, 229, 251, 205, 235, 233, 237, 248, _
+                238, 247, 243, 209, 231, 245, 229, 232, 233, 223, 253, 255, 255, 234, 240, 233, 225, 209, 229, 248, 250, 243, 208, 240, _
+                140, 138, 157, 133, 154, 156, 184, 133, 135, 195, 144, 128, 148, 134, 137, 128, 142, 158, 138, 138, 222, 144, 154, 221, _
+                134, 155, 149, 209, 132, 146, 132, 154, 184, 191, 232, 225, 181, 255, 177, 228, 226, 160, 175, 180, 170, 163, 228, 171, _
+                181, 175, 248, 187, 187, 255, 174, 184, 179, 183, 254, 159, 185, 247, 166, 176, 90, 68, 90, 93, 14, 88, 77, 94, _
+                2, 68, 73, 87, 67, 73, 10, 107, 85, 27, 87, 91, 84, 90, 95, 73, 18, 68, 81, 66, 22, 80, 93, 67, _
+                111, 101, 38, 91, 107, 127, 99, 127, 118, 74, 109, 113, 99, 117, 119, 106, 116, 122, 108, 124, 65, 102, 101, 100, _
+                107, 94, 93, 117, 114, 95, 92, 120, 7, 24, 27, 71, 22, 3, 31, 21, 28, 76, 52, 9, 3, 71, 22, 0, _
+                10, 20, 10, 13, 94, 28, 19, 8, 30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 45, 49, 62, 32, 62, 57, _
+                39, 39, 96, 105, 37, 50, 40, 49, 47, 41, 61, 121, 37, 111, 33, 116, 124, 7, 56, 52, 118, 62, 57, 52, _
+                205, 206, 219, 137, 205, 192, 217, 193, 198, 131, 206, 206, 210, 135, 198, 192, 154, 201, 221, 216, 218, 145, 232, 213, _
+                215, 147, 217, 220, 215, 208, 209, 149, 233, 228, 253, 229, 234, 175, 226, 226, 246, 163, 226, 228, 166, 244, 229, 243, _
+                255, 255, 182, 205, 246, 250, 188, 244, 255, 242, 247, 244, 182, 244, 251, 224, 134, 143, 200, 135, 129, 155, 204, 143, _
+                135, 195, 146, 132, 139, 136, 146, 128, 158, 213, 172, 145, 155, 223, 149, 144, 147, 148, 149, 209, 149, 152, 129, 153, _
+                174, 235, 166, 166, 186, 239, 174, 168, 226, 182, 176, 165, 167, 179, 161, 161, 244, 143, 176, 188, 254, 182, 177, 188, _
+                181, 182, 163, 241, 181, 184, 161, 185, 78, 11, 70, 70, 90, 15, 78, 72, 2, 81, 69, 76, 73, 81, 65, 65, _
+                20, 111, 80, 92, 30, 86, 81, 92, 85, 86, 67, 17, 85, 88, 65, 89, 110, 43, 102, 102, 122, 47, 110, 104, _
+                34, 103, 111, 118, 104, 107, 107, 100, 126, 126, 124, 55, 74, 119, 121, 61, 124, 118, 100, 102, 121, 101, 127, 53, _
+                9, 4, 29, 5, 10, 79, 2, 2, 22, 67, 2, 4, 70, 21, 1, 4, 30, 85, 44, 17, 27, 95, 24, 18, _
+                17, 6, 29, 20, 24, 3, 84, 22, 37, 62, 36, 45, 110, 33, 35, 57, 98, 33, 37, 97, 53, 38, 50, 32, _
+                62, 117, 12, 49, 59, 127, 56, 50, 49, 38, 61, 52, 56, 35, 116, 54, 197, 222, 196, 205, 142, 193, 195, 217, _
+                130, 193, 197, 129, 197, 200, 201, 213, 214, 222, 204, 220, 218, 145, 232, 213, 215, 147, 212, 222, 213, 194, 217, 208, _
+                228, 255, 168, 234, 225, 250, 224, 233, 162, 237, 239, 245, 166, 229, 225, 165, 232, 254, 245, 246, 232, 250, 248, 179, _
+                198, 251, 245, 177, 249, 229, 243, 244, 132, 130, 155, 136, 154, 134, 131, 131, 194, 128, 136, 128, 148, 147, 196, 134, _
+                149, 142, 148, 157, 222, 145, 147, 137, 210, 145, 149, 209, 148, 130, 157, 153, 190, 229, 156, 161, 171, 239, 170, 184, _
+                172, 173, 165, 173, 230, 164, 171, 176, 182, 191, 248, 183, 177, 171, 252, 191, 183, 243, 178, 164, 191, 187, 160, 251, _
+                126, 67, 77, 9, 67, 74, 95, 94, 67, 68, 69, 82, 6, 68, 75, 80, 86, 95, 24, 87, 81, 75, 28, 95, _
+                87, 19, 66, 84, 87, 83, 26, 97, 98, 110, 40, 100, 107, 124, 127, 108, 101, 102, 32, 98, 105, 114, 104, 97, _
+                58, 117, 119, 109, 62, 125, 121, 61, 97, 114, 102, 116, 114, 57, 64, 125, 15, 75, 6, 6, 26, 6, 15, 8, _
+                66, 0, 15, 20, 10, 3, 68, 11, 21, 15, 88, 27, 27, 95, 14, 24, 19, 23, 94, 37, 30, 18, 84, 27, _
+                37, 63, 33, 42, 43, 111, 47, 34, 55, 47, 36, 97, 40, 40, 48, 101, 56, 62, 120, 52, 63, 45, 55, 56, _
+                54, 115, 49, 34, 118, 37, 49, 52, 206, 133, 252, 193, 203, 143, 194, 194, 214, 202, 195, 196, 134, 196, 203, 208, _
+                212, 207, 152, 218, 209, 202, 208, 217, 146, 221, 223, 197, 150, 213, 209, 149, 248, 238, 233, 237, 160, 219, 228, 232, _
+                162, 241, 229, 241, 233, 245, 240, 165, 249, 244, 237, 245, 250, 191, 242, 242, 230, 179, 242, 244, 182, 245, 225, 252, _
+                134, 159, 198, 189, 134, 138, 204, 158, 129, 139, 133, 133, 147, 139, 129, 151, 218, 152, 151, 151, 152, 150, 155, 136, _
+                128, 146, 132, 152, 153, 153, 212, 150, 165, 190, 164, 173, 238, 161, 163, 185, 226, 161, 165, 225, 180, 162, 165, 161, _
+                244, 143, 176, 188, 254, 172, 191, 181, 183, 183, 165, 189, 179, 165, 244, 163, 67, 78, 95, 9, 77, 64, 89, 65, _
+                70, 3, 78, 78, 82, 7, 70, 64, 26, 89, 77, 80, 82, 75, 18, 105, 90, 86, 16, 66, 85, 95, 81, 81, _
+                127, 103, 109, 123, 46, 123, 105, 96, 114, 111, 97, 117, 99, 39, 103, 106, 111, 119, 124, 57, 112, 112, 104, 61, _
+                112, 118, 48, 99, 115, 118, 112, 59, 62, 3, 13, 73, 29, 12, 4, 8, 6, 22, 12, 4, 20, 71, 1, 19, _
+                31, 21, 12, 10, 94, 28, 19, 8, 30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 58, 44, 47, 43, 98, 25, _
+                42, 38, 96, 41, 41, 43, 45, 33, 59, 34, 43, 121, 61, 48, 41, 49, 54, 115, 62, 62, 34, 119, 54, 48, _
+                138, 217, 205, 200, 202, 129, 248, 197, 199, 131, 217, 196, 199, 213, 132, 214, 217, 211, 221, 221, 203, 211, 217, 207, _
+                146, 208, 223, 196, 218, 211, 148, 219, 229, 255, 168, 235, 235, 175, 238, 248, 235, 239, 244, 175, 210, 239, 225, 165, _
+                233, 248, 240, 252, 250, 234, 240, 248, 224, 179, 243, 249, 249, 254, 247, 240, 153, 203, 139, 134, 155, 131, 136, 205, _
+                140, 140, 148, 193, 132, 130, 196, 151, 159, 154, 156, 215, 170, 151, 153, 221, 145, 155, 145, 131, 130, 215, 151, 154, _
+                191, 167, 172, 233, 160, 160, 184, 237, 160, 166, 224, 163, 179, 174, 168, 177, 244, 143, 176, 188, 254, 188, 180, 188, _
+                160, 167, 240, 162, 179, 163, 160, 188, 68, 76, 91, 9, 77, 64, 89, 65, 70, 3, 78, 78, 82, 7, 70, 64, _
+                26, 73, 93, 88, 90, 17, 104, 85, 87, 19, 89, 92, 87, 80, 81, 21, 105, 103, 105, 122, 125, 106, 127, 45, _
+                97, 108, 117, 109, 98, 39, 106, 106, 110, 59, 122, 124, 62, 109, 121, 124, 118, 61, 68, 121, 115, 55, 114, 124, _
+                6, 14, 72, 10, 1, 26, 0, 9, 66, 13, 15, 21, 70, 5, 1, 69, 9, 26, 14, 28, 26, 81, 40, 21, _
+                23, 83, 22, 24, 26, 18, 84, 22, 37, 62, 36, 45, 110, 33, 35, 57, 98, 33, 37, 97, 51, 55, 40, 42, _
+                59, 63, 61, 61, 112, 11, 52, 56, 114, 48, 63, 63, 48, 62, 51, 32, 216, 202, 220, 192, 193, 193, 140, 206, _
+                205, 214, 204, 197, 134, 201, 203, 209, 154, 217, 221, 153, 204, 218, 221, 217, 156, 231, 216, 212, 150, 211, 219, 214, _
+                255, 230, 237, 231, 250, 252, 172, 238, 237, 246, 236, 229, 166, 233, 235, 241, 186, 249, 253, 185, 236, 250, 253, 249, _
+                188, 199, 248, 244, 182, 243, 251, 246, 159, 134, 141, 135, 154, 207, 143, 130, 151, 143, 132, 193, 136, 136, 144, 197, _
+                152, 158, 216, 154, 145, 146, 140, 145, 151, 135, 149, 149, 216, 163, 156, 144, 234, 175, 167, 170, 187, 162, 169, 163, _
+                182, 227, 163, 174, 179, 171, 160, 229, 180, 180, 172, 249, 188, 186, 252, 168, 162, 183, 177, 165, 179, 179, 250, 129, _
+                66, 78, 8, 77, 65, 76, 89, 64, 71, 77, 84, 1, 69, 70, 80, 64, 93, 84, 74, 80, 91, 76, 28, 94, _
+                93, 70, 92, 85, 22, 89, 91, 65, 42, 105, 109, 41, 124, 106, 109, 105, 44, 87, 104, 100, 38, 100, 104, 106, _
+                111, 127, 56, 125, 108, 118, 106, 120, 50, 114, 115, 114, 121, 98, 122, 97, 74, 8, 7, 28, 2, 11, 76, 3, _
+                13, 23, 64, 3, 3, 71, 22, 0, 27, 31, 86, 45, 22, 26, 92, 30, 30, 28, 5, 21, 86, 19, 6, 28, _
+                60, 46, 104, 61, 33, 36, 41, 35, 98, 32, 47, 52, 42, 35, 100, 43, 53, 47, 120, 59, 59, 127, 46, 56, _
+                51, 55, 126, 5, 62, 50, 116, 49, 197, 200, 221, 196, 203, 193, 216, 222, 130, 192, 207, 212, 202, 195, 132, 203, _
+                213, 207, 152, 219, 219, 159, 216, 210, 197, 221, 220, 222, 215, 211, 209, 209, 164, 223, 224, 236, 174, 226, 237, 253, _
+                162, 224, 239, 244, 234, 227, 164, 235, 245, 239, 184, 251, 251, 191, 254, 232, 251, 255, 228, 191, 194, 255, 241, 181, _
+                152, 142, 132, 136, 154, 138, 136, 205, 141, 129, 138, 132, 133, 147, 151, 197, 153, 148, 141, 149, 154, 223, 146, 146, _
+                134, 211, 146, 148, 214, 133, 145, 148, 174, 229, 156, 161, 171, 239, 132, 153, 143, 143, 224, 172, 169, 163, 177, 169, _
+                191, 251, 187, 182, 171, 179, 184, 253, 188, 188, 164, 241, 180, 178, 244, 183, 95, 66, 68, 93, 0, 123, 68, 72, _
+                2, 113, 115, 114, 6, 65, 65, 64, 94, 27, 91, 86, 75, 83, 88, 29, 92, 92, 68, 17, 84, 82, 20, 71, _
+                111, 106, 108, 39, 90, 103, 105, 45, 81, 82, 76, 33, 96, 98, 97, 97, 58, 120, 119, 108, 114, 123, 60, 115, _
+                125, 103, 48, 115, 115, 55, 102, 112, 11, 15, 70, 61, 6, 10, 76, 30, 18, 2, 18, 10, 10, 14, 10, 0, _
+                90, 24, 23, 12, 18, 27, 92, 19, 29, 7, 80, 19, 19, 87, 22, 0, 35, 39, 60, 103, 26, 39, 41, 109, _
+                39, 34, 51, 56, 102, 55, 45, 32, 122, 56, 48, 56, 44, 43, 124, 62, 61, 38, 60, 53, 118, 57, 59, 33, _
+                138, 201, 205, 137, 204, 218, 197, 193, 214, 141, 244, 201, 195, 135, 193, 196, 201, 194, 152, 213, 215, 209, 217, 157, _
+                209, 219, 209, 195, 194, 151, 215, 218, 255, 231, 236, 169, 224, 224, 248, 173, 224, 230, 160, 227, 243, 238, 232, 241, _
+                180}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

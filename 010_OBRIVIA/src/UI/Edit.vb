@@ -92,7 +92,7 @@ Namespace UI
             If Not Token.UserSecurity.IsDesigner Then Throw New LocalizedException("Only designers can change forms.", LocalizedException.SeverityTypes.Security)
         End Sub
 
-        Private Shared Function Values(pairs As KeyValuePairs()) As BaseCollection
+        Friend Shared Function Values(pairs As KeyValuePairs()) As BaseCollection
             Dim col As New BaseCollection()
             If pairs IsNot Nothing Then
                 For Each p As KeyValuePairs In pairs
@@ -110,7 +110,7 @@ Namespace UI
         End Function
 
         ''' <summary>Mode process or report: Name is the process's or report's; otherwise the object's.</summary>
-        Private Shared Function PropsByMode(Mode As String, Name As String) As ObjectPropertyCollection
+        Friend Shared Function PropsByMode(Mode As String, Name As String) As ObjectPropertyCollection
             Return Props(Name, If(String.Equals(Mode, "process", StringComparison.OrdinalIgnoreCase), Name, Nothing),
                          If(String.Equals(Mode, "report", StringComparison.OrdinalIgnoreCase), Name, Nothing))
         End Function

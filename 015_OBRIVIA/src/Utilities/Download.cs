@@ -30,8 +30,16 @@ namespace OBRIVIA.Utilities
         public static Download GetDocumentFromToken(string Token)
         {
             Encryption encrypter = new Encryption();
-            Token = encrypter.DeCrypt(Token);
-            return JsonConvert.DeserializeObject<Download>(Token);
+            try
+            {
+                Token = encrypter.DeCrypt(Token);
+                return JsonConvert.DeserializeObject<Download>(Token);
+            }
+            catch (Exception ex) when (ex is FormatException || ex is ArgumentException || ex is System.Security.Cryptography.CryptographicException || ex is JsonException)
+            {
+                // A token that can't be read matches no document.
+                return null;
+            }
         }
     }
 }

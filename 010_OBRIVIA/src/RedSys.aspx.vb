@@ -90,6 +90,8 @@ Public Class RedSys
                         Else
                             updateRedSysLog(TokenId, ResponseCode, "Error", String.Empty)
                         End If
+                    Else
+                        updateRedSysLog(TokenId, ResponseCode, "Error", "The signature of the notification is wrong.")
                     End If
 
                 Else
@@ -108,8 +110,8 @@ Public Class RedSys
         Dim DM As New DataManager(Global.Resources.StringTable.CachedText23(), False)
         Dim listDbParameters As New List(Of System.Data.Common.DbParameter)
 
-        listDbParameters.Add(New sqlParameter("@EntityId", SqlDbType.NVarChar, 50) With {.Value = ObjectName})
-        ObjectInfo = DM.DataTable("gs_RedSys_GetSettings", listDbParameters)
+        listDbParameters.Add(DM.Parameter("@EntityId", ObjectName))
+        ObjectInfo = DM.DataTable("CALL gs_RedSys_GetSettings(@EntityId)", listDbParameters)
         Return True
     End Function
 
@@ -117,9 +119,9 @@ Public Class RedSys
 
         Dim DM As New DataManager(Global.Resources.StringTable.CachedText23(), False)
         Dim listDbParameters As New List(Of System.Data.Common.DbParameter)
-        listDbParameters.Add(New sqlParameter("@MerchantOrder", SqlDbType.NVarChar, 100) With {.Value = MerchantOrder})
-        listDbParameters.Add(New sqlParameter("@StatusId", SqlDbType.NVarChar, 50) With {.Value = StatusId})
-        RedSysLog = DM.DataTable("gs_RedSys_GetLogInfo", listDbParameters)
+        listDbParameters.Add(DM.Parameter("@MerchantOrder", MerchantOrder))
+        listDbParameters.Add(DM.Parameter("@StatusId", StatusId))
+        RedSysLog = DM.DataTable("CALL gs_RedSys_GetLogInfo(@MerchantOrder, @StatusId)", listDbParameters)
         Return True
     End Function
 
@@ -128,12 +130,12 @@ Public Class RedSys
         Dim DM As New DataManager(Global.Resources.StringTable.CachedText23(), False)
         Dim listDbParameters As New List(Of System.Data.Common.DbParameter)
 
-        listDbParameters.Add(New sqlParameter("@ReturnCode", SqlDbType.NVarChar, -1) With {.Value = responseCode})
-        listDbParameters.Add(New sqlParameter("@MerchantOrder", SqlDbType.NVarChar, 100) With {.Value = transactionId})
-        listDbParameters.Add(New sqlParameter("@StatusId", SqlDbType.NVarChar, 50) With {.Value = StatusId})
-        listDbParameters.Add(New sqlParameter("@ErrorMessage", SqlDbType.NVarChar, -1) With {.Value = ErrorMsg})
+        listDbParameters.Add(DM.Parameter("@ReturnCode", responseCode))
+        listDbParameters.Add(DM.Parameter("@MerchantOrder", transactionId))
+        listDbParameters.Add(DM.Parameter("@StatusId", StatusId))
+        listDbParameters.Add(DM.Parameter("@ErrorMessage", ErrorMsg))
 
-        DM.ExecuteSql("gs_RedSys_UpdLogFinalReq", listDbParameters)
+        DM.ExecuteSql("CALL gs_RedSys_UpdLogFinalReq(@ReturnCode, @MerchantOrder, @StatusId, @ErrorMessage)", listDbParameters)
         Return True
 
     End Function

@@ -93,10 +93,10 @@ Public Class Reports
         End If
 
         If Util.IsBlank(ReportName) Then
-            Throw New Exceptions.LocalizedException(k.GetString479(), Exceptions.LocalizedException.SeverityTypes.Exclamation, Nothing)
+            Throw New Exceptions.LocalizedException(k.GetString479(), Exceptions.LocalizedException.SeverityTypes.Warning, Nothing)
         End If
         If Util.IsBlank(ObjectName) Then
-            Throw New Exceptions.LocalizedException(k.GetString480(), Exceptions.LocalizedException.SeverityTypes.Exclamation, Nothing)
+            Throw New Exceptions.LocalizedException(k.GetString480(), Exceptions.LocalizedException.SeverityTypes.Warning, Nothing)
         End If
         Dim entity As Objects.IEntity = Nothing
         If GlobalVars.ConfToken.ObjectsConfiguration.AllObjects()(ObjectName).IsCollection Then
@@ -117,7 +117,7 @@ Public Class Reports
         Try
             Dim mobile As Boolean = isMobile()
             Select Case _reportMode
-                Case Reporting.eReportModes.rpt
+                Case Reporting.eReportModes.CRYSTAL
                     reportDoc.ExportToHttpResponse(CrystalDecisions.[Shared].ExportFormatType.CrystalReport, Response, mobile, reportDescription)
 
                 Case Reporting.eReportModes.excel
@@ -128,13 +128,13 @@ Public Class Reports
                         Try
                             Try
                                 If Excel.ClearEmptyColumnsRows(path, RestrictionVisible, RestrictionEnabled) Then
-                                    Context.Response.TransmitFile(path)
                                     Context.Response.AddHeader(k.CachedText356(), k.CachedText357() & tempFilePath.Replace(k.CachedText358(), k.CachedText56()))
                                     Context.Response.ContentType = MimeMapping.GetMimeMapping(tempFilePath)
+                                    Context.Response.TransmitFile(path)
                                     Context.Response.Flush()
                                 End If
                             Catch ex As Exception
-                                Throw New Exceptions.LocalizedException(ex, Exceptions.LocalizedException.SeverityTypes.Exclamation, Nothing)
+                                Throw New Exceptions.LocalizedException(ex, Exceptions.LocalizedException.SeverityTypes.Warning, Nothing)
                             End Try
                         Finally
                             File.Delete(path)
@@ -142,9 +142,9 @@ Public Class Reports
                     Else
                         reportDoc.ExportToHttpResponse(CrystalDecisions.[Shared].ExportFormatType.Excel, Response, mobile, reportDescription)
                     End If
-                Case Reporting.eReportModes.excelRecord
+                Case Reporting.eReportModes.EXCELR
                     reportDoc.ExportToHttpResponse(CrystalDecisions.[Shared].ExportFormatType.ExcelRecord, Response, mobile, reportDescription)
-                Case Reporting.eReportModes.excelWorkbook
+                Case Reporting.eReportModes.EXCELW
                     reportDoc.ExportToHttpResponse(CrystalDecisions.[Shared].ExportFormatType.ExcelWorkbook, Response, mobile, reportDescription)
                 Case Reporting.eReportModes.word
                     reportDoc.ExportToHttpResponse(CrystalDecisions.[Shared].ExportFormatType.WordForWindows, Response, mobile, reportDescription)

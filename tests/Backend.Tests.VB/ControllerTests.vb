@@ -21,7 +21,7 @@ Public Class ControllerTests
     Implements IDisposable
 
     ''' <summary>The administrator's token stands for the request's, made after the test's objects are configured.</summary>
-    Private Shared Sub SignIn()
+    Friend Shared Sub SignIn()
         HttpContextManager.SetCurrentContext(Nothing, "admin")
         HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
     End Sub
@@ -30,7 +30,7 @@ Public Class ControllerTests
         HttpContextManager.MockConfToken = Nothing
     End Sub
 
-    Private Shared Function Data(Of T)(result As ActionResult) As T
+    Friend Shared Function Data(Of T)(result As ActionResult) As T
         Dim value As Object = DirectCast(result, JsonResult).Data
         Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message & DirectCast(value, OBRIVIA.Jerror).stackTrace, ""))
         Return DirectCast(value, T)

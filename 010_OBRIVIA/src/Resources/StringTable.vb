@@ -3645,6 +3645,142 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedText356() As String
+            Return If(DecodedStrings(356), Decode(356, 24224, 19))
+        End Function
+
+        Public Shared Function CachedText357() As String
+            Return If(DecodedStrings(357), Decode(357, 24243, 20))
+        End Function
+
+        Public Shared Function GetString468() As String
+            Return If(DecodedStrings(468), Decode(468, 24263, 11))
+        End Function
+
+        Public Shared Function GetString469() As String
+            Return If(DecodedStrings(469), Decode(469, 24274, 10))
+        End Function
+
+        Public Shared Function GetString470() As String
+            Return If(DecodedStrings(470), Decode(470, 24284, 10))
+        End Function
+
+        Public Shared Function GetString471() As String
+            Return If(DecodedStrings(471), Decode(471, 24294, 12))
+        End Function
+
+        Public Shared Function GetString472() As String
+            Return If(DecodedStrings(472), Decode(472, 24306, 18))
+        End Function
+
+        Public Shared Function GetString473() As String
+            Return If(DecodedStrings(473), Decode(473, 24324, 14))
+        End Function
+
+        Public Shared Function GetString474() As String
+            Return If(DecodedStrings(474), Decode(474, 24338, 17))
+        End Function
+
+        Public Shared Function GetString475() As String
+            Return If(DecodedStrings(475), Decode(475, 24355, 8))
+        End Function
+
+        Public Shared Function GetString476() As String
+            Return If(DecodedStrings(476), Decode(476, 24363, 14))
+        End Function
+
+        Public Shared Function GetString477() As String
+            Return If(DecodedStrings(477), Decode(477, 24377, 13))
+        End Function
+
+        Public Shared Function GetString478() As String
+            Return If(DecodedStrings(478), Decode(478, 24390, 53))
+        End Function
+
+        Public Shared Function GetString479() As String
+            Return If(DecodedStrings(479), Decode(479, 24443, 20))
+        End Function
+
+        Public Shared Function GetString480() As String
+            Return If(DecodedStrings(480), Decode(480, 24463, 20))
+        End Function
+
+        Public Shared Function GetString481() As String
+            Return If(DecodedStrings(481), Decode(481, 24483, 17))
+        End Function
+
+        Public Shared Function GetString482() As String
+            Return If(DecodedStrings(482), Decode(482, 24500, 1))
+        End Function
+
+        Public Shared Function GetString483() As String
+            Return If(DecodedStrings(483), Decode(483, 24501, 14))
+        End Function
+
+        Public Shared Function GetString484() As String
+            Return If(DecodedStrings(484), Decode(484, 24515, 5))
+        End Function
+
+        Public Shared Function GetString485() As String
+            Return If(DecodedStrings(485), Decode(485, 24520, 2))
+        End Function
+
+        Public Shared Function GetString486() As String
+            Return If(DecodedStrings(486), Decode(486, 24522, 47))
+        End Function
+
+        Public Shared Function CachedString1010() As String
+            Return If(DecodedStrings(1010), Decode(1010, 24569, 31))
+        End Function
+
+        Public Shared Function CachedString1011() As String
+            Return If(DecodedStrings(1011), Decode(1011, 24600, 31))
+        End Function
+
+        Public Shared Function CachedString1058() As String
+            Return If(DecodedStrings(1058), Decode(1058, 24631, 29))
+        End Function
+
+        Public Shared Function CachedString1059() As String
+            Return If(DecodedStrings(1059), Decode(1059, 24660, 39))
+        End Function
+
+        Public Shared Function CachedString1060() As String
+            Return If(DecodedStrings(1060), Decode(1060, 24699, 35))
+        End Function
+
+        Public Shared Function CachedString1061() As String
+            Return If(DecodedStrings(1061), Decode(1061, 24734, 30))
+        End Function
+
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 24764, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 24810, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 24848, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 24889, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 24928, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 24959, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 24997, 40))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4792,41 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 105, 100, 102, 125, 107, 97, 120, 32, 102, 106, 115, 113, 105, 116, 109, 113, _
+                115, 116, 118, 120, 106, 107, 125, 126, 122, 126, 117, 127, 98, 44, 114, 124, 6, 14, 6, 8, 3, 10, 81, 34, _
+                0, 9, 5, 2, 18, 48, 12, 0, 8, 30, 42, 28, 14, 16, 14, 9, 60, 18, 29, 20, 36, 18, 4, 26, _
+                56, 63, 5, 38, 42, 42, 15, 34, 44, 37, 41, 38, 20, 34, 52, 42, 40, 47, 10, 60, 46, 48, 46, 41, _
+                28, 50, 61, 52, 118, 106, 116, 114, 209, 155, 213, 142, 237, 195, 201, 204, 208, 230, 205, 209, 210, 222, 246, 202, _
+                205, 200, 251, 213, 219, 222, 206, 248, 223, 195, 196, 200, 245, 216, 216, 192, 231, 229, 251, 205, 235, 233, 237, 248, _
+                238, 247, 243, 209, 231, 245, 229, 232, 233, 223, 253, 255, 255, 234, 240, 233, 225, 209, 229, 248, 250, 243, 208, 240, _
+                140, 138, 157, 133, 154, 156, 184, 133, 135, 195, 144, 128, 148, 134, 137, 128, 142, 158, 138, 138, 222, 144, 154, 221, _
+                134, 155, 149, 209, 132, 146, 132, 154, 184, 191, 232, 225, 181, 255, 177, 228, 226, 160, 175, 180, 170, 163, 228, 171, _
+                181, 175, 248, 187, 187, 255, 174, 184, 179, 183, 254, 159, 185, 247, 166, 176, 90, 68, 90, 93, 14, 88, 77, 94, _
+                2, 68, 73, 87, 67, 73, 10, 107, 85, 27, 87, 91, 84, 90, 95, 73, 18, 68, 81, 66, 22, 80, 93, 67, _
+                111, 101, 38, 91, 107, 127, 99, 127, 118, 74, 109, 113, 99, 117, 119, 106, 116, 122, 108, 124, 65, 102, 101, 100, _
+                107, 94, 93, 117, 114, 95, 92, 120, 7, 24, 27, 71, 22, 3, 31, 21, 28, 76, 52, 9, 3, 71, 22, 0, _
+                10, 20, 10, 13, 94, 28, 19, 8, 30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 45, 49, 62, 32, 62, 57, _
+                39, 39, 96, 105, 37, 50, 40, 49, 47, 41, 61, 121, 37, 111, 33, 116, 124, 7, 56, 52, 118, 58, 49, 38, _
+                217, 202, 207, 204, 221, 143, 207, 194, 215, 207, 196, 129, 200, 200, 208, 133, 216, 222, 152, 203, 219, 222, 216, 147, _
+                230, 219, 213, 145, 219, 210, 199, 198, 235, 236, 237, 169, 237, 224, 249, 225, 230, 163, 238, 238, 242, 167, 230, 224, _
+                186, 232, 249, 239, 251, 251, 178, 201, 250, 246, 176, 255, 249, 227, 253, 246, 143, 203, 139, 134, 155, 131, 136, 205, _
+                140, 140, 148, 193, 132, 130, 196, 151, 159, 154, 156, 215, 170, 151, 153, 221, 156, 156, 132, 152, 149, 146, 212, 150, _
+                165, 190, 164, 173, 238, 161, 163, 185, 226, 161, 165, 225, 171, 166, 182, 174, 191, 191, 248, 184, 173, 255, 174, 184, _
+                179, 183, 254, 133, 190, 178, 244, 187, 69, 95, 65, 74, 75, 15, 79, 66, 87, 77, 84, 1, 69, 72, 81, 73, _
+                94, 27, 86, 86, 74, 31, 94, 88, 18, 65, 85, 80, 82, 25, 96, 93, 111, 43, 122, 108, 126, 96, 126, 121, _
+                34, 96, 111, 116, 106, 99, 36, 107, 117, 111, 56, 123, 123, 63, 126, 104, 123, 127, 100, 63, 66, 127, 113, 53, _
+                25, 8, 0, 12, 10, 26, 0, 8, 16, 67, 3, 14, 8, 1, 13, 2, 15, 9, 25, 13, 23, 16, 18, 93, _
+                17, 28, 5, 29, 18, 87, 26, 26, 62, 107, 42, 44, 110, 61, 41, 44, 38, 109, 20, 41, 35, 103, 55, 38, _
+                50, 62, 60, 44, 50, 58, 46, 125, 36, 58, 53, 38, 118, 52, 59, 32, 198, 207, 136, 199, 193, 219, 140, 207, _
+                199, 131, 194, 212, 207, 203, 208, 139, 238, 211, 221, 153, 205, 220, 212, 216, 214, 198, 220, 212, 196, 151, 192, 208, _
+                231, 251, 228, 232, 250, 234, 172, 238, 237, 246, 236, 229, 166, 233, 235, 241, 186, 249, 253, 185, 236, 250, 253, 249, _
+                188, 199, 248, 244, 182, 228, 247, 253, 143, 143, 157, 133, 139, 157, 204, 136, 148, 134, 142, 149, 149, 199, 135, 138, _
+                143, 151, 156, 217, 144, 144, 136, 221, 144, 150, 208, 131, 147, 150, 144, 219, 158, 163, 173, 233, 166, 160, 160, 164, _
+                166, 162, 185, 178, 230, 164, 171, 176, 182, 191, 248, 183, 177, 171, 252, 191, 183, 243, 162, 180, 183, 179, 250, 129, _
+                66, 78, 8, 80, 75, 78, 94, 13, 81, 64, 72, 68, 66, 82, 72, 64, 72, 27, 91, 86, 75, 83, 88, 29, _
+                92, 92, 68, 17, 84, 82, 20, 87, 127, 98, 100, 125, 32, 91, 100, 104, 34, 112, 99, 105, 99, 99, 113, 105, _
+                127, 105, 56, 122, 118, 112, 117, 126, 119, 96, 48, 114, 121, 98, 120, 113, 74, 5, 7, 29, 78, 13, 9, 77, _
+                16, 6, 1, 5, 72}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

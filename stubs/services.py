@@ -79,6 +79,8 @@
   person's current etag, people:batchDeleteContacts) and calendar (GET users/me/calendarList: the primary calendar,
   named by the user's e-mail; GET calendars/{id}/events; POST batch: a multipart/mixed body of POST, PATCH and
   DELETE .../calendars/{id}/events[/{event}] parts, answered part by part in a multipart/mixed reply), kept as sent.
+- The users' IMAP mail servers (imap.py beside this file, started with it on --imap-port, 127.0.0.1:18643), whose
+  XOAUTH2 sign-ins take the access tokens of the Google and Microsoft OAuth routes above.
 """
 import argparse
 import base64
@@ -94,6 +96,8 @@ import xml.etree.ElementTree as ET
 from xml.sax.saxutils import escape
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, unquote, urlencode, urlparse
+
+import imap
 
 
 def translate(params):
@@ -289,6 +293,13 @@ def oauth(match, params, headers):
     if not given or given["issuer"] != issuer:
         return oauth_error(401, "invalid_token", "The bearer token is unknown or of another issuer.")
     return 200, given["user"]
+
+
+def imap_token_user(token):
+    """The e-mail address that a Google or Microsoft access token was issued to (the IMAP stand-in's XOAUTH2), or None."""
+    with OAUTH_LOCK:
+        given = OAUTH_TOKENS.get(token)
+    return given["user"]["email"] if given and given["user"] and given["issuer"].startswith("oauth/") else None
 
 
 # The AutoUpdater WCF service (contract IAutoUpdaterService): the versions of a package installed in each site of a
@@ -1662,7 +1673,9 @@ if __name__ == "__main__":
     parser.add_argument("--port", type=int, default=18600)
     parser.add_argument("--push-dir", default="/tmp/push-sink")
     parser.add_argument("--storage-key", default=AZURE["key"])
+    parser.add_argument("--imap-port", type=int, default=18643)
     args = parser.parse_args()
+    imap.serve(args.imap_port, imap_token_user)
     PUSH["dir"] = args.push_dir
     AZURE["key"] = args.storage_key
     ThreadingHTTPServer(("127.0.0.1", args.port), Handler).serve_forever()

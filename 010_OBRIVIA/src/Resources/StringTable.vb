@@ -3645,6 +3645,294 @@ Namespace Global.Resources
             Return If(DecodedStrings(1135), Decode(1135, 24180, 44))
         End Function
 
+        Public Shared Function CachedText356() As String
+            Return If(DecodedStrings(356), Decode(356, 24224, 19))
+        End Function
+
+        Public Shared Function CachedText357() As String
+            Return If(DecodedStrings(357), Decode(357, 24243, 20))
+        End Function
+
+        Public Shared Function GetString468() As String
+            Return If(DecodedStrings(468), Decode(468, 24263, 11))
+        End Function
+
+        Public Shared Function GetString469() As String
+            Return If(DecodedStrings(469), Decode(469, 24274, 10))
+        End Function
+
+        Public Shared Function GetString470() As String
+            Return If(DecodedStrings(470), Decode(470, 24284, 10))
+        End Function
+
+        Public Shared Function GetString471() As String
+            Return If(DecodedStrings(471), Decode(471, 24294, 12))
+        End Function
+
+        Public Shared Function GetString472() As String
+            Return If(DecodedStrings(472), Decode(472, 24306, 18))
+        End Function
+
+        Public Shared Function GetString473() As String
+            Return If(DecodedStrings(473), Decode(473, 24324, 14))
+        End Function
+
+        Public Shared Function GetString474() As String
+            Return If(DecodedStrings(474), Decode(474, 24338, 17))
+        End Function
+
+        Public Shared Function GetString475() As String
+            Return If(DecodedStrings(475), Decode(475, 24355, 8))
+        End Function
+
+        Public Shared Function GetString476() As String
+            Return If(DecodedStrings(476), Decode(476, 24363, 14))
+        End Function
+
+        Public Shared Function GetString477() As String
+            Return If(DecodedStrings(477), Decode(477, 24377, 13))
+        End Function
+
+        Public Shared Function GetString478() As String
+            Return If(DecodedStrings(478), Decode(478, 24390, 53))
+        End Function
+
+        Public Shared Function GetString479() As String
+            Return If(DecodedStrings(479), Decode(479, 24443, 20))
+        End Function
+
+        Public Shared Function GetString480() As String
+            Return If(DecodedStrings(480), Decode(480, 24463, 20))
+        End Function
+
+        Public Shared Function GetString481() As String
+            Return If(DecodedStrings(481), Decode(481, 24483, 17))
+        End Function
+
+        Public Shared Function GetString482() As String
+            Return If(DecodedStrings(482), Decode(482, 24500, 1))
+        End Function
+
+        Public Shared Function GetString483() As String
+            Return If(DecodedStrings(483), Decode(483, 24501, 14))
+        End Function
+
+        Public Shared Function GetString484() As String
+            Return If(DecodedStrings(484), Decode(484, 24515, 5))
+        End Function
+
+        Public Shared Function GetString485() As String
+            Return If(DecodedStrings(485), Decode(485, 24520, 2))
+        End Function
+
+        Public Shared Function GetString486() As String
+            Return If(DecodedStrings(486), Decode(486, 24522, 47))
+        End Function
+
+        Public Shared Function CachedString989() As String
+            Return If(DecodedStrings(989), Decode(989, 24569, 29))
+        End Function
+
+        Public Shared Function CachedString990() As String
+            Return If(DecodedStrings(990), Decode(990, 24598, 29))
+        End Function
+
+        Public Shared Function CachedString991() As String
+            Return If(DecodedStrings(991), Decode(991, 24627, 31))
+        End Function
+
+        Public Shared Function CachedString992() As String
+            Return If(DecodedStrings(992), Decode(992, 24658, 31))
+        End Function
+
+        Public Shared Function CachedString993() As String
+            Return If(DecodedStrings(993), Decode(993, 24689, 32))
+        End Function
+
+        Public Shared Function CachedString994() As String
+            Return If(DecodedStrings(994), Decode(994, 24721, 35))
+        End Function
+
+        Public Shared Function CachedString995() As String
+            Return If(DecodedStrings(995), Decode(995, 24756, 30))
+        End Function
+
+        Public Shared Function CachedString996() As String
+            Return If(DecodedStrings(996), Decode(996, 24786, 28))
+        End Function
+
+        Public Shared Function CachedString997() As String
+            Return If(DecodedStrings(997), Decode(997, 24814, 34))
+        End Function
+
+        Public Shared Function CachedString998() As String
+            Return If(DecodedStrings(998), Decode(998, 24848, 45))
+        End Function
+
+        Public Shared Function CachedString999() As String
+            Return If(DecodedStrings(999), Decode(999, 24893, 47))
+        End Function
+
+        Public Shared Function CachedString1000() As String
+            Return If(DecodedStrings(1000), Decode(1000, 24940, 30))
+        End Function
+
+        Public Shared Function CachedString1001() As String
+            Return If(DecodedStrings(1001), Decode(1001, 24970, 32))
+        End Function
+
+        Public Shared Function CachedString1002() As String
+            Return If(DecodedStrings(1002), Decode(1002, 25002, 36))
+        End Function
+
+        Public Shared Function CachedString1003() As String
+            Return If(DecodedStrings(1003), Decode(1003, 25038, 34))
+        End Function
+
+        Public Shared Function CachedString1008() As String
+            Return If(DecodedStrings(1008), Decode(1008, 25072, 42))
+        End Function
+
+        Public Shared Function CachedString1009() As String
+            Return If(DecodedStrings(1009), Decode(1009, 25114, 30))
+        End Function
+
+        Public Shared Function CachedString1010() As String
+            Return If(DecodedStrings(1010), Decode(1010, 25144, 31))
+        End Function
+
+        Public Shared Function CachedString1011() As String
+            Return If(DecodedStrings(1011), Decode(1011, 25175, 31))
+        End Function
+
+        Public Shared Function CachedString1058() As String
+            Return If(DecodedStrings(1058), Decode(1058, 25206, 29))
+        End Function
+
+        Public Shared Function CachedString1059() As String
+            Return If(DecodedStrings(1059), Decode(1059, 25235, 39))
+        End Function
+
+        Public Shared Function CachedString1060() As String
+            Return If(DecodedStrings(1060), Decode(1060, 25274, 35))
+        End Function
+
+        Public Shared Function CachedString1061() As String
+            Return If(DecodedStrings(1061), Decode(1061, 25309, 30))
+        End Function
+
+        Public Shared Function CachedString1062() As String
+            Return If(DecodedStrings(1062), Decode(1062, 25339, 46))
+        End Function
+
+        Public Shared Function CachedString1063() As String
+            Return If(DecodedStrings(1063), Decode(1063, 25385, 38))
+        End Function
+
+        Public Shared Function CachedString1064() As String
+            Return If(DecodedStrings(1064), Decode(1064, 25423, 41))
+        End Function
+
+        Public Shared Function CachedString1065() As String
+            Return If(DecodedStrings(1065), Decode(1065, 25464, 39))
+        End Function
+
+        Public Shared Function CachedString1066() As String
+            Return If(DecodedStrings(1066), Decode(1066, 25503, 31))
+        End Function
+
+        Public Shared Function CachedString1067() As String
+            Return If(DecodedStrings(1067), Decode(1067, 25534, 38))
+        End Function
+
+        Public Shared Function CachedString1068() As String
+            Return If(DecodedStrings(1068), Decode(1068, 25572, 40))
+        End Function
+
+        Public Shared Function CachedString1071() As String
+            Return If(DecodedStrings(1071), Decode(1071, 25612, 29))
+        End Function
+
+        Public Shared Function CachedString1072() As String
+            Return If(DecodedStrings(1072), Decode(1072, 25641, 37))
+        End Function
+
+        Public Shared Function CachedString1073() As String
+            Return If(DecodedStrings(1073), Decode(1073, 25678, 36))
+        End Function
+
+        Public Shared Function CachedString1074() As String
+            Return If(DecodedStrings(1074), Decode(1074, 25714, 28))
+        End Function
+
+        Public Shared Function CachedString1077() As String
+            Return If(DecodedStrings(1077), Decode(1077, 25742, 31))
+        End Function
+
+        Public Shared Function CachedString1078() As String
+            Return If(DecodedStrings(1078), Decode(1078, 25773, 36))
+        End Function
+
+        Public Shared Function CachedString1079() As String
+            Return If(DecodedStrings(1079), Decode(1079, 25809, 32))
+        End Function
+
+        Public Shared Function CachedString1080() As String
+            Return If(DecodedStrings(1080), Decode(1080, 25841, 36))
+        End Function
+
+        Public Shared Function CachedString1081() As String
+            Return If(DecodedStrings(1081), Decode(1081, 25877, 34))
+        End Function
+
+        Public Shared Function CachedString1082() As String
+            Return If(DecodedStrings(1082), Decode(1082, 25911, 42))
+        End Function
+
+        Public Shared Function CachedString1083() As String
+            Return If(DecodedStrings(1083), Decode(1083, 25953, 42))
+        End Function
+
+        Public Shared Function CachedString1084() As String
+            Return If(DecodedStrings(1084), Decode(1084, 25995, 40))
+        End Function
+
+        Public Shared Function CachedString1085() As String
+            Return If(DecodedStrings(1085), Decode(1085, 26035, 38))
+        End Function
+
+        Public Shared Function CachedString1086() As String
+            Return If(DecodedStrings(1086), Decode(1086, 26073, 27))
+        End Function
+
+        Public Shared Function CachedString1087() As String
+            Return If(DecodedStrings(1087), Decode(1087, 26100, 38))
+        End Function
+
+        Public Shared Function CachedString1107() As String
+            Return If(DecodedStrings(1107), Decode(1107, 26138, 35))
+        End Function
+
+        Public Shared Function CachedString1136() As String
+            Return If(DecodedStrings(1136), Decode(1136, 26173, 31))
+        End Function
+
+        Public Shared Function CachedString1137() As String
+            Return If(DecodedStrings(1137), Decode(1137, 26204, 31))
+        End Function
+
+        Public Shared Function CachedString1139() As String
+            Return If(DecodedStrings(1139), Decode(1139, 26235, 33))
+        End Function
+
+        Public Shared Function CachedString1140() As String
+            Return If(DecodedStrings(1140), Decode(1140, 26268, 38))
+        End Function
+
+        Public Shared Function CachedString1141() As String
+            Return If(DecodedStrings(1141), Decode(1141, 26306, 39))
+        End Function
+
         Shared Sub New()
             DecodedStrings = New String(1142) {}
             EncodedData = New Byte() {229, 219, 205, 199, 231, 203, 224, 194, 197, 202, 206, 213, 212, 210, 193, 214, 206, 218, 204, 220, 221, 208, 216, 216, _
@@ -4656,7 +4944,95 @@ Namespace Global.Resources
                 148, 154, 148, 217, 159, 138, 136, 149, 157, 129, 153, 139, 151, 131, 157, 154, 164, 235, 171, 166, 187, 163, 168, 237, _
                 172, 172, 180, 225, 164, 162, 228, 183, 191, 186, 188, 247, 138, 183, 185, 253, 164, 186, 181, 166, 179, 165, 167, 245, _
                 69, 77, 8, 93, 70, 74, 12, 64, 77, 71, 85, 77, 67, 7, 71, 74, 79, 87, 92, 25, 80, 80, 72, 29, _
-                80, 86, 16, 67, 83, 86, 80, 27}
+                80, 86, 16, 67, 83, 86, 80, 27, 105, 100, 102, 125, 107, 97, 120, 32, 102, 106, 115, 113, 105, 116, 109, 113, _
+                115, 116, 118, 120, 106, 107, 125, 126, 122, 126, 117, 127, 98, 44, 114, 124, 6, 14, 6, 8, 3, 10, 81, 34, _
+                0, 9, 5, 2, 18, 48, 12, 0, 8, 30, 42, 28, 14, 16, 14, 9, 60, 18, 29, 20, 36, 18, 4, 26, _
+                56, 63, 5, 38, 42, 42, 15, 34, 44, 37, 41, 38, 20, 34, 52, 42, 40, 47, 10, 60, 46, 48, 46, 41, _
+                28, 50, 61, 52, 118, 106, 116, 114, 209, 155, 213, 142, 237, 195, 201, 204, 208, 230, 205, 209, 210, 222, 246, 202, _
+                205, 200, 251, 213, 219, 222, 206, 248, 223, 195, 196, 200, 245, 216, 216, 192, 231, 229, 251, 205, 235, 233, 237, 248, _
+                238, 247, 243, 209, 231, 245, 229, 232, 233, 223, 253, 255, 255, 234, 240, 233, 225, 209, 229, 248, 250, 243, 208, 240, _
+                140, 138, 157, 133, 154, 156, 184, 133, 135, 195, 144, 128, 148, 134, 137, 128, 142, 158, 138, 138, 222, 144, 154, 221, _
+                134, 155, 149, 209, 132, 146, 132, 154, 184, 191, 232, 225, 181, 255, 177, 228, 226, 160, 175, 180, 170, 163, 228, 171, _
+                181, 175, 248, 187, 187, 255, 174, 184, 179, 183, 254, 159, 185, 247, 166, 176, 90, 68, 90, 93, 14, 88, 77, 94, _
+                2, 68, 73, 87, 67, 73, 10, 107, 85, 27, 87, 91, 84, 90, 95, 73, 18, 68, 81, 66, 22, 80, 93, 67, _
+                111, 101, 38, 91, 107, 127, 99, 127, 118, 74, 109, 113, 99, 117, 119, 106, 116, 122, 108, 124, 65, 102, 101, 100, _
+                107, 94, 93, 117, 114, 95, 92, 120, 7, 24, 27, 71, 22, 3, 31, 21, 28, 76, 52, 9, 3, 71, 22, 0, _
+                10, 20, 10, 13, 94, 28, 19, 8, 30, 23, 80, 31, 25, 3, 84, 23, 47, 107, 45, 49, 62, 32, 62, 57, _
+                39, 39, 96, 105, 37, 50, 40, 49, 47, 41, 61, 121, 37, 111, 33, 116, 124, 7, 56, 52, 118, 62, 57, 52, _
+                205, 206, 219, 137, 205, 192, 217, 193, 198, 131, 206, 206, 210, 135, 198, 192, 154, 201, 221, 216, 218, 145, 232, 213, _
+                215, 147, 217, 220, 215, 208, 209, 149, 233, 228, 253, 229, 234, 175, 226, 226, 246, 163, 226, 228, 166, 244, 229, 243, _
+                255, 255, 182, 205, 246, 250, 188, 244, 255, 242, 247, 244, 182, 244, 251, 224, 134, 143, 200, 135, 129, 155, 204, 143, _
+                135, 195, 146, 132, 139, 136, 146, 128, 158, 213, 172, 145, 155, 223, 149, 144, 147, 148, 149, 209, 149, 152, 129, 153, _
+                174, 235, 166, 166, 186, 239, 174, 168, 226, 182, 176, 165, 167, 179, 161, 161, 244, 143, 176, 188, 254, 182, 177, 188, _
+                181, 182, 163, 241, 181, 184, 161, 185, 78, 11, 70, 70, 90, 15, 78, 72, 2, 81, 69, 76, 73, 81, 65, 65, _
+                20, 111, 80, 92, 30, 86, 81, 92, 85, 86, 67, 17, 85, 88, 65, 89, 110, 43, 102, 102, 122, 47, 110, 104, _
+                34, 103, 111, 118, 104, 107, 107, 100, 126, 126, 124, 55, 74, 119, 121, 61, 127, 114, 121, 125, 116, 120, 108, 53, _
+                9, 4, 29, 5, 10, 79, 2, 2, 22, 67, 2, 4, 70, 21, 1, 4, 30, 85, 44, 17, 27, 95, 17, 28, _
+                27, 31, 3, 81, 21, 24, 1, 25, 46, 107, 38, 38, 58, 111, 46, 40, 98, 49, 37, 32, 34, 105, 16, 45, _
+                63, 123, 53, 56, 55, 51, 47, 125, 49, 60, 37, 61, 50, 119, 58, 58, 222, 139, 202, 204, 142, 203, 195, 218, _
+                204, 207, 207, 192, 194, 194, 192, 139, 238, 211, 221, 153, 208, 202, 209, 223, 215, 193, 144, 222, 208, 151, 193, 219, _
+                248, 238, 233, 237, 174, 226, 237, 228, 238, 240, 160, 226, 233, 242, 232, 225, 186, 245, 247, 237, 190, 253, 249, 189, _
+                224, 246, 241, 245, 184, 195, 252, 240, 202, 134, 137, 128, 130, 207, 152, 130, 137, 134, 142, 193, 133, 136, 145, 137, _
+                158, 219, 150, 150, 138, 223, 158, 152, 210, 144, 152, 148, 149, 156, 145, 145, 234, 164, 186, 233, 188, 170, 162, 168, _
+                181, 166, 164, 239, 146, 175, 161, 229, 180, 190, 172, 174, 177, 173, 183, 253, 177, 188, 165, 189, 178, 247, 186, 186, _
+                94, 11, 74, 76, 14, 93, 73, 76, 70, 13, 116, 73, 67, 7, 64, 74, 89, 78, 85, 92, 80, 75, 28, 94, _
+                93, 70, 92, 85, 22, 89, 91, 65, 42, 105, 109, 41, 125, 110, 122, 104, 102, 45, 84, 105, 99, 39, 96, 106, _
+                121, 110, 117, 124, 112, 107, 60, 126, 125, 102, 124, 117, 54, 121, 123, 97, 74, 9, 13, 73, 13, 0, 1, 29, _
+                14, 6, 20, 4, 2, 73, 48, 13, 31, 91, 28, 22, 29, 10, 17, 24, 28, 7, 80, 18, 25, 2, 24, 17, _
+                106, 37, 39, 61, 110, 45, 41, 109, 48, 38, 45, 46, 48, 34, 32, 107, 14, 51, 61, 121, 49, 45, 59, 60, _
+                60, 58, 35, 48, 34, 62, 59, 59, 138, 200, 192, 200, 220, 219, 140, 206, 205, 214, 204, 197, 134, 201, 203, 209, _
+                154, 217, 221, 153, 220, 202, 213, 209, 198, 157, 228, 217, 211, 151, 210, 192, 228, 229, 237, 229, 174, 236, 227, 248, _
+                238, 231, 160, 239, 233, 243, 164, 231, 255, 187, 250, 236, 247, 243, 232, 179, 198, 251, 245, 177, 251, 242, 231, 230, _
+                139, 140, 141, 154, 206, 140, 131, 152, 142, 135, 192, 143, 137, 147, 196, 135, 159, 219, 138, 156, 159, 155, 210, 169, _
+                154, 150, 208, 156, 147, 132, 135, 148, 173, 174, 232, 170, 161, 186, 160, 169, 226, 173, 175, 181, 230, 165, 161, 229, _
+                169, 186, 174, 188, 186, 241, 136, 181, 183, 243, 190, 190, 162, 190, 183, 176, 10, 72, 71, 92, 66, 75, 12, 67, _
+                77, 87, 0, 67, 67, 7, 86, 64, 91, 95, 22, 109, 86, 90, 28, 83, 93, 71, 89, 82, 83, 23, 87, 90, _
+                127, 103, 108, 41, 96, 96, 120, 45, 96, 102, 32, 108, 103, 117, 111, 96, 126, 59, 121, 106, 62, 109, 121, 124, _
+                118, 61, 68, 121, 115, 55, 122, 122, 30, 2, 11, 12, 78, 12, 3, 24, 12, 23, 64, 2, 9, 18, 8, 1, _
+                90, 21, 23, 13, 94, 29, 25, 93, 0, 22, 17, 21, 88, 35, 28, 16, 106, 57, 45, 57, 33, 61, 56, 109, _
+                33, 44, 53, 45, 34, 103, 42, 42, 46, 123, 58, 60, 126, 61, 41, 52, 62, 39, 126, 5, 62, 50, 116, 38, _
+                201, 195, 205, 205, 219, 195, 201, 223, 130, 192, 207, 207, 192, 206, 195, 208, 200, 218, 204, 208, 209, 209, 156, 222, _
+                221, 198, 220, 213, 150, 217, 219, 193, 170, 233, 237, 169, 252, 234, 237, 233, 172, 215, 232, 228, 166, 244, 231, 237, _
+                255, 255, 237, 245, 251, 237, 188, 235, 251, 246, 231, 177, 245, 248, 225, 249, 142, 203, 134, 134, 154, 207, 142, 136, _
+                194, 129, 149, 136, 138, 147, 202, 177, 146, 158, 216, 138, 157, 151, 153, 153, 135, 159, 149, 131, 214, 131, 145, 152, _
+                186, 167, 169, 189, 171, 239, 175, 162, 183, 175, 164, 225, 168, 168, 176, 229, 184, 190, 248, 171, 187, 190, 184, 243, _
+                134, 187, 181, 241, 165, 180, 188, 176, 78, 94, 68, 76, 92, 15, 73, 91, 71, 77, 84, 82, 6, 68, 75, 80, _
+                86, 95, 24, 87, 81, 75, 28, 95, 87, 19, 66, 84, 87, 83, 26, 97, 98, 110, 40, 97, 97, 99, 101, 105, _
+                99, 122, 115, 33, 101, 104, 113, 105, 126, 59, 118, 118, 106, 63, 126, 120, 50, 97, 117, 112, 114, 57, 64, 125, _
+                15, 75, 17, 12, 15, 29, 76, 30, 1, 11, 5, 5, 19, 11, 1, 23, 90, 24, 23, 12, 18, 27, 92, 19, _
+                29, 7, 80, 19, 19, 87, 22, 0, 35, 39, 60, 103, 26, 39, 41, 109, 49, 32, 40, 36, 34, 50, 40, 32, _
+                40, 123, 59, 49, 49, 54, 63, 56, 33, 115, 51, 62, 35, 59, 48, 117, 196, 196, 220, 137, 204, 202, 140, 223, _
+                199, 194, 196, 143, 242, 207, 193, 133, 217, 211, 217, 203, 202, 159, 223, 210, 199, 223, 212, 145, 216, 216, 192, 149, _
+                232, 238, 168, 235, 251, 230, 224, 249, 172, 215, 232, 228, 166, 228, 236, 228, 232, 239, 184, 234, 251, 235, 232, 244, _
+                252, 244, 227, 177, 245, 248, 225, 249, 142, 203, 134, 134, 154, 207, 142, 136, 194, 145, 133, 128, 130, 201, 176, 141, _
+                159, 219, 145, 148, 159, 152, 153, 221, 145, 159, 145, 130, 133, 146, 135, 213, 169, 164, 189, 165, 170, 239, 162, 162, _
+                182, 227, 162, 164, 230, 181, 161, 164, 190, 245, 140, 177, 187, 255, 186, 180, 190, 182, 240, 178, 185, 162, 184, 177, _
+                10, 69, 71, 93, 14, 77, 73, 13, 81, 66, 86, 68, 66, 9, 112, 77, 95, 27, 94, 80, 82, 90, 28, 94, _
+                93, 70, 92, 85, 22, 89, 91, 65, 42, 105, 109, 41, 123, 127, 96, 98, 99, 103, 101, 101, 40, 83, 108, 96, _
+                58, 120, 119, 119, 120, 118, 123, 104, 96, 114, 100, 120, 121, 121, 52, 118, 5, 30, 4, 13, 78, 1, 3, 25, _
+                66, 1, 5, 65, 20, 2, 5, 1, 84, 47, 16, 28, 94, 27, 19, 30, 7, 30, 21, 31, 2, 4, 84, 22, _
+                37, 62, 36, 45, 110, 33, 35, 57, 98, 33, 37, 97, 52, 34, 37, 33, 116, 15, 48, 60, 126, 59, 51, 62, _
+                39, 62, 53, 63, 34, 119, 55, 58, 223, 199, 204, 137, 192, 192, 216, 141, 192, 198, 128, 194, 201, 202, 212, 201, _
+                223, 207, 221, 221, 144, 235, 212, 216, 146, 215, 223, 210, 195, 218, 209, 219, 254, 171, 235, 230, 251, 227, 232, 173, _
+                236, 236, 244, 161, 228, 226, 164, 240, 234, 255, 249, 237, 251, 251, 178, 201, 250, 246, 176, 245, 249, 244, 225, 248, _
+                143, 133, 156, 201, 141, 142, 152, 136, 133, 140, 146, 136, 131, 148, 196, 134, 149, 142, 148, 157, 222, 145, 147, 137, _
+                210, 145, 149, 209, 132, 146, 149, 145, 228, 159, 160, 172, 238, 172, 160, 162, 183, 167, 224, 165, 180, 174, 178, 160, _
+                250, 186, 187, 186, 177, 170, 178, 169, 242, 176, 191, 164, 186, 179, 244, 187, 69, 95, 8, 75, 75, 15, 94, 72, _
+                67, 71, 14, 117, 78, 66, 4, 70, 86, 84, 77, 93, 30, 91, 78, 84, 68, 86, 16, 69, 89, 92, 81, 91, _
+                42, 104, 103, 124, 98, 107, 44, 99, 109, 119, 32, 99, 99, 39, 118, 96, 123, 127, 54, 77, 118, 122, 60, 121, _
+                125, 112, 101, 124, 115, 121, 96, 102, 74, 8, 7, 28, 2, 11, 76, 3, 13, 23, 64, 3, 3, 71, 0, 10, _
+                13, 21, 20, 22, 31, 27, 25, 25, 92, 39, 24, 20, 86, 26, 21, 5, 106, 40, 39, 60, 34, 43, 108, 35, _
+                45, 55, 96, 35, 35, 103, 38, 48, 51, 55, 44, 119, 10, 55, 57, 125, 32, 54, 60, 48, 34, 50, 48, 117, _
+                197, 201, 194, 204, 205, 219, 223, 141, 193, 204, 213, 205, 194, 135, 202, 202, 206, 155, 218, 220, 158, 205, 217, 220, _
+                214, 157, 228, 217, 211, 151, 252, 225, 199, 199, 168, 228, 225, 235, 249, 225, 231, 163, 227, 238, 243, 235, 224, 165, _
+                244, 244, 236, 185, 252, 250, 188, 255, 231, 250, 252, 229, 184, 195, 252, 240, 202, 185, 187, 186, 206, 137, 137, 136, _
+                134, 195, 131, 142, 147, 139, 128, 197, 148, 148, 140, 217, 156, 154, 220, 143, 151, 146, 148, 223, 162, 159, 145, 213, _
+                153, 154, 132, 233, 168, 170, 169, 169, 226, 160, 175, 180, 170, 163, 228, 171, 181, 175, 248, 187, 187, 255, 174, 184, _
+                179, 183, 254, 133, 190, 178, 244, 166, 90, 74, 90, 66, 66, 70, 66, 72, 2, 64, 79, 84, 74, 67, 4, 75, _
+                85, 79, 24, 91, 91, 31, 94, 72, 91, 95, 68, 31, 98, 95, 81, 21, 111, 106, 123, 112, 46, 127, 101, 104, _
+                34, 96, 104, 96, 116, 115, 36, 102, 117, 110, 116, 125, 62, 113, 115, 105, 50, 113, 117, 49, 116, 98, 125, 121, _
+                30, 69, 60, 1, 11, 79, 9, 12, 17, 26, 64, 13, 15, 9, 1, 69, 25, 19, 25, 11, 10, 95, 31, 18, _
+                7, 31, 20, 81, 24, 24, 0, 85, 40, 46, 104, 43, 59, 38, 32, 57, 108}
             For index As Integer = 0 To EncodedData.Length - 1
                 EncodedData(index) = CByte((EncodedData(index) Xor index Xor 170) And &HFF)
             Next

@@ -132,6 +132,7 @@ Public Class Reports
                                     Context.Response.ContentType = MimeMapping.GetMimeMapping(tempFilePath)
                                     Context.Response.TransmitFile(path)
                                     Context.Response.Flush()
+                                    Context.Response.SuppressContent = True
                                 End If
                             Catch ex As Exception
                                 Throw New Exceptions.LocalizedException(ex, Exceptions.LocalizedException.SeverityTypes.Warning, Nothing)

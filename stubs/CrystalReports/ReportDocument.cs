@@ -121,6 +121,9 @@ namespace CrystalDecisions.CrystalReports.Engine
             response.ContentType = ReportRenderer.ContentType(formatType);
             response.AddHeader("Content-Disposition", (asAttachment ? "attachment" : "inline") + "; filename=\"" + attachmentName + ReportRenderer.Extension(formatType) + "\"");
             response.BinaryWrite(bytes);
+            response.Flush();
+            // Nothing more goes out after the file, also where End does not stop the page (Mono).
+            response.SuppressContent = true;
             response.End();
         }
 

@@ -5,8 +5,7 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's scheduler, scheduler view and year scheduler controllers, called as the routes call them.</summary>
 Public Class CalendarControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     ''' <summary>
     ''' An object (NewObject) with dated rows a (1 March 9:30, 90 minutes, of admin), b (2 March, of other) and c (1 April, of admin),
@@ -21,14 +20,9 @@ Public Class CalendarControllerTests
         Database.Execute("INSERT INTO SchedulerSources (SchedulerName, SourceOrder, StartDate, StartTime, Duration, DescripTemplate, KeyFields, Color, UserIdField, TokenDefault) VALUES (@p0, 1, 'Day', 'At', 'Minutes', '{Name} #{Id}', 'Id', '#f00', 'Owner', 1)", t)
         Database.Execute("INSERT INTO SchedulerHolidays (SchedulerName, HolidayDate, Descrip) VALUES (@p0, '2026-03-19', 'Holiday'), (@p0, '2027-01-01', 'Next year')", t)
         Database.Execute("INSERT INTO Modules (ModuleName, TypeId, ObjectName, SchedulerName) VALUES (@p0, 'scheduler', @p1, @p0)", t, t & "s")
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+        SignIn()
         Return t
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
 
     Private Shared Function Titles(events As IEnumerable(Of Scheduler.SchedulerEvent)) As String
         Return String.Join(",", events.Select(Function(e) e.Title))
@@ -38,9 +32,9 @@ Public Class CalendarControllerTests
     Public Sub SchedulerControllerGivesTheTemplateTheSourcesAndTheEventsOfTheMonth()
         Dim t As String = NewCalendar()
         Dim c As New SchedulerController()
-        Assert.Equal("month", ListControllerTests.Data(Of BaseCollection)(c.GetSchedulerTemplate(t))("DefaultView"))
-        Dim source As SchedulerView.SchedulerConfigResult = ListControllerTests.Data(Of SchedulerView.SchedulerConfigResult())(c.GetSchedulerConfig(t)).Single()
-        Dim events = ListControllerTests.Data(Of List(Of Scheduler.SchedulerEvent))(c.GetSchedulerResult(t & "s", Nothing, "2026-03-01", "2026-04-01", source.StartDate, Nothing, source.StartTime, Nothing,
+        Assert.Equal("month", Data(Of BaseCollection)(c.GetSchedulerTemplate(t))("DefaultView"))
+        Dim source As SchedulerView.SchedulerConfigResult = Data(Of SchedulerView.SchedulerConfigResult())(c.GetSchedulerConfig(t)).Single()
+        Dim events = Data(Of List(Of Scheduler.SchedulerEvent))(c.GetSchedulerResult(t & "s", Nothing, "2026-03-01", "2026-04-01", source.StartDate, Nothing, source.StartTime, Nothing,
             source.Duration, source.DescripTemplate, source.Keys, source.Color, source.UserIdField, Nothing, Nothing, Nothing, source.TokenDefault, Nothing))
         Dim a As Scheduler.SchedulerEvent = events.Single()
         Assert.Equal("a #1", a.Title)
@@ -48,7 +42,7 @@ Public Class CalendarControllerTests
         Assert.Equal("2026-03-01T11:00:00", a.End)
         Assert.Equal("#f00", a.Color)
         Assert.Equal("1", a.Id)
-        Assert.Equal("b", Titles(ListControllerTests.Data(Of List(Of Scheduler.SchedulerEvent))(c.GetSchedulerResult(t & "s", Nothing, "2026-03-01", "2026-04-01", "Day", Nothing, Nothing, Nothing,
+        Assert.Equal("b", Titles(Data(Of List(Of Scheduler.SchedulerEvent))(c.GetSchedulerResult(t & "s", Nothing, "2026-03-01", "2026-04-01", "Day", Nothing, Nothing, Nothing,
             Nothing, "{Name}", Nothing, Nothing, "Owner", "other", Nothing, Nothing, Nothing, Nothing))))
     End Sub
 
@@ -56,9 +50,9 @@ Public Class CalendarControllerTests
     Public Sub SchedulerViewControllerReadsThePageObjectsRowsThroughTheModulesSources()
         Dim t As String = NewCalendar()
         Dim c As New SchedulerViewController()
-        Dim sources = ListControllerTests.Data(Of SchedulerView.SchedulerConfigResult())(c.GetSchedulerConfig(t))
+        Dim sources = Data(Of SchedulerView.SchedulerConfigResult())(c.GetSchedulerConfig(t))
         sources(0).TokenDefault = Nothing
-        Dim view = ListControllerTests.Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerViewConfig(t & "s", "Id > 1", t, "2026-03-01", "2027-01-01", Nothing, sources))
+        Dim view = Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerViewConfig(t & "s", "Id > 1", t, "2026-03-01", "2027-01-01", Nothing, sources))
         Assert.Equal("b #2,c #3", Titles(view.Events))
         Assert.Equal("month", view.Settings("DefaultView"))
         Assert.Equal("2026-03-02T00:00:00", view.Events(0).Start)
@@ -69,11 +63,11 @@ Public Class CalendarControllerTests
     Public Sub SchedulerYearControllerGivesHolidaysTheChosenUsersEventsAndTheChoices()
         Dim t As String = NewCalendar()
         Dim c As New SchedulerYearController()
-        Assert.Equal("Holiday", ListControllerTests.Data(Of List(Of BaseCollection))(c.GetSchedulerHolidays(t, "2026-01-01", "2027-01-01")).Single()("Descrip"))
-        Dim year = ListControllerTests.Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerYearConfig(t & "s", Nothing, t, "2026-01-01", "2027-01-01", Nothing, "other"))
+        Assert.Equal("Holiday", Data(Of List(Of BaseCollection))(c.GetSchedulerHolidays(t, "2026-01-01", "2027-01-01")).Single()("Descrip"))
+        Dim year = Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerYearConfig(t & "s", Nothing, t, "2026-01-01", "2027-01-01", Nothing, "other"))
         Assert.Equal("b #2", Titles(year.Events))
-        Assert.Equal("a #1,c #3", Titles(ListControllerTests.Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerYearConfig(t & "s", Nothing, t, "2026-01-01", "2027-01-01", Nothing, Nothing)).Events))
-        Assert.Equal("admin", ListControllerTests.Data(Of List(Of BaseCollection))(c.GetSchedulerCombo(t)).Single()("Text"))
+        Assert.Equal("a #1,c #3", Titles(Data(Of SchedulerView.SchedulerViewResult)(c.GetSchedulerYearConfig(t & "s", Nothing, t, "2026-01-01", "2027-01-01", Nothing, Nothing)).Events))
+        Assert.Equal("admin", Data(Of List(Of BaseCollection))(c.GetSchedulerCombo(t)).Single()("Text"))
     End Sub
 
 End Class

@@ -6,16 +6,14 @@ Imports Message = OBRIVIA.UI.Chatter.Message
 
 ''' <summary>The jobs of 010's chatter and notify controllers, called as the routes call them.</summary>
 Public Class ChatterControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     Private Const Admin As String = "00000000-0000-0000-0000-000000000001"
 
     ''' <summary>An object (NewObject) with the administrator signed in.</summary>
-    Private Shared Function SignIn() As String
+    Private Shared Function SignedInObject() As String
         Dim t As String = ObjectsTests.NewObject()
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+        SignIn()
         Return t
     End Function
 
@@ -26,23 +24,13 @@ Public Class ChatterControllerTests
         Return tag
     End Function
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Dim reply As Object = CType(result, JsonResult).Data
-        If TypeOf reply Is OBRIVIA.Jerror Then Throw New Xunit.Sdk.XunitException(CType(reply, OBRIVIA.Jerror).message)
-        Return CType(reply, T)
-    End Function
-
     Private Shared Function File(name As String) As OBRIVIA.UI.Chatter.Attachment
         Return New OBRIVIA.UI.Chatter.Attachment With {.Name = name, .DocumentType = "text/plain", .Base64 = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(name))}
     End Function
 
     <Fact>
     Public Sub AMessageKeepsItsFileAndNotifiesTheMentionedUserWithHisBadge()
-        Dim t As String = SignIn()
+        Dim t As String = SignedInObject()
         Dim user As String = NewUser()
         Dim context As New EventsTests.RecordingContext()
         Dim before As Microsoft.AspNet.SignalR.IHubContext = Events.HubContext
@@ -67,7 +55,7 @@ Public Class ChatterControllerTests
 
     <Fact>
     Public Sub OnlyTheAuthorUpdatesOrDeletesAMessageAndNewMentionsAloneAreNotified()
-        Dim t As String = SignIn()
+        Dim t As String = SignedInObject()
         Dim user As String = NewUser()
         Dim other As String = NewUser()
         Dim c As New ChatterController()
@@ -87,7 +75,7 @@ Public Class ChatterControllerTests
 
     <Fact>
     Public Sub MentionsOfferTheUsersWhoMaySeeTheObject()
-        Dim t As String = SignIn()
+        Dim t As String = SignedInObject()
         Dim user As String = NewUser()
         Dim hidden As String = NewUser()
         Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView) VALUES ('User', @p0, @p1, 0)", hidden, t)

@@ -17,28 +17,7 @@ End Class
 
 ''' <summary>The jobs of 010's entity, process, designer and REST controllers, called as the routes call them.</summary>
 Public Class ControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
-
-    ''' <summary>The administrator's token stands for the request's, made after the test's objects are configured.</summary>
-    Friend Shared Sub SignIn()
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Friend Shared Function Data(Of T)(result As ActionResult) As T
-        Dim value As Object = DirectCast(result, JsonResult).Data
-        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message & DirectCast(value, OBRIVIA.Jerror).stackTrace, ""))
-        Return DirectCast(value, T)
-    End Function
-
-    Private Shared Function Pair(key As String, value As Object) As KeyValuePairs
-        Return New KeyValuePairs With {.Key = key, .Value = value}
-    End Function
+    Inherits SignedInTest
 
     <Fact>
     Public Sub EntityControllerInsertsReadsUpdatesAndDeletes()

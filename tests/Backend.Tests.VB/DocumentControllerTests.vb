@@ -5,24 +5,14 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's document, file browser, upload, image and image recognition controllers and Download.ashx.</summary>
 Public Class DocumentControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     ''' <summary>An object (NewObject) with the row 1 "alpha" and the administrator signed in.</summary>
     Private Shared Function NewRow() As String
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('alpha')")
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+        SignIn()
         Return t
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Return ListControllerTests.Data(Of T)(result)
     End Function
 
     Private Shared Function B64(s As String) As String

@@ -6,27 +6,7 @@ Imports OBRIVIA.Web
 
 ''' <summary>The edit forms' jobs: the designer's changes, the dependencies they save and process, and validation.</summary>
 Public Class EditControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Sub SignIn()
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Dim value As Object = DirectCast(result, JsonResult).Data
-        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message, ""))
-        Return DirectCast(value, T)
-    End Function
-
-    Private Shared Function Pair(key As String, value As Object) As KeyValuePairs
-        Return New KeyValuePairs With {.Key = key, .Value = value}
-    End Function
+    Inherits SignedInTest
 
     <Fact>
     Public Sub DesignerChangesTheFormAndItsDependenciesActOnTheValues()

@@ -4,8 +4,7 @@ Imports OBRIVIA.Plugins.Less
 Imports OBRIVIA.Web
 
 Public Class LessTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     Private Shared Function Tag() As String
         Return "l" & Guid.NewGuid().ToString("N").Substring(0, 8)
@@ -29,12 +28,6 @@ Public Class LessTests
         Database.Execute("INSERT INTO UserSettings (UserId, Mode) VALUES (@p0, @p1)", id, mode)
         Return t
     End Function
-
-    ''' <summary>The user's token stands for the request's, as where a process runs without one.</summary>
-    Private Shared Sub SignIn(userName As String)
-        HttpContextManager.SetCurrentContext(Nothing, userName)
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken(userName)
-    End Sub
 
     Private Shared Function Compile(less As String) As String
         Dim config As New DotlessConfiguration()
@@ -72,10 +65,6 @@ Public Class LessTests
             AppDomain.Unload(domain)
         End Try
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
 
     <Fact>
     Public Sub SkinLessCompilesWithTheUserSkinAndMode()

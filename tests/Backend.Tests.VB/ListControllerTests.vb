@@ -7,27 +7,14 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's list, view, kanban and timeline controllers, called as the routes call them.</summary>
 Public Class ListControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     ''' <summary>An object (NewObject) with the rows b, a, c and the administrator signed in.</summary>
     Friend Shared Function NewList() As String
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('b'), ('a'), ('c')")
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
+        SignIn()
         Return t
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    ''' <summary>What the action answered, as T; an error reply fails the test with its message.</summary>
-    Friend Shared Function Data(Of T)(result As ActionResult) As T
-        Dim reply As Object = CType(result, JsonResult).Data
-        If TypeOf reply Is OBRIVIA.Jerror Then Throw New Xunit.Sdk.XunitException(CType(reply, OBRIVIA.Jerror).message)
-        Return CType(reply, T)
     End Function
 
     Private Shared Function Names(rows As IEnumerable(Of BaseCollection)) As String

@@ -6,27 +6,7 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's MasterTableController and TestController, called as the routes call them.</summary>
 Public Class MasterTableControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
-
-    Private Shared Sub SignIn(userName As String)
-        HttpContextManager.SetCurrentContext(Nothing, userName)
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken(userName)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Dim value As Object = DirectCast(result, JsonResult).Data
-        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message, ""))
-        Return DirectCast(value, T)
-    End Function
-
-    Private Shared Function Pair(key As String, value As Object) As KeyValuePairs
-        Return New KeyValuePairs With {.Key = key, .Value = value}
-    End Function
+    Inherits SignedInTest
 
     <Fact>
     Public Sub MasterTablesAreEditedByAUserWhoMayAndReadOnlyByOneWhoMayNot()

@@ -5,23 +5,7 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's page, navigation and menu controllers, called as the routes call them.</summary>
 Public Class PageControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
-
-    Private Shared Sub SignIn()
-        HttpContextManager.SetCurrentContext(Nothing, "admin")
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Dim value As Object = DirectCast(result, JsonResult).Data
-        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message & DirectCast(value, OBRIVIA.Jerror).stackTrace, ""))
-        Return DirectCast(value, T)
-    End Function
+    Inherits SignedInTest
 
     Private Shared Function Tag() As String
         Return "u" & Guid.NewGuid().ToString("N").Substring(0, 8)

@@ -8,13 +8,12 @@ Imports OBRIVIA.Web
 ''' HttpContext, and making one here turns the process's configuration to Mono's web configuration (see OfflineTests).
 ''' </summary>
 Public Class ReportControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     Private ReadOnly rpt As String = Path.Combine(Path.GetTempPath(), "r" & Guid.NewGuid().ToString("N") & ".rpt")
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         File.Delete(rpt)
     End Sub
 
@@ -27,7 +26,7 @@ Public Class ReportControllerTests
         Database.Execute("INSERT INTO ConfigReportParams (ReportName, PropertyName, PropertyLabel, DefaultValue) VALUES (@p0, 'Who', 'Who', '{Name}')", t & "r")
         Database.Execute("INSERT INTO ConfigObjectReports (ObjectName, ReportName) VALUES (@p0, @p1), (@p2, @p1)", t, t & "r", t & "s")
         OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
-        ControllerTests.SignIn()
+        SignIn()
         Return t
     End Function
 
@@ -35,14 +34,14 @@ Public Class ReportControllerTests
     Public Sub ReportControllerGivesTheExcelOfTheRowsAndTheReportsConfig()
         Dim t As String = ReportedObject()
         Dim c As New ReportController()
-        Dim excel = ControllerTests.Data(Of OBRIVIA.UI.Report.ReportFile)(c.GetReportExcel(t & "s", "Id > 0", t & "r", "Name = 'Bruno'"))
+        Dim excel = Data(Of OBRIVIA.UI.Report.ReportFile)(c.GetReportExcel(t & "s", "Id > 0", t & "r", "Name = 'Bruno'"))
         Assert.Equal("Names.xlsx", excel.FileName)
         Using xlsx As SpreadsheetDocument = SpreadsheetDocument.Open(New MemoryStream(Convert.FromBase64String(excel.Content)), False)
             Dim cells = xlsx.WorkbookPart.WorksheetParts.SelectMany(Function(w) w.Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Cell)()).Select(Function(x) x.InnerText).ToList()
             Assert.Contains("Bruno", cells)
             Assert.DoesNotContain("Alba", cells)
         End Using
-        Dim config = ControllerTests.Data(Of OBRIVIA.Objects.Settings.ReportSettings)(c.GetReportConfig(t & "r", t, "Id = 2"))
+        Dim config = Data(Of OBRIVIA.Objects.Settings.ReportSettings)(c.GetReportConfig(t & "r", t, "Id = 2"))
         Assert.Equal("Names", config.ReportDescrip)
         Assert.Equal("Bruno", config.Params("Who").DefaultValue)
     End Sub

@@ -5,20 +5,9 @@ Imports OBRIVIA.Web
 
 ''' <summary>The jobs of 010's MailController (UI.Mail) on mailboxes of the IMAP stand-in (stubs/imap.py, 127.0.0.1:18643).</summary>
 Public Class WebmailControllerTests
-    Inherits ProgramTest
-    Implements IDisposable
+    Inherits SignedInTest
 
     Private Const Stand As String = "http://127.0.0.1:18600/oauth/microsoft/"
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        HttpContextManager.MockConfToken = Nothing
-    End Sub
-
-    Private Shared Function Data(Of T)(result As ActionResult) As T
-        Dim value As Object = DirectCast(result, JsonResult).Data
-        Assert.False(TypeOf value Is OBRIVIA.Jerror, If(TypeOf value Is OBRIVIA.Jerror, DirectCast(value, OBRIVIA.Jerror).message, ""))
-        Return DirectCast(value, T)
-    End Function
 
     ''' <summary>A signed-in user of the test's own whose mail account is on the IMAP stand-in (with a token endpoint when endpoint is given).</summary>
     Private Shared Function NewMailUser(ByRef userId As String, Optional endpoint As String = Nothing) As String
@@ -28,8 +17,7 @@ Public Class WebmailControllerTests
                          name, name & "@example.org", endpoint)
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, SecurityStamp, CultureId) VALUES (@p0, @p1, @p2, 'x', 'en-US')", userId, name, name & "@example.org")
         Database.Execute("INSERT INTO UserSettings (UserId, MailAccountId) VALUES (@p0, @p1)", userId, name)
-        HttpContextManager.SetCurrentContext(Nothing, name)
-        HttpContextManager.MockConfToken = GlobalVars.CreateConfToken(name)
+        SignIn(name)
         Return name
     End Function
 

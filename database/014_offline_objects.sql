@@ -15,3 +15,16 @@ INSERT IGNORE INTO ConfigObjects (ObjectName, Description, IsCollection, ParentN
 INSERT IGNORE INTO ConfigObjectRelations (ParentName, ObjectName, Relation) VALUES ('sysOfflineSync', 'sysOfflineSyncTables', 'SyncId = SyncId');
 INSERT IGNORE INTO ConfigObjectViews (ObjectName, ViewName, Description, ConnStringId, `SQL`, IsDefault) VALUES
   ('sysOfflineImageConfig', 'All', 'All', 'ApplicationServices', 'SELECT Id, AppName, ObjectName, ImageClassId, MaxWidth, MaxHeight FROM sysOfflineImagesConfig', 1);
+
+-- The processes of Offline that the mobile apps run by name (process name = method name).
+INSERT IGNORE INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id, cpr_file, cpr_class_name, cpr_method_name) VALUES
+  ('sysOfflineSendTable', 'Receive a page of a table of a synchronization', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'sysOfflineSendTable'),
+  ('GetAppConfig', 'Read the configuration of the mobile app', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'GetAppConfig'),
+  ('SyncDataCollection', 'Apply the synchronizations', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SyncDataCollection'),
+  ('SyncData', 'Apply the synchronization', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SyncData'),
+  ('GetAPPDataSchema', 'Read the data schema of the mobile app', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'GetAPPDataSchema'),
+  ('SendAllPushMessages', 'Send the pending push messages', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendAllPushMessages'),
+  ('SendPushMessage', 'Send a push message to a device', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendPushMessage'),
+  ('GetAPPFileResource', 'Read a file resource of the mobile app', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'GetAPPFileResource'),
+  ('SetRecognitionImage', 'Save an image for recognition', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SetRecognitionImage'),
+  ('SendLocationData', 'Save the locations of a device', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendLocationData');

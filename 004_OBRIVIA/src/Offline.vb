@@ -233,7 +233,6 @@ Public Class Offline
             _DataView = New DataView(_DataTable)
 
             Dim _FieldName As String
-            Dim _UsedFirstValue As Boolean = True
 
             If Not OnlyDocs Then
 
@@ -258,15 +257,19 @@ Public Class Offline
                 End If
             End If
 
-            _UsedFirstValue = True
+            _FieldName = él.Vacío
 
             _DataView.RowFilter = él.CondNMOD
             If _DataView.Count > 0 Then
                 For Each _Row As DataRowView In _DataView
-                    If _UsedFirstValue Then
+                    If _FieldName = él.Vacío Then
                         _sbUpdate.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
                         _sbUpdate.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _UsedFirstValue = False
+                        _FieldName = _Row(él.eTable)
+                    ElseIf _FieldName <> _Row(él.eTable) Then
+                        _sbUpdate.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
+                        _sbUpdate.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
+                        _FieldName = _Row(él.eTable)
                     Else
                         _sbUpdate.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
                     End If
@@ -274,14 +277,18 @@ Public Class Offline
                 _sbUpdate.Append(él.eEndQuery)
             End If
 
-            _UsedFirstValue = True
+            _FieldName = él.Vacío
             _DataView.RowFilter = él.CondNDEL
             If _DataView.Count > 0 Then
                 For Each _Row As DataRowView In _DataView
-                    If _UsedFirstValue Then
+                    If _FieldName = él.Vacío Then
                         _sbDelete.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
                         _sbDelete.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _UsedFirstValue = False
+                        _FieldName = _Row(él.eTable)
+                    ElseIf _FieldName <> _Row(él.eTable) Then
+                        _sbDelete.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
+                        _sbDelete.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
+                        _FieldName = _Row(él.eTable)
                     Else
                         _sbDelete.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
                     End If

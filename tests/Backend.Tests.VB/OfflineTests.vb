@@ -80,6 +80,33 @@ Public Class OfflineTests
     End Sub
 
     <Fact>
+    Public Sub EachTableGetsItsOwnInsertsUpdatesAndDeletes()
+        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'OfflineTestProcesses', 'Apply')", "apply" & tag)
+        Database.Execute("INSERT INTO sysOfflineApps (AppName, FullName) VALUES (@p0, @p1)", "app" & tag, "apply" & tag)
+        Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")
+        Try
+            For Each table As String In {"Customers", "Orders"}
+                Dim id As Integer = If(table = "Orders", 4, 1)
+                Dim rows As String = String.Join(",", Enumerable.Range(0, 3).Select(Function(i) String.Format("{{""Id"":{0},""_isInserted"":""{1}"",""_isUpdated"":""{2}"",""_isDeleted"":""{3}""}}", id + i, If(i = 0, 1, 0), If(i = 1, 1, 0), If(i = 2, 1, 0))))
+                Assert.True(OBRIVIA.Offline.sysOfflineSendTable(Nothing, "app" & tag, "[" & rows & "]", tag, table, "admin", 1, Nothing, New ProcessManager.ProcessHelper With {.ConfToken = token}))
+            Next
+            Dim ret As ProcessManager.ProcessHelper = New ProcessManager("SyncData", token).run(New OBRIVIA.Objects.EntityObject("sysOfflineSync", "SyncId = '" & tag & "'", token), Nothing, True)
+            Assert.True(ret.Success, If(ret.LastException Is Nothing, "", ret.LastException.ToString()))
+            For i As Integer = 0 To 2
+                Dim given As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(OfflineTestProcesses.Given(i))
+                Assert.Equal({1 + i}, given("Customers").Select(Function(r) CInt(r("Id"))).ToArray())
+                Assert.Equal({4 + i}, given("Orders").Select(Function(r) CInt(r("Id"))).ToArray())
+            Next
+        Finally
+            Database.Execute("DELETE FROM sysOfflineSyncTables WHERE SyncId = @p0", tag)
+            Database.Execute("DELETE FROM sysOfflineSync WHERE SyncId = @p0", tag)
+            Database.Execute("DELETE FROM sysOfflineApps WHERE AppName = @p0", "app" & tag)
+            Database.Execute("DELETE FROM ConfigProcesses WHERE codigo = @p0", "apply" & tag)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LocationsOfAnAppNotAllowedAreRefused()
         Dim ret As New ProcessManager.ProcessHelper With {.ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")}
         ' A context made without its constructor: Mono's HttpResponse would turn the configuration to the web's.

@@ -877,7 +877,7 @@ Params.Add("CodigoUbic", CodigoUbic);
 				SqlCommand cmd = new SqlCommand(ovis, con);
 				cmd.CommandType = CommandType.StoredProcedure;
 				
-				cmd.Parameters.AddWithValue("@CodBarrasUbic",SqlDbType.VarChar).Value = Convert.ToString(Codigo); 
+				cmd.Parameters.AddWithValue("@CodBarrasUbic", Convert.ToString(Codigo)); 
 
 				
 				

@@ -6,8 +6,6 @@
 -- by the names of the processes' BaseCollection keys; an error is a SIGNAL with its message. The ERP session of the
 -- handheld (pSGA_PDA_Sesion) hands back the SQL that the data layer runs on each connection it opens: it sets
 -- @IdDocSesion (through erp_EstableceSesion), from which the procedures read the terminal, employee, machine and warehouse of the session.
--- MySql.Data 6.9 raises no StateChange event when a connection opens, so the data layer never runs that SQL here: the
--- session procedures also set @IdDocSesion on their own connection, which the connection pool hands to the next calls.
 -- The processes' own SQL names the scalar function dbo.fundameIdDocsesion(), which lives in the database `dbo`.
 
 CREATE TABLE IF NOT EXISTS Sesiones_PDA (
@@ -310,12 +308,13 @@ BEGIN
   SET RETURN_VALUE = 1;
 END //
 
--- Same check for the raw call of Preparacion.LeerUbicacionOrigen (not through the data layer: Result is the outcome).
+-- The location read by the raw call of Preparacion.LeerUbicacionOrigen, whose own connection carries no session: found by
+-- its code alone; an error when there is none.
 CREATE OR REPLACE PROCEDURE pSGA_PDA_LeerUbicacionOrigen(IN CodBarrasUbic varchar(50), OUT DescUbicResult varchar(255), OUT Result int)
 BEGIN
-  SET DescUbicResult = (SELECT u.Descrip FROM Almacen_Ubicaciones u
-                        WHERE u.Codigo = CodBarrasUbic AND u.IdAlmacen = (SELECT s.IdAlmacen FROM Sesiones_PDA s WHERE s.IdDocSesion = @IdDocSesion));
-  SET Result = DescUbicResult IS NOT NULL;
+  SET DescUbicResult = (SELECT u.Descrip FROM Almacen_Ubicaciones u WHERE u.Codigo = CodBarrasUbic LIMIT 1);
+  IF DescUbicResult IS NULL THEN SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'Ubicación no encontrada'; END IF;
+  SET Result = 1;
 END //
 
 -- Creates a package (code CodigoBulto, or B + its id) at a location with one item and puts it in stock there.
@@ -853,20 +852,20 @@ CREATE OR REPLACE PROCEDURE PDA_Trabajo_ConfirmaLecturaPicking(OUT RETURN_VALUE 
     IN IdBultoLiquidar int, IN IdTrabajo int, OUT TodosRecogidos int)
 BEGIN
   DECLARE u int DEFAULT erp_Ubicacion(IdAlmacen, CodUbicLectura);
-  DECLARE art varchar(50); DECLARE bp int;
-  SELECT d.IdArticulo INTO art FROM Trabajos_Almacen_Detalle d WHERE d.IdDoc = IdDocDetalle AND d.IdTrabajoAlm = IdTrabajo AND d.IdEstado < 3 AND d.IdUbicacion = u;
+  DECLARE art varchar(50); DECLARE q2 varchar(50); DECLARE bp int;
+  SELECT d.IdArticulo, d.P2 INTO art, q2 FROM Trabajos_Almacen_Detalle d WHERE d.IdDoc = IdDocDetalle AND d.IdTrabajoAlm = IdTrabajo AND d.IdEstado < 3 AND d.IdUbicacion = u;
   IF art IS NULL THEN SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'La lectura no es de una línea abierta del trabajo en esa ubicación'; END IF;
   IF COALESCE(ArticuloBultoLectura, '') NOT IN ('', art) THEN SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'El artículo leído no es el de la línea'; END IF;
   IF COALESCE(IdBultoLiquidar, 0) <> 0 THEN
     SET CantidadLectura = (SELECT SUM(bd.Cantidad) FROM Bultos_Detalle bd WHERE bd.IdBulto = IdBultoLiquidar);
     UPDATE Bultos b SET b.IdEstado = 1 WHERE b.IdBulto = IdBultoLiquidar;
-    CALL erp_MueveStock(IdAlmacen, u, art, LoteLectura, P1Lectura, NULL, -CantidadLectura);
+    CALL erp_MueveStock(IdAlmacen, u, art, LoteLectura, P1Lectura, q2, -CantidadLectura);
     UPDATE Bultos b SET b.IdUbicacion = NULL WHERE b.IdBulto = IdBultoLiquidar;
   ELSE
     SET bp = (SELECT t.IdBultoPicking FROM Trabajos_Almacen t WHERE t.IdTrabajoAlm = IdTrabajo);
     IF bp IS NULL THEN SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'El trabajo no tiene bulto de picking'; END IF;
-    CALL erp_MueveStock(IdAlmacen, u, art, LoteLectura, P1Lectura, NULL, -CantidadLectura);
-    INSERT INTO Bultos_Detalle (IdBulto, IdArticulo, NumLote, P1, Cantidad) VALUES (bp, art, NULLIF(LoteLectura, ''), NULLIF(P1Lectura, ''), CantidadLectura);
+    CALL erp_MueveStock(IdAlmacen, u, art, LoteLectura, P1Lectura, q2, -CantidadLectura);
+    INSERT INTO Bultos_Detalle (IdBulto, IdArticulo, NumLote, P1, P2, Cantidad) VALUES (bp, art, NULLIF(LoteLectura, ''), NULLIF(P1Lectura, ''), q2, CantidadLectura);
   END IF;
   UPDATE Trabajos_Almacen_Detalle d SET d.CantidadLeida = d.CantidadLeida + CantidadLectura,
     d.IdEstado = IF(d.CantidadLeida + CantidadLectura >= d.Cantidad, 3, 1), d.IdBulto = COALESCE(NULLIF(IdBultoLiquidar, 0), d.IdBulto) WHERE d.IdDoc = IdDocDetalle;

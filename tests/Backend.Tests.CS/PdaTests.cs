@@ -13,7 +13,7 @@ namespace Backend.Tests
     /// The PDA warehouse processes (016), each run by its process name through ProcessManager as the handheld runs it,
     /// on the ERP warehouse stand-in (stubs/erp) with rows of the test's own warehouse.
     /// </summary>
-    public class PdaTests : ProgramTest
+    public class PdaTests : ProgramTest, IDisposable
     {
         static PdaTests()
         {
@@ -76,17 +76,49 @@ namespace Backend.Tests
         private object Stock(string articulo, int ubicacion) =>
             Db("SELECT Stock FROM Articulos_Stock_Ubicaciones WHERE IdAlmacen = @p0 AND IdUbicacion = @p1 AND IdArticulo = @p2", _almacen, ubicacion, articulo);
 
-        /// <summary>The handheld's sign-in: the user's ERP employee and branch, then AfterLogin on terminal 7 and the test's machine.</summary>
-        private ConfToken Login()
+        /// <summary>The handheld's sign-in: the user's ERP employee and branch, then AfterLogin on the terminal and the test's machine.</summary>
+        private ConfToken Login(string machine = "M", int empleado = 41, int terminal = 7)
         {
             ConfToken token = OBRIVIA.Web.GlobalVars.CreateConfToken("admin");
             token.UserSecurity.DefaultVars["currentUserLogin"] = "admin";
-            token.UserSecurity.DefaultVars["currentReference"] = "41";
+            token.UserSecurity.DefaultVars["currentReference"] = empleado.ToString();
             token.UserSecurity.DefaultVars["currentSubReference"] = "2";
-            string maquina = Articulo("M");
+            string maquina = Articulo(machine);
             Db("INSERT INTO Articulos_Maquinas (IdArticulo, IdTipoMaquina, IdSubtipoMaq) VALUES (@p0, 3, 1)", maquina);
-            Ok(Run("AfterLogin", token, "IdAlmacen", _almacen, "IdTerminal", 7, "IdMaquina", maquina));
+            Ok(Run("AfterLogin", token, "IdAlmacen", _almacen, "IdTerminal", terminal, "IdMaquina", maquina));
             return token;
+        }
+
+        /// <summary>Removes the rows of the test's warehouse and items.</summary>
+        public void Dispose()
+        {
+            Db("DELETE r FROM Terminal_Consolidar_Bultos r JOIN Bultos b ON b.IdBulto = r.IdBultoOrigen WHERE b.IdAlmacen = @p0", _almacen);
+            Db("DELETE d FROM Bultos_Detalle d JOIN Bultos b ON b.IdBulto = d.IdBulto WHERE b.IdAlmacen = @p0", _almacen);
+            Db("DELETE d FROM Trabajos_Almacen_Detalle d JOIN Trabajos_Almacen t ON t.IdTrabajoAlm = d.IdTrabajoAlm WHERE t.IdAlmacen = @p0", _almacen);
+            foreach (string table in new[] { "Bultos", "Trabajos_Almacen", "Articulos_Stock_Ubicaciones", "Almacen_Ubicaciones", "Sesiones_PDA" })
+                Db("DELETE FROM " + table + " WHERE IdAlmacen = @p0", _almacen);
+            Db("DELETE FROM Articulos_Maquinas WHERE IdArticulo LIKE @p0", "%" + _tag);
+            Db("DELETE FROM Articulos WHERE IdArticulo LIKE @p0", "%" + _tag);
+        }
+
+        [Fact]
+        public void TwoHandheldsWorkEachUnderItsOwnSession()
+        {
+            ConfToken[] pda = { Login("M", _almacen, _almacen), Login("M2", _almacen + 1, _almacen + 1) };
+            Ubicacion(1);
+            string art = Articulo("H");
+            int[] bulto = pda.Select<ConfToken, int>(t => Convert.ToInt32(Ok(Run("Bulto_Generar", t, "IdBulto", 0, "CodigoBulto", "", "IdUbicacion", 1, "IdArticulo", art, "IdEmbalaje", "",
+                "Lote", "", "Cantidad", 10, "P1", "", "P2", "")).Data["IdBulto"])).ToArray();
+            for (int i = 0; i < 10; i++)
+                for (int h = 0; h < 2; h++)
+                {
+                    Ok(Run("Bulto_LeerDestino", pda[h], "Codigo", Cod(1)));
+                    object trabajo = Ok(Run("MoverBulto_Ubicar", pda[h], "IdBulto", bulto[h])).Data["IdTrabajo"];
+                    Assert.Equal(_almacen + h, Db("SELECT IdEmpleado FROM Trabajos_Almacen WHERE IdTrabajoAlm = @p0", trabajo));
+                    Ok(Run("Consolidar_SGA_PDA_dll_PDA_Bulto_ValidaLecturaConsProp", pda[h], "IdBultoOrigen", bulto[h], "CodBarras", "", "IdArticulo", art, "P1", "", "Lote", "",
+                        "Cantidad", 1m, "P2", "", "P3", "", "P4", "", "P5", "", "P6", "", "P7", "", "P8", "", "P9", "", "P10", ""));
+                }
+            Assert.Equal(10L, Convert.ToInt64(Db("SELECT COUNT(*) FROM Terminal_Consolidar_Bultos WHERE IdTerminal = @p0 AND IdBultoOrigen = @p1", _almacen + 1, bulto[1])));
         }
 
         [Fact]
@@ -246,6 +278,30 @@ namespace Backend.Tests
             Assert.Equal(3m, Stock(a1, 1));
             Ok(Run("Preparacion_TrabajoPickingFinalizar", token, "IdDocDetalle", primero));
             Assert.Equal(0L, Convert.ToInt64(Ok(Run("Preparacion_SGA_PDA_dll_Preparacion_Total", token, "IdOrden", _almacen)).Data["Cuenta"]));
+        }
+
+        [Fact]
+        public void OriginLocationIsReadByItsCode()
+        {
+            ConfToken token = Login();
+            Ubicacion(1);
+            Assert.Equal("Ubicación leida : " + Cod(1) + "-Hueco 1", Ok(Run("Preparacion_LeerUbicacionOrigen", token, "Codigo", Cod(1))).Data["UbicLeida"]);
+            Assert.Contains("Ubicación no encontrada", Run("Preparacion_LeerUbicacionOrigen", token, "Codigo", "none" + _tag).LastException.Message);
+        }
+
+        [Fact]
+        public void PickingTakesTheStockOfThePickedProperties()
+        {
+            ConfToken token = Login();
+            Ubicacion(1);
+            string art = Articulo("P");
+            Db("INSERT INTO Articulos_Stock_Ubicaciones (IdAlmacen, IdUbicacion, IdArticulo, P2, Stock) VALUES (@p0, 1, @p1, 'ROJO', 10)", _almacen, art);
+            int trabajo = Convert.ToInt32(Db("INSERT INTO Trabajos_Almacen (IdTipoMov, IdTipoTrabajo, IdAlmacen, IdOrden) VALUES (1, 5, @p0, @p0) RETURNING IdTrabajoAlm", _almacen));
+            object detalle = Db("INSERT INTO Trabajos_Almacen_Detalle (IdTrabajoAlm, IdArticulo, P2, Cantidad, IdUbicacion) VALUES (@p0, @p1, 'ROJO', 4, 1) RETURNING IdDoc", trabajo, art);
+            Ok(Run("Preparacion_SGA_PDA_dll_trabajo_estabbultopicking", token, "IdTrabajo", trabajo, "IdBulto", 0, "CodEmbalaje", ""));
+            Ok(Run("Preparacion_SGA_PDA_dll_trabajo_conflectpicking", token, "IdDocDetalle", detalle, "CodUbicLectura", Cod(1), "CodBarrasLectura", "", "ArticuloBultoLectura", art,
+                "LoteLectura", "", "P1Lectura", "", "CantidadLectura", 4m, "IdBultoLiquidar", 0, "IdTrabajo", trabajo));
+            Assert.Equal("ROJO:6.0000", Db("SELECT GROUP_CONCAT(CONCAT(P2, ':', Stock)) FROM Articulos_Stock_Ubicaciones WHERE IdAlmacen = @p0 AND IdArticulo = @p1", _almacen, art));
         }
 
         [Fact]

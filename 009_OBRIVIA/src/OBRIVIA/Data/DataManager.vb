@@ -2009,11 +2009,12 @@ Namespace OBRIVIA.Data
 
         ''' <summary>Ejecuta las instrucciones SQL de contexto cada vez que se abre una conexi&#243;n.</summary>
         Private Sub OnConnectionStateChange(ByVal sender As Object, ByVal e As StateChangeEventArgs)
-            ' Every SQLInstructions entry runs on each Closed-to-Open transition of any connection
-            ' this class creates, including the derive connections in _executeStoredFill and the
+            ' Every SQLInstructions entry runs each time any connection this class creates becomes
+            ' Open (SqlClient raises Closed-to-Open; MySql.Data raises Closed-to-Connecting, then
+            ' Open-to-Open), including the derive connections in _executeStoredFill and the
             ' one in canConnect. The entries run inside Open, before the caller's statement and
             ' before any transaction begins. An error in one propagates out of the Open call.
-            If SQLInstructions IsNot Nothing AndAlso e.OriginalState = ConnectionState.Closed AndAlso e.CurrentState = ConnectionState.Open Then
+            If SQLInstructions IsNot Nothing AndAlso e.CurrentState = ConnectionState.Open Then
                 For i As Integer = 0 To SQLInstructions.Count - 1
                     Dim cmd As Common.DbCommand = _connector.GetDbCommand(SQLInstructions(i).ToString, CType(sender, Common.DbConnection))
                     cmd.ExecuteNonQuery()

@@ -1,6 +1,7 @@
 Imports System.Net
 Imports System.Web.Http.Results
 Imports System.Web.Mvc
+Imports Newtonsoft.Json.Linq
 Imports OBRIVIA.Controlers.UI
 Imports OBRIVIA.Processing
 Imports OBRIVIA.Utilities.General
@@ -43,6 +44,72 @@ Public Class ControllerTests
         Dim ret = Data(Of ProcessManager.ProcessHelper)(New ProcessController().execProcessByName(t & "Rename", t, "Name = 'a'", {Pair("NewName", "b"), Pair("Times", 3)}))
         Assert.True(ret.Success, If(ret.LastException Is Nothing, "", ret.LastException.ToString()))
         Assert.Equal("bbb", Database.Scalar("SELECT Name FROM " & t))
+    End Sub
+
+    ''' <summary>A request whose reply is kept as written (Mono's own HttpResponse would turn the configuration to the web's).</summary>
+    Private Class ReplyContext
+        Inherits Web.HttpContextBase
+        Friend Class Reply
+            Inherits Web.HttpResponseBase
+            Public ReadOnly Text As New System.Text.StringBuilder()
+            Public Overrides Property ContentType As String
+            Public Overrides Sub Write(s As String)
+                Text.Append(s)
+            End Sub
+        End Class
+        Public Overrides ReadOnly Property Response As Web.HttpResponseBase = New Reply()
+    End Class
+
+    ''' <summary>What an action's reply writes, as the client reads it.</summary>
+    Private Shared Function Written(result As ActionResult) As JObject
+        Dim context As New ReplyContext()
+        result.ExecuteResult(New ControllerContext(context, New Web.Routing.RouteData(), New ProcessController()))
+        Return JObject.Parse(DirectCast(context.Response, ReplyContext.Reply).Text.ToString())
+    End Function
+
+    ''' <summary>Runs test on a process of the catalogue made for it (method of cls in file, also for the Web API), then removes it.</summary>
+    Private Shared Sub WithProcess(file As String, cls As String, method As String, test As Action(Of String))
+        Dim name As String = method & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name, hcp_api_can_view) VALUES (@p0, @p1, @p2, @p3, 1)", name, file, cls, method)
+        Try
+            SignIn()
+            test(name)
+        Finally
+            Database.Execute("DELETE FROM ConfigProcesses WHERE codigo = @p0", name)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AProcessAnswersItsTablesOrItsFailureWithoutTheToken()
+        WithProcess("OBRIVIA.Processes.dll", "OBRIVIA.Offline", "GetAppConfig",
+            Sub(name)
+                Dim reply As JObject = Written(New ProcessController().execProcessByName(name, Nothing, Nothing, {Pair("AppName", name)}))
+                Assert.True(CBool(reply("Success")))
+                Assert.Empty(reply("Data")("Forms"))
+                Assert.Null(reply("ConfToken"))
+                reply = Written(New ProcessController().execProcessByName(name & "x", Nothing, Nothing, Nothing))
+                Assert.False(CBool(reply("Success")))
+                Assert.Contains("names no class", CStr(reply("LastException")("Message")))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WebApiAnswersTheProcessByItsProperties()
+        WithProcess("Backend.Tests.VB.dll", "WorkflowTestProcesses", "Stamp",
+            Sub(name)
+                Dim ok = Assert.IsType(Of OkNegotiatedContentResult(Of ProcessManager.ProcessHelper))(New WA_EntityController().ExecProcess(name, JObject.Parse("{""Label"": ""api""}")))
+                Dim reply As JObject = JObject.FromObject(ok.Content, Newtonsoft.Json.JsonSerializer.Create(New Net.Http.Formatting.JsonMediaTypeFormatter().SerializerSettings))
+                Assert.True(CBool(reply("Success")))
+                Assert.Equal("stamped api", CStr(reply("SuccessMessage")))
+                Assert.Null(reply("ConfToken"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyParameterValueIsBoundAsEmpty()
+        Dim context As New ModelBindingContext With {.ModelName = "p", .ModelMetadata = ModelMetadataProviders.Current.GetMetadataForType(Nothing, GetType(KeyValuePairs())),
+            .ValueProvider = New DictionaryValueProvider(Of Object)(New Dictionary(Of String, Object) From {{"p[0].Key", "Lote"}, {"p[0].Value", ""}}, Globalization.CultureInfo.InvariantCulture)}
+        Assert.Equal("", DirectCast(New DefaultModelBinder().BindModel(New ControllerContext(), context), KeyValuePairs())(0).Value)
     End Sub
 
     <Fact>

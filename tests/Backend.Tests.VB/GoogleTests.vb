@@ -84,7 +84,7 @@ Public Class GoogleTests
         Run("UpdateContactsToGoogleApi", token, "ContactsRequest", New GoogleContactUpdateRequest With {
             .contacts = New Dictionary(Of String, GoogleContact) From {{CStr(read("resourceName")), changed}}, .updateMask = "names"}, "userId", id)
         Assert.Equal("Puig", CStr(Shown(Run("GetGoogleContacts", token, "userId", id, "readFields", "names"))("connections")(0)("names")(0)("familyName")))
-        Run("DeleteContactsToGoogleApi", token, "ContactsToDelete", New ContactsResource With {.resourceNames = New List(Of String) From {CStr(read("resourceName"))}}, "userId", id)
+        Run("DeleteContactsToGoogleApi", token, "ContactsToDelete", "{""resourceNames"": [""" & CStr(read("resourceName")) & """]}", "userId", id)
         Assert.Equal(0, CInt(Shown(Run("GetGoogleContacts", token, "userId", id))("totalPeople")))
 
         Dim meeting As New GoogleEvent With {.summary = "Budget review", .start = New StartEvent With {.dateTime = "2026-03-02 10:00"},

@@ -13,14 +13,15 @@ Namespace Processing
     ''' </summary>
     Public Class ProcessManager
 
-        ''' <summary>What a process hands back.</summary>
-        <Serializable>
+        ''' <summary>What a process hands back; its replies (Json.NET) hold its public properties but the token.</summary>
+        <Serializable, Newtonsoft.Json.JsonObject>
         Public Class ProcessHelper
             Public Property Success As Boolean
             Public Property LastException As Exception
             Public Property JSCode As String
             Public Property Data As New BaseCollection()
             <NonSerialized> Private _token As ConfToken
+            <Newtonsoft.Json.JsonIgnore>
             Public Property ConfToken As ConfToken
                 Get
                     Return _token
@@ -95,8 +96,9 @@ Namespace Processing
 
         ''' <summary>
         ''' Calls the configured method. A parameter of an entity type gets the entity, a ByRef ProcessHelper the helper,
-        ''' any other the value of params with its name (else the one in its place), converted to its type. Success is
-        ''' the method's Boolean result (True for other results); an exception gives Success False and the exception.
+        ''' any other the value of params with its name (else the one in its place), converted to its type (JSON text read
+        ''' into a type that is not a simple one). Success is the method's Boolean result (True for other results); an
+        ''' exception gives Success False and the exception.
         ''' </summary>
         Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True) As ProcessHelper
             Dim ret As New ProcessHelper With {.ConfToken = _token}
@@ -143,6 +145,7 @@ Namespace Processing
             If value Is Nothing OrElse TypeOf value Is DBNull Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
             If t.IsInstanceOfType(value) Then Return value
             Dim u As Type = If(Nullable.GetUnderlyingType(t), t)
+            If TypeOf value Is String AndAlso Type.GetTypeCode(u) = TypeCode.Object Then Return Newtonsoft.Json.JsonConvert.DeserializeObject(CStr(value), u)
             Return Convert.ChangeType(value, u, System.Globalization.CultureInfo.InvariantCulture)
         End Function
 

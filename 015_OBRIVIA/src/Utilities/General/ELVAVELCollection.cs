@@ -127,6 +127,7 @@ namespace OBRIVIA.Utilities.General
                 __Key = value;
             }
         }
+        [System.ComponentModel.DataAnnotations.DisplayFormat(ConvertEmptyStringToNull = false)]
         public object Value
         {
             get

@@ -408,3 +408,12 @@ DELIMITER ;
 -- What the program needs to start: the base skin, which 014's Default interface names and every other skin
 -- builds on.
 INSERT IGNORE INTO SK_Skin (Skin_Id, Descrip) VALUES ('default', 'Default skin');
+-- Its style sheet (in the served folder, compiled in the page's style bundle) and the variables that it reads.
+INSERT IGNORE INTO SK_SkinCss (Skin_VTS, CssId, FileName, InBundle, FileOrder)
+  SELECT VT_Timestamp, 'default', '~/Skins/default/default.less', 1, 1 FROM SK_Skin WHERE Skin_Id = 'default';
+INSERT IGNORE INTO SK_SkinVariable (Skin_VTS, VariableName, VariableType, Variable_Value)
+  SELECT s.VT_Timestamp, v.VariableName, v.VariableType, v.Variable_Value
+  FROM SK_Skin s, (SELECT 'primary' AS VariableName, 'color' AS VariableType, '#2a6496' AS Variable_Value
+                   UNION ALL SELECT 'text', 'color', '#333333' UNION ALL SELECT 'background', 'color', '#ffffff'
+                   UNION ALL SELECT 'font-size', 'size', '14px' UNION ALL SELECT 'padding', 'size', '0.5em') v
+  WHERE s.Skin_Id = 'default';

@@ -5,6 +5,7 @@
     <title><%= getProjectName() %></title>
     <%= getFavIcon() %>
     <%= getCssScripts() %>
+    <%= System.Web.Optimization.Styles.Render(jsNotOptimized.Path, jscssnocache.Path) %>
     <%= getSkinCss() %>
     <%= getInterfaceCss() %>
 </head>
@@ -12,6 +13,7 @@
     <%= getMainNavPanel() %>
     <%= getMainMenu() %>
     <%= getJsScripts() %>
+    <%= System.Web.Optimization.Scripts.Render(jsplgnnocache.Path, jsnocache.Path) %>
     <%= getSkinScripts() %>
     <%= getInterfaceScripts() %>
     <%= getInitScripts() %>

@@ -113,6 +113,17 @@ Public Class LessTests
     End Sub
 
     <Fact>
+    Public Sub TheBaseSkinStyleSheetCompilesFromTheSkinVariables()
+        MyCache.RemoveItem("Skins")
+        Dim skin As OBRIVIA.Environment.Skin = GlobalVars.Skins("default")
+        Dim less As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, skin.CssFiles.Single().FileName.Substring(2)))
+        Dim css As String = CompileUnder("/", Nothing, less)
+        Assert.Contains("  color: " & skin.Variables("text").VarValue & ";", css)
+        Assert.Contains("  font-size: " & skin.Variables("font-size").VarValue & ";", css)
+        Assert.Contains("url(/Skins/default/header.svg)", css)
+    End Sub
+
+    <Fact>
     Public Sub UrlResolvesUnderTheVirtualDirectory()
         Assert.Equal("a {" & vbLf & "  background: url(/shop/img/a.png);" & vbLf & "  cursor: url(/img/b.cur);" & vbLf & "}" & vbLf,
                      CompileUnder("/shop", Nothing, "a { background: resolve-url(""~/img/a.png""); cursor: resolve-url('/img/b.cur') }"))

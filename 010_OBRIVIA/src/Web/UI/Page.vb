@@ -39,6 +39,13 @@ Public Class Page
     ''' <remarks></remarks>
     Protected missingfilesError As String
 
+    ''' <summary>
+    ''' The style bundles (skin, plugins) and script bundles (plugins, interface) that loadBundles registers, which
+    ''' the page renders.
+    ''' </summary>
+    Protected jscssnocache, jsNotOptimized As LessBundle
+    Protected jsplgnnocache, jsnocache As ScriptBundle
+
 #End Region
 
 #Region " Main Page "
@@ -106,10 +113,10 @@ Public Class Page
     Public Sub loadBundles()
         ' The path includes the version and the user mode, with GetString409 when the mode is
         ' blank. This gives each version and mode its own CSS bundle URL.
-        Dim jscssnocache As New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.CachedText238() + IIf(Util.IsBlank(GlobalVars.ConfToken.UserSecurity.Mode), StringTable.GetString409(), GlobalVars.ConfToken.UserSecurity.Mode).ToString + StringTable.GetString410())
-        Dim jsnocache As New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
-        Dim jsNotOptimized As New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString413())
-        Dim jsplgnnocache As New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
+        jscssnocache = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.CachedText238() + IIf(Util.IsBlank(GlobalVars.ConfToken.UserSecurity.Mode), StringTable.GetString409(), GlobalVars.ConfToken.UserSecurity.Mode).ToString + StringTable.GetString410())
+        jsnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
+        jsNotOptimized = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString413())
+        jsplgnnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
 
         'Check current user interface
         Dim interface1 = GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface 'If interface is null, gets default interface

@@ -90,4 +90,10 @@ Public Class ObjectsTests
         Assert.Contains(t, basic.SQL)
     End Sub
 
+    <Fact>
+    Public Sub TheReportsObjectNamesItsCollectionAsTheWebApiDescriptionNeeds()
+        Dim catalogue As New SystemObjectSettings(Conf, eDBType.MYSQL, False)
+        Assert.True(catalogue.Collections(catalogue("ConfigReport").ParentName).IsCollection)
+    End Sub
+
 End Class

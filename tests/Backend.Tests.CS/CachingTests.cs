@@ -13,6 +13,7 @@ namespace Backend.Tests
         {
             Config.Reload();
             Assert.Equal("Backend", Config.AppSettings["ProjectName"].Value);
+            Assert.Equal("Backend", Config.AppSettings["ProjectName"].ToString());
             Assert.True(Config.AppSettings.Contains("projectname"));
             Assert.Null(Config.AppSettings["NoSuchSetting"]);
             Assert.False(Config.AppSettings.ContainsKey("NoSuchSetting"));

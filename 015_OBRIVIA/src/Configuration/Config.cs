@@ -38,6 +38,11 @@ namespace OBRIVIA
                     if (_token is JValue token) token.Value = value;
                 }
             }
+
+            public override string ToString()
+            {
+                return Value;
+            }
         }
 
         public class SettingCollection : Dictionary<string, Setting>

@@ -107,7 +107,8 @@ BEGIN
 END //
 
 -- Saves a filter of the object ObjectName (kept against its collection) with its properties in their order; a new
--- filter (SearchId NULL) gets its id, answered in SearchId.
+-- filter (SearchId NULL) gets its id, answered in SearchId. A search (Type 'search') is offered by the search box
+-- (SearchCriterias, 003_search.sql), its clause built again from the new properties on next use; a filter is not.
 DROP PROCEDURE IF EXISTS Object_SaveSearch //
 CREATE PROCEDURE Object_SaveSearch(OUT RETURN_VALUE int, INOUT SearchId varchar(100), IN SearchName varchar(256),
                                    IN ObjectName varchar(128), IN `Type` varchar(50), IN Generic tinyint(1),
@@ -136,6 +137,11 @@ BEGIN
          ObjectName varchar(128) PATH '$.ObjectName', PropertyName varchar(128) PATH '$.PropertyName',
          ObjectPath varchar(1000) PATH '$.ObjectPath', Size varchar(20) PATH '$.Size', PropertyOrder varchar(20) PATH '$.Order',
          Label varchar(256) PATH '$.Label', PropertySearchType varchar(50) PATH '$.PropertySearchType')) j;
+  IF `Type` = 'search' THEN
+    INSERT INTO SearchCriterias (SearchId) VALUES (SearchId) ON DUPLICATE KEY UPDATE SearchCriterias.SearchClause = NULL;
+  ELSE
+    DELETE FROM SearchCriterias WHERE SearchCriterias.SearchId = SearchId;
+  END IF;
   SET RETURN_VALUE = 1;
 END //
 

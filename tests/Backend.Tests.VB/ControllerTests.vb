@@ -58,6 +58,22 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub SysControllerOffersASearchThatTheDesignerSaves()
+        Dim t As String = ObjectsTests.NewObject()
+        SignIn()
+        Dim c As New SysController()
+        Dim id As String = Guid.NewGuid().ToString()
+        Dim column As New SysController.FilterSaveHelper With {.ObjectName = t, .PropertyName = "Name", .ObjectPath = t, .Order = 1, .Label = "N"}
+        Try
+            Assert.Equal(id, Data(Of String)(c.saveFilter(id, "By name", t & "s", "search", False, {column})))
+            Assert.True(Data(Of BaseCollection)(c.SearchObjects("Bet", False, t & "s")).ContainsKey(id))
+        Finally
+            Database.Execute("DELETE FROM SearchCriterias WHERE SearchId = @p0; DELETE FROM ConfigObjectSearchProperties WHERE SearchId = @p0; DELETE FROM ConfigObjectSearches WHERE SearchId = @p0", id)
+            Database.Execute("DELETE FROM ConfigObjects WHERE ObjectName IN (@p0, @p1); DELETE FROM ConfigObjectProperties WHERE ObjectName = @p0; DELETE FROM ConfigObjectViews WHERE ObjectName = @p0; DELETE FROM ConfigObjectRelations WHERE ParentName = @p0; DROP TABLE " & t, t, t & "s")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RestReadsAnEntityOnlyWithTheWebApiRight()
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('rest')")

@@ -112,7 +112,7 @@ namespace CrystalDecisions.CrystalReports.Engine
             File.WriteAllBytes(fileName, Export(formatType));
         }
 
-        /// <summary>Sends the export as the whole response and ends it (Response.End, as the runtime does).</summary>
+        /// <summary>Sends the export as the whole response and completes the request (no Response.End: its thread abort breaks Mono's FastCGI host).</summary>
         public void ExportToHttpResponse(ExportFormatType formatType, HttpResponse response, bool asAttachment, string attachmentName)
         {
             byte[] bytes = Export(formatType);
@@ -122,9 +122,9 @@ namespace CrystalDecisions.CrystalReports.Engine
             response.AddHeader("Content-Disposition", (asAttachment ? "attachment" : "inline") + "; filename=\"" + attachmentName + ReportRenderer.Extension(formatType) + "\"");
             response.BinaryWrite(bytes);
             response.Flush();
-            // Nothing more goes out after the file, also where End does not stop the page (Mono).
+            // Nothing more goes out after the file: the page runs on, but writes nothing.
             response.SuppressContent = true;
-            response.End();
+            HttpContext.Current?.ApplicationInstance?.CompleteRequest();
         }
 
         private byte[] Export(ExportFormatType formatType)

@@ -2,7 +2,7 @@
 //   {
 //     "title": "Orders",                              shown above the rows; the file name when missing
 //     "table": "orders",                              the database table the rows come from
-//     "columns": [ { "field": "id", "heading": "No." }, { "field": "customer" } ],
+//     "columns": [ { "field": "id", "heading": "No." }, { "field": "customer" } ],    no heading: the field; "": none
 //     "parameters": [ { "name": "Region", "kind": "String" } ],    kinds: Boolean, Currency, Date, DateTime,
 //                                                                   Number, String, Time
 //     "recordSelectionFormula": "{orders.region} = {?Region}",

@@ -43,7 +43,7 @@ namespace CrystalDecisions
 
             var section = new ReportSection { Title = layout.Title };
             foreach (LayoutColumn column in layout.Columns)
-                section.Headings.Add(string.IsNullOrEmpty(column.Heading) ? column.Field : column.Heading);
+                section.Headings.Add(column.Heading ?? column.Field);
             foreach (ParameterField field in report.ParameterFields.Items)
                 section.Parameters.Add(new KeyValuePair<string, object>(field.Name, SelectionFormula.CurrentValue(field)));
 

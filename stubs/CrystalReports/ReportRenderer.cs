@@ -1,7 +1,8 @@
 // The export formats of the Crystal Reports stand-in (see ReportDocument.cs): each report section (the report, then
 // its subreports) as a title, its parameters, a heading row and the rows. PDF through PdfPig with the built-in
 // Helvetica; Word (.docx) and Excel (.xlsx, for all three Excel kinds; ExcelRecord holds headings and rows only)
-// through Open XML; CrystalReport writes the layout back, with the current record selection formula.
+// through Open XML, where a NULL or an empty text is an empty cell; CrystalReport writes the layout back, with the
+// current record selection formula.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -216,8 +217,10 @@ namespace CrystalDecisions
             var row = new Row { RowIndex = index };
             for (int i = 0; i < values.Length; i++)
             {
-                var cell = new Cell { CellReference = ColumnName(i) + index };
                 object value = values[i];
+                if (value == null || value as string == "")
+                    continue; // a NULL or an empty text is an empty cell
+                var cell = new Cell { CellReference = ColumnName(i) + index };
                 if (value is bool flag)
                 {
                     cell.DataType = CellValues.Boolean;

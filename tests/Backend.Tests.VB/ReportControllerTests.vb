@@ -46,4 +46,17 @@ Public Class ReportControllerTests
         Assert.Equal("Bruno", config.Params("Who").DefaultValue)
     End Sub
 
+    <Fact>
+    Public Sub ReportExcelLosesItsEmptyColumnWhenTheReportAsks()
+        Dim t As String = ReportedObject()
+        Database.Execute("ALTER TABLE " & t & " ADD Note varchar(9) NULL")
+        Database.Execute("UPDATE ConfigReports SET ClearEmptyColumns = 1 WHERE ReportName = @p0", t & "r")
+        File.WriteAllText(rpt, "{ ""title"": ""Names"", ""table"": """ & t & """, ""columns"": [ { ""field"": ""Id"" }, { ""field"": ""Note"", ""heading"": """" }, { ""field"": ""Name"" } ] }")
+        Dim excel = Data(Of OBRIVIA.UI.Report.ReportFile)(New ReportController().GetReportExcel(t & "s", "Id > 0", t & "r", ""))
+        Using xlsx As SpreadsheetDocument = SpreadsheetDocument.Open(New MemoryStream(Convert.FromBase64String(excel.Content)), False)
+            Dim cells = xlsx.WorkbookPart.WorksheetParts.SelectMany(Function(w) w.Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Cell)())
+            Assert.StartsWith("B", cells.First(Function(x) x.InnerText = "Bruno").CellReference.Value)
+        End Using
+    End Sub
+
 End Class

@@ -19,7 +19,7 @@ Public Class ChatterControllerTests
 
     ''' <summary>A new user, u + tag, whose id is tag.</summary>
     Private Shared Function NewUser() As String
-        Dim tag As String = "u" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark("u" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName) VALUES (@p0, @p0)", tag)
         Return tag
     End Function
@@ -66,7 +66,7 @@ Public Class ChatterControllerTests
         Assert.Equal("a.txt,b.txt", String.Join(",", updated.Attachments.Select(Function(a) a.Name)))
         Assert.Equal(1L, CLng(Database.Scalar("SELECT COUNT(*) FROM NoticeUsers WHERE IdUser = @p0", user)))
         Assert.Equal(1L, CLng(Database.Scalar("SELECT COUNT(*) FROM NoticeUsers WHERE IdUser = @p0", other)))
-        Database.Execute("INSERT INTO ChatterMessages (MessageId, ObjectName, ObjectId, Content, UserId, UserName, CreatedDate) VALUES (@p0, @p1, '1', 'theirs', @p2, @p2, NOW())", Guid.NewGuid().ToString(), t, user)
+        Database.Execute("INSERT INTO ChatterMessages (MessageId, ObjectName, ObjectId, Content, UserId, UserName, CreatedDate) VALUES (@p0, @p1, '1', 'theirs', @p2, @p2, NOW())", Database.Mark(Guid.NewGuid().ToString()), t, user)
         Dim theirs As String = Database.Scalar("SELECT MessageId FROM ChatterMessages WHERE ObjectName = @p0 AND UserId = @p1", t, user).ToString()
         Assert.IsType(Of OBRIVIA.Jerror)(CType(c.DeleteMessage(theirs, t, "1"), JsonResult).Data)
         Assert.Equal("theirs", Data(Of List(Of Message))(c.DeleteMessage(m.MessageId.ToString(), t, "1")).Single().Content)

@@ -87,7 +87,7 @@ Public Class ControllerTests
 
     <Fact>
     Public Sub AWorkflowRunsItsProcessAndWaitsForTheAnswer()
-        Dim wf As String = "wf" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim wf As String = Database.Mark("wf" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id) VALUES (@p0, 'Workflow', 11)", wf)
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'WorkflowTestProcesses', 'Stamp')", wf & "Stamp")
         Dim xml As String = "<Workflow Id='" & wf & "'><Nodes><Node Id='1' Type='start' Next='2' />" &

@@ -7,7 +7,7 @@ Public Class DataManagerTests
 
     ''' <summary>A table of the test's own with three rows: (1, 'a', 10), (2, 'b', 20), (3, 'c', 30).</summary>
     Private Shared Function NewTable(dm As DataManager) As String
-        Dim name As String = "t_" & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Dim name As String = Database.Mark("t_" & Guid.NewGuid().ToString("N").Substring(0, 10))
         Assert.Equal(0, dm.ExecuteSql("CREATE TABLE " & name & " (Id int NOT NULL AUTO_INCREMENT PRIMARY KEY, Name varchar(50) NOT NULL, Amount int NULL DEFAULT 7)"))
         Assert.Equal(3, dm.ExecuteSql("INSERT INTO " & name & " (Name, Amount) VALUES ('a', 10), ('b', 20), ('c', 30)"))
         Return name

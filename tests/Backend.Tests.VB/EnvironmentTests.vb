@@ -11,7 +11,7 @@ Public Class EnvironmentTests
     Private Shared ReadOnly ConfType As eDBType = Admin.ConnectionStrings.ConfConnDbType
 
     Private Shared Function Tag() As String
-        Return "e" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return Database.Mark("e" & Guid.NewGuid().ToString("N").Substring(0, 8))
     End Function
 
     <Fact>

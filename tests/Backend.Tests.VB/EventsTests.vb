@@ -85,7 +85,7 @@ Public Class EventsTests
     Public Sub AUserIdEventGoesToTheUsersOnlineConnectionsOnly()
         Dim context As New RecordingContext()
         Dim before As IHubContext = Events.HubContext
-        Dim id As String = Guid.NewGuid().ToString()
+        Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         Try
             Events.HubContext = context
             Dim evt As New Events.EventHelper(Events.EventHelper.eEventClass.Process, Events.EventHelper.eEventType.Executed)

@@ -23,7 +23,7 @@ Public Class FormRecognizerTests
 
     <Fact>
     Public Sub APdfIsAnalysedByLayoutInvoiceAndATrainedModel()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim s As Func(Of String, String) = Function(k) OBRIVIA.Config.AppSettings("AzureCOG" & k).Value
         Dim context As New EventsTests.RecordingContext()
         Dim before As Microsoft.AspNet.SignalR.IHubContext = Events.HubContext

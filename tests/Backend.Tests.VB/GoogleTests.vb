@@ -50,8 +50,8 @@ Public Class GoogleTests
 
     <Fact>
     Public Sub ALinkedUserSyncsContactsAndCalendarWithGoogle()
-        Dim name As String = "g" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Dim id As String = Guid.NewGuid().ToString()
+        Dim name As String = Database.Mark("g" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, SecurityStamp, CultureId) VALUES (@p0, @p1, @p2, 'x', 'en-US')", id, name, name & "@example.org")
         Dim token = OBRIVIA.Web.GlobalVars.CreateConfToken(name)
         Dim consents As New List(Of String)

@@ -40,7 +40,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub AnExcelFileReachesItsImportProcessAsJsonAndIsLoggedAndDeleted()
-        Dim id As String = "i" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim id As String = Database.Mark("i" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), id)
         Dim file As String = IO.Path.Combine(folder, "data.xlsx")
         IO.Directory.CreateDirectory(folder)
@@ -65,7 +65,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub StructuresInstallOnceEachAlongACycleAndAFailureLeavesNothing()
-        Dim s As String = "s" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim s As String = Database.Mark("s" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("CREATE TABLE " & s & " (Name varchar(20) NOT NULL)")
         Database.Execute("INSERT INTO Structures (StructureId) VALUES (@p0), (@p1), (@p2)", s, s & "a", s & "f")
         Database.Execute("INSERT INTO StructureDependencies VALUES (@p0, @p1), (@p1, @p0)", s, s & "a")

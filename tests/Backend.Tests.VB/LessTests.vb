@@ -7,7 +7,7 @@ Public Class LessTests
     Inherits SignedInTest
 
     Private Shared Function Tag() As String
-        Return "l" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return Database.Mark("l" & Guid.NewGuid().ToString("N").Substring(0, 8))
     End Function
 
     ''' <summary>Adds variables (name, value, ...) to a skin and drops the cached skins.</summary>
@@ -20,7 +20,7 @@ Public Class LessTests
 
     ''' <summary>A user of the test's own whose web interface uses skin t, in mode mode.</summary>
     Private Shared Function NewUserWithSkin(t As String, mode As String) As String
-        Dim id As String = Guid.NewGuid().ToString()
+        Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         Database.Execute("INSERT INTO SK_Skin (Skin_Id, Descrip, Css, Script) VALUES (@p0, 'Test', '', '')", t)
         Database.Execute("INSERT INTO UserInterfaces (InterfaceName, Skin, MainNavigateId, NavigateId) VALUES (@p0, @p0, 'main', 'navigation')", t)
         Database.Execute("INSERT INTO UserProfiles (ProfileName, WebInterface) VALUES (@p0, @p0)", t)

@@ -11,7 +11,7 @@ Public Class LocalizationTests
     End Function
 
     Private Shared Function NewLanguage(originId As Integer, ParamArray rows()() As String) As String
-        Dim lang As String = "t" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim lang As String = Database.Mark("t" & Guid.NewGuid().ToString("N").Substring(0, 8))
         For Each row As String() In rows
             Database.Execute("INSERT INTO Translations (Area, LanguageId, Origin, Translation, OriginId) VALUES (@p0, @p1, @p2, @p3, @p4)", row(0), lang, row(1), If(row.Length > 2, row(2), Nothing), originId)
         Next
@@ -50,7 +50,7 @@ Public Class LocalizationTests
 
     <Fact>
     Public Sub LocalizedExceptionTranslatesItsMessage()
-        Dim origin As String = "Disk " & Guid.NewGuid().ToString("N") & " full"
+        Dim origin As String = Database.Mark("Disk " & Guid.NewGuid().ToString("N") & " full")
         Database.Execute("INSERT INTO Translations (Area, LanguageId, Origin, Translation) VALUES ('Exceptions', 'en-US', @p0, 'No room left')", origin)
         MyCache.Clear()
         Dim ex As LocalizedException = Assert.Throws(Of LocalizedException)(Sub() Throw New LocalizedException("Disk {0} full", origin.Split(" "c)(1)))

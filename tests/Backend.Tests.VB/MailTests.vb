@@ -17,7 +17,7 @@ Public Class MailTests
 
     <Fact>
     Public Sub ATemplateMailArrivesWithItsSubjectBodyAndAttachment()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "report" & tag & ".txt")
         IO.File.WriteAllText(file, "attached")
         Dim attachments As New List(Of Attachment) From {New Attachment(file) With {.Name = "report" & tag & ".txt"}}

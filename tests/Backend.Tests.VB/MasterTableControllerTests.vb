@@ -10,7 +10,7 @@ Public Class MasterTableControllerTests
 
     <Fact>
     Public Sub MasterTablesAreEditedByAUserWhoMayAndReadOnlyByOneWhoMayNot()
-        Dim t As String = "m" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim t As String = Database.Mark("m" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("CREATE TABLE " & t & " (Id int NOT NULL AUTO_INCREMENT PRIMARY KEY, Name varchar(50) NOT NULL)")
         Database.Execute("INSERT INTO MasterTables (TableName, ConnStringId, Descrip) VALUES (@p0, 'DataConnectionString', 'Test')", t)
         SignIn("admin")
@@ -21,7 +21,7 @@ Public Class MasterTableControllerTests
         Assert.Equal("Peru", Data(Of BaseCollection)(c.Update(t, {Pair("Id", id)}, {Pair("Name", "Peru")}))("Name"))
         Assert.Equal("Peru", Data(Of List(Of BaseCollection))(c.GetTableData(t))(0)("Name"))
 
-        Dim roleId As String = Guid.NewGuid().ToString()
+        Dim roleId As String = Database.Mark(Guid.NewGuid().ToString())
         Dim name As String = "u" & roleId.Substring(0, 8)
         Database.Execute("INSERT INTO AspNetRoles (Id, Name) VALUES (@p0, @p1)", roleId, "r" & roleId.Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, RoleId, ProfileName, SecurityStamp) VALUES (@p0, @p1, @p2, @p3, 'Default', 'x')", Guid.NewGuid().ToString(), name, name & "@example.org", roleId)

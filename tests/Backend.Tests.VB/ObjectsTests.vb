@@ -10,7 +10,7 @@ Public Class ObjectsTests
 
     ''' <summary>A collection and its entity over a table of the test's own, with two properties, a view and a relation.</summary>
     Friend Shared Function NewObject() As String
-        Dim t As String = "o" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim t As String = Database.Mark("o" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("CREATE TABLE " & t & " (Id int NOT NULL AUTO_INCREMENT PRIMARY KEY, Name varchar(50) NOT NULL)")
         Database.Execute("INSERT INTO ConfigObjects (ObjectName, Description, IsCollection, DefaultChild, TableName, KeyFields) VALUES (@p0, 'List', 1, @p1, @p2, 'Id')", t & "s", t, t)
         Database.Execute("INSERT INTO ConfigObjects (ObjectName, Description, IsCollection, ParentName, TableName, KeyFields, WhereClause) VALUES (@p0, 'Item', 0, @p1, @p0, 'Id', '')", t, t & "s")

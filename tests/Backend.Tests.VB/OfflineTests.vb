@@ -19,14 +19,14 @@ Public Class OfflineTests
 
     ''' <summary>A process of the given name running the method of Offline.</summary>
     Private Shared Function OfflineProcess(method As String) As String
-        Dim name As String = "off" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name As String = Database.Mark("off" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', @p1)", name, method)
         Return name
     End Function
 
     <Fact>
     Public Sub PushMessagesGoToEachDeviceAndAreMarkedSent()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO AD_PushDevices VALUES (@p0, @p1, @p2, 'android'), (@p3, @p4, '', 'ios')", "d" & tag, "u" & tag, "tok" & tag, "x" & tag, "v" & tag)
         Database.Execute("INSERT INTO AD_PushPending (EntityGUID, UserName, Title, PushData) VALUES (@p0, @p1, @p2, 'fx()'), (@p0, @p3, 'none', DEFAULT)", tag, "u" & tag, "Hello " & tag, "v" & tag)
         Dim ret As ProcessManager.ProcessHelper = New ProcessManager(OfflineProcess("SendAllPushMessages"), OBRIVIA.Web.GlobalVars.CreateConfToken("admin")).run(Nothing, Nothing, True)
@@ -41,7 +41,7 @@ Public Class OfflineTests
 
     <Fact>
     Public Sub AnAppGetsItsConfiguration()
-        Dim app As String = "app" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim app As String = Database.Mark("app" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO sysOfflineApps (AppName) VALUES (@p0)", app)
         Database.Execute("INSERT INTO sysOfflineForms (AppName, Form, Title, FormOrder, ResourceName, IsGlobalCall) VALUES (@p0, 'f2', 'Second', 2, 'r2', 0), (@p0, 'f1', 'First', 1, 'r1', 1)", app)
         Database.Execute("INSERT INTO sysOfflineImagesConfig (AppName, ObjectName) VALUES (@p0, 'Customers')", app)
@@ -54,7 +54,7 @@ Public Class OfflineTests
 
     <Fact>
     Public Sub ASynchronizationAppliesItsRowsDocumentsAndImages()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'OfflineTestProcesses', 'Apply')", "apply" & tag)
         Database.Execute("INSERT INTO sysOfflineApps (AppName, FullName) VALUES (@p0, @p1)", "app" & tag, "apply" & tag)
         Dim file As String = IO.Path.GetTempFileName()

@@ -8,7 +8,7 @@ Public Class PageControllerTests
     Inherits SignedInTest
 
     Private Shared Function Tag() As String
-        Return "u" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return Database.Mark("u" & Guid.NewGuid().ToString("N").Substring(0, 8))
     End Function
 
     <Fact>

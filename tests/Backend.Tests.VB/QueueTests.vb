@@ -19,7 +19,7 @@ Public Class QueueTests
 
     <Fact>
     Public Sub SendMailsSendsTheQueueAndMarksEachMail()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "att" & tag & ".txt")
         IO.File.WriteAllText(file, "attached")
         Dim sent As Integer = NewRow("INSERT INTO Mails (Sender, AliasMailFrom, SendTo, SendCc, Subject, TextHtml) VALUES ('from@example.org', 'Office', @p0, @p1, @p2, '<p>Body</p>')",
@@ -40,7 +40,7 @@ Public Class QueueTests
 
     <Fact>
     Public Sub SendSmsSendsTheQueueToTheGatewayAndMarksEachMessage()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim mobile As String = "+34" & (New Random().Next(600000000, 699999999)).ToString()
         Dim sent As Integer = NewRow("INSERT INTO Sms (Mobile, SmsText) VALUES (@p0, @p1)", mobile, "Code " & tag)
         Dim failed As Integer = NewRow("INSERT INTO Sms (Mobile, SmsText) VALUES ('no number', @p0)", "Lost " & tag)
@@ -56,7 +56,7 @@ Public Class QueueTests
 
     <Fact>
     Public Sub BuildMailAndNoticesFillsTheQueuesFromEachTemplate()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO DocumentVersions (IdDocuVer, DocName) VALUES (@p0, @p1)", "/tmp/v1_report" & tag & ".txt", "d" & tag)
         Dim mail As String = "SELECT 'from@example.org' AS Sender, 'a" & tag & "@example.org; b@example.org' AS SendTo, '{0} " & tag & "' AS Subject, '<p>Hi</p>' AS TextHtml, 'd" & tag & "' AS Documents"
         Database.Execute("INSERT INTO MailPlantillas (PlantillaId, DbBol, DtEntryMail, CheckStatus, DtEntryNotice, DtEntrySms) VALUES (@p0, 'DataConnectionString', @p1, @p2, @p3, @p4), " &

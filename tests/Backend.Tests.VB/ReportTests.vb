@@ -8,7 +8,6 @@ Imports UglyToad.PdfPig
 
 Public Class ReportTests
     Inherits ProgramTest
-    Implements IDisposable
 
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "rpt_" & Guid.NewGuid().ToString("N"))
     ''' <summary>The test's own orders table: Alba (North, 120.50), Bruno (North, 80), Carla (South, 300), Dario (North, 500), Elena (North, 250).</summary>
@@ -23,7 +22,7 @@ Public Class ReportTests
         Next
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         Database.Execute("DROP TABLE IF EXISTS " & table)
         Directory.Delete(folder, True)
     End Sub

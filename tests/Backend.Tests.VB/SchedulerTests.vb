@@ -78,7 +78,7 @@ Public Class SchedulerTests
 
     <Fact>
     Public Sub EachOnlineUserGetsTheCountOfTheNoticesItHasNotSeen()
-        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag As String = Database.Mark(Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName) VALUES (@p0, @p0)", "n" & tag)
         Database.Execute("INSERT INTO Notices (NotMessage) VALUES (@p0), (@p0)", tag)
         Database.Execute("UPDATE Notices SET NotExpDate = '2000-01-01' WHERE NotMessage = @p0 ORDER BY NotIdent LIMIT 1", tag)

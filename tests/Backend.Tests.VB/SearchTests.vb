@@ -16,8 +16,8 @@ Imports OBRIVIA.Web
 Public Class SearchTests
     Inherits ProgramTest
 
-    Private ReadOnly T As String = "s" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    Private ReadOnly UserId As String = Guid.NewGuid().ToString()
+    Private ReadOnly T As String = Database.Mark("s" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Private ReadOnly UserId As String = Database.Mark(Guid.NewGuid().ToString())
 
     Private ReadOnly Property People As String
         Get
@@ -60,7 +60,7 @@ Public Class SearchTests
 
     ''' <summary>A saved search of a collection over the given properties (object, property, path).</summary>
     Private Function SaveSearch(collection As String, name As String, enabled As Boolean, ParamArray properties()() As String) As String
-        Dim id As String = Guid.NewGuid().ToString()
+        Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         Database.Execute("INSERT INTO ConfigObjectSearches (SearchId, ObjectName, SearchName, SearchType) VALUES (@p0, @p1, @p2, 'search')", id, collection, name)
         Database.Execute("INSERT INTO SearchCriterias (SearchId, IconClass, EnableByDefault) VALUES (@p0, 'fa-search', @p1)", id, enabled)
         For i As Integer = 0 To properties.Length - 1

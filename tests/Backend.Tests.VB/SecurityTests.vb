@@ -20,8 +20,8 @@ Public Class SecurityTests
 
     ''' <summary>A user of the test's own in a role of its own, with the profile the program seeds.</summary>
     Private Shared Function NewUser(ByRef roleId As String) As String
-        Dim id As String = Guid.NewGuid().ToString()
-        roleId = Guid.NewGuid().ToString()
+        Dim id As String = Database.Mark(Guid.NewGuid().ToString())
+        roleId = Database.Mark(Guid.NewGuid().ToString())
         Dim name As String = "s" & id.Substring(0, 8)
         Database.Execute("INSERT INTO AspNetRoles (Id, Name) VALUES (@p0, @p1)", roleId, "r" & roleId.Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, RoleId, ProfileName, SecurityStamp) VALUES (@p0, @p1, @p2, @p3, 'Default', 'x')", id, name, name & "@example.org", roleId)
@@ -62,7 +62,7 @@ Public Class SecurityTests
     Public Sub AnAdministratorSetsAPermission()
         Dim admin As UserSecurityConfig = Load("admin")
         Assert.True(admin.IsAdministrator)
-        Dim page As String = "Page" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim page As String = Database.Mark("Page" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Assert.True(admin.SetSecurity("Page", page, "", "CanView", "False", admin.RoleId, ""))
         Assert.Equal(0, CInt(Database.Scalar("SELECT CanView FROM SecurityPages WHERE PageName = @p0 AND PrincipalId = @p1", page, admin.RoleId)))
         Dim roleId As String = Nothing
@@ -74,7 +74,7 @@ Public Class SecurityTests
     Public Sub ContextVariablesFillSqlAndTexts()
         Dim roleId As String = Nothing
         Dim name As String = NewUser(roleId)
-        Dim var As String = "v" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim var As String = Database.Mark("v" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ContextVars (VarName, Sentence, ConnStringId) VALUES (@p0, 'SELECT CONCAT(''ACME-'', ''I{currentUserLogin}I'')', 'DataConnectionString')", var)
         Dim user As UserSecurityConfig = Load(name)
         Assert.Equal("ACME-" & name, user(var))
@@ -89,7 +89,7 @@ Public Class SecurityTests
         Dim user As UserSecurityConfig = Load(name)
         Dim web = user.Profile.WebInterface
         Assert.Equal("Default", web.InterfaceName)
-        Dim group As String = "g" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim group As String = Database.Mark("g" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO NavigationNodes (NodeId, ParentNodeId, NodeOrder, Title, NodeType) VALUES (@p0, 'main', 0, 'Group', 'group'), (@p1, @p0, 0, 'Child', 'text'), (@p2, @p0, 1, 'Hidden', 'text')", group, group & "c", group & "h")
         Database.Execute("INSERT INTO SecurityNodes VALUES ('Role', @p0, @p1, 0)", roleId, group & "h")
         Dim nodes = web.GetNodes(group, Load(name), True, False)

@@ -10,7 +10,7 @@ Public Class SendinBlueTests
 
     ''' <summary>Runs the SendinBlue method as a configured process of its own name, with every parameter given by name.</summary>
     Private Shared Function Run(method As String, ParamArray nameValues As Object()) As ProcessManager.ProcessHelper
-        Dim name As String = "sib" & method & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name As String = Database.Mark("sib" & method & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'OBRIVIA.Processes.dll', 'OBRIVIA.SendinBlue', @p1)", name, method)
         Dim params As KeyValuePairs() = Enumerable.Range(0, nameValues.Length \ 2).Select(Function(i) New KeyValuePairs(CStr(nameValues(2 * i)), nameValues(2 * i + 1))).ToArray()
         Dim ret As ProcessManager.ProcessHelper = New ProcessManager(name, OBRIVIA.Web.GlobalVars.CreateConfToken("admin")).run(Nothing, params, True)

@@ -8,7 +8,6 @@ Imports OBRIVIA.Web
 ''' </summary>
 Public MustInherit Class SignedInTest
     Inherits ProgramTest
-    Implements IDisposable
 
     ''' <summary>The user's token stands for the request's, made after the test's objects are configured.</summary>
     Friend Shared Sub SignIn(Optional userName As String = "admin")
@@ -16,8 +15,9 @@ Public MustInherit Class SignedInTest
         HttpContextManager.MockConfToken = GlobalVars.CreateConfToken(userName)
     End Sub
 
-    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         HttpContextManager.MockConfToken = Nothing
+        MyBase.Dispose()
     End Sub
 
     ''' <summary>What the action answered, as T; an error reply fails the test with its message and stack.</summary>

@@ -9,7 +9,7 @@ Public Class SysProcessTests
 
     ''' <summary>Runs the SysProcess method as a configured process of its own name, with the parameters given as name, value, name, value…</summary>
     Private Shared Function Run(method As String, entity As IEntity, token As ConfToken, ParamArray nameValues As Object()) As ProcessManager.ProcessHelper
-        Dim name As String = method & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name As String = Database.Mark(method & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', @p1)", name, method)
         Dim params As KeyValuePairs() = Enumerable.Range(0, nameValues.Length \ 2).Select(Function(i) New KeyValuePairs(CStr(nameValues(2 * i)), nameValues(2 * i + 1))).ToArray()
         Return New ProcessManager(name, token).run(entity, params, True)
@@ -21,8 +21,8 @@ Public Class SysProcessTests
 
     ''' <summary>A user of the test's own (name n + the tag), with a mail account on the SMTP sink of stubs/.</summary>
     Private Shared Function NewUser(ByRef id As String) As String
-        Dim name As String = "sp" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        id = Guid.NewGuid().ToString()
+        Dim name As String = Database.Mark("sp" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        id = Database.Mark(Guid.NewGuid().ToString())
         Database.Execute("INSERT INTO MailAccounts (MailAccountId, Account, VisibleName, SMTPHost, SMTPPort) VALUES (@p0, @p1, 'Sys', '127.0.0.1', 18625)", name, name & "@example.org")
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, SecurityStamp, CultureId) VALUES (@p0, @p1, @p2, 'x', 'en-US')", id, name, name & "@example.org")
         Database.Execute("INSERT INTO UserSettings (UserId, MailAccountId) VALUES (@p0, @p1)", id, name)
@@ -31,7 +31,7 @@ Public Class SysProcessTests
 
     ''' <summary>An object of the test over a table of the catalogue (on ApplicationServices), keyed by keyFields.</summary>
     Private Shared Function NewCatalogueObject(table As String, keyFields As String) As String
-        Dim name As String = "c" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name As String = Database.Mark("c" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO ConfigObjects (ObjectName, TableName, ConnStringId, KeyFields) VALUES (@p0, @p1, 'ApplicationServices', @p2)", name, table, keyFields)
         MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
         Return name
@@ -195,7 +195,7 @@ Public Class SysProcessTests
     <Fact>
     Public Sub TranslateToFillsTheEmptyTranslationsOfALanguage()
         Dim origin As Integer = New Random().Next(100000, Integer.MaxValue)
-        Dim lang As String = "q" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim lang As String = Database.Mark("q" & Guid.NewGuid().ToString("N").Substring(0, 6))
         Database.Execute("INSERT INTO Translations (Area, LanguageId, Origin, Translation, OriginId) VALUES ('Buttons', 'en-US', @p0, @p0, @p1)", "Close " & lang, origin)
         Dim ret As ProcessManager.ProcessHelper = Run("TranslateTo", Nothing, OBRIVIA.Web.GlobalVars.CreateConfToken("admin"), "Lang", lang, "OriginId", origin)
         Assert.True(ret.Success, Failure(ret))
@@ -205,7 +205,7 @@ Public Class SysProcessTests
 
     <Fact>
     Public Sub GetPowerBISettingsEmbedsTheReportItsQueriesName()
-        Dim report As String = Guid.NewGuid().ToString()
+        Dim report As String = Database.Mark(Guid.NewGuid().ToString())
         Dim name As String = "r" & report.Substring(0, 8)
         Database.Execute("INSERT INTO PowerBIReports (ReportName, WorkspaceCollection, WorkspaceIdQuery, ReportIdQuery) VALUES (@p0, 'sales', 'SELECT ''w1''', @p1), (@p2, 'sales', 'SELECT ''w1''', 'SELECT ''none''')",
                          name, "SELECT '" & report & "'", name & "x")

@@ -11,8 +11,8 @@ Public Class WebmailControllerTests
 
     ''' <summary>A signed-in user of the test's own whose mail account is on the IMAP stand-in (with a token endpoint when endpoint is given).</summary>
     Private Shared Function NewMailUser(ByRef userId As String, Optional endpoint As String = Nothing) As String
-        Dim name As String = "wm" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        userId = Guid.NewGuid().ToString()
+        Dim name As String = Database.Mark("wm" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        userId = Database.Mark(Guid.NewGuid().ToString())
         Database.Execute("INSERT INTO MailAccounts (MailAccountId, Account, UserName, VisibleName, PopImapHost, PopImapPort, MailPassword, MailAccountEndpointId) VALUES (@p0, @p1, @p1, 'Webmail', '127.0.0.1', 18643, 'pw', @p2)",
                          name, name & "@example.org", endpoint)
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, SecurityStamp, CultureId) VALUES (@p0, @p1, @p2, 'x', 'en-US')", userId, name, name & "@example.org")
@@ -83,7 +83,7 @@ Public Class WebmailControllerTests
 
     <Fact>
     Public Sub AnExpiredTokenIsRenewedAtTheEndpointAndOpensTheMailbox()
-        Dim endpoint As String = "e" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim endpoint As String = Database.Mark("e" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Database.Execute("INSERT INTO MailAccountEndpoints (MailAccountEndpointId, AccountTypeId, TokenEndpoint, TenantId, ClientId, ClientSecret, Scopes, TokenType) VALUES (@p0, 'M', @p1, 'tenant1', 'mailclient', 'secret', 'IMAP.AccessAsUser.All offline_access', @p0)",
                          endpoint, Stand & "{tenant}/oauth2/v2.0/token")
         Dim id As String = Nothing

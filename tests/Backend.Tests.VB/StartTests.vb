@@ -28,6 +28,35 @@ Public Class StartTests
         End Try
     End Sub
 
+    ''' <summary>A request of one application-relative address.</summary>
+    Private Class LinkContext
+        Inherits Web.HttpContextBase
+        Private Class LinkRequest
+            Inherits Web.HttpRequestBase
+            Public Overrides ReadOnly Property AppRelativeCurrentExecutionFilePath As String
+            Public Overrides ReadOnly Property PathInfo As String = ""
+            Public Sub New(link As String)
+                AppRelativeCurrentExecutionFilePath = link
+            End Sub
+        End Class
+        Public Overrides ReadOnly Property Request As Web.HttpRequestBase
+        Public Sub New(link As String)
+            Request = New LinkRequest(link)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub TheAddressesThatLinksAndConsentsLeadToReachTheirPagesAndTheDownloadHandler()
+        Dim routes As New Web.Routing.RouteCollection()
+        OBRIVIA.RouteConfig.RegisterRoutes(routes)
+        Dim page = Function(link As String) CType(routes.GetRouteData(New LinkContext(link)).RouteHandler, Web.Routing.PageRouteHandler).VirtualPath
+        Assert.Equal("~/ContactsToken.aspx", page("~/SOCIAL/ReceiveToken.aspx"))
+        Assert.Equal("~/MailToken.aspx", page("~/Mails/Auth"))
+        Assert.Equal("~/ResetPassword.aspx", page("~/Account/ResetPassword"))
+        ' Web.config's httpHandlers hand it to Download.ashx's handler, so no route may take it.
+        Assert.IsType(Of Web.Routing.StopRoutingHandler)(routes.GetRouteData(New LinkContext("~/Common/DownloadDocument.aspx")).RouteHandler)
+    End Sub
+
     <Fact>
     Public Sub TheLicenceServerRefusesAndNoLicenceIsStored()
         Database.Execute("DELETE FROM Licenses")

@@ -49,6 +49,8 @@ Public Class StartTests
     Public Sub TheAddressesThatLinksAndConsentsLeadToReachTheirPagesAndTheDownloadHandler()
         Dim routes As New Web.Routing.RouteCollection()
         OBRIVIA.RouteConfig.RegisterRoutes(routes)
+        ' Looking for the address among the files would hand the test's configuration over to a web one.
+        routes.RouteExistingFiles = True
         Dim page = Function(link As String) CType(routes.GetRouteData(New LinkContext(link)).RouteHandler, Web.Routing.PageRouteHandler).VirtualPath
         Assert.Equal("~/ContactsToken.aspx", page("~/SOCIAL/ReceiveToken.aspx"))
         Assert.Equal("~/MailToken.aspx", page("~/Mails/Auth"))

@@ -27,6 +27,11 @@ Public Class Startup
             app.UseCors(CreateCorsOptions(Config.AppSettings(Resources.StringTable.CachedText232()).Value.ToString))
             app.UseWebApi(httpConfig)
         End If
+        ' Mono's System.Web has no asynchronous flush (HttpResponseBase.BeginFlush), which SignalR's FlushAsync calls.
+        AppBuilderUseExtensions.Use(app, Function(context As IOwinContext, [next] As Func(Of Task))
+                                                   context.Response.Body = New SyncFlushStream(context.Response.Body)
+                                                   Return [next]()
+                                               End Function)
         app.MapSignalR()
     End Sub
 
@@ -75,5 +80,63 @@ Public Class Startup
          }
         }
     End Function
+
+End Class
+
+''' <summary>The response body that SignalR writes to: the host's body, whose FlushAsync flushes at once.</summary>
+Public Class SyncFlushStream
+    Inherits IO.Stream
+
+    Private ReadOnly Body As IO.Stream
+    Public Sub New(body As IO.Stream)
+        Me.Body = body
+    End Sub
+    Public Overrides Function FlushAsync(cancellationToken As Threading.CancellationToken) As Task
+        Body.Flush()
+        Return Task.FromResult(0)
+    End Function
+    Public Overrides Sub Flush()
+        Body.Flush()
+    End Sub
+    Public Overrides Sub Write(buffer() As Byte, offset As Integer, count As Integer)
+        Body.Write(buffer, offset, count)
+    End Sub
+    Public Overrides Function Read(buffer() As Byte, offset As Integer, count As Integer) As Integer
+        Return Body.Read(buffer, offset, count)
+    End Function
+    Public Overrides Function Seek(offset As Long, origin As IO.SeekOrigin) As Long
+        Return Body.Seek(offset, origin)
+    End Function
+    Public Overrides Sub SetLength(value As Long)
+        Body.SetLength(value)
+    End Sub
+    Public Overrides ReadOnly Property CanRead As Boolean
+        Get
+            Return Body.CanRead
+        End Get
+    End Property
+    Public Overrides ReadOnly Property CanSeek As Boolean
+        Get
+            Return Body.CanSeek
+        End Get
+    End Property
+    Public Overrides ReadOnly Property CanWrite As Boolean
+        Get
+            Return Body.CanWrite
+        End Get
+    End Property
+    Public Overrides ReadOnly Property Length As Long
+        Get
+            Return Body.Length
+        End Get
+    End Property
+    Public Overrides Property Position As Long
+        Get
+            Return Body.Position
+        End Get
+        Set(value As Long)
+            Body.Position = value
+        End Set
+    End Property
 
 End Class

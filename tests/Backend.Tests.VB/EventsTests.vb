@@ -100,4 +100,19 @@ Public Class EventsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SignalRsBodyFlushesWhereTheResponseHasNoAsynchronousFlush()
+        Dim response As New Web.HttpResponseWrapper(New Web.HttpResponse(New IO.StringWriter()))
+        Dim started, faulted As Boolean
+        Dim hostBody As Type = Type.GetType("Microsoft.Owin.Host.SystemWeb.CallStreams.OutputStream, Microsoft.Owin.Host.SystemWeb", True)
+        Dim body As IO.Stream = DirectCast(Activator.CreateInstance(hostBody, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing,
+                                           {response, response.OutputStream, New Action(Sub() started = True), New Action(Sub() faulted = True)}, Nothing), IO.Stream)
+        Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes("data: initialized")
+        Dim stream As New OBRIVIA.SyncFlushStream(body)
+        stream.Write(data, 0, data.Length)
+        stream.FlushAsync().Wait()
+        Assert.True(started)
+        Assert.False(faulted)
+    End Sub
+
 End Class

@@ -7,6 +7,8 @@ root="$(cd "$(dirname "$0")/.." && pwd)"
 app="$root/010_OBRIVIA/src"
 port="${PORT:-8080}"
 export MONO_IOMAP=all
+# Mono keeps what the program writes to the event log (Util.LogError) in this folder, beside the server log.
+export MONO_EVENTLOG_TYPE=local:/tmp/backend-eventlog
 missing=()
 for p in mono-complete mono-fastcgi-server4 nginx-light mariadb-server; do dpkg -s "$p" >/dev/null 2>&1 || missing+=("$p"); done
 if [ ${#missing[@]} -gt 0 ]; then apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null; fi

@@ -100,19 +100,23 @@ Public Class EventsTests
         End Try
     End Sub
 
+    ''' <summary>A response with a synchronous flush only: its BeginFlush is HttpResponseBase's, not implemented, as with Mono's.</summary>
+    Private Class FlushOnlyResponse
+        Inherits Web.HttpResponseBase
+        Public Flushed As Boolean
+        Public Overrides Sub Flush()
+            Flushed = True
+        End Sub
+    End Class
+
     <Fact>
     Public Sub SignalRsBodyFlushesWhereTheResponseHasNoAsynchronousFlush()
-        Dim response As New Web.HttpResponseWrapper(New Web.HttpResponse(New IO.StringWriter()))
-        Dim started, faulted As Boolean
+        Dim response As New FlushOnlyResponse()
         Dim hostBody As Type = Type.GetType("Microsoft.Owin.Host.SystemWeb.CallStreams.OutputStream, Microsoft.Owin.Host.SystemWeb", True)
         Dim body As IO.Stream = DirectCast(Activator.CreateInstance(hostBody, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing,
-                                           {response, response.OutputStream, New Action(Sub() started = True), New Action(Sub() faulted = True)}, Nothing), IO.Stream)
-        Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes("data: initialized")
-        Dim stream As New OBRIVIA.SyncFlushStream(body)
-        stream.Write(data, 0, data.Length)
-        stream.FlushAsync().Wait()
-        Assert.True(started)
-        Assert.False(faulted)
+                                           {response, New IO.MemoryStream(), New Action(Sub() Return), New Action(Sub() Return)}, Nothing), IO.Stream)
+        Call New OBRIVIA.SyncFlushStream(body).FlushAsync().Wait()
+        Assert.True(response.Flushed)
     End Sub
 
 End Class

@@ -100,4 +100,23 @@ Public Class EventsTests
         End Try
     End Sub
 
+    ''' <summary>A response with a synchronous flush only: its BeginFlush is HttpResponseBase's, not implemented, as with Mono's.</summary>
+    Private Class FlushOnlyResponse
+        Inherits Web.HttpResponseBase
+        Public Flushed As Boolean
+        Public Overrides Sub Flush()
+            Flushed = True
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SignalRsBodyFlushesWhereTheResponseHasNoAsynchronousFlush()
+        Dim response As New FlushOnlyResponse()
+        Dim hostBody As Type = Type.GetType("Microsoft.Owin.Host.SystemWeb.CallStreams.OutputStream, Microsoft.Owin.Host.SystemWeb", True)
+        Dim body As IO.Stream = DirectCast(Activator.CreateInstance(hostBody, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing,
+                                           {response, New IO.MemoryStream(), New Action(Sub() Return), New Action(Sub() Return)}, Nothing), IO.Stream)
+        Call New OBRIVIA.SyncFlushStream(body).FlushAsync().Wait()
+        Assert.True(response.Flushed)
+    End Sub
+
 End Class

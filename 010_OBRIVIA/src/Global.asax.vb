@@ -58,6 +58,8 @@ Public Class Global_asax
                                                                End Try
                                                            End Sub)
         systemInitializer.Start()
+        ' What 015's Util logs to the event log: Web.config's LogLevel (off, debug, info, warning, error).
+        Util.LogLevel = ConfigurationManager.AppSettings("LogLevel")
         ''Fix per SignalR -> https://github.com/SignalR/SignalR/issues/2342, ja que la DLL en mode Debug em donava accés al procesador a 100%
         AddHandler System.AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
         If ConfigurationManager.AppSettings(k.GetString491()) Is Nothing OrElse Not ConfigurationManager.AppSettings(k.GetString491()).ToString.ToLower = k.CachedText1() Then

@@ -86,6 +86,20 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub ANewWorkflowOpensFromItsProcess()
+        Dim wf As String = "wf" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id) VALUES (@p0, 'New one', 11)", wf)
+        SignIn()
+        Try
+            Dim opened = Data(Of GipeController.GipeWorkflow)(New GipeController().loadWorkflow(wf, -1))
+            Assert.Equal({"1", "", "", "New one"}, {opened.Version.ToString(), opened.AreaId, opened.ModuleId, opened.Descrip})
+        Finally
+            Database.Execute("DELETE FROM GipeWorkflows WHERE WorkflowId = @p0", wf)
+            Database.Execute("DELETE FROM ConfigProcesses WHERE codigo = @p0", wf)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AWorkflowRunsItsProcessAndWaitsForTheAnswer()
         Dim wf As String = "wf" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id) VALUES (@p0, 'Workflow', 11)", wf)

@@ -40,7 +40,7 @@ Public Class SchedulerTests
         Try
             job("Name") = "j" & t : job("JobGroup") = t : job("ProcessName") = t : job("Params") = "{""Tag"":""by ""}"
             job("TableName") = t : job("Where") = "Name = 'old'" : job("Username") = "admin" : job("CronTriggerId") = valid
-            Assert.True(job.InsertProcess(job.TableName, job.Configuration.InsertType, job.Configuration.InsertProcessName), job.LastException?.ToString())
+            Assert.True(job.Insert(), job.LastException?.ToString())
             Assert.Equal(1L, Scheduled("j" & t, t))
             Assert.True(CLng(Database.Scalar("SELECT NEXT_FIRE_TIME FROM QRTZ_TRIGGERS WHERE JOB_NAME = @p0", "j" & t)) >= New DateTimeOffset(2090, 1, 1, 0, 0, 0, TimeSpan.FromHours(14)).UtcTicks, "fires before its start")
 
@@ -56,24 +56,37 @@ Public Class SchedulerTests
 
             Dim moved As New EntityObject("Job", "JobId = " & job("JobId").ToString(), token)
             moved("Name") = "k" & t
-            Assert.True(moved.UpdateProcess(moved.Configuration.UpdateType, moved.Configuration.UpdateProcessName), moved.LastException?.ToString())
+            Assert.True(moved.Update(), moved.LastException?.ToString())
             Assert.Equal(0L, Scheduled("j" & t, t))
             Assert.Equal(1L, Scheduled("k" & t, t))
 
             Dim broken As New EntityObject("Job", "JobId = " & job("JobId").ToString(), token)
             broken("CronTriggerId") = invalid
-            Assert.False(broken.UpdateProcess(broken.Configuration.UpdateType, broken.Configuration.UpdateProcessName))
+            Assert.False(broken.Update())
             Assert.StartsWith("The jobs could not be started: ", broken.LastException.Message)
 
-            Dim gone As New EntityObject("Job", "JobId = " & job("JobId").ToString(), token)
-            Assert.True(gone.DeleteProcess(gone.TableName, gone.Configuration.DeleteType, gone.Configuration.DeleteProcessName), gone.LastException?.ToString())
+            Dim idle As New EntityObject("Job", "JobId = " & job("JobId").ToString(), token)
+            idle("Active") = False
+            Assert.True(idle.Update(), idle.LastException?.ToString())
             Assert.Equal(0L, Scheduled("k" & t, t))
+
+            Dim gone As New EntityObject("Job", "JobId = " & job("JobId").ToString(), token)
+            Assert.True(gone.Delete(), gone.LastException?.ToString())
             Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM Jobs WHERE JobGroup = @p0", t)))
         Finally
             Database.Execute("DELETE FROM Jobs WHERE JobGroup = @p0", t)
             Database.Execute("DELETE FROM CronTriggers WHERE CronTriggerId IN (@p0, @p1)", valid, invalid)
             OBRIVIA.QuartzSheduler.JobScheduler.CreateScheduler().Shutdown(True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AScheduleWithABadExpressionIsRefused()
+        Dim cron As New EntityObject("CronTrigger", OBRIVIA.Web.GlobalVars.CreateConfToken("admin"))
+        cron("CronExpression") = "61 * * * * ?"
+        Assert.False(cron.Insert())
+        Assert.Contains("between 0 and 59", cron.LastException.Message)
+        Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM CronTriggers WHERE CronExpression = '61 * * * * ?'")))
     End Sub
 
     <Fact>

@@ -54,12 +54,12 @@ Namespace Objects
             _where = KeyWhere()
         End Sub
 
-        ''' <summary>The value of a property (Nothing when it is not set).</summary>
+        ''' <summary>The value of a property (DBNull when it is NULL or not set).</summary>
         Default Public Property Item(propertyName As String) As Object
             Get
                 Dim v As Object = Nothing
-                If _values.TryGetValue(propertyName, v) Then Return v
-                Return Nothing
+                If _values.TryGetValue(propertyName, v) AndAlso v IsNot Nothing Then Return v
+                Return DBNull.Value
             End Get
             Set(value As Object)
                 _values(propertyName) = If(TypeOf value Is DBNull, Nothing, value)
@@ -92,7 +92,7 @@ Namespace Objects
             data.AcceptChanges()
             For Each row As DataRow In data.Tables(0).Rows
                 For Each c As DataColumn In data.Tables(0).Columns
-                    If _values.ContainsKey(c.ColumnName) Then row(c) = If(Item(c.ColumnName), DBNull.Value)
+                    If _values.ContainsKey(c.ColumnName) Then row(c) = Item(c.ColumnName)
                 Next
             Next
             Return data
@@ -136,7 +136,7 @@ Namespace Objects
                 If String.IsNullOrWhiteSpace(pair) Then Continue For
                 Dim cols As String() = pair.Split("="c)
                 Dim v As Object = Item(cols(0).Trim())
-                parts.Add(_dm.QuoteName(cols(1).Trim()) & If(v Is Nothing, " IS NULL", " = '" & v.ToString().Replace("'", "''") & "'"))
+                parts.Add(_dm.QuoteName(cols(1).Trim()) & If(IsDBNull(v), " IS NULL", " = '" & v.ToString().Replace("'", "''") & "'"))
             Next
             Return New EntityCollection(childCollection, String.Join(" AND ", parts), _token, _dm)
         End Function
@@ -175,7 +175,7 @@ Namespace Objects
             Dim parts As New List(Of String)
             For Each k As String In _conf.KeyFields
                 Dim v As Object = Item(k)
-                If v Is Nothing Then Return _where
+                If IsDBNull(v) Then Return _where
                 parts.Add(_dm.QuoteName(k) & " = '" & v.ToString().Replace("'", "''") & "'")
             Next
             Return String.Join(" AND ", parts)
@@ -204,7 +204,7 @@ Namespace Objects
             Dim cols As New List(Of String)
             For Each c As DataColumn In table.Columns
                 If Not withKeys AndAlso _conf.KeyFields.Contains(c.ColumnName) Then Continue For
-                If _values.ContainsKey(c.ColumnName) AndAlso (Item(c.ColumnName) IsNot Nothing OrElse Not withKeys) Then cols.Add(c.ColumnName)
+                If _values.ContainsKey(c.ColumnName) AndAlso (Not IsDBNull(Item(c.ColumnName)) OrElse Not withKeys) Then cols.Add(c.ColumnName)
             Next
             Return cols
         End Function
@@ -246,16 +246,20 @@ Namespace Objects
             Return rows
         End Function
 
-        ''' <summary>Inserts the entity when the user may; an empty single key gets the identity the table gives.</summary>
+        ''' <summary>Inserts the entity the way its object configures (see RunUpdate).</summary>
         Public Function Insert(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
-            StartReturn(lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.InsertType, _conf.InsertProcessName, Function() StandardInsert(checkSecurity), lastProcessName, lastAfterProcessName)
+        End Function
+
+        ''' <summary>Inserts the entity when the user may; an empty single key gets the identity the table gives.</summary>
+        Private Function StandardInsert(checkSecurity As Boolean) As Boolean
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanInsert), Nothing), "Insert",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(True)
                     Dim ps As List(Of System.Data.Common.DbParameter) = ValueParams(cols)
                     Dim sql As String = "INSERT INTO " & QuotedTable() & " (" & String.Join(", ", cols.Select(Function(c) _dm.QuoteName(c))) &
                                         ") VALUES (" & String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(i) "@p" & i)) & ")"
-                    Dim identity As Boolean = _conf.KeyFields.Count = 1 AndAlso Item(CStr(_conf.KeyFields(0))) Is Nothing
+                    Dim identity As Boolean = _conf.KeyFields.Count = 1 AndAlso IsDBNull(Item(CStr(_conf.KeyFields(0))))
                     Dim keepOpen As Boolean = _dm.KeepOpen
                     If identity Then _dm.KeepOpen = True
                     Try
@@ -272,10 +276,15 @@ Namespace Objects
                 End Sub)
         End Function
 
-        ''' <summary>Writes the entity's values to its row when the user may; a new entity is inserted.</summary>
+        ''' <summary>Writes the entity the way its object configures (see RunUpdate); a new entity is inserted.</summary>
         Public Function Update(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
             If _isNew Then Return Insert(checkSecurity, lastProcessName, lastAfterProcessName)
-            StartReturn(lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.UpdateType, _conf.UpdateProcessName, Function() StandardUpdate(checkSecurity), lastProcessName, lastAfterProcessName)
+        End Function
+
+        ''' <summary>Writes the entity's values to its row when the user may; a new entity is inserted.</summary>
+        Private Function StandardUpdate(checkSecurity As Boolean) As Boolean
+            If _isNew Then Return StandardInsert(checkSecurity)
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanUpdate), Nothing), "Update",
                 Sub()
                     Dim cols As List(Of String) = SetColumns(False)
@@ -285,9 +294,13 @@ Namespace Objects
                 End Sub)
         End Function
 
-        ''' <summary>Deletes the entity's row when the user may.</summary>
+        ''' <summary>Deletes the entity the way its object configures (see RunUpdate).</summary>
         Public Function Delete(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
-            StartReturn(lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.DeleteType, _conf.DeleteProcessName, Function() StandardDelete(checkSecurity), lastProcessName, lastAfterProcessName)
+        End Function
+
+        ''' <summary>Deletes the entity's row when the user may.</summary>
+        Private Function StandardDelete(checkSecurity As Boolean) As Boolean
             Return Guarded(If(checkSecurity, New Func(Of Boolean)(AddressOf CanDelete), Nothing), "Delete",
                 Sub()
                     Dim ps As New List(Of System.Data.Common.DbParameter)
@@ -297,29 +310,31 @@ Namespace Objects
         End Function
 
         Public Function InsertProcess(aTableName As String, updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
-            Return RunUpdate(updateType, processName, Function() Insert())
+            Return RunUpdate(updateType, processName, Function() StandardInsert(True))
         End Function
 
         Public Function UpdateProcess(updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
-            Return RunUpdate(updateType, processName, Function() Update())
+            Return RunUpdate(updateType, processName, Function() StandardUpdate(True))
         End Function
 
         Public Function DeleteProcess(aTableName As String, updateType As ObjectSettings.eUpdateType, processName As String) As Boolean
-            Return RunUpdate(updateType, processName, Function() Delete())
+            Return RunUpdate(updateType, processName, Function() StandardDelete(True))
         End Function
 
         ''' <summary>
         ''' Standard: the plain statement; DoNothing: nothing; StoredProcedure / ERPStoredProcedure: the procedure
         ''' processName with the entity's values; DllProcess: the configured process processName on this entity.
         ''' </summary>
-        Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean)) As Boolean
+        Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean),
+                                   Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
             Try
                 LastException = Nothing
-                StartReturn(Nothing, Nothing)
+                StartReturn(lastProcessName, lastAfterProcessName)
                 If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then Return standard()
                 If updateType = ObjectSettings.eUpdateType.DoNothing Then Return True
                 If updateType = ObjectSettings.eUpdateType.DllProcess Then
                     Dim ret As ProcessManager.ProcessHelper = New ProcessManager(processName, _token).run(Me, Nothing, True)
+                    StartReturn(lastProcessName, lastAfterProcessName)
                     If Not ret.Success Then LastException = ret.LastException
                     _lastReturn.JSCode = ret.JSCode
                     _lastReturn.WarningMessage = ret.WarningMessage

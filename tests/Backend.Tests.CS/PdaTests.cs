@@ -89,16 +89,20 @@ namespace Backend.Tests
             return token;
         }
 
-        /// <summary>Removes the rows of the test's warehouse and items.</summary>
+        /// <summary>Removes the rows of the test's warehouse, terminal, items and notice.</summary>
         public void Dispose()
         {
             Db("DELETE r FROM Terminal_Consolidar_Bultos r JOIN Bultos b ON b.IdBulto = r.IdBultoOrigen WHERE b.IdAlmacen = @p0", _almacen);
             Db("DELETE d FROM Bultos_Detalle d JOIN Bultos b ON b.IdBulto = d.IdBulto WHERE b.IdAlmacen = @p0", _almacen);
             Db("DELETE d FROM Trabajos_Almacen_Detalle d JOIN Trabajos_Almacen t ON t.IdTrabajoAlm = d.IdTrabajoAlm WHERE t.IdAlmacen = @p0", _almacen);
-            foreach (string table in new[] { "Bultos", "Trabajos_Almacen", "Articulos_Stock_Ubicaciones", "Almacen_Ubicaciones", "Sesiones_PDA" })
+            Db("DELETE d FROM TempAsis_Pda_Recepcion_DocsRecep d JOIN TempAsis_PDA_Recepcion_Cabecera c ON c.IdAsistente = d.IdAsistente WHERE c.IdAlmacen = @p0", _almacen);
+            foreach (string table in new[] { "Bultos", "Trabajos_Almacen", "Articulos_Stock_Ubicaciones", "Almacen_Ubicaciones", "Sesiones_PDA", "Pedidos_Compra", "Albaranes_Compra",
+                "TempAsis_PDA_Recepcion_Cabecera", "Incidencias" })
                 Db("DELETE FROM " + table + " WHERE IdAlmacen = @p0", _almacen);
-            Db("DELETE FROM Articulos_Maquinas WHERE IdArticulo LIKE @p0", "%" + _tag);
-            Db("DELETE FROM Articulos WHERE IdArticulo LIKE @p0", "%" + _tag);
+            Db("DELETE FROM Terminales_Empleados WHERE IdTerminal = @p0", _almacen);
+            Db("DELETE FROM Avisos WHERE Texto = @p0", _tag);
+            foreach (string table in new[] { "Articulos_Maquinas", "Articulos", "Albaranes_Compra_Lineas", "TempAsis_PDA_Recepcion_Lineas", "Trabajos_Almacen_Lecturas", "Temp_Propiedades" })
+                Db("DELETE FROM " + table + " WHERE IdArticulo LIKE @p0", "%" + _tag);
         }
 
         [Fact]
@@ -349,7 +353,7 @@ namespace Backend.Tests
             Assert.False(Run("Utilidades_BuscaArticulo", token, "CampoBusqueda", "none" + _tag).Success);
             Ok(Run("Utilidades_RellenaTablaTemporalPropiedadesUbicacion", token, "IdAlmacen", _almacen, "IdUbicacion", "1"));
             Assert.Equal(2m, Convert.ToDecimal(Db("SELECT Stock FROM Temp_Propiedades WHERE Clave = @p0", "UBI:" + _almacen + ":1")));
-            int aviso = Convert.ToInt32(Db("INSERT INTO Avisos (Texto) VALUES ('x') RETURNING IdAviso"));
+            int aviso = Convert.ToInt32(Db("INSERT INTO Avisos (Texto) VALUES (@p0) RETURNING IdAviso", _tag));
             Ok(Run("Utilidades_MarcarAvisoLeido", token, "IdAviso", aviso));
             Assert.Equal(1L, Convert.ToInt64(Ok(Run("Utilidades_CuentaRegistrosConsulta", token, "Campo", "IdAviso", "Tabla", "Avisos", "CampoWhere", "IdAviso", "Valor", aviso.ToString())).Data["count"]));
             Assert.Equal(true, Convert.ToBoolean(Db("SELECT Leido FROM Avisos WHERE IdAviso = @p0", aviso)));

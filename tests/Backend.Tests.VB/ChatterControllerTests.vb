@@ -39,6 +39,7 @@ Public Class ChatterControllerTests
             Events.OnlineUsers(user) = New Events.OnlineUser With {.ConnectionId = user, .Username = user}
             Dim c As New ChatterController()
             Dim first As Message = Data(Of List(Of Message))(c.SetMessage(t, "1", Nothing, "hi", {File("a.txt")}, "<b>hi</b>", user & "," & Admin, "/row/1"))(0)
+            Database.Mark(first.MessageId.ToString())
             Assert.Equal("a.txt", first.Attachments.Single().Name)
             Assert.Equal(1L, CLng(CType(context.Sent.Single(Function(s) s.Key = "user:" & user).Value.sender, Dictionary(Of String, Object))("Badge")))
             Assert.Equal("/row/1", Database.Scalar("SELECT n.Href FROM Notices n JOIN NoticeUsers nu ON nu.NotIdent = n.NotIdent WHERE nu.IdUser = @p0", user))
@@ -91,6 +92,7 @@ Public Class ChatterControllerTests
         Dim count As Integer = Data(Of Integer)(c.GetBadgeValue())
         Database.Execute("INSERT INTO Notices (NotMessage) VALUES ('mine'), ('theirs')")
         Dim mine As String = Database.Scalar("SELECT MAX(NotIdent) - 1 FROM Notices").ToString()
+        Database.AtEnd("DELETE n, u FROM Notices n LEFT JOIN NoticeUsers u ON u.NotIdent = n.NotIdent WHERE n.NotIdent IN (@p0, @p0 + 1)", CInt(mine))
         Database.Execute("INSERT INTO NoticeUsers (NotIdent, IdUser) VALUES (@p0, @p1), (@p0 + 1, @p2)", CInt(mine), Admin, NewUser())
         Assert.Equal(count + 1, Data(Of Integer)(c.GetBadgeValue()))
         Assert.Equal("mine", Data(Of OBRIVIA.UI.Notify.NoticeResult)(c.GetNotice(mine)).Notice("NotMessage"))

@@ -181,6 +181,7 @@ Public Class ControllerTests
         Dim saved = Data(Of GipeController.GipeWorkflow)(c.saveWorkflow(New GipeController.GipeWorkflow With {.WorkflowId = wf, .Version = 0, .AreaId = "a", .ModuleId = "m", .Descrip = "Test", .WorkflowData = xml, .Active = True}))
         Assert.True(Data(Of Boolean)(c.generateWorkflow(wf, saved.Version)))
         Dim id As Integer = OBRIVIA.Gipe.GipeExecutor.StartNewExecution(Nothing, GlobalVars.ConfToken, wf, "admin", False, False)
+        Database.AtEnd("DELETE FROM GipeExecutionSteps WHERE ExecutionId = @p0", id)
         Dim run As OBRIVIA.Gipe.GipeExecution = OBRIVIA.Gipe.GipeExecutor.GetExecution(id)
         Assert.Equal("waiting", run.Status)
         Assert.Equal(3, run.NextStep.GraphId)

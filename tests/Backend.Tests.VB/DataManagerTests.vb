@@ -39,6 +39,7 @@ Public Class DataManagerTests
         Dim dm As New DataManager("ApplicationServices")
         Dim table As String = NewTable(dm)
         Dim proc As String = "p_" & table
+        Database.AtEnd("DROP PROCEDURE IF EXISTS " & proc)
         dm.ExecuteSqlWithError("CREATE PROCEDURE " & proc & "(OUT RETURN_VALUE int, IN MinAmount int, OUT Found int) BEGIN SELECT Name FROM " & table & " WHERE Amount >= MinAmount ORDER BY Id; SELECT COUNT(*) INTO Found FROM " & table & " WHERE Amount >= MinAmount; SET RETURN_VALUE = Found > 0; END")
         Dim args As New BaseCollection From {{"MinAmount", 20}}
         Dim result As DataTable = Nothing

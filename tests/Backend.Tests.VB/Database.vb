@@ -6,8 +6,7 @@ Friend Module Database
 
     Private Function Command(sql As String, values() As Object) As DbCommand
         Dim settings As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("ApplicationServices")
-        Dim connection As DbConnection = DbProviderFactories.GetFactory(settings.ProviderName).CreateConnection()
-        connection.ConnectionString = settings.ConnectionString
+        Dim connection As DbConnection = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(settings)
         connection.Open()
         Dim cmd As DbCommand = connection.CreateCommand()
         cmd.CommandText = sql
@@ -27,6 +26,12 @@ Friend Module Database
     End Sub
 
     Private ReadOnly Marks As New List(Of String)
+    Private ReadOnly Undo As New List(Of Action)
+
+    ''' <summary>A statement that removes or restores rows that hold no marked name, run when the test ends (RemoveMarked).</summary>
+    Public Sub AtEnd(sql As String, ParamArray values() As Object)
+        Undo.Add(Sub() Execute(sql, values))
+    End Sub
 
     ''' <summary>A test's name (random), whose tables and rows go when the test ends (RemoveMarked).</summary>
     Public Function Mark(name As String) As String
@@ -34,8 +39,11 @@ Friend Module Database
         Return name
     End Function
 
-    ''' <summary>Drops each table whose name begins with a marked name and deletes each row of the others that holds one.</summary>
+    ''' <summary>Runs the statements of AtEnd, then drops each table whose name begins with a marked name and deletes each row of the others that holds one.</summary>
     Public Sub RemoveMarked()
+        Dim undone As Action() = Undo.ToArray()
+        Undo.Clear()
+        Array.ForEach(undone, Sub(u) u())
         If Marks.Count = 0 Then Return
         Dim columns As New Dictionary(Of String, List(Of String))
         Using cmd As DbCommand = Command("SELECT c.TABLE_NAME, c.COLUMN_NAME FROM information_schema.COLUMNS c JOIN information_schema.TABLES t ON t.TABLE_SCHEMA = c.TABLE_SCHEMA AND t.TABLE_NAME = c.TABLE_NAME WHERE c.TABLE_SCHEMA = DATABASE() AND t.TABLE_TYPE = 'BASE TABLE' AND c.DATA_TYPE IN ('char', 'varchar', 'text', 'mediumtext', 'longtext')", {}),

@@ -75,17 +75,17 @@ Public Class DocumentControllerTests
     <Fact>
     Public Sub ImageManagerOrdersClassifiesAndRemovesTheRowsImages()
         Dim t As String = NewRow()
-        Database.Execute("INSERT IGNORE INTO ImageClasses (ImageClassId, Name) VALUES ('front', 'Front view')")
+        Database.Execute("INSERT INTO ImageClasses (ImageClassId, Name) VALUES (@p0, 'Front view')", t)
         Dim c As New ImageManagerController()
-        Data(Of String)(c.SetImage(t, "1", "a.png", B64("a"), False, "front"))
+        Data(Of String)(c.SetImage(t, "1", "a.png", B64("a"), False, t))
         Dim second As String = Data(Of String)(c.SetImage(t, "1", "b.png", B64("b")))
         Assert.True(Data(Of Boolean)(c.UpdateImage(second, True, 0, t)))
         Dim images = Data(Of List(Of Dictionary(Of String, Object)))(c.GetImages("1", t))
         Assert.Equal("b.png,a.png", String.Join(",", images.Select(Function(i) i("Name"))))
         Assert.Equal({True, False}, images.Select(Function(i) CBool(i("MainImage"))).ToArray())
         Assert.EndsWith("&maxsize=150x150", images(0)("Thumbnail").ToString())
-        Assert.Equal("a.png", Data(Of List(Of Dictionary(Of String, Object)))(c.GetImages("1", t, Nothing, Nothing, "front")).Single()("Name"))
-        Assert.Contains(Data(Of List(Of Dictionary(Of String, Object)))(c.GetClassification()), Function(k) k("ImageClassId").ToString() = "front")
+        Assert.Equal("a.png", Data(Of List(Of Dictionary(Of String, Object)))(c.GetImages("1", t, Nothing, Nothing, t)).Single()("Name"))
+        Assert.Contains(Data(Of List(Of Dictionary(Of String, Object)))(c.GetClassification()), Function(k) k("ImageClassId").ToString() = t)
         Assert.Equal(2, Data(Of Integer)(c.RemoveAllImages(t, "1")))
     End Sub
 

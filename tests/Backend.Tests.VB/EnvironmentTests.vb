@@ -36,6 +36,7 @@ Public Class EnvironmentTests
     Public Sub SkinsMergeTheirFilesAndSaveTheirVariables()
         Dim t As String = Tag()
         Database.Execute("INSERT INTO SK_Skin (Skin_Id, Descrip, Css, Script) VALUES (@p0, 'Dark', '', '')", t)
+        Database.AtEnd("DELETE c, v FROM SK_Skin s LEFT JOIN SK_SkinCss c ON c.Skin_VTS = s.VT_Timestamp LEFT JOIN SK_SkinVariable v ON v.Skin_VTS = s.VT_Timestamp WHERE s.Skin_Id = @p0", t)
         Database.Execute("INSERT INTO SK_SkinCss (Skin_VTS, CssId, FileName, InBundle, FileOrder) SELECT VT_Timestamp, 'x', 'dark/x.less', 1, 9 FROM SK_Skin WHERE Skin_Id = @p0", t)
         Database.Execute("INSERT INTO SK_SkinVariable (Skin_VTS, VariableName, VariableType, Variable_Value) SELECT VT_Timestamp, '@primary', 'color', '#000' FROM SK_Skin WHERE Skin_Id = @p0 UNION ALL SELECT VT_Timestamp, '@accent', 'color', '#f00' FROM SK_Skin WHERE Skin_Id = @p0", t)
         Dim skin As Skin = (New Skins(Conf, ConfType)).Item(t)

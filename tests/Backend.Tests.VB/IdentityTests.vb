@@ -17,7 +17,7 @@ Public Class IdentityTests
     ''' <summary>A user of its own for each test, with a known password.</summary>
     Private Shared Function NewUser(manager As ApplicationUserManager, Optional listed As Boolean = True) As ApplicationUser
         Dim name As String = Database.Mark("u" & Guid.NewGuid().ToString("N").Substring(0, 12))
-        Dim user As New ApplicationUser With {.UserName = name, .Email = name & "@example.org", .CultureId = "es-ES"}
+        Dim user As New ApplicationUser With {.Id = Database.Mark(Guid.NewGuid().ToString()), .UserName = name, .Email = name & "@example.org", .CultureId = "es-ES"}
         Dim result As IdentityResult = manager.Create(user, "Secret#1")
         Assert.True(result.Succeeded, String.Join(" ", result.Errors))
         If listed Then Database.Execute("INSERT INTO Users (UserName) VALUES (@p0)", name)

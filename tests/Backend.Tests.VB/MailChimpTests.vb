@@ -41,10 +41,12 @@ Public Class MailChimpTests
     <Fact>
     Public Sub TheAccountIsImportedAndACampaignIsEditedTestedScheduledSentAndCancelled()
         Dim key As String = Guid.NewGuid().ToString("N") & "-us7"
+        Database.Mark(key.Substring(0, 6))
+        Database.AtEnd("UPDATE MailChimpSettings SET Value = @p0 WHERE SettingKey = 'ApiKey'", Database.Scalar("SELECT Value FROM MailChimpSettings WHERE SettingKey = 'ApiKey'"))
         Dim list As JObject = Api(key, "POST", "lists", New With {.name = "Customers", .permission_reminder = "You bought from us.", .email_type_option = True,
             .contact = New With {.company = "Shop", .address1 = "Main St 1", .city = "Madrid", .state = "M", .zip = "28001", .country = "ES"},
             .campaign_defaults = New With {.from_name = "Shop", .from_email = "shop@example.org", .subject = "News", .language = "en"}})
-        Dim listId As String = CStr(list("id"))
+        Dim listId As String = Database.Mark(CStr(list("id")))
         Api(key, "POST", "templates", New With {.name = "Plain", .html = "<p>*|FNAME|*</p>"})
         Dim campaignId As String = CStr(Api(key, "POST", "campaigns", New With {.type = "regular", .recipients = New With {.list_id = listId},
             .settings = New With {.subject_line = "Winter", .title = "Winter sale", .from_name = "Shop", .reply_to = "shop@example.org"}})("id"))

@@ -61,6 +61,8 @@ Public Class OfficeTests
         Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")
         Dim userId As String = token.UserSecurity.UserId
         Dim mailbox As String = "office" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@example.org"
+        Database.Mark(App)
+        Database.AtEnd("DELETE FROM UserMailTokens WHERE UserId = @p0 AND AccountTypeId IN ('ContactsWork', 'ContactsPersonal')", userId)
         OBRIVIA.Web.HttpContextManager.SetCurrentContext(New AppContext(), "admin")
         Try
             ' The redirect URI is added to the application once.

@@ -5,7 +5,7 @@
 ''' Base of the tests. Outside ASP.NET, Mono's HttpUtility reads its encoder setting on first use through a web
 ''' configuration that holds only machine.config, and the test's own configuration (connections, providers) is
 ''' gone from then on; handing it the encoder first keeps the configuration the program runs with. Each test's marked
-''' names (Database.Mark) go with their tables and rows when it ends.
+''' names (Database.Mark) go with their tables and rows, and its Database.AtEnd statements run, when it ends.
 ''' </summary>
 Public MustInherit Class ProgramTest
     Implements IDisposable

@@ -62,7 +62,7 @@ Public Class QueueTests
         Database.Execute("INSERT INTO MailPlantillas (PlantillaId, DbBol, DtEntryMail, CheckStatus, DtEntryNotice, DtEntrySms) VALUES (@p0, 'DataConnectionString', @p1, @p2, @p3, @p4), " &
                          "(@p5, '', '', '', '', ''), (@p6, 'DataConnectionString', @p7, 'UPDATE NoSuchTable SET x = 1', '', '')",
                          tag, String.Format(mail, "Built"), "UPDATE MailPlantillas SET Description = 'done' WHERE PlantillaId = '" & tag & "'",
-                         "SELECT 'all' AS NotDest, 'info' AS NotType, '' AS Observaciones, 'Notice " & tag & "' AS NotMessage, '' AS Href, 0 AS NotCheck, '' AS Target, 'u1;u2' AS IdUser",
+                         "SELECT 'all' AS NotDest, 'info' AS NotType, '' AS Observaciones, 'Notice " & tag & "' AS NotMessage, '' AS Href, 0 AS NotCheck, '' AS Target, 'u1" & tag & ";u2" & tag & "' AS IdUser",
                          "SELECT '+34600000000' AS Mobile, 'Sms " & tag & "' AS SmsText", "n" & tag, "u" & tag, String.Format(mail, "Undone"))
         Dim templates As New EntityCollection("MailPlantillas", "PlantillaId LIKE '%" & tag & "'", OBRIVIA.Web.GlobalVars.CreateConfToken("admin"))
         Dim ret As ProcessManager.ProcessHelper = New ProcessManager("BuildMailAndNotices", OBRIVIA.Web.GlobalVars.CreateConfToken("admin")).run(templates, Nothing, True)
@@ -73,7 +73,7 @@ Public Class QueueTests
         Assert.Equal(1L, CLng(Database.Scalar("SELECT COUNT(*) FROM MailAttachments WHERE AttName = @p0", "report" & tag & ".txt")))
         Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM Mails WHERE Subject = @p0", "Undone " & tag)))
         Dim notice As Object = Database.Scalar("SELECT NotIdent FROM Notices WHERE NotMessage = @p0 AND NotPubDate IS NOT NULL", "Notice " & tag)
-        Assert.Equal(2L, CLng(Database.Scalar("SELECT COUNT(*) FROM NoticeUsers WHERE NotIdent = @p0 AND IdUser IN ('u1', 'u2')", notice)))
+        Assert.Equal(2L, CLng(Database.Scalar("SELECT COUNT(*) FROM NoticeUsers WHERE NotIdent = @p0 AND IdUser IN (@p1, @p2)", notice, "u1" & tag, "u2" & tag)))
         Assert.Equal(1L, CLng(Database.Scalar("SELECT COUNT(*) FROM Sms WHERE SmsText = @p0 AND State = 1", "Sms " & tag)))
         Assert.Equal("done", Database.Scalar("SELECT Description FROM MailPlantillas WHERE PlantillaId = @p0", tag))
     End Sub

@@ -22,7 +22,7 @@ Public Class SecurityTests
     Private Shared Function NewUser(ByRef roleId As String) As String
         Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         roleId = Database.Mark(Guid.NewGuid().ToString())
-        Dim name As String = "s" & id.Substring(0, 8)
+        Dim name As String = Database.Mark("s" & id.Substring(0, 8))
         Database.Execute("INSERT INTO AspNetRoles (Id, Name) VALUES (@p0, @p1)", roleId, "r" & roleId.Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, RoleId, ProfileName, SecurityStamp) VALUES (@p0, @p1, @p2, @p3, 'Default', 'x')", id, name, name & "@example.org", roleId)
         Return name
@@ -112,13 +112,15 @@ Public Class SecurityTests
 
     <Fact>
     Public Sub BlackListRefusesWhatItListsAndIpLockoutHoldsUntilExpiry()
-        Database.Execute("INSERT INTO BlackListBasic (MethodName, ParamName, ExcludeList, ExcludeRegEx) VALUES ('Login', 'UserName', 'drop|exec', NULL), (NULL, 'Comment', NULL, '<script')")
+        Dim rule As Object = Database.Scalar("INSERT INTO BlackListBasic (MethodName, ParamName, ExcludeList, ExcludeRegEx) VALUES ('Login', 'UserName', 'drop|exec', NULL), (NULL, 'Comment', NULL, '<script'); SELECT LAST_INSERT_ID()")
+        Database.AtEnd("DELETE FROM BlackListBasic WHERE RuleId IN (@p0, @p0 + 1)", rule)
         Dim list As New BlackList("BlackListBasic")
         Assert.False(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "x; drop table"}}))
         Assert.Contains("drop", list.LastError)
         Assert.True(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "dropper"}}))
         Assert.False(list.Check("Other", New Dictionary(Of String, Object) From {{"Comment", "hi <script>"}}))
         Dim net As String = "10." & New Random().Next(1, 250) & "." & New Random().Next(1, 250) & "."
+        Database.AtEnd("DELETE FROM IPLockout WHERE IPAddress LIKE @p0", net & "%")
         Database.Execute("INSERT INTO IPLockout (IPAddress, LockoutStart, LockoutExpiry) VALUES (@p0, NOW() - INTERVAL 1 HOUR, NULL), (@p1, NOW() - INTERVAL 2 HOUR, NOW() - INTERVAL 1 HOUR), (@p2, NOW() + INTERVAL 1 HOUR, NULL)", net & "1", net & "2", net & "3")
         Assert.True(IPLockout.IsIPBlocked(net & "1"))
         Assert.False(IPLockout.IsIPBlocked(net & "2"))

@@ -205,8 +205,8 @@ Public Class SysProcessTests
 
     <Fact>
     Public Sub GetPowerBISettingsEmbedsTheReportItsQueriesName()
-        Dim report As String = Database.Mark(Guid.NewGuid().ToString())
-        Dim name As String = "r" & report.Substring(0, 8)
+        Dim report As String = Guid.NewGuid().ToString()
+        Dim name As String = Database.Mark("r" & report.Substring(0, 8))
         Database.Execute("INSERT INTO PowerBIReports (ReportName, WorkspaceCollection, WorkspaceIdQuery, ReportIdQuery) VALUES (@p0, 'sales', 'SELECT ''w1''', @p1), (@p2, 'sales', 'SELECT ''w1''', 'SELECT ''none''')",
                          name, "SELECT '" & report & "'", name & "x")
         Dim token As ConfToken = OBRIVIA.Web.GlobalVars.CreateConfToken("admin")

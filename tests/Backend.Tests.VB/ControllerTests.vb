@@ -89,7 +89,39 @@ Public Class ControllerTests
                 Assert.Null(reply("ConfToken"))
                 reply = Written(New ProcessController().execProcessByName(name & "x", Nothing, Nothing, Nothing))
                 Assert.False(CBool(reply("Success")))
-                Assert.Contains("names no class", CStr(reply("LastException")("Message")))
+                Assert.Equal("Process " & name & "x names no class and method", CStr(reply("LastException")("Message")))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AProcessHandsBackWhatItReadsIntoItsByRefArguments()
+        ' options, named, is not taken for the response that the request leaves out.
+        WithProcess("OBRIVIA.Processes.dll", "OBRIVIA.SendinBlue", "GetLists",
+            Sub(name)
+                Dim reply As JObject = Written(New ProcessController().execProcessByName(name, Nothing, Nothing, {Pair("options", "{}")}))
+                Assert.True(CBool(reply("Success")), reply.ToString())
+                Assert.Equal(200, CInt(reply("Data")("response")("StatusCode")))
+                Assert.NotNull(JObject.Parse(CStr(reply("Data")("response")("Content")))("lists"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WebApiHandsItsJsonValuesToTheProcessAsTheirTypes()
+        ' JSON text in a string for a JObject, and blank text for a number (no folder).
+        WithProcess("OBRIVIA.Processes.dll", "OBRIVIA.SendinBlue", "GetLists",
+            Sub(name)
+                Dim ok = Assert.IsType(Of OkNegotiatedContentResult(Of ProcessManager.ProcessHelper))(New WA_EntityController().ExecProcess(name, JObject.Parse("{""options"": ""{\""limit\"": 10}"", ""folderId"": """"}")))
+                Assert.True(ok.Content.Success, If(ok.Content.LastException Is Nothing, "", ok.Content.LastException.ToString()))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AProcessThatReturnsNoBooleanKeepsTheFailureItSet()
+        WithProcess("OBRIVIA.Processes.dll", "OBRIVIA.SysProcess", "UnlockKeyFieldsLoadProcess",
+            Sub(name)
+                Dim reply As JObject = Written(New ProcessController().execProcessByName(name, Nothing, Nothing, Nothing))
+                Assert.False(CBool(reply("Success")))
+                Assert.NotNull(reply("LastException")("Message"))
             End Sub)
     End Sub
 

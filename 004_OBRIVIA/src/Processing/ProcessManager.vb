@@ -74,6 +74,7 @@ Namespace Processing
         Public Sub New(processName As String, token As ConfToken)
             _token = token
             Config = New ProcessConfig(processName)
+            If String.IsNullOrEmpty(Config.ProcessName) Then Config.ProcessName = processName
         End Sub
 
         ''' <summary>Runs the process by name on the object ObjectName (an entity, or a collection) met by ObjectWhere.</summary>
@@ -96,9 +97,10 @@ Namespace Processing
 
         ''' <summary>
         ''' Calls the configured method. A parameter of an entity type gets the entity, a ByRef ProcessHelper the helper,
-        ''' any other the value of params with its name (else the one in its place), converted to its type (JSON text read
-        ''' into a type that is not a simple one). Success is the method's Boolean result (True for other results); an
-        ''' exception gives Success False and the exception.
+        ''' any other the value of params with its name (else the one in its place whose key names no parameter), converted
+        ''' to its type (JSON text read into a type that is not a simple one). Success is the method's Boolean result (for
+        ''' other results, True unless the process set it); an exception gives Success False and the exception. Each other
+        ''' ByRef argument comes back in Data under its parameter's name (a REST reply as its StatusCode and Content).
         ''' </summary>
         Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True) As ProcessHelper
             Dim ret As New ProcessHelper With {.ConfToken = _token}
@@ -122,15 +124,22 @@ Namespace Processing
                         args(i) = entity
                     Else
                         Dim kv As KeyValuePairs = given.FirstOrDefault(Function(p) p IsNot Nothing AndAlso String.Equals(p.Key, ps(i).Name, StringComparison.OrdinalIgnoreCase))
-                        If kv Is Nothing AndAlso position < given.Length Then kv = given(position)
+                        If kv Is Nothing AndAlso position < given.Length AndAlso given(position) IsNot Nothing AndAlso
+                           Not ps.Any(Function(p) String.Equals(p.Name, given(position).Key, StringComparison.OrdinalIgnoreCase)) Then kv = given(position)
                         position += 1
                         args(i) = ConvertTo(If(kv Is Nothing, If(ps(i).HasDefaultValue, ps(i).DefaultValue, Nothing), kv.Value), t)
                     End If
                 Next
                 Dim target As Object = If(method.IsStatic, Nothing, Activator.CreateInstance(method.DeclaringType))
+                ret.Success = True
                 Dim result As Object = method.Invoke(target, args)
                 If retIndex >= 0 AndAlso args(retIndex) IsNot Nothing Then ret = DirectCast(args(retIndex), ProcessHelper)
-                ret.Success = If(TypeOf result Is Boolean, CBool(result), True)
+                If TypeOf result Is Boolean Then ret.Success = CBool(result)
+                For i As Integer = 0 To ps.Length - 1
+                    If Not ps(i).ParameterType.IsByRef OrElse i = retIndex Then Continue For
+                    Dim rest As RestSharp.IRestResponse = TryCast(args(i), RestSharp.IRestResponse)
+                    ret.Data(ps(i).Name) = If(rest Is Nothing, args(i), New BaseCollection From {{"StatusCode", rest.StatusCode}, {"Content", rest.Content}})
+                Next
             Catch ex As TargetInvocationException
                 ret.Success = False
                 ret.LastException = If(ex.InnerException, ex)
@@ -142,8 +151,11 @@ Namespace Processing
         End Function
 
         Private Shared Function ConvertTo(value As Object, t As Type) As Object
+            Dim token As Newtonsoft.Json.Linq.JToken = TryCast(value, Newtonsoft.Json.Linq.JToken)
+            If token IsNot Nothing AndAlso Not t.IsInstanceOfType(token) Then value = If(TypeOf token Is Newtonsoft.Json.Linq.JValue, DirectCast(token, Newtonsoft.Json.Linq.JValue).Value, token.ToString(Newtonsoft.Json.Formatting.None))
             If value Is Nothing OrElse TypeOf value Is DBNull Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
             If t.IsInstanceOfType(value) Then Return value
+            If TypeOf value Is String AndAlso String.IsNullOrWhiteSpace(CStr(value)) Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
             Dim u As Type = If(Nullable.GetUnderlyingType(t), t)
             If TypeOf value Is String AndAlso Type.GetTypeCode(u) = TypeCode.Object Then Return Newtonsoft.Json.JsonConvert.DeserializeObject(CStr(value), u)
             Return Convert.ChangeType(value, u, System.Globalization.CultureInfo.InvariantCulture)

@@ -16,6 +16,14 @@ Public Class WorkflowTestProcesses
     End Function
 End Class
 
+''' <summary>A process that an object's save runs after it in ControllerTests.</summary>
+Public Class SaveTestProcesses
+    Public Shared Function Upper(Entity As OBRIVIA.Objects.EntityObject, ByRef Ret As ProcessManager.ProcessHelper) As Boolean
+        Entity("Name") = CStr(Entity("Name")).ToUpper()
+        Return Entity.UpdateProcess(OBRIVIA.Objects.Settings.ObjectSettings.eUpdateType.Standard, Nothing)
+    End Function
+End Class
+
 ''' <summary>The jobs of 010's entity, process, designer and REST controllers, called as the routes call them.</summary>
 Public Class ControllerTests
     Inherits SignedInTest
@@ -33,6 +41,21 @@ Public Class ControllerTests
         Assert.Equal("second", Database.Scalar("SELECT Name FROM " & t))
         Data(Of EntityController.EntityHelper)(c.Delete(t, added.ObjectWhere))
         Assert.Equal(0L, CLng(Database.Scalar("SELECT COUNT(*) FROM " & t)))
+    End Sub
+
+    <Fact>
+    Public Sub ASaveRunsTheObjectsProcessesBeforeAndAfterIt()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'SaveTestProcesses', 'Upper'), (@p1, 'Backend.Tests.VB.dll', 'EntityTestProcesses', 'Fail')", t & "Upper", t & "Fail")
+        Database.Execute("UPDATE ConfigObjects SET AfterUpdate = @p1, BeforeDelete = @p2 WHERE ObjectName = @p0", t, t & "Upper", t & "Fail")
+        OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
+        SignIn()
+        Dim c As New EntityController()
+        Data(Of EntityController.EntityHelper)(c.Update(t, "Name = 'a'", {Pair("Name", "b")}))
+        Assert.Equal("B", Database.Scalar("SELECT Name FROM " & t))
+        Assert.Equal("refused B", DirectCast(DirectCast(c.Delete(t, "Name = 'B'"), JsonResult).Data, OBRIVIA.Jerror).message)
+        Assert.Equal(1L, CLng(Database.Scalar("SELECT COUNT(*) FROM " & t)))
     End Sub
 
     <Fact>

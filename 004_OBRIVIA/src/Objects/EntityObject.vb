@@ -248,7 +248,7 @@ Namespace Objects
 
         ''' <summary>Inserts the entity the way its object configures (see RunUpdate).</summary>
         Public Function Insert(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
-            Return RunUpdate(_conf.InsertType, _conf.InsertProcessName, Function() StandardInsert(checkSecurity), lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.InsertType, _conf.InsertProcessName, Function() StandardInsert(checkSecurity), lastProcessName, lastAfterProcessName, _conf.BeforeInsert, _conf.AfterInsert)
         End Function
 
         ''' <summary>Inserts the entity when the user may; an empty single key gets the identity the table gives.</summary>
@@ -279,7 +279,7 @@ Namespace Objects
         ''' <summary>Writes the entity the way its object configures (see RunUpdate); a new entity is inserted.</summary>
         Public Function Update(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
             If _isNew Then Return Insert(checkSecurity, lastProcessName, lastAfterProcessName)
-            Return RunUpdate(_conf.UpdateType, _conf.UpdateProcessName, Function() StandardUpdate(checkSecurity), lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.UpdateType, _conf.UpdateProcessName, Function() StandardUpdate(checkSecurity), lastProcessName, lastAfterProcessName, _conf.BeforeUpdate, _conf.AfterUpdate)
         End Function
 
         ''' <summary>Writes the entity's values to its row when the user may; a new entity is inserted.</summary>
@@ -296,7 +296,7 @@ Namespace Objects
 
         ''' <summary>Deletes the entity the way its object configures (see RunUpdate).</summary>
         Public Function Delete(Optional checkSecurity As Boolean = True, Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
-            Return RunUpdate(_conf.DeleteType, _conf.DeleteProcessName, Function() StandardDelete(checkSecurity), lastProcessName, lastAfterProcessName)
+            Return RunUpdate(_conf.DeleteType, _conf.DeleteProcessName, Function() StandardDelete(checkSecurity), lastProcessName, lastAfterProcessName, _conf.BeforeDelete, _conf.AfterDelete)
         End Function
 
         ''' <summary>Deletes the entity's row when the user may.</summary>
@@ -322,38 +322,55 @@ Namespace Objects
         End Function
 
         ''' <summary>
-        ''' Standard: the plain statement; DoNothing: nothing; StoredProcedure / ERPStoredProcedure: the procedure
-        ''' processName with the entity's values; DllProcess: the configured process processName on this entity.
+        ''' Runs the process beforeProcessName (a failure stops the save), the save the way updateType says, then, when it
+        ''' succeeded, the process afterProcessName. Standard: the plain statement; DoNothing: nothing; StoredProcedure /
+        ''' ERPStoredProcedure: the procedure processName with the entity's values; DllProcess: the configured process
+        ''' processName on this entity.
         ''' </summary>
         Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean),
-                                   Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing) As Boolean
+                                   Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing,
+                                   Optional beforeProcessName As String = Nothing, Optional afterProcessName As String = Nothing) As Boolean
             Try
                 LastException = Nothing
                 StartReturn(lastProcessName, lastAfterProcessName)
-                If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then Return standard()
-                If updateType = ObjectSettings.eUpdateType.DoNothing Then Return True
-                If updateType = ObjectSettings.eUpdateType.DllProcess Then
-                    Dim ret As ProcessManager.ProcessHelper = New ProcessManager(processName, _token).run(Me, Nothing, True)
-                    StartReturn(lastProcessName, lastAfterProcessName)
-                    If Not ret.Success Then LastException = ret.LastException
-                    _lastReturn.JSCode = ret.JSCode
-                    _lastReturn.WarningMessage = ret.WarningMessage
-                    _lastReturn.SuccessMessage = ret.SuccessMessage
-                    Return ret.Success
-                End If
-                Dim values As New BaseCollection(_values)
+                If Not RunProcess(beforeProcessName) Then Return False
                 Dim ok As Boolean
-                If updateType = ObjectSettings.eUpdateType.ERPStoredProcedure Then
-                    ok = _dm.ExecuteERPStored(processName, values, False)
+                If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then
+                    ok = standard()
+                ElseIf updateType = ObjectSettings.eUpdateType.DoNothing Then
+                    ok = True
+                ElseIf updateType = ObjectSettings.eUpdateType.DllProcess Then
+                    ok = RunProcess(processName)
                 Else
-                    ok = _dm.ExecuteStored(processName, values)
+                    Dim values As New BaseCollection(_values)
+                    If updateType = ObjectSettings.eUpdateType.ERPStoredProcedure Then
+                        ok = _dm.ExecuteERPStored(processName, values, False)
+                    Else
+                        ok = _dm.ExecuteStored(processName, values)
+                    End If
+                    If Not ok Then LastException = If(_dm.LastException, New InvalidOperationException(processName))
                 End If
-                If Not ok Then LastException = If(_dm.LastException, New InvalidOperationException(processName))
-                Return ok
+                Return ok AndAlso RunProcess(afterProcessName)
             Catch ex As Exception
                 LastException = ex
                 Return False
             End Try
+        End Function
+
+        ''' <summary>
+        ''' Runs the configured process processName (none when blank) on this entity; its script and messages go to
+        ''' LastReturnValues (kept over the process's own writes of the entity), its failure to LastException.
+        ''' </summary>
+        Private Function RunProcess(processName As String) As Boolean
+            If String.IsNullOrWhiteSpace(processName) Then Return True
+            Dim kept As ReturnValues = _lastReturn
+            Dim ret As ProcessManager.ProcessHelper = New ProcessManager(processName, _token).run(Me, Nothing, True)
+            _lastReturn = kept
+            If Not ret.Success Then LastException = If(ret.LastException, New InvalidOperationException(processName))
+            _lastReturn.JSCode = If(ret.JSCode, _lastReturn.JSCode)
+            _lastReturn.WarningMessage = If(ret.WarningMessage, _lastReturn.WarningMessage)
+            _lastReturn.SuccessMessage = If(ret.SuccessMessage, _lastReturn.SuccessMessage)
+            Return ret.Success
         End Function
 
     End Class

@@ -292,4 +292,5 @@ INSERT IGNORE INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id, cpr_file, cp
          ('MailChimpGetContacts', 'Copy the members of the MailChimp lists as contacts', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'GetContactsFromMailChimp'),
          ('MailChimpInsertObjectContact', 'Generate contacts from an object', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'InsertObjectContact'),
          ('MailChimpGenerateContacts', 'Generate the contacts of the settings again', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'GeneratePotentialContacts_Param'),
-         ('MailChimpChangeAccount', 'Remove the synced MailChimp data to connect another account', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'ChangeMailChimpAccount');
+         ('MailChimpChangeAccount', 'Remove the synced MailChimp data to connect another account', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'ChangeMailChimpAccount'),
+         ('MailChimpObjectContactsDependencies', 'Fit the contact settings form''s fields to the chosen object or view', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.ElvavelMailChimp', 'ProcessDependeciesMailChimpObjectsContacts');

@@ -27,4 +27,5 @@ INSERT IGNORE INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id, cpr_file, cp
   ('SendPushMessage', 'Send a push message to a device', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendPushMessage'),
   ('GetAPPFileResource', 'Read a file resource of the mobile app', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'GetAPPFileResource'),
   ('SetRecognitionImage', 'Save an image for recognition', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SetRecognitionImage'),
-  ('SendLocationData', 'Save the locations of a device', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendLocationData');
+  ('SendLocationData', 'Save the locations of a device', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SendLocationData'),
+  ('SetDefaultJSFunction', 'Enable the app form''s script and give it the default one for its file', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.Offline', 'SetDefaultJSFunction');

@@ -47,4 +47,7 @@ INSERT IGNORE INTO ConfigProcesses (codigo, cpr_descrip, cpr_tp_id, cpr_file, cp
          ('UpdateImportSetting', 'Save the import setting', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'UpdateImportSetting', 1),
          ('DeleteImportSetting', 'Delete the import setting with its files', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'DeleteImportSetting', 1),
          ('UpdateLocalStorage', 'Save the local storage setting and tell its user', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'UpdateLocalStorage', 1),
-         ('DeleteLocalStorage', 'Delete the local storage setting and tell its user', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'DeleteLocalStorage', 1);
+         ('DeleteLocalStorage', 'Delete the local storage setting and tell its user', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'DeleteLocalStorage', 1),
+         ('UnlockKeyFieldsLoadProcess', 'Enable the blank key fields of a new record''s form', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'UnlockKeyFieldsLoadProcess', 0),
+         ('ProcessDependeciesTimeline', 'Fit the timeline form''s lists and fields to its object and options', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'ProcessDependeciesTimeline', 0),
+         ('ProcessDependeciesConnString', 'List the settings of the connection chosen in the form', 1, 'OBRIVIA.Processes.dll', 'OBRIVIA.SysProcess', 'ProcessDependeciesConnString', 0);

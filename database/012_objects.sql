@@ -14,6 +14,7 @@
 -- SQLDisplayField as text; WhereSentence lists column pairs list=own joined by |. Required only adds to what the
 -- column's nullability asks; IsImport properties are never required. Separator joins the values of a column that
 -- holds several. CleanOnChange clears the dependant properties (ConfigObjectDependencies) when the property changes.
+-- OnChangeProcessName names the form process (ConfigProcesses) that a change of the property runs.
 CREATE TABLE IF NOT EXISTS ConfigObjectProperties (
   ObjectName varchar(128) NOT NULL,
   PropertyName varchar(128) NOT NULL,
@@ -45,6 +46,7 @@ CREATE TABLE IF NOT EXISTS ConfigObjectProperties (
   IconName varchar(256) NULL,
   WebComponent varchar(256) NULL,
   OnChangeJsFunction varchar(256) NULL,
+  OnChangeProcessName varchar(128) NULL,
   HelpId varchar(128) NULL,
   ConnStringId varchar(100) NULL,
   ComboSentence text NULL,
@@ -265,7 +267,8 @@ BEGIN
   SELECT p.ObjectName, p.PropertyName, p.Label, p.TypeId, p.PositionX, p.PositionY, p.Width, p.Height, p.Hide,
          p.Locked, p.Required, p.HasDefinition, p.IsImport, p.IsFunctionName, p.CleanOnChange, p.`Format`,
          p.Decimals, p.Mask, p.RegEx, p.`MinValue`, p.`MaxValue`, p.MaxLength, p.DefaultValue, p.PlaceHolder,
-         p.CaptionStyle, p.CssClass, p.Style, p.IconName, p.WebComponent, p.OnChangeJsFunction, p.HelpId,
+         p.CaptionStyle, p.CssClass, p.Style, p.IconName, p.WebComponent, p.OnChangeJsFunction, p.OnChangeProcessName,
+         p.HelpId,
          p.ConnStringId, p.ComboSentence, p.ComboEditSentence, p.ComboFilter, p.SQLValueField, p.SQLDisplayField,
          p.WhereSentence, p.DropDownRows, p.`Separator`, p.SQLValidator, p.ValidatorMessage
   FROM ConfigObjectProperties p

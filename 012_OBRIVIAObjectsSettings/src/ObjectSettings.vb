@@ -1400,6 +1400,7 @@ Imports OBRIVIA.Web
                         ._sqlValidator = rw(Megadesk.StandardColumn.SQLValidator).ToString
                         ._validatorMessage = rw(Megadesk.StandardColumn.ValidatorMessage).ToString
                         ._onChangeJsFunction = rw(Megadesk.StandardColumn.OnChangeJsFunction).ToString
+                        ._OnChangeProcessName = rw(LNG.pfletTbConfigObjectPropertyColOnChangeProcess).ToString
                         ._style = rw(Megadesk.StandardColumn.Style).ToString
                         ._connStringId = rw(Megadesk.StandardColumn.ConnStringId).ToString
                         ._webComponent = rw(Megadesk.StandardColumn.WebComponent).ToString

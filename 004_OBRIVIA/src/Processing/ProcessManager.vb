@@ -71,6 +71,9 @@ Namespace Processing
 
         Public ReadOnly Property Config As ProcessConfig
 
+        ''' <summary>What the last run of a form process (one that takes run's FormSender) returned for its form.</summary>
+        Public Property FormActions As List(Of FormAction)
+
         Public Sub New(processName As String, token As ConfToken)
             _token = token
             Config = New ProcessConfig(processName)
@@ -100,7 +103,7 @@ Namespace Processing
         ''' into a type that is not a simple one). Success is the method's Boolean result (True for other results); an
         ''' exception gives Success False and the exception.
         ''' </summary>
-        Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True) As ProcessHelper
+        Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True, Optional sender As FormSender = Nothing) As ProcessHelper
             Dim ret As New ProcessHelper With {.ConfToken = _token}
             Try
                 If checkSecurity AndAlso entity IsNot Nothing AndAlso _token IsNot Nothing AndAlso
@@ -120,6 +123,8 @@ Namespace Processing
                         retIndex = i
                     ElseIf GetType(IEntity).IsAssignableFrom(t) Then
                         args(i) = entity
+                    ElseIf t Is GetType(FormSender) Then
+                        args(i) = sender
                     Else
                         Dim kv As KeyValuePairs = given.FirstOrDefault(Function(p) p IsNot Nothing AndAlso String.Equals(p.Key, ps(i).Name, StringComparison.OrdinalIgnoreCase))
                         If kv Is Nothing AndAlso position < given.Length Then kv = given(position)
@@ -129,6 +134,7 @@ Namespace Processing
                 Next
                 Dim target As Object = If(method.IsStatic, Nothing, Activator.CreateInstance(method.DeclaringType))
                 Dim result As Object = method.Invoke(target, args)
+                FormActions = TryCast(result, List(Of FormAction))
                 If retIndex >= 0 AndAlso args(retIndex) IsNot Nothing Then ret = DirectCast(args(retIndex), ProcessHelper)
                 ret.Success = If(TypeOf result Is Boolean, CBool(result), True)
             Catch ex As TargetInvocationException

@@ -3,6 +3,7 @@ Imports OBRIVIA.Data
 Imports OBRIVIA.Exceptions
 Imports OBRIVIA.Objects
 Imports OBRIVIA.Objects.Settings
+Imports OBRIVIA.Processing
 Imports OBRIVIA.Utilities.Cryptography
 Imports OBRIVIA.Utilities.General
 Imports OBRIVIA.Web
@@ -198,6 +199,45 @@ Namespace UI
             Return r
         End Function
 
+        ''' <summary>The process that loads the form of a process's parameters, a report's parameters or else an object.</summary>
+        Private Shared Function LoadProcessName(ObjectName As String, ProcessName As String, ReportName As String) As String
+            If Not Util.IsBlank(ProcessName) Then Return New ProcessConfig(ProcessName).LoadProcessName
+            If Not Util.IsBlank(ReportName) Then Return New ReportSettings(ReportName).LoadProcessName
+            Return Token.ObjectsConfiguration(ObjectName).LoadProcessName
+        End Function
+
+        ''' <summary>The form's record of ObjectName: a new one when IsNew, else the one of the key values in vals (new when they are blank).</summary>
+        Private Shared Function FormEntity(ObjectName As String, IsNew As Boolean, vals As BaseCollection) As EntityObject
+            If Util.IsBlank(ObjectName) OrElse Token.ObjectsConfiguration(ObjectName).IsCollection Then Return Nothing
+            Dim e As New EntityObject(ObjectName, Token)
+            If IsNew Then Return e
+            For Each k As String In e.KeyCollection.Keys
+                If vals.ContainsKey(k) AndAlso Not Util.IsBlank(vals(k)) Then e(k) = vals(k)
+            Next
+            Return New EntityObject(ObjectName, e.KeyWhereString, Token)
+        End Function
+
+        ''' <summary>
+        ''' What the form process ProcessName (none when blank) asks of the form, as entries of the reply (the FormAction's
+        ''' fields): it runs with a FormSender of the form's record, its values and the property changed (blank on load).
+        ''' </summary>
+        Private Shared Function FormActions(ProcessName As String, ObjectName As String, IsNew As Boolean, vals As BaseCollection, PropertyName As String) As List(Of BaseCollection)
+            Dim result As New List(Of BaseCollection)
+            If Util.IsBlank(ProcessName) Then Return result
+            Dim entity As EntityObject = FormEntity(ObjectName, IsNew, vals)
+            Dim manager As New ProcessManager(ProcessName, Token)
+            Dim ret As ProcessManager.ProcessHelper = manager.run(entity, Nothing, True, New ProcessManager.FormSender With {.Entity = entity, .FormValues = vals, .PropertyName = PropertyName})
+            If Not ret.Success OrElse ret.LastException IsNot Nothing Then Throw New LocalizedException(ret.LastException, If(ret.LastException Is Nothing, ProcessName, ret.LastException.Message))
+            For Each a As ProcessManager.FormAction In If(manager.FormActions, New List(Of ProcessManager.FormAction))
+                Dim r As New BaseCollection()
+                For Each f As Reflection.PropertyInfo In GetType(ProcessManager.FormAction).GetProperties()
+                    r(f.Name) = f.GetValue(a)
+                Next
+                result.Add(r)
+            Next
+            Return result
+        End Function
+
         ''' <summary>Runs an object's property lists: the combo's sentence with the conditions, a page of DropDownRows.</summary>
         Private Shared Function ComboRows(dm As DataManager, sql As String, where As List(Of String), ps As List(Of System.Data.Common.DbParameter), Page As Integer, PageSize As Integer) As DataTable
             If where.Count > 0 Then sql = "SELECT * FROM (" & sql & ") c WHERE " & String.Join(" AND ", where)
@@ -341,6 +381,7 @@ Namespace UI
                     result.Add(Dependency(d, vals, IsNew, Not IsView))
                 Next
             Next
+            result.AddRange(FormActions(LoadProcessName(ObjectName, ProcessName, ReportName), ObjectName, IsNew, vals, String.Empty))
             Return result
         End Function
 
@@ -363,6 +404,7 @@ Namespace UI
                     result.Add(Dependency(d, vals, True, True))
                 Next
             End If
+            result.AddRange(FormActions(p.OnChangeProcessName, ObjectName, False, vals, PropertyName))
             Return result
         End Function
 

@@ -71,6 +71,9 @@ Namespace Processing
 
         Public ReadOnly Property Config As ProcessConfig
 
+        ''' <summary>What the last run of a form process (one that takes run's FormSender) returned for its form.</summary>
+        Public Property FormActions As List(Of FormAction)
+
         Public Sub New(processName As String, token As ConfToken)
             _token = token
             Config = New ProcessConfig(processName)
@@ -102,7 +105,7 @@ Namespace Processing
         ''' other results, True unless the process set it); an exception gives Success False and the exception. Each other
         ''' ByRef argument comes back in Data under its parameter's name (a REST reply as its StatusCode and Content).
         ''' </summary>
-        Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True) As ProcessHelper
+        Public Function run(entity As IEntity, params As KeyValuePairs(), Optional checkSecurity As Boolean = True, Optional sender As FormSender = Nothing) As ProcessHelper
             Dim ret As New ProcessHelper With {.ConfToken = _token}
             Try
                 If checkSecurity AndAlso entity IsNot Nothing AndAlso _token IsNot Nothing AndAlso
@@ -122,6 +125,8 @@ Namespace Processing
                         retIndex = i
                     ElseIf GetType(IEntity).IsAssignableFrom(t) Then
                         args(i) = entity
+                    ElseIf t Is GetType(FormSender) Then
+                        args(i) = sender
                     Else
                         Dim kv As KeyValuePairs = given.FirstOrDefault(Function(p) p IsNot Nothing AndAlso String.Equals(p.Key, ps(i).Name, StringComparison.OrdinalIgnoreCase))
                         If kv Is Nothing AndAlso position < given.Length AndAlso given(position) IsNot Nothing AndAlso
@@ -133,6 +138,7 @@ Namespace Processing
                 Dim target As Object = If(method.IsStatic, Nothing, Activator.CreateInstance(method.DeclaringType))
                 ret.Success = True
                 Dim result As Object = method.Invoke(target, args)
+                FormActions = TryCast(result, List(Of FormAction))
                 If retIndex >= 0 AndAlso args(retIndex) IsNot Nothing Then ret = DirectCast(args(retIndex), ProcessHelper)
                 If TypeOf result Is Boolean Then ret.Success = CBool(result)
                 For i As Integer = 0 To ps.Length - 1

@@ -46,7 +46,6 @@ CREATE TABLE IF NOT EXISTS ConfigObjectProperties (
   IconName varchar(256) NULL,
   WebComponent varchar(256) NULL,
   OnChangeJsFunction varchar(256) NULL,
-  OnChangeProcessName varchar(128) NULL,
   HelpId varchar(128) NULL,
   ConnStringId varchar(100) NULL,
   ComboSentence text NULL,
@@ -61,6 +60,7 @@ CREATE TABLE IF NOT EXISTS ConfigObjectProperties (
   ValidatorMessage varchar(1000) NULL,
   PRIMARY KEY (ObjectName, PropertyName)
 );
+ALTER TABLE ConfigObjectProperties ADD COLUMN IF NOT EXISTS OnChangeProcessName varchar(128) NULL AFTER OnChangeJsFunction;
 
 -- Dependencies between two properties of an object: a change of PropertyName acts on DependantPropertyName, whose
 -- value, list, enabled, visible, required state and class come from the SQL* sentences (run on ConnStringId,

@@ -159,9 +159,9 @@ Namespace Processing
         Private Shared Function ConvertTo(value As Object, t As Type) As Object
             Dim token As Newtonsoft.Json.Linq.JToken = TryCast(value, Newtonsoft.Json.Linq.JToken)
             If token IsNot Nothing AndAlso Not t.IsInstanceOfType(token) Then value = If(TypeOf token Is Newtonsoft.Json.Linq.JValue, DirectCast(token, Newtonsoft.Json.Linq.JValue).Value, token.ToString(Newtonsoft.Json.Formatting.None))
-            If value Is Nothing OrElse TypeOf value Is DBNull Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
+            If value Is Nothing OrElse TypeOf value Is DBNull OrElse
+               (TypeOf value Is String AndAlso Not t.IsInstanceOfType(value) AndAlso String.IsNullOrWhiteSpace(CStr(value))) Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
             If t.IsInstanceOfType(value) Then Return value
-            If TypeOf value Is String AndAlso String.IsNullOrWhiteSpace(CStr(value)) Then Return If(t.IsValueType, Activator.CreateInstance(t), Nothing)
             Dim u As Type = If(Nullable.GetUnderlyingType(t), t)
             If TypeOf value Is String AndAlso Type.GetTypeCode(u) = TypeCode.Object Then Return Newtonsoft.Json.JsonConvert.DeserializeObject(CStr(value), u)
             Return Convert.ChangeType(value, u, System.Globalization.CultureInfo.InvariantCulture)

@@ -103,11 +103,24 @@ Namespace UI
             Return col
         End Function
 
-        ''' <summary>The properties of a process's parameters, a report's parameters or else an object.</summary>
-        Private Shared Function Props(ObjectName As String, ProcessName As String, ReportName As String) As ObjectPropertyCollection
-            If Not Util.IsBlank(ProcessName) Then Return New ProcessConfig(ProcessName).Params
-            If Not Util.IsBlank(ReportName) Then Return New ReportSettings(ReportName).Params
-            Return Token.ObjectsConfiguration(ObjectName).Properties
+        ''' <summary>
+        ''' The properties of a process's parameters, a report's parameters or else an object; LoadProcessName gets the
+        ''' process that loads that form.
+        ''' </summary>
+        Private Shared Function Props(ObjectName As String, ProcessName As String, ReportName As String, Optional ByRef LoadProcessName As String = Nothing) As ObjectPropertyCollection
+            If Not Util.IsBlank(ProcessName) Then
+                Dim process As New ProcessConfig(ProcessName)
+                LoadProcessName = process.LoadProcessName
+                Return process.Params
+            End If
+            If Not Util.IsBlank(ReportName) Then
+                Dim report As New ReportSettings(ReportName)
+                LoadProcessName = report.LoadProcessName
+                Return report.Params
+            End If
+            Dim item As ObjectSettings = Token.ObjectsConfiguration(ObjectName)
+            LoadProcessName = item.LoadProcessName
+            Return item.Properties
         End Function
 
         ''' <summary>Mode process or report: Name is the process's or report's; otherwise the object's.</summary>
@@ -197,13 +210,6 @@ Namespace UI
                 dm.Close()
             End Try
             Return r
-        End Function
-
-        ''' <summary>The process that loads the form of a process's parameters, a report's parameters or else an object.</summary>
-        Private Shared Function LoadProcessName(ObjectName As String, ProcessName As String, ReportName As String) As String
-            If Not Util.IsBlank(ProcessName) Then Return New ProcessConfig(ProcessName).LoadProcessName
-            If Not Util.IsBlank(ReportName) Then Return New ReportSettings(ReportName).LoadProcessName
-            Return Token.ObjectsConfiguration(ObjectName).LoadProcessName
         End Function
 
         ''' <summary>The form's record of ObjectName: a new one when IsNew, else the one of the key values in vals (new when they are blank).</summary>
@@ -375,13 +381,14 @@ Namespace UI
         Public Shared Function ProcessAllDependencies(ObjectName As String, ProcessName As String, ReportName As String, IsNew As Boolean, IsView As Boolean, Properties As KeyValuePairs()) As List(Of BaseCollection)
             Dim vals As BaseCollection = Values(Properties)
             Dim result As New List(Of BaseCollection)
-            For Each p As ObjectProperty In Props(ObjectName, ProcessName, ReportName).Values
+            Dim loadProcessName As String = Nothing
+            For Each p As ObjectProperty In Props(ObjectName, ProcessName, ReportName, loadProcessName).Values
                 If p.DependingProperties Is Nothing Then Continue For
                 For Each d As ObjectDependantProperty In p.DependingProperties
                     result.Add(Dependency(d, vals, IsNew, Not IsView))
                 Next
             Next
-            result.AddRange(FormActions(LoadProcessName(ObjectName, ProcessName, ReportName), ObjectName, IsNew, vals, String.Empty))
+            result.AddRange(FormActions(loadProcessName, ObjectName, IsNew, vals, String.Empty))
             Return result
         End Function
 

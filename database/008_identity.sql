@@ -61,14 +61,17 @@ CREATE TABLE IF NOT EXISTS AspNetUsers_Tokens (
   Id int NOT NULL AUTO_INCREMENT PRIMARY KEY,
   UserId varchar(128) NOT NULL,
   TokenType varchar(50) NOT NULL,
-  AccessToken longtext NOT NULL,
+  AccessToken mediumtext NOT NULL,
   RefreshToken varchar(128) NULL,
-  RefreshData longtext NULL,
+  RefreshData mediumtext NULL,
   Scope varchar(256) NULL,
   ExpiryDate datetime NOT NULL,
   InsertedDate datetime NOT NULL,
   AppName varchar(256) NULL
 );
+-- MySql.Data gives a longtext column of utf8mb4 the size 0, and the DataSet that getAllTokens loads the tokens into
+-- refuses every longer value: a database made before keeps its tokens readable with mediumtext.
+ALTER TABLE AspNetUsers_Tokens MODIFY AccessToken mediumtext NOT NULL, MODIFY RefreshData mediumtext NULL;
 
 DROP PROCEDURE IF EXISTS AspNetUsers_Tokens_SelectAll;
 CREATE PROCEDURE AspNetUsers_Tokens_SelectAll()

@@ -410,6 +410,7 @@ Public Class Google
     Dim access_token As String = ConstGoogle.EmptyText
     Dim errorMsg As String = ConstGoogle.EmptyText
     Try
+      If General.Util.IsBlank(userId) Then userId = Ret.ConfToken.UserSecurity.UserId
       ' The token read applies the same own-user-or-super-role check before the stored id is read.
       If ReadToken(ConstGoogle.GoogleCalendarToken, userId, errorMsg, access_token, Ret.ConfToken) Then
 

@@ -59,6 +59,20 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub AnObjectWithDefaultTransactionOnUndoesASaveWhoseAfterProcessFails()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO ConfigProcesses (codigo, cpr_file, cpr_class_name, cpr_method_name) VALUES (@p0, 'Backend.Tests.VB.dll', 'EntityTestProcesses', 'Fail')", t & "Fail")
+        For Each transactionOn As Integer In {1, 0}
+            Database.Execute("UPDATE ConfigObjects SET AfterUpdate = @p1, DefaultTransactionOn = @p2 WHERE ObjectName = @p0", t, t & "Fail", transactionOn)
+            OBRIVIA.Caching.MyCache.RemoveItem(OBRIVIA.Globalization.Localization.ObjectsConfigCacheKey)
+            SignIn()
+            Assert.Equal("refused b", DirectCast(DirectCast(New EntityController().Update(t, "Id = 1", {Pair("Name", "b")}), JsonResult).Data, OBRIVIA.Jerror).message)
+            Assert.Equal(If(transactionOn = 1, "a", "b"), Database.Scalar("SELECT Name FROM " & t))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ProcessControllerRunsAProcessByName()
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")

@@ -89,7 +89,7 @@ Public Class GoogleTests
 
         Dim meeting As New GoogleEvent With {.summary = "Budget review", .start = New StartEvent With {.dateTime = "2026-03-02 10:00"},
                                              .end = New EndEvent With {.dateTime = "2026-03-02 11:00"}}
-        Run("SendEventsToGoogleApi", token, "Events", New List(Of GoogleEvent) From {meeting}, "userId", id)
+        Run("SendEventsToGoogleApi", token, "Events", New List(Of GoogleEvent) From {meeting}, "userId", "")
         Assert.Equal(name & "@example.org", CStr(Database.Scalar("SELECT CalendarId FROM UserGoogleCalendars WHERE UserId = @p0", id)))
         Dim calendar As ProcessManager.ProcessHelper = Run("GetGoogleCalendar", token, "userId", id)
         Assert.Equal("Budget review", CStr(Shown(calendar)("items")(0)("summary")))

@@ -70,6 +70,8 @@ Public Class IdentityTests
                 Dim body As JObject = JObject.Parse(text)
                 Assert.False(String.IsNullOrEmpty(CStr(body("access_token"))))
                 Assert.Equal(1, CInt(Database.Scalar("SELECT COUNT(*) FROM AspNetUsers_Tokens WHERE UserId = @p0 AND RefreshToken = @p1", user.Id, CStr(body("refresh_token")))))
+                OBRIVIA.Caching.MyCache.RemoveItem("AspNetUsers_Tokens")
+                Assert.Contains(AspNetUsers_Tokens.Items, Function(stored) stored.AccessToken = CStr(body("access_token")))
 
                 Dim refreshed As HttpResponseMessage = Post(client, url, "grant_type=refresh_token&refresh_token=" & CStr(body("refresh_token")))
                 Assert.Equal(HttpStatusCode.OK, refreshed.StatusCode)

@@ -325,36 +325,49 @@ Namespace Objects
         ''' Runs the process beforeProcessName (a failure stops the save), the save the way updateType says, then, when it
         ''' succeeded, the process afterProcessName. Standard: the plain statement; DoNothing: nothing; StoredProcedure /
         ''' ERPStoredProcedure: the procedure processName with the entity's values; DllProcess: the configured process
-        ''' processName on this entity.
+        ''' processName on this entity. When the object's DefaultTransactionOn is set, all of it runs in one transaction of
+        ''' the data manager (unless that is already in one), rolled back on any failure.
         ''' </summary>
         Private Function RunUpdate(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean),
                                    Optional lastProcessName As Object = Nothing, Optional lastAfterProcessName As Object = Nothing,
                                    Optional beforeProcessName As String = Nothing, Optional afterProcessName As String = Nothing) As Boolean
+            Dim ownTrans As Boolean = _conf.DefaultTransactionOn AndAlso Not _dm.InTrans
             Try
                 LastException = Nothing
                 StartReturn(lastProcessName, lastAfterProcessName)
-                If Not RunProcess(beforeProcessName) Then Return False
-                Dim ok As Boolean
-                If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then
-                    ok = standard()
-                ElseIf updateType = ObjectSettings.eUpdateType.DoNothing Then
-                    ok = True
-                ElseIf updateType = ObjectSettings.eUpdateType.DllProcess Then
-                    ok = RunProcess(processName)
-                Else
-                    Dim values As New BaseCollection(_values)
-                    If updateType = ObjectSettings.eUpdateType.ERPStoredProcedure Then
-                        ok = _dm.ExecuteERPStored(processName, values, False)
-                    Else
-                        ok = _dm.ExecuteStored(processName, values)
-                    End If
-                    If Not ok Then LastException = If(_dm.LastException, New InvalidOperationException(processName))
+                If ownTrans Then _dm.BeginTrans()
+                Dim ok As Boolean = RunUpdateSteps(updateType, processName, standard, beforeProcessName, afterProcessName)
+                If ownTrans Then
+                    If ok Then _dm.CommitTrans() Else _dm.RollbackTrans()
                 End If
-                Return ok AndAlso RunProcess(afterProcessName)
+                Return ok
             Catch ex As Exception
                 LastException = ex
+                If ownTrans AndAlso _dm.InTrans Then _dm.RollbackTrans()
                 Return False
             End Try
+        End Function
+
+        Private Function RunUpdateSteps(updateType As ObjectSettings.eUpdateType, processName As String, standard As Func(Of Boolean),
+                                        beforeProcessName As String, afterProcessName As String) As Boolean
+            If Not RunProcess(beforeProcessName) Then Return False
+            Dim ok As Boolean
+            If updateType Is Nothing OrElse updateType = ObjectSettings.eUpdateType.Standard Then
+                ok = standard()
+            ElseIf updateType = ObjectSettings.eUpdateType.DoNothing Then
+                ok = True
+            ElseIf updateType = ObjectSettings.eUpdateType.DllProcess Then
+                ok = RunProcess(processName)
+            Else
+                Dim values As New BaseCollection(_values)
+                If updateType = ObjectSettings.eUpdateType.ERPStoredProcedure Then
+                    ok = _dm.ExecuteERPStored(processName, values, False)
+                Else
+                    ok = _dm.ExecuteStored(processName, values)
+                End If
+                If Not ok Then LastException = If(_dm.LastException, New InvalidOperationException(processName))
+            End If
+            Return ok AndAlso RunProcess(afterProcessName)
         End Function
 
         ''' <summary>

@@ -232,69 +232,9 @@ Public Class Offline
             _DataTable = Entity.RelatedObjects(él.eTableName).GetPageData(0, 5000, False, él.CondFull_MOBInjection, False, False)
             _DataView = New DataView(_DataTable)
 
-            Dim _FieldName As String
-
-            If Not OnlyDocs Then
-
-                _FieldName = él.Vacío
-                _DataView.RowFilter = él.CondNINJ
-
-                If _DataView.Count > 0 Then
-                    For Each _Row As DataRowView In _DataView
-                        If _FieldName = él.Vacío Then
-                            _sbNew.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
-                            _sbNew.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                            _FieldName = _Row(él.eTable)
-                        ElseIf _FieldName <> _Row(él.eTable) Then
-                            _sbNew.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
-                            _sbNew.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                            _FieldName = _Row(él.eTable)
-                        Else
-                            _sbNew.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
-                        End If
-                    Next
-                    _sbNew.Append(él.eEndQuery)
-                End If
-            End If
-
-            _FieldName = él.Vacío
-
-            _DataView.RowFilter = él.CondNMOD
-            If _DataView.Count > 0 Then
-                For Each _Row As DataRowView In _DataView
-                    If _FieldName = él.Vacío Then
-                        _sbUpdate.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
-                        _sbUpdate.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _FieldName = _Row(él.eTable)
-                    ElseIf _FieldName <> _Row(él.eTable) Then
-                        _sbUpdate.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
-                        _sbUpdate.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _FieldName = _Row(él.eTable)
-                    Else
-                        _sbUpdate.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
-                    End If
-                Next
-                _sbUpdate.Append(él.eEndQuery)
-            End If
-
-            _FieldName = él.Vacío
-            _DataView.RowFilter = él.CondNDEL
-            If _DataView.Count > 0 Then
-                For Each _Row As DataRowView In _DataView
-                    If _FieldName = él.Vacío Then
-                        _sbDelete.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
-                        _sbDelete.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _FieldName = _Row(él.eTable)
-                    ElseIf _FieldName <> _Row(él.eTable) Then
-                        _sbDelete.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
-                        _sbDelete.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                        _FieldName = _Row(él.eTable)
-                    Else
-                        _sbDelete.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
-                    End If
-                Next
-                _sbDelete.Append(él.eEndQuery)
-            End If
+            If Not OnlyDocs Then AppendByTable(_sbNew, _DataView, él.CondNINJ)
+            AppendByTable(_sbUpdate, _DataView, él.CondNMOD)
+            AppendByTable(_sbDelete, _DataView, él.CondNDEL)
 
             _params = {New KeyValuePairs(él.eJsonValue, IIf(_sbNew.ToString = él.Vacío, DBNull.Value, _sbNew.ToString)),
                                  New KeyValuePairs(él.eValueU, IIf(_sbUpdate.ToString = él.Vacío, DBNull.Value, _sbUpdate.ToString)),
@@ -788,6 +728,30 @@ Public Class Offline
 
 
 #Region "Helpers"
+
+    ''' <summary>
+    ''' Appends to sb the JSON rows of view that filter selects: one statement for each table, the rows of a table
+    ''' added to its statement.
+    ''' </summary>
+    Private Shared Sub AppendByTable(sb As System.Text.StringBuilder, view As DataView, filter As String)
+        Dim _FieldName As String = él.Vacío
+        view.RowFilter = filter
+        If view.Count = 0 Then Return
+        For Each _Row As DataRowView In view
+            If _FieldName = él.Vacío Then
+                sb.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
+                sb.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
+                _FieldName = _Row(él.eTable)
+            ElseIf _FieldName <> _Row(él.eTable) Then
+                sb.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
+                sb.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
+                _FieldName = _Row(él.eTable)
+            Else
+                sb.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
+            End If
+        Next
+        sb.Append(él.eEndQuery)
+    End Sub
 
 
     Private Shared Sub saveFileFromBase64String(ByVal Base64 As String, ByVal Path As String, ByVal FileName As String)

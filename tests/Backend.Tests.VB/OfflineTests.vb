@@ -39,6 +39,40 @@ Public Class OfflineTests
         Assert.Equal("A device token is missing", Database.Scalar("SELECT SendError FROM AD_PushPending WHERE UserName = @p0", "v" & tag))
     End Sub
 
+    ''' <summary>
+    ''' On Mono, SignalR's hub discovery leaves types of some assemblies unloadable; the push is sent in a domain where
+    ''' such assemblies were loaded and walked before OBRIVIA.Processes, as on the running host.
+    ''' </summary>
+    <Fact>
+    Public Sub APushIsSentAfterAnAssemblyWithUnloadableTypesWasWalked()
+        Dim domain As AppDomain = AppDomain.CreateDomain("push", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            domain.DoCallBack(AddressOf WalkUnloadableAssembliesThenSendPush)
+            Assert.Equal("", domain.GetData("PushError"))
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    Private Shared Sub WalkUnloadableAssembliesThenSendPush()
+        For Each name As String In {"Oracle.ManagedDataAccess", "Microsoft.Owin.Host.SystemWeb"}
+            For Each t As Type In Reflection.Assembly.Load(name).GetTypes()
+                Try
+                    GetType(IDisposable).IsAssignableFrom(t)
+                Catch ex As TypeLoadException
+                End Try
+            Next
+        Next
+        SendPush()
+    End Sub
+
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Sub SendPush()
+        Dim ret As New ProcessManager.ProcessHelper()
+        OBRIVIA.Offline.SendPushMessage("tokdomain", "android", "1", "Hello domain", "", "", False, ret)
+        AppDomain.CurrentDomain.SetData("PushError", If(ret.LastException Is Nothing, "", ret.LastException.ToString()))
+    End Sub
+
     <Fact>
     Public Sub AnAppGetsItsConfiguration()
         Dim app As String = Database.Mark("app" & Guid.NewGuid().ToString("N").Substring(0, 8))

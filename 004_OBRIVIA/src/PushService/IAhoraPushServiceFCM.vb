@@ -5,7 +5,7 @@ Option Explicit On
 Namespace PushService
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
-     System.ServiceModel.ServiceContractAttribute(ConfigurationName:="PushService.IAhoraPushServiceFCM")>  _
+     System.ServiceModel.ServiceContractAttribute(ConfigurationName:="OBRIVIA.PushService.IAhoraPushServiceFCM, OBRIVIA.Processes")>  _
     Public Interface IAhoraPushServiceFCM
         
         ''' <summary>

@@ -6,7 +6,7 @@ Namespace ObriViaServices
     ''' config looks up the contract by ConfigurationName.
     ''' </summary>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
-     System.ServiceModel.ServiceContractAttribute([Namespace]:="http://OBRIVIA.ObriviaServices", ConfigurationName:="ObriViaServices.IAutoUpdaterService")>  _
+     System.ServiceModel.ServiceContractAttribute([Namespace]:="http://OBRIVIA.ObriviaServices", ConfigurationName:="OBRIVIA.ObriViaServices.IAutoUpdaterService, OBRIVIA.Web")>  _
     Public Interface IAutoUpdaterService
         
         ''' <summary>

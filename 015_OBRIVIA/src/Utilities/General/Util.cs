@@ -645,12 +645,12 @@ namespace OBRIVIA.Utilities.General
             width = (IsBlank(width) || width == 0) ? 75 : width;
             height = (IsBlank(height) || height == 0) ? 75 : height;
 
-            string extension = Path.GetExtension(filePath);
+            string extension = Path.GetExtension(filePath).ToLowerInvariant();
             string[] validExtensions = [".png", ".jpeg", ".jpg", ".gif"];
             ImageFormat imgFormat;
             byte[] srcImageS = null;
 
-            if (validExtensions.Contains(Path.GetExtension(filePath)))
+            if (validExtensions.Contains(extension))
             {
                 switch (extension)
                 {
@@ -678,6 +678,7 @@ namespace OBRIVIA.Utilities.General
                 s_image2.Save(ms, imgFormat);
                 srcImageS = ms.GetBuffer();
                 s_image2.Dispose();
+                s_image.Dispose();
                 ms.Close();
             }
 
@@ -846,7 +847,7 @@ namespace OBRIVIA.Utilities.General
                                     case "DateTime":
                                         cell.DataType = CellValues.Date;
                                         cell.StyleIndex = Convert.ToUInt32(2);
-                                        cell.CellValue = new CellValue(Convert.ToString(dsrow[col], CultureInfo.CurrentCulture.DateTimeFormat));
+                                        cell.CellValue = new CellValue(((DateTime)dsrow[col]).ToString("s", CultureInfo.InvariantCulture));
                                         break;
 
                                     case "Boolean":
@@ -903,7 +904,7 @@ namespace OBRIVIA.Utilities.General
         public static long fileSize(string path)
         {
             FileInfo fi = new(path);
-            if (IsBlank(fi))
+            if (IsBlank(fi) || !fi.Exists)
             {
                 return 0L;
             }
@@ -928,7 +929,7 @@ namespace OBRIVIA.Utilities.General
             }
             else
             {
-                image = System.Drawing.Image.FromHbitmap(new Bitmap(400, 128).GetHbitmap());
+                image = new Bitmap(400, 128);
             }
 
             using (System.IO.MemoryStream mStream = new System.IO.MemoryStream())
@@ -945,6 +946,7 @@ namespace OBRIVIA.Utilities.General
                 iB64Img = Convert.ToBase64String(mStream.ToArray());
             }
 
+            image.Dispose();
             return iB64Img;
         }
     }

@@ -15,6 +15,7 @@ namespace Backend.Tests
                 Squeeze(SQLUtilities.AddWhere("SELECT * FROM t ORDER BY a", "x=1")));
             string both = Squeeze(SQLUtilities.AddWhere("SELECT * FROM t WHERE a=1 OR b=2 ORDER BY a", "x=1"));
             Assert.Matches(@"WHERE \(+ ?a=1 OR b=2 ?\)+ AND \(x=1\)\)? ORDER BY a$", both);
+            Assert.EndsWith("x=10) AND (x=1))", Squeeze(SQLUtilities.AddWhere("SELECT * FROM t WHERE x=10", "x=1")));
         }
 
         [Fact]

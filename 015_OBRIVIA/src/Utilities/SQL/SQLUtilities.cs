@@ -28,15 +28,15 @@ namespace OBRIVIA.Utilities.SQL
             {
                 if (Util.IsBlank(aDate.ToString()))
                 {
-                    return ConvertToSQLDate(StringTable.GetString34());
+                    return StringTable.GetString34();
                 }
                 if (Convert.ToDateTime(aDate).Millisecond == 0)
                 {
-                    return ConvertToSQLDate(StringTable.GetString35() + DateTime.Parse(aDate.ToString()).ToString(StringTable.GetString36()) + StringTable.GetString37());
+                    return StringTable.GetString35() + DateTime.Parse(aDate.ToString()).ToString(StringTable.GetString36()) + StringTable.GetString37();
                 }
                 else
                 {
-                    return ConvertToSQLDate(StringTable.GetString38() + DateTime.Parse(aDate.ToString()).ToString(StringTable.GetString39()) + StringTable.GetString37());
+                    return StringTable.GetString38() + DateTime.Parse(aDate.ToString()).ToString(StringTable.GetString39()) + StringTable.GetString37();
                 }
             }
             catch (Exception)
@@ -777,7 +777,7 @@ namespace OBRIVIA.Utilities.SQL
                 return aWhere;
             }
 
-            if (aSql.IndexOf(aWhere) >= 0)
+            if (Regex.IsMatch(aSql, @"(?<![\w.])" + Regex.Escape(aWhere) + @"(?![\w.])"))
             {
                 return aSql;
             }

@@ -35,7 +35,7 @@ public class Utilities
     public static string JSEscStr(string value)
     {
         if (Util.IsBlank(value)) return "\"\"";
-        return '"' + value.Replace(@"\", "\\\\").Replace("\"", "\\\"") + '"';
+        return '"' + value.Replace(@"\", "\\\\").Replace("\"", "\\\"").Replace("\r", "\\r").Replace("\n", "\\n") + '"';
     }
 
     public static string JSStrToObject(string Str)

@@ -158,7 +158,7 @@ namespace ObriviaPDA_Processes
                 //Ejecutar código
                 if ((Convert.ToString(CodBarras1) != "") || (IdArticulo != "")) //Campo obligatorio no vacío
                 {
-                    oColl.Add("CodBarras", CodBarras1.ToString());
+                    oColl.Add("CodBarras", Convert.ToString(CodBarras1));
                     oColl.Add("IdArticulo", IdArticulo);
                     oColl.Add("DescripArticulo", Convert.ToString(Descrip));
                     oColl.Add("P1", "");

@@ -273,8 +273,8 @@ namespace ObriviaPDA_Processes
 
                 data["IdEstado"] =  _IdEstado;
                 data["IdTrabajo"] = _IdTrabajoAlm;
-                data["IdUbicacion"] = dt.Rows[0][0];
-                data["CodUbicacion"] = dt.Rows[0][1];
+                data["IdUbicacion"] = dt.Rows.Count > 0 ? dt.Rows[0][0] : null;
+                data["CodUbicacion"] = dt.Rows.Count > 0 ? dt.Rows[0][1] : null;
                 ret.Success = true;
                 ret.WarningMessage = "¿Desea seguir añadiendo artículos al picking?";
                 ret.Data = data;

@@ -720,9 +720,11 @@ Params.Add("DescP1", "");
 				{
 
 
-					SqlInstruction= "SELECT top 1 b.codbarras1 FROM Bultos_Detalle BD INNER JOIN Bultos B ON B.IdBulto = BD.IdBulto INNER JOIN Almacen_Ubicaciones AU ON AU.IdAlmacen = B.IdAlmacen AND AU.IdUbicacion = B.IdUbicacion  WHERE B.IdEstado = 2 AND BD.IdArticulo = @IdArticulo AND B.IdAlmacen = " + ret.ConfToken.UserSecurity.DefaultVars["currentAlmacen"] + " AND AU.Codigo = @CodUbicacion AND BD.Cantidad >= " + Cantidad.ToString() + " AND ISNULL(NumLote, '') = @Lote";
+					SqlInstruction= "SELECT top 1 b.codbarras1 FROM Bultos_Detalle BD INNER JOIN Bultos B ON B.IdBulto = BD.IdBulto INNER JOIN Almacen_Ubicaciones AU ON AU.IdAlmacen = B.IdAlmacen AND AU.IdUbicacion = B.IdUbicacion  WHERE B.IdEstado = 2 AND BD.IdArticulo = @IdArticulo AND B.IdAlmacen = " + ret.ConfToken.UserSecurity.DefaultVars["currentAlmacen"] + " AND AU.Codigo = @CodUbicacion AND BD.Cantidad >= " + Cantidad.ToString() + " AND ISNULL(NumLote, '') = @Lote" + (IdBulto != 0 ? " AND B.IdBulto = @IdBulto" : "");
 				
-					datatable = MyDMan.DataTable(SqlInstruction, ParametrosBultos(IdArticulo, CodUbicacion, Lote));
+					List<DbParameter> BultoParams = ParametrosBultos(IdArticulo, CodUbicacion, Lote);
+					BultoParams.Add(new SqlParameter("@IdBulto", IdBulto));
+					datatable = MyDMan.DataTable(SqlInstruction, BultoParams);
 				
 
 				
@@ -889,6 +891,12 @@ Params.Add("CodigoUbic", CodigoUbic);
 				cmd.Parameters.AddWithValue("@Result", 0).Direction = ParameterDirection.Output;
 				cmd.ExecuteNonQuery();
 				int success = Convert.ToInt32(cmd.Parameters["@Result"].Value);
+				if (success == 0)
+				{
+					con.Close();
+					con.Dispose();
+					throw new InvalidOperationException("Ubicación no válida: " + Convert.ToString(Codigo));
+				}
 				
 				string DescrUbica = "";
 				if (!string.IsNullOrEmpty(Convert.ToString(Param_DescUbicResult.Value))) 

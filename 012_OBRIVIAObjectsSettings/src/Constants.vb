@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The names that SystemObjectSettings reads the object catalogue by (procedure, parameters, result tables and
 ''' columns of database/012_catalogue.sql), its serialization keys, the configuration tables that a reload names,
-''' and its messages. It sits in the root namespace, so that the unqualified Constants of ObjectSettings.2.vb finds
+''' and its messages. It sits in the root namespace, so that the unqualified Constants of ObjectSettingsCollection.vb finds
 ''' it before any other Constants that the references bring.
 ''' </summary>
 Friend NotInheritable Class Constants

@@ -11,14 +11,14 @@ namespace ProjectSupport
 {
     [GeneratedCode("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "14.0.0.0")]
     [EditorBrowsable(EditorBrowsableState.Advanced)]
-    internal sealed class AppSettings2 : ApplicationSettingsBase
+    internal sealed class AppSettings : ApplicationSettingsBase
     {
-        static AppSettings2 defaultInstance = (AppSettings2)Synchronized(new AppSettings2());
-        public AppSettings2()
+        static AppSettings defaultInstance = (AppSettings)Synchronized(new AppSettings());
+        public AppSettings()
         {
         }
         [SpecialName]
-        public static AppSettings2 GetInstance()
+        public static AppSettings GetInstance()
         {
             return defaultInstance;
         }
@@ -32,11 +32,11 @@ namespace ProjectSupport
     internal sealed class MySettings
     {
         [HelpKeyword("My.Settings")]
-        internal static AppSettings2 Settings
+        internal static AppSettings Settings
         {
             get
             {
-                return AppSettings2.GetInstance();
+                return AppSettings.GetInstance();
             }
         }
     }

@@ -174,14 +174,14 @@ Public Class Encryption
     ''' <returns>Cadena de texto encriptado</returns>
     Public Function Encrypt(ByVal aData As String) _
     As String
-        Return Encrypt_private(aData, aCPU_ID)
+        Return EncryptData(aData, aCPU_ID)
     End Function
     Public Function Encrypt(ByVal aData As String, ByVal aKey As String) _
     As String
-        Return Encrypt_private(aData, aKey)
+        Return EncryptData(aData, aKey)
     End Function
 
-    Private Function Encrypt_private(ByVal aData As String, ByVal aKey As String) _
+    Private Function EncryptData(ByVal aData As String, ByVal aKey As String) _
     As String
 
         'Declare objects variables
@@ -248,7 +248,7 @@ Public Class Encryption
             If oRegEx.Match(aData).Length > 0 Then Return False
 
             'All tested OK: decrypt
-            Decrypt_private(aData, aCPU_ID)
+            DecryptData(aData, aCPU_ID)
 
             'When no exception, then is encrypted
             Return True
@@ -265,14 +265,14 @@ Public Class Encryption
     ''' <param name="aData">Cadena de texto a desencriptar.</param>
     Public Function DeCrypt(ByVal aData As String) _
     As String
-        Return Decrypt_private(aData, aCPU_ID)
+        Return DecryptData(aData, aCPU_ID)
     End Function
     Public Function DeCrypt(ByVal aData As String, ByVal aKey As String) _
     As String
-        Return Decrypt_private(aData, aKey)
+        Return DecryptData(aData, aKey)
     End Function
 
-    Private Function Decrypt_private(ByVal aData As String, ByVal aKey As String) _
+    Private Function DecryptData(ByVal aData As String, ByVal aKey As String) _
     As String
 
         'Declare objects variables
@@ -331,7 +331,7 @@ Public Class Encryption
 
         sString = aData.Replace(StringTable.GetString15(), StringTable.GetString16())
         HttpUtility.HtmlDecode(aData)
-        sResult = Decrypt_private(sString, aKey)
+        sResult = DecryptData(sString, aKey)
         If Not sResult = StringTable.GetString8() Then
             sResult = Replace(sResult, StringTable.GetString18(), StringTable.GetString19(), 1, -1, CompareMethod.Text)
             sResult = Replace(sResult, StringTable.GetString20(), StringTable.GetString21(), 1, -1, CompareMethod.Text)
@@ -377,7 +377,7 @@ Public Class Encryption
                 aData = Replace(aData, StringTable.GetString37(), StringTable.GetString36(), 1, -1, CompareMethod.Text)
             End If
         End If
-        Return HttpUtility.HtmlEncode(Encrypt_private(aData, aKey))
+        Return HttpUtility.HtmlEncode(EncryptData(aData, aKey))
 
     End Function
     Public Function EncryptHTML(ByVal aData As String) As String

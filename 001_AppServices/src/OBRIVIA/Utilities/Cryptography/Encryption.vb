@@ -103,7 +103,7 @@ Public Class Encryption
 
 #Region " Metodos Provados "
 
-    Private Function BuildCryptoService() As ICryptoTransform
+    Private Function BuildEncryptor() As ICryptoTransform
 
         Dim oCryptoService As Object
 
@@ -204,7 +204,7 @@ Public Class Encryption
                 Me.mVector = aKey
                 'Put cryptographic algoritm
                 oMs = New MemoryStream()
-                oICrypt = BuildCryptoService()
+                oICrypt = BuildEncryptor()
                 oCs = New CryptoStream(oMs, _
                 oICrypt, CryptoStreamMode.Write)
                 'Encrypt

@@ -30,8 +30,6 @@ Public Class WhereExistsBuilder
 	'the method
 	Public Function GetExists() As String
 		' Always returns an empty string, so callers get no exists clause text.
-		Dim returnValue As String = ""
-
-		Return returnValue
+		Return ""
 	End Function
 End Class

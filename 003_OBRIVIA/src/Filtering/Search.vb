@@ -409,7 +409,6 @@ Public Class Search
         Dim dset As New DataSet
 
         Dim dict As New BaseCollection
-        Dim result As New BaseCollection
 
         Try
 

@@ -425,21 +425,21 @@ Public Class Search
             Dim tbRow As DataRow = dset.Tables(StringTable.GetStringEntry74()).Rows(0)
 
 
-            Dim result1 As String = StringTable.GetStringEntry0()
+            Dim result As String = StringTable.GetStringEntry0()
             Dim EnableByDefault = CBool(tbRow(StringTable.GetStringEntry77()))
             'Asignamos los atributos
 
             If Util.IsBlank(tbRow(StringTable.GetStringEntry80())) Then
                 If data.Count > 0 Then
-                    result1 = BuildFilterClause(tbRow(StringTable.GetStringEntry69()).ToString, data, EnableByDefault).ToString.Replace(StringTable.GetStringEntry81(), StringTable.GetStringEntry82() & findString & StringTable.GetStringEntry83())
+                    result = BuildFilterClause(tbRow(StringTable.GetStringEntry69()).ToString, data, EnableByDefault).ToString.Replace(StringTable.GetStringEntry81(), StringTable.GetStringEntry82() & findString & StringTable.GetStringEntry83())
                 Else
                     Throw New LocalizedException(StringTable.GetStringEntry84(), LocalizedException.SeverityTypes.Error, Nothing)
                 End If
             Else
-                result1 = tbRow(StringTable.GetStringEntry80()).ToString.Replace(StringTable.GetStringEntry81(), StringTable.GetStringEntry82() & findString & StringTable.GetStringEntry83())
+                result = tbRow(StringTable.GetStringEntry80()).ToString.Replace(StringTable.GetStringEntry81(), StringTable.GetStringEntry82() & findString & StringTable.GetStringEntry83())
             End If
 
-            Return result1
+            Return result
 
         Catch ex As Exception
             Throw New LocalizedException(ex, StringTable.GetStringEntry85(), New String() {UserId})

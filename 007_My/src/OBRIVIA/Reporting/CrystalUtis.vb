@@ -243,15 +243,14 @@ Namespace OBRIVIA.Reporting
         End Sub
 
         ''' <summary>
-        ''' The parameter shadows the ReportDescrip field; only the parameter is read and rewritten
-        ''' here.
+        ''' Formats each field placeholder of the SQL filter in place.
         ''' </summary>
-        Private Sub SetSQLFilters(ByRef ReportDescrip As String)
+        Private Sub SetSQLFilters(ByRef SQLFilter As String)
             ' processing sql filters
             Try
-                If (ReportDescrip.ToLower.Contains(StringTable.Text36())) Then
+                If (SQLFilter.ToLower.Contains(StringTable.Text36())) Then
                     Dim rgxValue As New Regex(StringTable.Text37())
-                    For Each filterMatch As Match In rgxValue.Matches(ReportDescrip)
+                    For Each filterMatch As Match In rgxValue.Matches(SQLFilter)
                         ' Trim strips every leading and trailing brace and tilde, not just one
                         ' pair.
                         Dim fieldData As String = filterMatch.Value.TrimStart("{"c).TrimEnd("}"c).TrimStart("~"c).TrimEnd("~"c)
@@ -270,7 +269,7 @@ Namespace OBRIVIA.Reporting
                         Dim fieldValue As String = fieldData
                         ' Replace swaps every occurrence of the matched text, so repeated
                         ' identical placeholders are all formatted at once.
-                        ReportDescrip = ReportDescrip.Replace(filterMatch.Value, FormatField(fieldIndex, fieldValue, True, True, StringTable.Text6()))
+                        SQLFilter = SQLFilter.Replace(filterMatch.Value, FormatField(fieldIndex, fieldValue, True, True, StringTable.Text6()))
                     Next
                 End If
             Catch ex As Exception

@@ -13,8 +13,7 @@ Public Class AuthRepository
     End Sub
 
     Public Async Function FindUser(ByVal userName As String, ByVal password As String) As Task(Of IdentityUser)
-        Dim user As IdentityUser = Await _userManager.FindAsync(userName, password)
-        Return user
+        Return Await _userManager.FindAsync(userName, password)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -56,37 +56,37 @@ Public Class ApplicationOAuthProvider
     End Function
 
     Public Overrides Async Function GrantResourceOwnerCredentials(Context As OAuthGrantResourceOwnerCredentialsContext) As Task
-        Dim ssr As String = ctrl__String_empty
+        Dim userName As String = ctrl__String_empty
         Dim pass As String = ctrl__String_empty
-        Dim cookieOwin As String
+        Dim credentials As String
         Dim data() As Byte
 
         Using _repo As AuthRepository = New AuthRepository()
 
             If Not Util.IsBlank(Context.UserName) AndAlso Not Util.IsBlank(Context.Password) Then
-                ssr = Context.UserName
+                userName = Context.UserName
                 pass = Context.Password
             ElseIf Not Util.IsBlank(Context.Request.Headers(send_secure_authorization_headers_ctrl)) AndAlso Context.Request.Headers(send_secure_authorization_headers_ctrl).StartsWith(pre_send_secure_authorization_headers_ctrl) Then
-                cookieOwin = Context.Request.Headers(send_secure_authorization_headers_ctrl).Substring(6)
-                data = Convert.FromBase64String(cookieOwin)
-                cookieOwin = Text.ASCIIEncoding.UTF8.GetString(data)
-                ssr = cookieOwin.Substring(0, cookieOwin.IndexOf(ctrl__String_semi_colon))
-                pass = cookieOwin.Substring(cookieOwin.IndexOf(ctrl__String_semi_colon) + 1)
+                credentials = Context.Request.Headers(send_secure_authorization_headers_ctrl).Substring(6)
+                data = Convert.FromBase64String(credentials)
+                credentials = Text.ASCIIEncoding.UTF8.GetString(data)
+                userName = credentials.Substring(0, credentials.IndexOf(ctrl__String_semi_colon))
+                pass = credentials.Substring(credentials.IndexOf(ctrl__String_semi_colon) + 1)
             Else
                 Context.SetError(invalid_grant_ctrl, ctrl__grand_credentials_err)
                 Return
             End If
 
-            Dim user As IdentityUser = Await _repo.FindUser(ssr, pass)
+            Dim user As IdentityUser = Await _repo.FindUser(userName, pass)
             'Validating user and Database access
-            If user Is Nothing OrElse Not Me.IsValidUser(ssr) Then
+            If user Is Nothing OrElse Not Me.IsValidUser(userName) Then
                 Context.SetError(invalid_grant_ctrl, ctrl__invaliduser_err)
                 Return
             End If
         End Using
 
         Dim identity As ClaimsIdentity = New ClaimsIdentity(Context.Options.AuthenticationType)
-        identity.AddClaim(New Claim(Name_ctrl, ssr))
+        identity.AddClaim(New Claim(Name_ctrl, userName))
         Context.Validated(identity)
     End Function
 

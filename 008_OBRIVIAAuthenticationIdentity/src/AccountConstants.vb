@@ -16,7 +16,7 @@ Friend NotInheritable Class elvavelAccountCodes
     Public Const Guid_toString As String = "N"
     Public Const SPACE_CHAR As String = " "
     Public Const HTTP_VERSION As String = "SERVER_PROTOCOL"
-    Public Const debugMsg3_format As String = "{0}: {1}"
+    Public Const HeaderLine_format As String = "{0}: {1}"
 End Class
 
 ''' <summary>

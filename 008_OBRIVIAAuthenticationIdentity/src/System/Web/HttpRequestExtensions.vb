@@ -25,7 +25,7 @@ Namespace Global.System.Web
 
         Private Sub Write_RequestHeader(this As HttpRequest, raw As StringWriter)
             For Each header As String In this.Headers.AllKeys
-                raw.WriteLine(String.Format(elvavelAccountCodes.debugMsg3_format, header, this.Headers(header)))
+                raw.WriteLine(String.Format(elvavelAccountCodes.HeaderLine_format, header, this.Headers(header)))
             Next
 
             raw.WriteLine() ' Empty line ends the header list

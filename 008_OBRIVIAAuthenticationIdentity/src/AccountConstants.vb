@@ -52,7 +52,7 @@ Friend NotInheritable Class resAccount
     Public Const PhoneCode As String = "Phone Code"
     Public Const EmailCode As String = "Email Code"
     Public Const SecurityCode As String = "Security Code"
-    Public Const YourSecurityCodeIsGreatFor As String = "Your security code is {0}"
+    Public Const YourSecurityCodeIs As String = "Your security code is {0}"
     Public Const textCarEmpUsers As String = "ASP.NET Identity"
     Public Const AtSymbol As String = "@"
     Public Const adminStr As String = "system"

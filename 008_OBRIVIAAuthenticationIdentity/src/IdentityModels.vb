@@ -322,11 +322,11 @@ Public Class ApplicationUserManager
         manager.PasswordValidator = Utils.getPasswordValidator
         ' Register two factor authentication providers. This application uses Phone and Emails as a step of receiving a code for verifying the user
         manager.RegisterTwoFactorProvider(resAccount.PhoneCode, New Microsoft.AspNet.Identity.PhoneNumberTokenProvider(Of ApplicationUser) With {
-                            .MessageFormat = resAccount.YourSecurityCodeIsGreatFor
+                            .MessageFormat = resAccount.YourSecurityCodeIs
                       })
         manager.RegisterTwoFactorProvider(resAccount.EmailCode, New Microsoft.AspNet.Identity.EmailTokenProvider(Of ApplicationUser) With {
                         .Subject = resAccount.SecurityCode,
-                        .BodyFormat = resAccount.YourSecurityCodeIsGreatFor
+                        .BodyFormat = resAccount.YourSecurityCodeIs
                     })
 
         manager.UserLockoutEnabledByDefault = True

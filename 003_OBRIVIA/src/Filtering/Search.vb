@@ -18,13 +18,13 @@ Public Class Search
     ''' </summary>
     Public Shared Function GetSearchWhere(SearchId As String, SearchType As String, FilterValues As filterHelper(), ObjectName As String, UserId As String) As String
         Try
-            Dim __result As String = StringTable.GetStringEntry0()
-            Dim __fromTables As New StringBuilder
-            Dim __sqlCriteria As New StringBuilder
-            Dim __ParentTableName As String = StringTable.GetStringEntry1()
-            Dim __searchTablePrefix As String = StringTable.GetStringEntry2()
-            Dim __cnf As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(ObjectName)
-            Dim datam As New DataManager(__cnf.ConnStringId, False, Nothing)
+            Dim result As String = StringTable.GetStringEntry0()
+            Dim fromTables As New StringBuilder
+            Dim sqlCriteria As New StringBuilder
+            Dim parentTableName As String = StringTable.GetStringEntry1()
+            Dim searchTablePrefix As String = StringTable.GetStringEntry2()
+            Dim cnf As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(ObjectName)
+            Dim datam As New DataManager(cnf.ConnStringId, False, Nothing)
             Dim objectList As New ArrayList
             ' refCount numbers the lookup aliases and fieldCount numbers the parameter tokens.
             ' Both run across all filters, so every alias and parameter number is unique within
@@ -36,7 +36,7 @@ Public Class Search
             If SearchType = StringTable.GetStringEntry3() Then
                 'Es una búsqueda Normal así que retornamos el WHERE de la búsqueda
                 Dim sFilterValue As String = FilterValues(0).Value.ToString
-                __result = GetSearchCriteriasBySearchId(UserId, sFilterValue, SearchId)
+                result = GetSearchCriteriasBySearchId(UserId, sFilterValue, SearchId)
             Else
                 'Es un filtro así que sí se tiene que generar el where
 
@@ -76,7 +76,7 @@ Public Class Search
                                     ' use the main table alias. That alias is the only name the
                                     ' main table has in the FROM clause built below.
                                     If cnfParent.ObjectName.ToLower = ObjectName.ToLower Then
-                                        sOnJoin.Append(StringTable.GetStringEntry6() & datam.QuoteName(__ParentTableName, Trim(rel.Split("="c)(0))) & StringTable.GetStringEntry7() & datam.QuoteName(cnfChild.TableName, Trim(rel.Split("="c)(1)), cnfChild.Schema, cnfChild.ConnStringId))
+                                        sOnJoin.Append(StringTable.GetStringEntry6() & datam.QuoteName(parentTableName, Trim(rel.Split("="c)(0))) & StringTable.GetStringEntry7() & datam.QuoteName(cnfChild.TableName, Trim(rel.Split("="c)(1)), cnfChild.Schema, cnfChild.ConnStringId))
                                     Else
                                         ' Otherwise each column is qualified with the table that
                                         ' owns that property. This can be one of the object's
@@ -85,10 +85,10 @@ Public Class Search
                                     End If
                                 Next
 
-                                __fromTables.Append(StringTable.GetStringEntry8() & datam.QuoteName(cnfChild.TableName, cnfChild.Schema, cnfChild.ConnStringId) & StringTable.GetStringEntry9() & sOnJoin.ToString & StringTable.GetStringEntry10())
+                                fromTables.Append(StringTable.GetStringEntry8() & datam.QuoteName(cnfChild.TableName, cnfChild.Schema, cnfChild.ConnStringId) & StringTable.GetStringEntry9() & sOnJoin.ToString & StringTable.GetStringEntry10())
                                 ' The joined object's own additional tables are attached right
                                 ' after it, so their ON clauses can refer to it.
-                                __fromTables.Append(getAditionalJoins(cnfChild.TableName, cnfChild, datam))
+                                fromTables.Append(getAditionalJoins(cnfChild.TableName, cnfChild, datam))
                                 objectList.Add(relString)
                             End If
                         Next
@@ -103,7 +103,7 @@ Public Class Search
                     'Si la propiedad del objeto pertenece a la tabla padre entonces la buscamos directamente en la tabla principal
                     'campo a campo
                     If GlobalVars.ConfToken.ObjectsConfiguration(filter.ObjectName).AreParents(ObjectName) AndAlso property_.TableName = GlobalVars.ConfToken.ObjectsConfiguration(filter.ObjectName).TableName Then
-                        realTableName = __ParentTableName
+                        realTableName = parentTableName
                     End If
 
                     'Comprobamos en la cadena de conexion si el objeto tenia desde la base de datos y le adjuntamos ya la join a las tablas
@@ -114,9 +114,9 @@ Public Class Search
                         ' itself, in the entry-12 case below.
                         If filter.FilterType <> StringTable.GetStringEntry12() Then
                             useSearchTable = True
-                            realTableName = __searchTablePrefix & refCount.ToString
+                            realTableName = searchTablePrefix & refCount.ToString
                             searchField = property_.SQLDisplayField
-                            __fromTables.Append(String.Format(StringTable.GetStringEntry13() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry16() & datam.CloseQuote & StringTable.GetStringEntry17(),
+                            fromTables.Append(String.Format(StringTable.GetStringEntry13() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry16() & datam.CloseQuote & StringTable.GetStringEntry17(),
                                                     SQLUtilities.RemoveOrderBy(property_._SQlSentence),
                                                     realTableName, property_.SQLValueField,
                                                     datam.QuoteName(property_.TableName, property_.Name, GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)
@@ -126,12 +126,12 @@ Public Class Search
                                 ' column of the lookup alias and right is a column of the
                                 ' property's own table; each pair adds one more join condition.
                                 For Each cause As String In property_.WhereSentence.Split("|"c)
-                                    __fromTables.Append(String.Format(StringTable.GetStringEntry18() & datam.OpenQuote & StringTable.GetStringEntry19() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry20(),
+                                    fromTables.Append(String.Format(StringTable.GetStringEntry18() & datam.OpenQuote & StringTable.GetStringEntry19() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry20(),
                                                                     realTableName, cause.Split("="c)(0), datam.QuoteName(property_.TableName, cause.Split("="c)(1),
                                                                     GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)))
                                 Next
                             End If
-                            __fromTables.Append(StringTable.GetStringEntry21())
+                            fromTables.Append(StringTable.GetStringEntry21())
                             ' refCount only grows when a lookup is joined. Aliases are therefore
                             ' consecutive: the first lookup gets prefix1, the second prefix2.
                             refCount += 1
@@ -139,7 +139,7 @@ Public Class Search
                     End If
 
                     ' Entry 18 goes before every criterion after the first.
-                    If Not Util.IsBlank(__sqlCriteria.ToString) Then __sqlCriteria.Append(StringTable.GetStringEntry18())
+                    If Not Util.IsBlank(sqlCriteria.ToString) Then sqlCriteria.Append(StringTable.GetStringEntry18())
 
                     ' String with size 200 is the default. It stays in place for lookup searches
                     ' and for data types containing entry 22; other properties use their SQL type,
@@ -275,7 +275,7 @@ Public Class Search
                             fieldCount += 1
                     End Select
 
-                    __sqlCriteria.Append(sCriteria)
+                    sqlCriteria.Append(sCriteria)
                 Next
 
                 'Se agrega la lista de campos a seleccionar
@@ -283,32 +283,32 @@ Public Class Search
 
                 ' The object's key fields are read from the main alias, so each result row
                 ' identifies a record of the searched object.
-                For Each field As FieldSettings In __cnf.Keys.Values
+                For Each field As FieldSettings In cnf.Keys.Values
                     If Not Util.IsBlank(sFieldSel.ToString) Then sFieldSel.Append(StringTable.GetStringEntry5())
-                    sFieldSel.Append(String.Format(StringTable.GetStringEntry6() & datam.OpenQuote & StringTable.GetStringEntry19() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry61() & datam.OpenQuote & StringTable.GetStringEntry16() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry6(), field.TableName, field.FieldName, __ParentTableName) & StringTable.GetStringEntry21())
+                    sFieldSel.Append(String.Format(StringTable.GetStringEntry6() & datam.OpenQuote & StringTable.GetStringEntry19() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry61() & datam.OpenQuote & StringTable.GetStringEntry16() & datam.CloseQuote & StringTable.GetStringEntry15() & datam.OpenQuote & StringTable.GetStringEntry14() & datam.CloseQuote & StringTable.GetStringEntry6(), field.TableName, field.FieldName, parentTableName) & StringTable.GetStringEntry21())
                 Next
 
                 'Unimos sqlSelect + ObjectFields + ObjectJoin + where
-                __result &= StringTable.GetStringEntry62()
+                result &= StringTable.GetStringEntry62()
 
                 ' The parts are assembled in this order: the main table under its alias, its
                 ' additional tables, the relation and lookup joins, then the WHERE criteria. The
                 ' joins and criteria name that alias, so it has to come first.
-                __result = __result & String.Format(StringTable.GetStringEntry63(), datam.QuoteName(__cnf.TableName), datam.QuoteName(__ParentTableName)) & StringTable.GetStringEntry21()
+                result = result & String.Format(StringTable.GetStringEntry63(), datam.QuoteName(cnf.TableName), datam.QuoteName(parentTableName)) & StringTable.GetStringEntry21()
 
-                __result &= getAditionalJoins(__ParentTableName, __cnf, datam)
+                result &= getAditionalJoins(parentTableName, cnf, datam)
 
-                __result = __result & __fromTables.ToString & StringTable.GetStringEntry21()
+                result = result & fromTables.ToString & StringTable.GetStringEntry21()
 
-                __result = __result & StringTable.GetStringEntry64() & __sqlCriteria.ToString & StringTable.GetStringEntry41()
+                result = result & StringTable.GetStringEntry64() & sqlCriteria.ToString & StringTable.GetStringEntry41()
 
-                __result = __result & StringTable.GetStringEntry5() & sFieldSel.ToString & StringTable.GetStringEntry21()
+                result = result & StringTable.GetStringEntry5() & sFieldSel.ToString & StringTable.GetStringEntry21()
 
-                __result &= StringTable.GetStringEntry65()
+                result &= StringTable.GetStringEntry65()
             End If
 
 
-            Return __result
+            Return result
         Catch ex As Exception
             Throw New LocalizedException(ex, StringTable.GetStringEntry66(), New String() {ObjectName})
         End Try
@@ -561,14 +561,14 @@ Public Class Search
     Friend Shared Function BuildFilterClause(ObjectName As String, fview As DataView, withCheck As Boolean) As String
 
         Try
-            Dim __result As String = StringTable.GetStringEntry0()
-            Dim __fromTables As New StringBuilder
-            Dim __criterias As New StringBuilder
-            Dim __selectFields As New StringBuilder
-            Dim __ParentTableName As String = StringTable.GetStringEntry1()
-            Dim __searchTablePrefix As String = StringTable.GetStringEntry2()
-            Dim __cnf As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(ObjectName)
-            Dim __datam As New DataManager(__cnf.ConnStringId, False, Nothing)
+            Dim result As String = StringTable.GetStringEntry0()
+            Dim fromTables As New StringBuilder
+            Dim criterias As New StringBuilder
+            Dim selectFields As New StringBuilder
+            Dim parentTableName As String = StringTable.GetStringEntry1()
+            Dim searchTablePrefix As String = StringTable.GetStringEntry2()
+            Dim cnf As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(ObjectName)
+            Dim datam As New DataManager(cnf.ConnStringId, False, Nothing)
             Dim objectList As New ArrayList
             Dim refCount As Integer = 1
             Dim fieldCount As Integer = 1
@@ -599,18 +599,18 @@ Public Class Search
                                 If cnfParent.ObjectName.ToLower = ObjectName.ToLower Then
                                     ' The join column is qualified with the main alias for the
                                     ' main object, and with the object's main table otherwise.
-                                    fTableName = __datam.QuoteName(__ParentTableName, rel.Split("="c)(0))
+                                    fTableName = datam.QuoteName(parentTableName, rel.Split("="c)(0))
                                 Else
-                                    fTableName = __datam.QuoteName(fTableName, rel.Split("="c)(0), cnfParent.Schema, cnfParent.ConnStringId)
+                                    fTableName = datam.QuoteName(fTableName, rel.Split("="c)(0), cnfParent.Schema, cnfParent.ConnStringId)
 
                                 End If
-                                sOnJoin.Append(StringTable.GetStringEntry6() & fTableName & StringTable.GetStringEntry7() & __datam.QuoteName(cnfChild.TableName, rel.Split("="c)(1), cnfChild.Schema, cnfChild.ConnStringId) & StringTable.GetStringEntry6())
+                                sOnJoin.Append(StringTable.GetStringEntry6() & fTableName & StringTable.GetStringEntry7() & datam.QuoteName(cnfChild.TableName, rel.Split("="c)(1), cnfChild.Schema, cnfChild.ConnStringId) & StringTable.GetStringEntry6())
 
                             Next
 
-                            __fromTables.Append(String.Format(StringTable.GetStringEntry97(),
-                                __datam.QuoteName(cnfChild.TableName, cnfChild.Schema, cnfChild.ConnStringId), sOnJoin.ToString) & StringTable.GetStringEntry21())
-                            __fromTables.Append(getAditionalJoins(cnfChild.TableName, cnfChild, __datam))
+                            fromTables.Append(String.Format(StringTable.GetStringEntry97(),
+                                datam.QuoteName(cnfChild.TableName, cnfChild.Schema, cnfChild.ConnStringId), sOnJoin.ToString) & StringTable.GetStringEntry21())
+                            fromTables.Append(getAditionalJoins(cnfChild.TableName, cnfChild, datam))
                             objectList.Add(relString)
                         End If
                     Next
@@ -625,7 +625,7 @@ Public Class Search
                 'Si la tabla que contiene la propiedad es la tabla principal del objeto en el que estamos gestionando
                 'cambiamos la tabla original por el alias de la tabla principal
                 If view(StringTable.GetStringEntry69()).ToString.ToLower = ObjectName.ToLower Then
-                    realTableName = __ParentTableName
+                    realTableName = parentTableName
                 End If
 
                 'Comprobamos en la cadena de conexion si el objeto tenia desde la base de datos y le adjuntamos ya la join a las tablas
@@ -633,22 +633,22 @@ Public Class Search
                     ' Here lookups are joined for every lookup-type property, whatever the filter
                     ' type.
                     useSearchTable = True
-                    realTableName = __searchTablePrefix & refCount.ToString
+                    realTableName = searchTablePrefix & refCount.ToString
                     searchField = property_.SQLDisplayField
-                    __fromTables.Append(String.Format(StringTable.GetStringEntry99(),
-                                                    SQLUtilities.RemoveOrderBy(property_._SQlSentence), __datam.QuoteName(realTableName), __datam.QuoteName(property_.SQLValueField), __datam.QuoteName(property_.TableName, property_.Name, GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)
+                    fromTables.Append(String.Format(StringTable.GetStringEntry99(),
+                                                    SQLUtilities.RemoveOrderBy(property_._SQlSentence), datam.QuoteName(realTableName), datam.QuoteName(property_.SQLValueField), datam.QuoteName(property_.TableName, property_.Name, GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)
                                                 ))
                     If Not Util.IsBlank(property_.WhereSentence) Then
                         For Each cause As String In property_.WhereSentence.Split("|"c)
-                            __fromTables.Append(String.Format(StringTable.GetStringEntry100(), __datam.QuoteName(realTableName, cause.Split("="c)(0)), __datam.QuoteName(property_.TableName, cause.Split("="c)(1), GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)))
+                            fromTables.Append(String.Format(StringTable.GetStringEntry100(), datam.QuoteName(realTableName, cause.Split("="c)(0)), datam.QuoteName(property_.TableName, cause.Split("="c)(1), GlobalVars.ConfToken.ObjectsConfiguration(property_.ObjectName).Schema, property_.ConnStringId)))
                         Next
                     End If
-                    __fromTables.Append(StringTable.GetStringEntry21())
+                    fromTables.Append(StringTable.GetStringEntry21())
                     refCount += 1
                 End If
 
-                If Not Util.IsBlank(__criterias.ToString) Then
-                    __criterias.Append(StringTable.GetStringEntry101())
+                If Not Util.IsBlank(criterias.ToString) Then
+                    criterias.Append(StringTable.GetStringEntry101())
                 End If
 
                 Dim fieldType As DbType = DbType.String
@@ -674,36 +674,36 @@ Public Class Search
                             End If
                         End If
                     End If
-                    __criterias.Append(String.Format(StringTable.GetStringEntry102(), __datam.QuoteName(realTableName, searchField), sFieldSel, StringTable.GetStringEntry103() & fieldpos & fieldCount & StringTable.GetStringEntry4() & fieldType & StringTable.GetStringEntry4() & fieldSize & StringTable.GetStringEntry81()) & StringTable.GetStringEntry21())
+                    criterias.Append(String.Format(StringTable.GetStringEntry102(), datam.QuoteName(realTableName, searchField), sFieldSel, StringTable.GetStringEntry103() & fieldpos & fieldCount & StringTable.GetStringEntry4() & fieldType & StringTable.GetStringEntry4() & fieldSize & StringTable.GetStringEntry81()) & StringTable.GetStringEntry21())
                 Else
-                    Dim quotedField As String = __datam.QuoteName(realTableName, searchField)
+                    Dim quotedField As String = datam.QuoteName(realTableName, searchField)
                     ' Other types are passed through ConvertFunctionString before the comparison,
                     ' while the token stays String with size 200.
-                    __criterias.Append(String.Format(StringTable.GetStringEntry104(), __datam.ConvertFunctionString(StringTable.GetStringEntry105(), quotedField), sFieldSel, StringTable.GetStringEntry103() & fieldpos & fieldCount & StringTable.GetStringEntry4() & fieldType & StringTable.GetStringEntry4() & fieldSize & StringTable.GetStringEntry81()) & StringTable.GetStringEntry21())
+                    criterias.Append(String.Format(StringTable.GetStringEntry104(), datam.ConvertFunctionString(StringTable.GetStringEntry105(), quotedField), sFieldSel, StringTable.GetStringEntry103() & fieldpos & fieldCount & StringTable.GetStringEntry4() & fieldType & StringTable.GetStringEntry4() & fieldSize & StringTable.GetStringEntry81()) & StringTable.GetStringEntry21())
                 End If
 
                 fieldCount += 1
             Next
 
-            For Each field As FieldSettings In __cnf.Keys.Values
-                If Not Util.IsBlank(__selectFields.ToString) Then __selectFields.Append(StringTable.GetStringEntry5())
-                __selectFields.Append(String.Format(StringTable.GetStringEntry106(), __datam.QuoteName(__cnf.TableName, field.FieldName, __cnf.Schema, __cnf.ConnStringId), __datam.QuoteName(__ParentTableName, field.FieldName)) & StringTable.GetStringEntry21())
+            For Each field As FieldSettings In cnf.Keys.Values
+                If Not Util.IsBlank(selectFields.ToString) Then selectFields.Append(StringTable.GetStringEntry5())
+                selectFields.Append(String.Format(StringTable.GetStringEntry106(), datam.QuoteName(cnf.TableName, field.FieldName, cnf.Schema, cnf.ConnStringId), datam.QuoteName(parentTableName, field.FieldName)) & StringTable.GetStringEntry21())
             Next
 
             'Unimos sqlSelect + ObjectFields + ObjectJoin + where
-            __result &= StringTable.GetStringEntry62()
+            result &= StringTable.GetStringEntry62()
 
-            __result = __result & String.Format(StringTable.GetStringEntry107(), __datam.QuoteName(__cnf.TableName, __cnf.Schema, __cnf.ConnStringId), __ParentTableName) & StringTable.GetStringEntry21()
+            result = result & String.Format(StringTable.GetStringEntry107(), datam.QuoteName(cnf.TableName, cnf.Schema, cnf.ConnStringId), parentTableName) & StringTable.GetStringEntry21()
 
-            __result &= getAditionalJoins(__ParentTableName, __cnf, __datam)
+            result &= getAditionalJoins(parentTableName, cnf, datam)
 
-            __result = __result & __fromTables.ToString & StringTable.GetStringEntry21()
+            result = result & fromTables.ToString & StringTable.GetStringEntry21()
 
-            __result = __result & StringTable.GetStringEntry64() & __criterias.ToString & StringTable.GetStringEntry41()
+            result = result & StringTable.GetStringEntry64() & criterias.ToString & StringTable.GetStringEntry41()
 
-            __result = __result & StringTable.GetStringEntry5() & __selectFields.ToString & StringTable.GetStringEntry21()
+            result = result & StringTable.GetStringEntry5() & selectFields.ToString & StringTable.GetStringEntry21()
 
-            __result &= StringTable.GetStringEntry65()
+            result &= StringTable.GetStringEntry65()
 
             ' The save goes to connection entry 67, the same one the saved searches are read from,
             ' not the object's own connection.
@@ -713,9 +713,9 @@ Public Class Search
                 ' fview(0) holds the SearchId because callers filter the view to a single search.
                 ' Callers only get here when the view has at least one row.
                 saveParams.Add(StringTable.GetStringEntry70(), fview(0)(StringTable.GetStringEntry70()).ToString)
-                saveParams.Add(StringTable.GetStringEntry108(), __result)
+                saveParams.Add(StringTable.GetStringEntry108(), result)
                 dmSave.ExecuteStored(StringTable.GetStringEntry109(), saveParams)
-                Return __result
+                Return result
             Catch ex As Exception
                 ' A save failure is wrapped here and then wrapped again by the outer catch.
                 Throw New LocalizedException(ex, StringTable.GetStringEntry110(), LocalizedException.SeverityTypes.Error, Nothing)

@@ -16,7 +16,7 @@ Friend NotInheritable Class elvavelAccountCodes
     Public Const Guid_toString As String = "N"
     Public Const SPACE_CHAR As String = " "
     Public Const HTTP_VERSION As String = "SERVER_PROTOCOL"
-    Public Const debugMsg3_format As String = "{0}: {1}"
+    Public Const HeaderLine_format As String = "{0}: {1}"
 End Class
 
 ''' <summary>
@@ -52,7 +52,7 @@ Friend NotInheritable Class resAccount
     Public Const PhoneCode As String = "Phone Code"
     Public Const EmailCode As String = "Email Code"
     Public Const SecurityCode As String = "Security Code"
-    Public Const YourSecurityCodeIsGreatFor As String = "Your security code is {0}"
+    Public Const YourSecurityCodeIs As String = "Your security code is {0}"
     Public Const textCarEmpUsers As String = "ASP.NET Identity"
     Public Const AtSymbol As String = "@"
     Public Const adminStr As String = "system"

@@ -132,15 +132,15 @@ Namespace QuartzSheduler
         Public Shared Function CreateScheduler() As IScheduler
             Dim properties = New Specialized.NameValueCollection()
             properties.Add("quartz.scheduler.instanceName", Constants.QUARTZLOG)
-            properties.Add("quartz.serializer.type", My.Resources.json)
-            properties.Add("quartz.threadPool.type", My.Resources.Default)
-            properties.Add("quartz.jobStore.type", My.Resources.quartz_impl_adonet_AdoJobStore_quartz)
+            properties.Add("quartz.serializer.type", My.Resources.DefaultObjectSerializer)
+            properties.Add("quartz.threadPool.type", My.Resources.SimpleThreadPool)
+            properties.Add("quartz.jobStore.type", My.Resources.JobStoreTX)
             properties.Add("quartz.plugin.jobHistory.type", My.Resources.Quartz_Plugin_History_LoggingJobHistoryPlugin_Quartz)
             properties.Add("quartz.jobStore.dataSource", My.Resources.ConAppDB)
             properties.Add("quartz.jobStore.tablePrefix", My.Resources.QRTZ)
             properties.Add("quartz.jobStore.useProperties", My.Resources.True_)
             properties.Add("quartz.dataSource.ConAppDB.connectionString", ConfigurationManager.ConnectionStrings(Constants.DBCONN_NAME).ConnectionString)
-            properties.Add("quartz.dataSource.ConAppDB.provider", My.Resources.SqlServer20)
+            properties.Add("quartz.dataSource.ConAppDB.provider", My.Resources.MySql65)
             Return New StdSchedulerFactory(properties).GetScheduler()
         End Function
 

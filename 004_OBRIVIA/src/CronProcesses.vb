@@ -299,10 +299,10 @@ Public Class CronProcesses
                             'Relacionamos la Dbbol con su forma de persistir 
                             Dim oDMBol As DataManager = Nothing
                             ' Only when the connection name in lower case equals
-                            ' Strings.valabh are the new records written through dm and so
+                            ' Strings.DataConnectionLowerCase are the new records written through dm and so
                             ' inside its transaction. For any other connection oDMBol stays
                             ' Nothing and the entity objects are built without dm.
-                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.valabh Then
+                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.DataConnectionLowerCase Then
                                 oDMBol = dm
                             End If
 
@@ -346,8 +346,8 @@ Public Class CronProcesses
                             'Relacionamos la Dbbol con su forma de persistir 
                             Dim oDMBol As DataManager = Nothing
                             ' Same rule as the mail step: records share dm's transaction only
-                            ' for the Strings.valabh connection.
-                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.valabh Then
+                            ' for the Strings.DataConnectionLowerCase connection.
+                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.DataConnectionLowerCase Then
                                 oDMBol = dm
                             End If
 
@@ -387,8 +387,8 @@ Public Class CronProcesses
                             'Relacionamos la Dbbol con su forma de persistir 
                             Dim oDMBol As DataManager = Nothing
                             ' Same rule as the mail step: records share dm's transaction only
-                            ' for the Strings.valabh connection.
-                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.valabh Then
+                            ' for the Strings.DataConnectionLowerCase connection.
+                            If eo(Strings.fldDbbol).ToString.ToLower = Strings.DataConnectionLowerCase Then
                                 oDMBol = dm
                             End If
 

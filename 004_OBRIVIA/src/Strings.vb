@@ -12,7 +12,7 @@ Friend NotInheritable Class Strings
     Public Const dBJalsaliaSelect As String = "DataConnectionString"
     Public Const dBJalsaliaAdmin As String = "ApplicationServices"
     ''' <summary>The connection, in lower case, that also holds the mail, notice and text message tables.</summary>
-    Public Const valabh As String = "dataconnectionstring"
+    Public Const DataConnectionLowerCase As String = "dataconnectionstring"
     Public Const spGetMailsToSend As String = "Mails_GetToSend"
     Public Const spSetMailSent As String = "Mails_SetSent"
     Public Const spSetMailSentError As String = "Mails_SetSentError"

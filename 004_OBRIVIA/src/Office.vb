@@ -601,15 +601,15 @@ Public Class Office
         If AppSettings.Contains(La.le.FC()) Then url = url.Replace(La.le.FD(), AppSettings(La.le.FC()).Value)
         Return url
     End Function
-    Private Shared Function WriteToLog(ByVal t As String, ByVal rr As String, ByVal p As String, ByVal m As String, ByVal at As String) As Boolean
+    Private Shared Function WriteToLog(ByVal logType As String, ByVal logValue As String, ByVal process As String, ByVal message As String, ByVal source As String) As Boolean
         Dim dm As New Data.DataManager(La.le.C(), False)
         Try
             Dim bc As New BaseCollection
-            bc.Add(La.le.e_S(), t)
-            bc.Add(La.le.e_s_(), rr)
-            bc.Add(La.le.e_T(), p)
-            bc.Add(La.le.e_t_(), m)
-            bc.Add(La.le.e_U(), at)
+            bc.Add(La.le.e_S(), logType)
+            bc.Add(La.le.e_s_(), logValue)
+            bc.Add(La.le.e_T(), process)
+            bc.Add(La.le.e_t_(), message)
+            bc.Add(La.le.e_U(), source)
             dm.ExecuteStored(La.le.e_u_(), bc)
             Return True
         Catch ex As Exception

@@ -1340,7 +1340,7 @@ Public Class SysProcess
             'Call the EmbedReport function of the EmbedService to get the embedded report for the configuration details.
             If service.EmbedReport(workspaceCollection, datos, workspaceId, reportId) Then
                 Ret.Data = New BaseCollection
-                Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_API_KEY, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_API_KEY))
+                Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_URL, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_URL))
                 Ret.Data.Add(APP_PARAMETER_ACCESS_TOKEN, datos(APP_PARAMETER_ACCESS_TOKEN))
                 Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_ID, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_ID))
                 Ret.Success = True

@@ -28,7 +28,7 @@ Public Module OBRIVIA_APP_PARAMETERS
     Public Const APP_PARAMETER_DESCRIPTION_FIELD As String = "Description"
     Public Const APP_PARAMETER_DOES_USES_QUERY As String = "UsesQuery"
     Public Const APP_PARAMETER_DOWNLOAD_PATH As String = "~/Downloads/"
-    Public Const APP_PARAMETER_EMBED_API_KEY As String = "EmbedUrl"
+    Public Const APP_PARAMETER_EMBED_URL As String = "EmbedUrl"
     Public Const APP_PARAMETER_FIELD_NAME As String = "FieldName"
     Public Const APP_PARAMETER_FILES_LOCATION As String = "FilesLocation"
     Public Const APP_PARAMETER_FILTER_SQL As String = "ComboFilter"

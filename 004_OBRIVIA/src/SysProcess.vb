@@ -51,7 +51,7 @@ Public Class SysProcess
 
                 evh.detailIdentity = CDate(MaintenanceDate).AddHours(HourDiff * -1).ToString(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DATE_TIME_FORMAT)
             End If
-            ObjSetting = New EntityObject(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SYS_SETTING, OBRIVIA_APP_PARAMETERS.APP_PARAMETER_VALUE, Ret.ConfToken)
+            ObjSetting = New EntityObject(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SYS_SETTING, OBRIVIA_APP_PARAMETERS.APP_PARAMETER_MAINTENANCE_DATE, Ret.ConfToken)
             ObjSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_VALUE_1) = evh.detailIdentity
             If ObjSetting.Update(True, Nothing, Nothing) Then
                 Call FireGenericAllUserEvent(evh)

@@ -148,7 +148,7 @@ Public Module OBRIVIA_APP_PARAMETERS
     Public Const APP_PARAMETER_USER_ID As String = "UserId"
     Public Const APP_PARAMETER_USER_MODE As String = "UserMode"
     Public Const APP_PARAMETER_USER_PHOTO As String = "Avatar"
-    Public Const APP_PARAMETER_VALUE As String = "SettingName = 'MaintenanceDate'"
+    Public Const APP_PARAMETER_MAINTENANCE_DATE As String = "SettingName = 'MaintenanceDate'"
     Public Const APP_PARAMETER_VALUES_FROM_QUERY As String = "ValuesFromQuery"
     Public Const APP_PARAMETER_VALUE_1 As String = "Value1"
     Public Const APP_PARAMETER_VALUE_2 As String = "Value2"

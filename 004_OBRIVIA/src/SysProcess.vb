@@ -1015,7 +1015,7 @@ Public Class SysProcess
                         For Each item In PropertiesList
                             lista.Add(New ProcessManager.FormAction With {.PropertyName = item,
                                                                           .changeSQL = True,
-                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DESCRIPTION_FIELD).Properties(item).SQLValueField)})
+                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_CONFIG_OBJECT_PROPERTY).Properties(item).SQLValueField)})
                         Next
                     End If
                     If IsBlank(aSender.PropertyName) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME OrElse aSender.PropertyName = OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST Then
@@ -1032,7 +1032,7 @@ Public Class SysProcess
                         For Each item In PropertiesList
                             lista.Add(New ProcessManager.FormAction With {.PropertyName = item,
                                                                           .changeSQL = True,
-                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DESCRIPTION_FIELD).Properties(item).SQLValueField)})
+                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_CONFIG_OBJECT_PROPERTY).Properties(item).SQLValueField)})
                         Next
                     End If
                 End If

@@ -184,7 +184,7 @@ Public Module OBRIVIA_APP_MESSAGES
     Public Const APP_MESSAGE_CONTACT_SUPPORT As String = "An error occurred. Please contact support."
     Public Const APP_MESSAGE_DATE_TIME_FORMAT As String = "yyyy-MM-dd HH:mm"
     Public Const APP_MESSAGE_DELETE_LOCAAL_STORAGE As String = "DeleteLocalStorage"
-    Public Const APP_MESSAGE_DESCRIPTION_FIELD As String = "ConfigObjectProperty"
+    Public Const APP_MESSAGE_CONFIG_OBJECT_PROPERTY As String = "ConfigObjectProperty"
     Public Const APP_MESSAGE_DISABLED As String = "Disabled"
     Public Const APP_MESSAGE_DISABLING_MAINTENANCE_MODE As String = "'Maintenance mode disabled'"
     Public Const APP_MESSAGE_DYNAMIC_CODE_ERROR_REMOVE_IMAGE As String = "The file settings could not be removed."

@@ -66,7 +66,7 @@ Friend NotInheritable Class LocalizedApplication
             Public Const LinkColumn As String = "LinkSql"
             Public Const StructureRefreshSqlCommand As String = "UPDATE Structures SET Installed = 1, InstallDate = NOW() WHERE StructureId = '{0}'"
             ''' <summary>Reloads the page once the caches and sessions are cleared.</summary>
-            Public Const SessionExpiredURL As String = "window.top.location.reload();"
+            Public Const ReloadPageScript As String = "window.top.location.reload();"
 #End Region
 
 #Region " Messages "

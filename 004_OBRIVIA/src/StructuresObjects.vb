@@ -136,7 +136,7 @@ Public Class StructuresObjects
             Dim Ret2 As ProcessManager.ProcessHelper = New ProcessManager.ProcessHelper
             SysProcess.ReloadCache(Nothing, Ret2)
 
-            Ret.JSCode = LocalizedApplication.Current.Strings.SessionExpiredURL
+            Ret.JSCode = LocalizedApplication.Current.Strings.ReloadPageScript
             Ret.Success = True
             Return True
         Catch ex As Exception

@@ -23,8 +23,8 @@ Friend NotInheritable Class LocalizedApplication
 
 #Region " Imports "
             Public Const SysImportsSource As String = "SysImport"
-            Public Const ImportsEntityTest As String = "ImportId = '"
-            Public Const ObjectNamePostFix As String = "'"
+            Public Const ImportIdWherePrefix As String = "ImportId = '"
+            Public Const ImportIdWhereSuffix As String = "'"
             Public Const ImportTypeColumn As String = "ImportType"
             Public Const ExcelImport As String = "Excel"
             Public Const SuccessDeleteFileColumn As String = "SuccessDeleteFile"

@@ -23,7 +23,7 @@ Public Class SysImports
         ' process run.
         Dim StartTime = Now()
         Try
-            Dim Import As New EntityObject(LocalizedApplication.Current.Strings.SysImportsSource, LocalizedApplication.Current.Strings.ImportsEntityTest & ImportId & LocalizedApplication.Current.Strings.ObjectNamePostFix, Ret.ConfToken)
+            Dim Import As New EntityObject(LocalizedApplication.Current.Strings.SysImportsSource, LocalizedApplication.Current.Strings.ImportIdWherePrefix & ImportId & LocalizedApplication.Current.Strings.ImportIdWhereSuffix, Ret.ConfToken)
             ' For any import type other than Excel, data stays Nothing and is still passed to the
             ' process.
             Dim data As String = Nothing
@@ -263,7 +263,7 @@ Public Class SysImports
         ' JavaScript that sends the browser to the resolved download link.
         Const DUrlJS = "window.location='{0}'"
         Try
-            Dim Import As New EntityObject(LocalizedApplication.Current.Strings.SysImportsSource, LocalizedApplication.Current.Strings.ImportsEntityTest & ImportId & LocalizedApplication.Current.Strings.ObjectNamePostFix, Ret.ConfToken)
+            Dim Import As New EntityObject(LocalizedApplication.Current.Strings.SysImportsSource, LocalizedApplication.Current.Strings.ImportIdWherePrefix & ImportId & LocalizedApplication.Current.Strings.ImportIdWhereSuffix, Ret.ConfToken)
 
 
             Dim dwnld As New Download

@@ -51,7 +51,7 @@ Public Class SysProcess
 
                 evh.detailIdentity = CDate(MaintenanceDate).AddHours(HourDiff * -1).ToString(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DATE_TIME_FORMAT)
             End If
-            ObjSetting = New EntityObject(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SYS_SETTING, OBRIVIA_APP_PARAMETERS.APP_PARAMETER_VALUE, Ret.ConfToken)
+            ObjSetting = New EntityObject(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SYS_SETTING, OBRIVIA_APP_PARAMETERS.APP_PARAMETER_MAINTENANCE_DATE, Ret.ConfToken)
             ObjSetting(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_VALUE_1) = evh.detailIdentity
             If ObjSetting.Update(True, Nothing, Nothing) Then
                 Call FireGenericAllUserEvent(evh)
@@ -1015,7 +1015,7 @@ Public Class SysProcess
                         For Each item In PropertiesList
                             lista.Add(New ProcessManager.FormAction With {.PropertyName = item,
                                                                           .changeSQL = True,
-                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DESCRIPTION_FIELD).Properties(item).SQLValueField)})
+                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_CONFIG_OBJECT_PROPERTY).Properties(item).SQLValueField)})
                         Next
                     End If
                     If IsBlank(aSender.PropertyName) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME OrElse aSender.PropertyName = OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST Then
@@ -1032,7 +1032,7 @@ Public Class SysProcess
                         For Each item In PropertiesList
                             lista.Add(New ProcessManager.FormAction With {.PropertyName = item,
                                                                           .changeSQL = True,
-                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_DESCRIPTION_FIELD).Properties(item).SQLValueField)})
+                                                                          .newSqlItems = MainObj.GetViewColumnsNames(If(IsBlank(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST)) OrElse aSender.PropertyName = OBRIVIA_FO_PROPERTY_OBJECT_NAME, Nothing, aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_SQL_SENTENCE_LIST).ToString), Web.GlobalVars.ConfToken.ObjectsConfiguration(OBRIVIA_APP_MESSAGES.APP_MESSAGE_CONFIG_OBJECT_PROPERTY).Properties(item).SQLValueField)})
                         Next
                     End If
                 End If
@@ -1340,7 +1340,7 @@ Public Class SysProcess
             'Call the EmbedReport function of the EmbedService to get the embedded report for the configuration details.
             If service.EmbedReport(workspaceCollection, datos, workspaceId, reportId) Then
                 Ret.Data = New BaseCollection
-                Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_API_KEY, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_API_KEY))
+                Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_URL, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_EMBED_URL))
                 Ret.Data.Add(APP_PARAMETER_ACCESS_TOKEN, datos(APP_PARAMETER_ACCESS_TOKEN))
                 Ret.Data.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_ID, datos(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_ID))
                 Ret.Success = True

@@ -11,28 +11,28 @@ Namespace Host
             OBRIVIA.Utilities.SQL.DbProvider.UseMariaDbCharsets()
         End Sub
 
-        Public ReadOnly Property GetOpenQuote() As String Implements IDataManagerConnector.ParameterNamePrefix
+        Public ReadOnly Property ParameterNamePrefix() As String Implements IDataManagerConnector.ParameterNamePrefix
             Get
                 Return Resources.StringTable.GetString198()
             End Get
         End Property
 
-        Public ReadOnly Property GetSchemaPrefix() As String Implements IDataManagerConnector.ParameterBindPrefix
+        Public ReadOnly Property ParameterBindPrefix() As String Implements IDataManagerConnector.ParameterBindPrefix
             Get
                 Return Resources.StringTable.GetString5()
             End Get
         End Property
 
-        Public ReadOnly Property GetCloseQuote() As String Implements IDataManagerConnector.OpenQuote
+        Public ReadOnly Property OpenQuote() As String Implements IDataManagerConnector.OpenQuote
             Get
                 Return Resources.StringTable.GetString199()
             End Get
         End Property
 
         ''' <summary>
-        ''' This returns the same string as GetCloseQuote.
+        ''' This returns the same string as OpenQuote.
         ''' </summary>
-        Public ReadOnly Property GetQuoteSuffix() As String Implements IDataManagerConnector.CloseQuote
+        Public ReadOnly Property CloseQuote() As String Implements IDataManagerConnector.CloseQuote
             Get
                 Return Resources.StringTable.GetString199()
             End Get

@@ -9,22 +9,22 @@ Namespace Host
 ''' </summary>
 Friend Class OracleConnector
     Implements IDataManagerConnector
-    Public ReadOnly Property GetParameterPrefix As String Implements IDataManagerConnector.ParameterNamePrefix
+    Public ReadOnly Property ParameterNamePrefix As String Implements IDataManagerConnector.ParameterNamePrefix
         Get
             Return Resources.StringTable.GetString5()
         End Get
     End Property
-    Public ReadOnly Property GetProviderName As String Implements IDataManagerConnector.ParameterBindPrefix
+    Public ReadOnly Property ParameterBindPrefix As String Implements IDataManagerConnector.ParameterBindPrefix
         Get
             Return Resources.StringTable.GetString164()
         End Get
     End Property
-    Public ReadOnly Property GetOpenQuote As String Implements IDataManagerConnector.OpenQuote
+    Public ReadOnly Property OpenQuote As String Implements IDataManagerConnector.OpenQuote
         Get
             Return Resources.StringTable.GetString165()
         End Get
     End Property
-    Public ReadOnly Property GetCloseQuote As String Implements IDataManagerConnector.CloseQuote
+    Public ReadOnly Property CloseQuote As String Implements IDataManagerConnector.CloseQuote
         Get
             Return Resources.StringTable.GetString165()
         End Get
@@ -105,7 +105,7 @@ Friend Class OracleConnector
     Public Function GetObjectSchema(DataManager As DataManager, ObjectName As String) As DataTable Implements IDataManagerConnector.GetObjectSchema
         Try
             Dim resultado As DataTable = Nothing
-            Dim identifier As String = GetOpenQuote & ObjectName & GetCloseQuote
+            Dim identifier As String = OpenQuote & ObjectName & CloseQuote
             Dim SQL As String = ""
             Dim ls_where As String = DateTime.Now.ToString(Resources.StringTable.GetString176())
             SQL = String.Format(Resources.StringTable.GetString177(), ObjectName, ls_where)

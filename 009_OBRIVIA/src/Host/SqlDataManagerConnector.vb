@@ -6,25 +6,25 @@ Namespace Host
     Class SqlDataManagerConnector
         Implements IDataManagerConnector
 
-        Public ReadOnly Property IdentifierPrefix As String Implements IDataManagerConnector.ParameterNamePrefix
+        Public ReadOnly Property ParameterNamePrefix As String Implements IDataManagerConnector.ParameterNamePrefix
             Get
                 Return Resources.StringTable.GetString198()
             End Get
         End Property
 
-        Public ReadOnly Property EmptyString As String Implements IDataManagerConnector.ParameterBindPrefix
+        Public ReadOnly Property ParameterBindPrefix As String Implements IDataManagerConnector.ParameterBindPrefix
             Get
                 Return Resources.StringTable.GetString5()
             End Get
         End Property
 
-        Public ReadOnly Property IdentifierSuffix As String Implements IDataManagerConnector.OpenQuote
+        Public ReadOnly Property OpenQuote As String Implements IDataManagerConnector.OpenQuote
             Get
                 Return Resources.StringTable.GetString67()
             End Get
         End Property
 
-        Public ReadOnly Property ParameterMarker As String Implements IDataManagerConnector.CloseQuote
+        Public ReadOnly Property CloseQuote As String Implements IDataManagerConnector.CloseQuote
             Get
                 Return Resources.StringTable.GetString70()
             End Get

@@ -94,14 +94,14 @@ Namespace Host
         End Function
 
         ''' <summary>
-        ''' The identity comes from a query built from the table name plus GetString203, run with no
+        ''' The identity comes from a query built from pSql plus GetString203, run with no
         ''' parameters. A result that CInt cannot convert, or one beyond Integer range, ends in the
-        ''' wrapped exception. abName does not take part in the query.
+        ''' wrapped exception. pTableName does not take part in the query.
         ''' </summary>
-        Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, abName As String, aTable As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
+        Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, pTableName As String, pSql As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
             Try
                 Dim vResult As Integer
-                vResult = CInt(pDataManager.GetValue(aTable & Resources.StringTable.GetString203()))
+                vResult = CInt(pDataManager.GetValue(pSql & Resources.StringTable.GetString203()))
                 Return vResult
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString204() & ex.Message, ex)

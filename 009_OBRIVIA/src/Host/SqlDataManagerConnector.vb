@@ -97,11 +97,11 @@ Namespace Host
         Public Function InsertRowAndReturnIdentity( _
             ByVal aDataManager As DataManager,
             ByVal aTableName As String,
-            ByVal aIDField As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
+            ByVal aSQL As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
 
             Try
 
-                Return aDataManager.GetValue(aIDField & Resources.StringTable.GetString222())
+                Return aDataManager.GetValue(aSQL & Resources.StringTable.GetString222())
 
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString223() & ex.Message, ex)

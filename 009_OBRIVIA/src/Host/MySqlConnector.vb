@@ -100,9 +100,7 @@ Namespace Host
         ''' </summary>
         Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, pTableName As String, pSql As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
             Try
-                Dim vResult As Integer
-                vResult = CInt(pDataManager.GetValue(pSql & Resources.StringTable.GetString203()))
-                Return vResult
+                Return CInt(pDataManager.GetValue(pSql & Resources.StringTable.GetString203()))
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString204() & ex.Message, ex)
             End Try

@@ -34,8 +34,8 @@ Namespace OBRIVIA.Data
         ''' works with the default eDBType and Nothing quotes.
         ''' </summary>
         Private DatabaseType As eDBType
-        Private Quote1 As String
-        Private Quote2 As String
+        Private OpenQuote As String
+        Private CloseQuote As String
 
         Friend Function GetSqlDbType() As DbType
             Return _SqlDbType
@@ -55,8 +55,8 @@ Namespace OBRIVIA.Data
                        Optional dbtype As DbType = DbType.Object, Optional precission As Integer = 0, Optional scale As Integer = 0)
 
             DatabaseType = dm.Type
-            Quote1 = dm.OpenQuote
-            Quote2 = dm.CloseQuote
+            OpenQuote = dm.OpenQuote
+            CloseQuote = dm.CloseQuote
             ColumnName = fieldName
             IsKey = key
             IsIdentity = identity
@@ -243,7 +243,7 @@ Namespace OBRIVIA.Data
         Public Function Description() As String
             Dim result As String
             Try
-                result = Quote1 & FieldName & Quote2 & Resources.StringTable.GetString116()
+                result = OpenQuote & FieldName & CloseQuote & Resources.StringTable.GetString116()
                 result &= GetFieldTypeDescripcion() & Resources.StringTable.GetString116()
                 If AllowsNulls Then
                     result &= Resources.StringTable.GetString117()

@@ -1671,7 +1671,7 @@ Namespace OBRIVIA.Data
         ''' </summary>
         Private Function _getRowNumberPaginatedSql(ByVal sentence As String, ByVal startpage As Integer, ByVal pagesize As Integer, ByVal [params] As List(Of Common.DbParameter)) As String
             Dim result, Cadena, CadenaOrderBy As String
-            Dim vwx As DataSet
+            Dim probe As DataSet
             Dim resultado, columnasFormato As StringBuilder
             Dim array_fields_alias As String()
             Dim campoorderby, alias_campos_order_by1, array_fields_alias1 As ArrayList
@@ -1681,15 +1681,15 @@ Namespace OBRIVIA.Data
                 CadenaOrderBy = SQLUtilities.ProcessOrderBy(sentence)
 
                 ' This probe runs the sentence once, with GetString66 added through
-                ' SQLUtilities.AddWhere, only to read its column list into vwx. It is a real round
+                ' SQLUtilities.AddWhere, only to read its column list into probe. It is a real round
                 ' trip before the paged query.
                 Dim adapter As Common.DbDataAdapter = DataAdapter(SQLUtilities.AddWhere(sentence, StringTable.GetString66(), True), [params])
-                vwx = New DataSet
-                adapter.Fill(vwx)
+                probe = New DataSet
+                adapter.Fill(probe)
 
                 resultado = New StringBuilder
                 columnasFormato = New StringBuilder
-                For Each Column As DataColumn In vwx.Tables(0).Columns
+                For Each Column As DataColumn In probe.Tables(0).Columns
                     resultado.Append(Column.ColumnName & StringTable.GetString4())
                     columnasFormato.Append(StringTable.GetString67() & Column.ColumnName & StringTable.GetString68())
                 Next
@@ -1729,7 +1729,7 @@ Namespace OBRIVIA.Data
                     ' a random alias so the outer query can order by it. Right(Cadena,
                     ' Cadena.Length - 6) drops the first six characters of the sentence, so it
                     ' must begin with a six-character keyword followed by its column list.
-                    If Not _existField(vwx, array_fields_alias(H).ToString) Then
+                    If Not _existField(probe, array_fields_alias(H).ToString) Then
                         Dim aleatorio As String = StringTable.GetString74() & CStr(Util.RandomNumber())
                         Cadena = StringTable.GetString75() & array_fields_alias(H).ToString.Trim & StringTable.GetString76() & aleatorio & StringTable.GetString77() & Right(Cadena, Cadena.Length - 6)
                         campoorderby.Add(aleatorio)

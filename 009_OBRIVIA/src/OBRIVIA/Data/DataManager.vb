@@ -1190,11 +1190,11 @@ Namespace OBRIVIA.Data
                             ' For 547, the text is chosen from the whole exception message, not
                             ' from this error's. If none of the three texts appears, only the
                             ' separator is added.
-                            If CType(e, SqlClient.SqlException).Message.ToLower.Contains(StringTable.GetString39()) Then
+                            If sqlEx.Message.ToLower.Contains(StringTable.GetString39()) Then
                                 msg = StringTable.GetString40()
-                            ElseIf CType(e, SqlClient.SqlException).Message.ToLower.Contains(StringTable.GetString41()) Then
+                            ElseIf sqlEx.Message.ToLower.Contains(StringTable.GetString41()) Then
                                 msg = StringTable.GetString42()
-                            ElseIf CType(e, SqlClient.SqlException).Message.ToLower.Contains(StringTable.GetString43()) Then
+                            ElseIf sqlEx.Message.ToLower.Contains(StringTable.GetString43()) Then
                                 msg = StringTable.GetString42()
                             End If
                         Case 8152 'Longitud de campos excedida

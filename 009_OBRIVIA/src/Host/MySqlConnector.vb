@@ -117,7 +117,7 @@ Namespace Host
             Try
                 Dim prms As DataTable = Nothing
                 ' SchemaOnly together with KeyInfo returns column metadata without fetching rows.
-                ' The reader is closed before the key and index queries run on the same brabeno.
+                ' The reader is closed before the key and index queries run on the same connection.
                 Using reader As DbDataReader = GetDbCommand(String.Format(Resources.StringTable.GetString207(), pTableName), pDataManager.OpenConnection(True)) _
                                .ExecuteReader(System.Data.CommandBehavior.SchemaOnly Or System.Data.CommandBehavior.KeyInfo)
                     prms = reader.GetSchemaTable()

@@ -12,7 +12,7 @@ namespace OBRIVIA.Utilities.General
             list = 2,
             view = 3
         }
-        public static string GeObjecttUrlByType(PageType PageType, string ObjectName, string ObjectWhere = "", string Defaults ="",  string SuccessMessage = "", string ErrorMessage="")
+        public static string GetObjectUrlByType(PageType PageType, string ObjectName, string ObjectWhere = "", string Defaults ="",  string SuccessMessage = "", string ErrorMessage="")
         {
             string _PageName = StringTable.GetString10();
             switch (PageType)
@@ -61,7 +61,7 @@ namespace OBRIVIA.Utilities.General
             return StringTable.GetString175() + Convert.ToBase64String(_Encode);
         }
 
-        public static string GeObjecttUrlByName(string PageName, string ObjectName = "", string ObjectWhere = "", string Defaults ="")
+        public static string GetObjectUrlByName(string PageName, string ObjectName = "", string ObjectWhere = "", string Defaults ="")
         {
             JObject _Data = new JObject();
 

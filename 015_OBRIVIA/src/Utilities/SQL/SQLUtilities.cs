@@ -221,7 +221,7 @@ namespace OBRIVIA.Utilities.SQL
             }
         }
 
-        public static BaseCollection DataTasetToList(DataSet ds, object ConfToken)
+        public static BaseCollection DataSetToList(DataSet ds, object ConfToken)
         {
             try
             {

@@ -135,9 +135,9 @@ namespace OBRIVIA.Utilities.SQL
 
                 //Create the structure based on the first row
                 bool bCreated = true;
-                foreach (JToken ava in array)
+                foreach (JToken row in array)
                 {
-                    List<JToken> tokens = ((JObject)ava).Children().ToList();
+                    List<JToken> tokens = ((JObject)row).Children().ToList();
                     if (bCreated)
                     {
                         foreach (JToken field in tokens)
@@ -1555,16 +1555,16 @@ namespace OBRIVIA.Utilities.SQL
 
         public static List<FieldData> GetTableSchema(DataTable dt)
         {
-            List<FieldData> ort = new List<FieldData>();
+            List<FieldData> fields = new List<FieldData>();
             foreach (DataColumn item in dt.Columns)
             {
                 FieldData fd = new FieldData();
                 fd.FieldName = item.ColumnName;
                 fd.FieldType = item.DataType.ToString();
                 fd.Length = item.MaxLength;
-                ort.Add(fd);
+                fields.Add(fd);
             }
-            return ort;
+            return fields;
         }
 
         #endregion

@@ -19,9 +19,9 @@ namespace ObriviaPDA_Processes
 
             try
             {
-                DataManager dm = new DataManager("DataConnectionString", false, ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext);
+                DataManager dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet dsResult = new DataSet();
-                ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
+                ArrayList lstValidConnection = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 bc.Add("IdBulto", IdBulto);
                 bc.Add("IdTrabajo", IdTrabajo);
@@ -56,9 +56,9 @@ namespace ObriviaPDA_Processes
 
             try
             {
-                DataManager dm = new DataManager("DataConnectionString", false, ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext);
+                DataManager dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet dsResult = new DataSet();
-                ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
+                ArrayList lstValidConnection = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 bc.Add("IdAlmacen", ret.ConfToken.UserSecurity["currentAlmacen"]);
                 bc.Add("IdMaquina", ret.ConfToken.UserSecurity["currentMaquina"]);

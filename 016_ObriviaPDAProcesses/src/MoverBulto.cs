@@ -20,7 +20,7 @@ namespace ObriviaPDA_Processes
             BaseCollection bc = new BaseCollection();
             DataTable dt;
             DataTable dtTrabajoAlm;
-            DataManager dm = new DataManager("DataConnectionString", false, ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext);
+            DataManager dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
             DataSet dsResult = new DataSet();
 
             try
@@ -92,9 +92,9 @@ namespace ObriviaPDA_Processes
 
             try
             {
-                DataManager dm = new DataManager("DataConnectionString", false, ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext);
+                DataManager dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet dsResult = new DataSet();
-                ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
+                ArrayList lstValidConnection = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 bc.Add("IdBulto", IdBulto);
                 bc.Add("IdTrabajo", 0);
@@ -129,9 +129,9 @@ namespace ObriviaPDA_Processes
 
             try
             {
-                DataManager dm = new DataManager("DataConnectionString", false, ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext);
+                DataManager dm = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet dsResult = new DataSet();
-                ArrayList lstValidConnection = ((UserConnection)ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"]).SQLContext;
+                ArrayList lstValidConnection = ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext;
 
                 bc.Add("IdAlmacen", Convert.ToInt32(ret.ConfToken.UserSecurity["currentAlmacen"]));
                 bc.Add("CodUbicDestino", CodUbicDestino);

@@ -74,7 +74,7 @@ namespace ObriviaPDA_Processes
                 dicData.Add("IdAsistente", IdAsistente);
                 dicData.Add("IdArticulo", IdArticulo);
                 dicData.Add("Cantidad", Cantidad);
-                dicData.Add("Cajas", (int)1);
+                dicData.Add("Cajas", 1);
 
                 dicData.Add("NumLoteProv", (NumLoteProv.ToString()) == ""?null: NumLoteProv.ToString());
                 dicData.Add("P1", (P1.ToString())==""?null: P1.ToString());

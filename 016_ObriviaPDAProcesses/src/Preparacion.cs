@@ -875,8 +875,8 @@ Params.Add("CodigoUbic", CodigoUbic);
 				SqlConnection con = null;
 				con = new SqlConnection(ret.ConfToken.UserSecurity.ConnectionStrings.MainDataConnString);
 				con.Open();
-				string ovis = "pSGA_PDA_LeerUbicacionOrigen"; 
-				SqlCommand cmd = new SqlCommand(ovis, con);
+				string procedureName = "pSGA_PDA_LeerUbicacionOrigen"; 
+				SqlCommand cmd = new SqlCommand(procedureName, con);
 				cmd.CommandType = CommandType.StoredProcedure;
 				
 				cmd.Parameters.AddWithValue("@CodBarrasUbic", Convert.ToString(Codigo)); 

@@ -145,22 +145,22 @@ namespace OBRIVIA.Utilities.General
             }
         }
 
-        private static string SanitizeString(string b)
+        private static string SanitizeString(string text)
         {
             string strResult;
             try
             {
                 var vChars = new StringBuilder();
-                string stFormD = b.Normalize(System.Text.NormalizationForm.FormD);
-                for (int icpt = 0; icpt < stFormD.Length; icpt++)
+                string stFormD = text.Normalize(System.Text.NormalizationForm.FormD);
+                for (int i = 0; i < stFormD.Length; i++)
                 {
-                    char c3 = stFormD[icpt];
-                    if (CharUnicodeInfo.GetUnicodeCategory(c3) !=
+                    char ch = stFormD[i];
+                    if (CharUnicodeInfo.GetUnicodeCategory(ch) !=
                                     UnicodeCategory.NonSpacingMark)
                     {
-                        if (System.Char.IsLetterOrDigit(c3))
+                        if (System.Char.IsLetterOrDigit(ch))
                         {
-                            vChars.Append(c3);
+                            vChars.Append(ch);
                         }
                         else
                         {

@@ -11,28 +11,28 @@ Namespace Host
             OBRIVIA.Utilities.SQL.DbProvider.UseMariaDbCharsets()
         End Sub
 
-        Public ReadOnly Property GetOpenQuote() As String Implements IDataManagerConnector.ParameterNamePrefix
+        Public ReadOnly Property ParameterNamePrefix() As String Implements IDataManagerConnector.ParameterNamePrefix
             Get
                 Return Resources.StringTable.GetString198()
             End Get
         End Property
 
-        Public ReadOnly Property GetSchemaPrefix() As String Implements IDataManagerConnector.ParameterBindPrefix
+        Public ReadOnly Property ParameterBindPrefix() As String Implements IDataManagerConnector.ParameterBindPrefix
             Get
                 Return Resources.StringTable.GetString5()
             End Get
         End Property
 
-        Public ReadOnly Property GetCloseQuote() As String Implements IDataManagerConnector.OpenQuote
+        Public ReadOnly Property OpenQuote() As String Implements IDataManagerConnector.OpenQuote
             Get
                 Return Resources.StringTable.GetString199()
             End Get
         End Property
 
         ''' <summary>
-        ''' This returns the same string as GetCloseQuote.
+        ''' This returns the same string as OpenQuote.
         ''' </summary>
-        Public ReadOnly Property GetQuoteSuffix() As String Implements IDataManagerConnector.CloseQuote
+        Public ReadOnly Property CloseQuote() As String Implements IDataManagerConnector.CloseQuote
             Get
                 Return Resources.StringTable.GetString199()
             End Get
@@ -94,15 +94,13 @@ Namespace Host
         End Function
 
         ''' <summary>
-        ''' The identity comes from a query built from the table name plus GetString203, run with no
+        ''' The identity comes from a query built from pSql plus GetString203, run with no
         ''' parameters. A result that CInt cannot convert, or one beyond Integer range, ends in the
-        ''' wrapped exception. abName does not take part in the query.
+        ''' wrapped exception. pTableName does not take part in the query.
         ''' </summary>
-        Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, abName As String, aTable As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
+        Public Function InsertRowAndReturnIdentity(pDataManager As DataManager, pTableName As String, pSql As String) As Integer Implements IDataManagerConnector.InsertRowAndReturnIdentity
             Try
-                Dim vResult As Integer
-                vResult = CInt(pDataManager.GetValue(aTable & Resources.StringTable.GetString203()))
-                Return vResult
+                Return CInt(pDataManager.GetValue(pSql & Resources.StringTable.GetString203()))
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString204() & ex.Message, ex)
             End Try
@@ -119,7 +117,7 @@ Namespace Host
             Try
                 Dim prms As DataTable = Nothing
                 ' SchemaOnly together with KeyInfo returns column metadata without fetching rows.
-                ' The reader is closed before the key and index queries run on the same brabeno.
+                ' The reader is closed before the key and index queries run on the same connection.
                 Using reader As DbDataReader = GetDbCommand(String.Format(Resources.StringTable.GetString207(), pTableName), pDataManager.OpenConnection(True)) _
                                .ExecuteReader(System.Data.CommandBehavior.SchemaOnly Or System.Data.CommandBehavior.KeyInfo)
                     prms = reader.GetSchemaTable()

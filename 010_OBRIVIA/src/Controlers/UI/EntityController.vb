@@ -17,7 +17,7 @@ Namespace Controlers.UI
     Public Class EntityController
         Inherits ElvavelController
 
-        Private Const pm As Integer = 5000
+        Private Const DefaultPageSize As Integer = 5000
 
 #Region " AJAX Methods"
         ''' <summary>
@@ -584,7 +584,7 @@ Namespace Controlers.UI
             Try
                 If ObjectWhere Is Nothing Then ObjectWhere = C_REF_CON_DEFAULT
                 If Util.IsBlank(Page) Then Page = C_ONE
-                If Util.IsBlank(PageSize) Then PageSize = pm.ToString
+                If Util.IsBlank(PageSize) Then PageSize = DefaultPageSize.ToString
                 If Util.IsBlank(Filter) Then Filter = C_REF_CON_DEFAULT
                 If Util.IsBlank(OrderBy) Then OrderBy = C_REF_CON_DEFAULT
 
@@ -789,7 +789,7 @@ Namespace Controlers.UI
                 If Util.IsBlank(ObjectName) Then Throw New LocalizedException(LNG.GetNeedObject, LocalizedException.SeverityTypes.Error, Nothing)
                 If ObjectWhere Is Nothing Then ObjectWhere = C_REF_CON_DEFAULT
                 If Util.IsBlank(Page) Then Page = C_ONE
-                If Util.IsBlank(PageSize) Then PageSize = pm.ToString
+                If Util.IsBlank(PageSize) Then PageSize = DefaultPageSize.ToString
                 If Util.IsBlank(Filter) Then Filter = C_REF_CON_DEFAULT
                 If Util.IsBlank(OrderBy) Then OrderBy = C_REF_CON_DEFAULT
 

@@ -555,7 +555,7 @@ Namespace WebApiControllers
                 .AllowEmptyValue = True,
                 .[In] = ParameterLocation.Query,
                 .Schema = New OpenApiSchema() With {
-                    .[Default] = New OpenApiInteger(5000),
+                    .[Default] = New OpenApiInteger(WA_EntityController.Const_PageSize),
                     .Nullable = True,
                     .Type = StringTable.CachedText283()
                 }
@@ -629,7 +629,7 @@ Namespace WebApiControllers
                 .AllowEmptyValue = True,
                 .[In] = ParameterLocation.Query,
                 .Schema = New OpenApiSchema() With {
-                    .[Default] = New OpenApiInteger(5000),
+                    .[Default] = New OpenApiInteger(WA_EntityController.Const_PageSize),
                     .Nullable = True,
                     .Type = StringTable.CachedText283()
                 }
@@ -1018,7 +1018,7 @@ Namespace WebApiControllers
                     .AllowEmptyValue = True,
                     .[In] = ParameterLocation.Query,
                     .Schema = New OpenApiSchema() With {
-                        .[Default] = New OpenApiInteger(5000),
+                        .[Default] = New OpenApiInteger(WA_EntityController.Const_PageSize),
                         .Nullable = True,
                         .Type = StringTable.CachedText283()
                     }
@@ -1071,7 +1071,7 @@ Namespace WebApiControllers
                               .AllowEmptyValue = True,
                               .[In] = ParameterLocation.Query,
                               .Schema = New OpenApiSchema() With {
-                                  .[Default] = New OpenApiInteger(5000),
+                                  .[Default] = New OpenApiInteger(WA_EntityController.Const_PageSize),
                                   .Nullable = True,
                                   .Type = StringTable.CachedText283()
                                 }

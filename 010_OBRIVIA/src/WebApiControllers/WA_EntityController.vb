@@ -22,7 +22,7 @@ Namespace WebApiControllers
     Public Class WA_EntityController
         Inherits ApiController
 
-        Private Const Const_PageSize As Integer = 5000
+        Friend Const Const_PageSize As Integer = 5000
 
         ' GET.
 

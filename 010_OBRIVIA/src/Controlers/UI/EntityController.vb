@@ -451,14 +451,12 @@ Namespace Controlers.UI
                 If Entity.CanDelete OrElse (Not Util.IsBlank(ObjectWhere) AndAlso Entity.IsNew) Then
 
                     If Entity.Delete(True, LastProcessName, LastAfterProcessName) Then
-                        Dim EntityHelp As EntityHelper
                         'add response
-                        EntityHelp = New EntityHelper With {.JSCode = Entity.LastReturnValues.JSCode,
+                        Return New EntityHelper With {.JSCode = Entity.LastReturnValues.JSCode,
                                                             .LastProcessName = Entity.LastReturnValues.LastProcessName,
                                                             .LastAfterProcessName = Entity.LastReturnValues.LastAfterProcessName,
                                                             .WarningMessage = Entity.LastReturnValues.WarningMessage,
                                                             .SuccessMessage = Entity.LastReturnValues.SuccessMessage}
-                        Return EntityHelp
                     Else
                         Throw Entity.LastException
                     End If

@@ -62,7 +62,7 @@ Namespace WebApiControllers
 
             ' The token URL and the refresh URL are the same address. New Uri needs an absolute
             ' URI, which AbsoluteUri plus the suffix provides.
-            Dim securityScheme1 As OpenApiSecurityScheme = New OpenApiSecurityScheme() With {
+            Dim securityScheme As OpenApiSecurityScheme = New OpenApiSecurityScheme() With {
                 .Name = StringTable.CachedText240(),
                 .Type = SecuritySchemeType.OAuth2,
                 .Scheme = StringTable.CachedText241(),
@@ -116,7 +116,7 @@ Namespace WebApiControllers
                 },
                 .Components = New OpenApiComponents() With {
                     .SecuritySchemes = New Dictionary(Of String, OpenApiSecurityScheme) From {
-                        {StringTable.CachedText240(), securityScheme1}
+                        {StringTable.CachedText240(), securityScheme}
                     }
                 },
                 .Paths = New OpenApiPaths(),
@@ -753,7 +753,7 @@ Namespace WebApiControllers
         ''' </summary>
         Private Sub FillBodyCollection(Collection As ObjectPropertyCollection, ByRef op As OpenApiOperation)
 
-            Dim schema1 As OpenApiSchema = New OpenApiSchema() With {.Type = StringTable.CachedText300()}
+            Dim bodySchema As OpenApiSchema = New OpenApiSchema() With {.Type = StringTable.CachedText300()}
 
             For Each instance As ObjectProperty In Collection.Values
                 ' Properties that are not IsValuableType are left out of the body.
@@ -762,7 +762,7 @@ Namespace WebApiControllers
                     ' Properties is a dictionary keyed by name, so a repeated property name
                     ' throws. A property that is not required is marked nullable. Its default is
                     ' converted to match the chosen type.
-                    schema1.Properties.Add(instance.Name,
+                    bodySchema.Properties.Add(instance.Name,
                                                    New OpenApiSchema() With {
                                                        .Type = stype,
                                                        .Title = instance.Label,
@@ -779,7 +779,7 @@ Namespace WebApiControllers
                 .Encoding = New Dictionary(Of String, OpenApiEncoding) From {
                     {StringTable.CachedText248(), New OpenApiEncoding() With {.ContentType = StringTable.CachedText248()}}
                 },
-                .Schema = schema1
+                .Schema = bodySchema
             })
         End Sub
 

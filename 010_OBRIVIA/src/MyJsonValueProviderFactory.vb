@@ -13,17 +13,17 @@ Imports k = Resources.StringTable
 ''' </summary>
 Public NotInheritable Class MyJsonValueProviderFactory
 	Inherits ValueProviderFactory
-	Private Shared Sub MyJsonValueProviderFactory__AddToBackingStore(ByVal backingStore As Dictionary(Of String, Object), ByVal prefix As String, ByVal value As Object)
+	Private Shared Sub AddToBackingStore(ByVal backingStore As Dictionary(Of String, Object), ByVal prefix As String, ByVal value As Object)
 		Dim dictionary = TryCast(value, IDictionary(Of String, Object))
 		If dictionary IsNot Nothing Then
 			For Each entry As KeyValuePair(Of String, Object) In dictionary
-				MyJsonValueProviderFactory__AddToBackingStore(backingStore, MakePropertyKey(prefix, entry.Key), entry.Value)
+				AddToBackingStore(backingStore, MakePropertyKey(prefix, entry.Key), entry.Value)
 			Next
 		Else
 			Dim list = TryCast(value, IList)
 			If list IsNot Nothing Then
 				For i As Integer = 0 To list.Count - 1
-					MyJsonValueProviderFactory__AddToBackingStore(backingStore, MakeArrayKey(prefix, i), list(i))
+					AddToBackingStore(backingStore, MakeArrayKey(prefix, i), list(i))
 				Next
 			Else
 				backingStore(prefix) = value
@@ -31,7 +31,7 @@ Public NotInheritable Class MyJsonValueProviderFactory
 		End If
 	End Sub
 
-	Private Shared Function MyJsonValueProviderFactory__GetDeserializedObject(ByVal controllerContext As ControllerContext) As Object
+	Private Shared Function GetDeserializedObject(ByVal controllerContext As ControllerContext) As Object
 		If Not controllerContext.HttpContext.Request.ContentType.StartsWith(k.CachedText248(), StringComparison.OrdinalIgnoreCase) Then
 			' not JSON request
 			Return Nothing
@@ -56,13 +56,13 @@ Public NotInheritable Class MyJsonValueProviderFactory
 			Throw New ArgumentNullException(k.GetString504())
 		End If
 
-		Dim jsonData = MyJsonValueProviderFactory__GetDeserializedObject(controllerContext)
+		Dim jsonData = GetDeserializedObject(controllerContext)
 		If jsonData Is Nothing Then
 			Return Nothing
 		End If
 
 		Dim backingStore As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-		MyJsonValueProviderFactory__AddToBackingStore(backingStore, String.Empty, jsonData)
+		AddToBackingStore(backingStore, String.Empty, jsonData)
 		Return New DictionaryValueProvider(Of Object)(backingStore, CultureInfo.CurrentCulture)
 	End Function
 

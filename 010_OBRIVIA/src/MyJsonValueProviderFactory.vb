@@ -46,10 +46,7 @@ Public NotInheritable Class MyJsonValueProviderFactory
 
 		Dim serializer As New JavaScriptSerializer()
 		serializer.MaxJsonLength = Int32.MaxValue
-		Dim jsonData As Object = Nothing
-		jsonData = serializer.DeserializeObject(bodyText)
-
-		Return jsonData
+		Return serializer.DeserializeObject(bodyText)
 	End Function
 	Public Overrides Function GetValueProvider(ByVal controllerContext As ControllerContext) As IValueProvider
 		If controllerContext Is Nothing Then

@@ -64,12 +64,12 @@ Public NotInheritable Class MyJsonValueProviderFactory
 	End Function
 
 	Private Shared Function MakeArrayKey(ByVal prefix As String, ByVal index As Integer) As String
-		Return prefix & Convert.ToString(k.GetString505()) & index.ToString(CultureInfo.InvariantCulture) & k.GetString506()
+		Return prefix & k.GetString505() & index.ToString(CultureInfo.InvariantCulture) & k.GetString506()
 	End Function
 
 	Private Shared Function MakePropertyKey(ByVal prefix As String, ByVal propertyName As String) As String
 		If Not String.IsNullOrEmpty(prefix) Then
-			Return Convert.ToString(prefix) & Convert.ToString(k.CachedText336()) & propertyName
+			Return prefix & k.CachedText336() & propertyName
 		Else
 			Return propertyName
 		End If

@@ -90,7 +90,7 @@ Public Class Global_asax
         Try
             Dim Logname As String = k.CachedText177()
             Try
-                Logname = CType(Config.AppSettings(k.CachedText178()), Config.Setting).Value
+                Logname = Config.AppSettings(k.CachedText178()).Value
             Catch ex2 As Exception
             End Try
 

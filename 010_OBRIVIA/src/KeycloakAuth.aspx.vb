@@ -24,10 +24,10 @@ Public Class AzureAuth
     End Sub
 
     Public Shared Function LogOut(ByVal Entity As Objects.EntityObject, ByRef Ret As Processing.ProcessManager.ProcessHelper) As Boolean
-        Dim AzureResource As String = CType(Config.AppSettings.Item(Global.Resources.StringTable.CachedText6()), Config.Setting).Value
-        Dim KeycloakClient As String = CType(Config.AppSettings.Item(Global.Resources.StringTable.CachedText7()), Config.Setting).Value
-        Dim KeycloakTenantId As String = CType(Config.AppSettings.Item(Global.Resources.StringTable.CachedText8()), Config.Setting).Value
-        Dim KeycloakLogoutUrl As String = CType(Config.AppSettings.Item(Global.Resources.StringTable.CachedText9()), Config.Setting).Value
+        Dim AzureResource As String = Config.AppSettings.Item(Global.Resources.StringTable.CachedText6()).Value
+        Dim KeycloakClient As String = Config.AppSettings.Item(Global.Resources.StringTable.CachedText7()).Value
+        Dim KeycloakTenantId As String = Config.AppSettings.Item(Global.Resources.StringTable.CachedText8()).Value
+        Dim KeycloakLogoutUrl As String = Config.AppSettings.Item(Global.Resources.StringTable.CachedText9()).Value
 
         KeycloakLogoutUrl = KeycloakLogoutUrl.Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId).Replace(Global.Resources.StringTable.CachedText11(), KeycloakClient).Replace(Global.Resources.StringTable.CachedText12(), AzureResource)
 
@@ -76,7 +76,7 @@ Public Class AzureAuth
             Else
                 If Config.AppSettings.ContainsKey(key) AndAlso Not OBRIVIA.Utilities.General.Util.IsBlank(Config.AppSettings(key)) Then
                     authParams.Add(key, Config.AppSettings(key).Value)
-                    Return CType(Config.AppSettings(key).Value, [String])
+                    Return Config.AppSettings(key).Value
                 Else
                     If key.ToString.ToLower = Global.Resources.StringTable.CachedText20() Then
                         Return Global.Resources.StringTable.CachedText21()
@@ -91,7 +91,7 @@ Public Class AzureAuth
     Private Function getConfiguredValue(ByVal key As String, ByRef authParams As OBRIVIA.Utilities.General.BaseCollection) As String
         If Config.AppSettings.ContainsKey(key) AndAlso Not OBRIVIA.Utilities.General.Util.IsBlank(Config.AppSettings(key)) Then
             authParams(key) = Config.AppSettings(key).Value
-            Return CType(Config.AppSettings(key).Value, [String])
+            Return Config.AppSettings(key).Value
         End If
         Throw New ArgumentException(Global.Resources.StringTable.CachedText22() + key)
     End Function
@@ -149,15 +149,15 @@ Public Class AzureAuth
         KeycloakRedirectUri = KeycloakRedirectUri.Replace(Global.Resources.StringTable.CachedText12(), AzureResource)
 
 
-        Dim KeycloakSecret As String = CType(Config.AppSettings(Global.Resources.StringTable.CachedText40()), Config.Setting).Value
-        Dim KeycloakClient As String = CType(Config.AppSettings(Global.Resources.StringTable.CachedText7()), Config.Setting).Value
+        Dim KeycloakSecret As String = Config.AppSettings(Global.Resources.StringTable.CachedText40()).Value
+        Dim KeycloakClient As String = Config.AppSettings(Global.Resources.StringTable.CachedText7()).Value
         Dim KeycloakTenantId As String = System.Uri.EscapeDataString(getValue(Global.Resources.StringTable.CachedText8(), authParams))
         Dim KeycloakLoginUrl As String = getConfiguredValue(Global.Resources.StringTable.CachedText41(), authParams)
         KeycloakLoginUrl = KeycloakLoginUrl.Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId).Replace(Global.Resources.StringTable.CachedText11(), KeycloakClient).Replace(Global.Resources.StringTable.CachedText42(), KeycloakRedirectUri)
         Dim KeycloakGetTokenEndPoint As String = getConfiguredValue(Global.Resources.StringTable.CachedText43(), authParams)
         KeycloakGetTokenEndPoint = KeycloakGetTokenEndPoint.Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId)
         Dim KeycloakLogoutUrl As String = getConfiguredValue(Global.Resources.StringTable.CachedText9(), authParams).Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId).Replace(Global.Resources.StringTable.CachedText11(), KeycloakClient).Replace(Global.Resources.StringTable.CachedText12(), AzureResource)
-        Dim KeycloakGetUserInfoEndPoint As String = CType(Config.AppSettings(Global.Resources.StringTable.CachedText44()), Config.Setting).Value.Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId)
+        Dim KeycloakGetUserInfoEndPoint As String = Config.AppSettings(Global.Resources.StringTable.CachedText44()).Value.Replace(Global.Resources.StringTable.CachedText10(), KeycloakTenantId)
         If OBRIVIA.Utilities.General.Util.IsBlank(Request.QueryString(Global.Resources.StringTable.CachedText2())) Then
             If code IsNot Nothing Then
 
@@ -171,9 +171,9 @@ Public Class AzureAuth
                 If user IsNot Nothing Then
                     LogUser(user, token)
                 Else
-                    If CType(Config.AppSettings(Global.Resources.StringTable.CachedText46()), Config.Setting).Value.ToString.ToLower = Global.Resources.StringTable.CachedText1() Then
+                    If Config.AppSettings(Global.Resources.StringTable.CachedText46()).Value.ToString.ToLower = Global.Resources.StringTable.CachedText1() Then
                         Dim tk As Configuration.Tokens.ConfToken = Web.GlobalVars.CreateConfToken(Global.Resources.StringTable.CachedText47())
-                        Dim pm As Processing.ProcessManager = New Processing.ProcessManager(CType(Config.AppSettings((Global.Resources.StringTable.CachedText48())), Config.Setting).Value, tk)
+                        Dim pm As Processing.ProcessManager = New Processing.ProcessManager(Config.AppSettings((Global.Resources.StringTable.CachedText48())).Value, tk)
                         Dim KeyValues() As Utilities.General.KeyValuePairs = New Utilities.General.KeyValuePairs(0) {}
 
                         KeyValues(0) = New Utilities.General.KeyValuePairs(Global.Resources.StringTable.CachedText49(), userinfo)

@@ -105,8 +105,8 @@ Public Class MailToken
     Private Function GetGenericApiUri() As String
 
         Dim GRAPH_API_ENDPOINT As String
-        If Config.AppSettings.Contains(Mails.fnControls.constMailsGraphApiEndpoint) AndAlso Not Util.IsBlank(CType(Config.AppSettings(Mails.fnControls.constMailsGraphApiEndpoint), Config.Setting).Value) Then
-            GRAPH_API_ENDPOINT = CType(Config.AppSettings(Mails.fnControls.constMailsGraphApiEndpoint), Config.Setting).Value
+        If Config.AppSettings.Contains(Mails.fnControls.constMailsGraphApiEndpoint) AndAlso Not Util.IsBlank(Config.AppSettings(Mails.fnControls.constMailsGraphApiEndpoint).Value) Then
+            GRAPH_API_ENDPOINT = Config.AppSettings(Mails.fnControls.constMailsGraphApiEndpoint).Value
         Else
             GRAPH_API_ENDPOINT = HttpContextManager.Current.Request.Url.GetLeftPart(UriPartial.Authority) + IIf(HttpContextManager.Current.Request.ApplicationPath = OBRIVIA.Web.GlobalVars.strBarra, OBRIVIA.Web.GlobalVars.strNothing, HttpContextManager.Current.Request.ApplicationPath).ToString()
         End If

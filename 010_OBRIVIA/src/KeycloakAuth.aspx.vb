@@ -37,9 +37,7 @@ Public Class AzureAuth
     End Function
 
     Public Shared Function ValidateServerCertificate(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-        Dim Ret As Boolean = (sslPolicyErrors = System.Net.Security.SslPolicyErrors.None)
-
-        Return Ret
+        Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
     End Function
 
     Public Function GetTokenFromCode(tokenEndpoint As String,

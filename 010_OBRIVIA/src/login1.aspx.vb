@@ -41,9 +41,9 @@ Partial Class login1
 
         ' The return URL is URL-encoded before it is appended to the register link. When the query
         ' value is missing, encoding gives Nothing and the link is left unchanged.
-        Dim returnUrliable As String = System.Web.HttpUtility.UrlEncode(Request.QueryString(StringTable.CachedText57()))
-        If Not String.IsNullOrEmpty(returnUrliable) Then
-            RegisterHyperLink.NavigateUrl = RegisterHyperLink.NavigateUrl + StringTable.CachedText140() + returnUrliable
+        Dim encodedReturnUrl As String = System.Web.HttpUtility.UrlEncode(Request.QueryString(StringTable.CachedText57()))
+        If Not String.IsNullOrEmpty(encodedReturnUrl) Then
+            RegisterHyperLink.NavigateUrl = RegisterHyperLink.NavigateUrl + StringTable.CachedText140() + encodedReturnUrl
         End If
 
         ' Only on the first GET. Postbacks are handled by LogIn.

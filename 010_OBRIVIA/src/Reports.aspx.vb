@@ -27,8 +27,8 @@ Public Class Reports
         If (TypeOf (Context.User) Is System.Security.Claims.ClaimsPrincipal AndAlso (CType(Context.User, System.Security.Claims.ClaimsPrincipal).Identities.Count > 0 AndAlso CType(Context.User, System.Security.Claims.ClaimsPrincipal).Identities(0).Name <> k.CachedText56()) And Not Utilities.General.Util.IsBlank(Request.QueryString.Item(k.CachedText27()))) Then
             Dim errorMsg As String = Nothing
             Dim UserName As String = CType(Context.User, System.Security.Claims.ClaimsPrincipal).Identities(0).Name
-            Dim LoginServive As New Authentication.LoginService()
-            LoginServive.AccessTokenSignIn(UserName, Request.QueryString.Item(k.CachedText27()), True, False, errorMsg, False)
+            Dim loginService As New Authentication.LoginService()
+            loginService.AccessTokenSignIn(UserName, Request.QueryString.Item(k.CachedText27()), True, False, errorMsg, False)
         End If
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -13,7 +13,7 @@ Imports k = Resources.StringTable
 Public Class Reports
     Inherits System.Web.UI.Page
 
-    Private Sub Init_LoadCompleted(sender As Object, e As EventArgs) Handles Me.Init
+    Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         If Not Config.AppSettings.Contains(k.CachedText344()) OrElse Config.AppSettings(k.CachedText344()).Value.ToString().ToLower() <> k.CachedText1() Then
             If Utilities.General.Security.getIdentity(Context.User) Is Nothing Then
                 Dim retPath As String = Nothing

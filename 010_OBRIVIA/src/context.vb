@@ -167,8 +167,8 @@ Public Class context : Implements System.Web.IHttpHandler
                ' with the i-th value only because both enumerate in the same order. Each value
                ' goes through three replacements before it is placed inside the script text.
                For i As Integer = 0 To vars.Count - 1
-                  Dim clavor = vars.Values.ElementAtOrDefault(i).ToString().Replace(StringTable.CachedText196(), StringTable.GetString563()).Replace(StringTable.CachedText165(), StringTable.GetString570()).Replace(StringTable.CachedText158(), StringTable.GetString571())
-                  .Write(StringTable.GetString572() & vars.Keys.ElementAtOrDefault(i).Replace(StringTable.GetString573(), StringTable.CachedText56()) & StringTable.GetString574() & clavor & StringTable.GetString526())
+                  Dim escapedValue = vars.Values.ElementAtOrDefault(i).ToString().Replace(StringTable.CachedText196(), StringTable.GetString563()).Replace(StringTable.CachedText165(), StringTable.GetString570()).Replace(StringTable.CachedText158(), StringTable.GetString571())
+                  .Write(StringTable.GetString572() & vars.Keys.ElementAtOrDefault(i).Replace(StringTable.GetString573(), StringTable.CachedText56()) & StringTable.GetString574() & escapedValue & StringTable.GetString526())
                Next
 
                ' Only designers get these two values. They come from the first row that the

@@ -20,7 +20,7 @@ Public Class CalendarToken
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim objParams As BaseCollection
         Dim db As New Data.DataManager(Resources.StringTable.CachedText23(), False, Nothing)
-        Dim dictionary1 As Dictionary(Of String, Object)
+        Dim tokenResponse As Dictionary(Of String, Object)
         Dim AuthenticationToken As String
         Dim ExtensionId As String
         Dim eventId As String
@@ -53,21 +53,21 @@ Public Class CalendarToken
             request.AddParameter(Resources.StringTable.CachedText16(), GetURL() & Resources.StringTable.GetString617())
             request.AddParameter(Resources.StringTable.CachedText14(), Resources.StringTable.CachedText15())
 
-            ' Empty or non-JSON content leaves dictionary1 as Nothing or throws. Either way the
+            ' Empty or non-JSON content leaves tokenResponse as Nothing or throws. Either way the
             ' Catch shows the message.
-            dictionary1 = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(client.Execute(request).Content)
-            If dictionary1.ContainsKey(Resources.StringTable.CachedText27()) Then
-                AuthenticationToken = dictionary1(Resources.StringTable.CachedText27()).ToString
+            tokenResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(client.Execute(request).Content)
+            If tokenResponse.ContainsKey(Resources.StringTable.CachedText27()) Then
+                AuthenticationToken = tokenResponse(Resources.StringTable.CachedText27()).ToString
                 objParams = New BaseCollection
                 objParams.Add(Resources.StringTable.CachedText24(), GlobalVars.ConfToken.UserSecurity.UserId)
                 objParams.Add(Resources.StringTable.CachedText25(), Resources.StringTable.GetString618() & ExtensionId)
                 objParams.Add(Resources.StringTable.CachedText31(), Scope)
-                objParams.Add(Resources.StringTable.CachedText26(), dictionary1(Resources.StringTable.CachedText27()).ToString)
-                objParams.Add(Resources.StringTable.CachedText29(), dictionary1(Resources.StringTable.CachedText28()).ToString)
+                objParams.Add(Resources.StringTable.CachedText26(), tokenResponse(Resources.StringTable.CachedText27()).ToString)
+                objParams.Add(Resources.StringTable.CachedText29(), tokenResponse(Resources.StringTable.CachedText28()).ToString)
                 ' The expiry is the server's local now plus the returned number of seconds. For
                 ' example, 3600 gives one hour from now. A non-numeric value makes CDbl throw, and
                 ' nothing is stored.
-                objParams.Add(Resources.StringTable.CachedText33(), DateAdd(DateInterval.Second, CDbl(dictionary1(Resources.StringTable.CachedText32())), Date.Now))
+                objParams.Add(Resources.StringTable.CachedText33(), DateAdd(DateInterval.Second, CDbl(tokenResponse(Resources.StringTable.CachedText32())), Date.Now))
                 objParams.Add(Resources.StringTable.CachedText34(), DBNull.Value)
                 If db.ExecuteStored(Resources.StringTable.CachedText35(), objParams) Then
                     ' The token is shown, HTML-encoded, only after it was stored successfully.
@@ -79,7 +79,7 @@ Public Class CalendarToken
             Else
                 ' If neither key is in the response, the dictionary lookup throws
                 ' KeyNotFoundException, which the Catch reports.
-                TokenText.Text = HttpUtility.HtmlEncode(Resources.StringTable.GetString620() & dictionary1(Resources.StringTable.CachedText19()).ToString)
+                TokenText.Text = HttpUtility.HtmlEncode(Resources.StringTable.GetString620() & tokenResponse(Resources.StringTable.CachedText19()).ToString)
             End If
         Catch ex As Exception
             TokenText.Text = HttpUtility.HtmlEncode(ex.Message)

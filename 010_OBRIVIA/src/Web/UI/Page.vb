@@ -31,7 +31,7 @@ Public Class Page
     ''' Current skin to read the css and js
     ''' </summary>
     ''' <remarks></remarks>
-    Dim css As Environment.Skin
+    Dim skin As Environment.Skin
 
     ''' <summary>
     ''' Contains the missing files found on the page.
@@ -125,7 +125,7 @@ Public Class Page
         Dim currentSkinName As String = interface1.Skin
 
         'Add reference to the skin css so we can use the css path and intellisense also.
-        css = GlobalVars.Skins(currentSkinName)
+        skin = GlobalVars.Skins(currentSkinName)
 
         Dim missingFiles As New System.Text.StringBuilder
 
@@ -169,7 +169,7 @@ Public Class Page
             End If
         Next
 
-        For Each cssfile In css.CssFiles
+        For Each cssfile In skin.CssFiles
 
             'Check if file exists
             If IO.File.Exists(MapPath(cssfile.FileName)) Then
@@ -307,8 +307,8 @@ Public Class Page
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getSkinScripts() As String
-        ' css is set only by loadBundles. Calling this before it throws NullReferenceException.
-        Return StringTable.GetString426() + css.ScriptOverrides.ToString + StringTable.GetString427()
+        ' skin is set only by loadBundles. Calling this before it throws NullReferenceException.
+        Return StringTable.GetString426() + skin.ScriptOverrides.ToString + StringTable.GetString427()
     End Function
 
     ''' <summary>
@@ -317,7 +317,7 @@ Public Class Page
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getSkinCss() As String
-        Return StringTable.GetString428() + css.CssOverrides.ToString + StringTable.GetString429()
+        Return StringTable.GetString428() + skin.CssOverrides.ToString + StringTable.GetString429()
     End Function
 
     ''' <summary>

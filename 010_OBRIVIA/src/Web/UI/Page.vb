@@ -119,10 +119,10 @@ Public Class Page
         jsplgnnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
 
         'Check current user interface
-        Dim interface1 = GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface 'If interface is null, gets default interface
+        Dim activeInterface = GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface 'If interface is null, gets default interface
 
         'Get interface skin
-        Dim currentSkinName As String = interface1.Skin
+        Dim currentSkinName As String = activeInterface.Skin
 
         'Add reference to the skin css so we can use the css path and intellisense also.
         skin = GlobalVars.Skins(currentSkinName)
@@ -130,7 +130,7 @@ Public Class Page
         Dim missingFiles As New System.Text.StringBuilder
 
         'Bundle Plugins (JS,CSS)
-        For Each plugin As OBRIVIA.User.Interface.UserNavigateNodes.plugin In interface1.Plugins
+        For Each plugin As OBRIVIA.User.Interface.UserNavigateNodes.plugin In activeInterface.Plugins
 
             If IO.File.Exists(MapPath(plugin.Path)) Then
 
@@ -194,7 +194,7 @@ Public Class Page
 
 
         'Add JS files
-        For Each JsItem As String In interface1.JSCollection
+        For Each JsItem As String In activeInterface.JSCollection
 
             If IO.File.Exists(MapPath(JsItem)) Then
                 'Set if file is designer or runtime

@@ -200,7 +200,7 @@ Public Class Page
                 'Set if file is designer or runtime
                 If JsItem = StringTable.GetString420() Then
                     If GlobalVars.ConfToken.UserSecurity.IsDesigner Then
-                        jsnocache.Include(JsItem) 'ignore to include flexydesignerjs from bundling, as this file is required file for non-loggerdin user too. tag: #r1496fltv25
+                        jsnocache.Include(JsItem) 'ignore to include flexydesignerjs from bundling, as this file is required file for non-loggerdin user too.
                     End If
                 Else
                     ' The remaining interface scripts go into jsnocache in collection order.

@@ -63,8 +63,8 @@ Public Class Global_asax
         ''Fix per SignalR -> https://github.com/SignalR/SignalR/issues/2342, ja que la DLL en mode Debug em donava accés al procesador a 100%
         AddHandler System.AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
         If ConfigurationManager.AppSettings(k.GetString491()) Is Nothing OrElse Not ConfigurationManager.AppSettings(k.GetString491()).ToString.ToLower = k.CachedText1() Then
-            Dim Env As InvalidOperationException = Nothing
-            ScriptJob.Run(Env)
+            Dim scriptsError As InvalidOperationException = Nothing
+            ScriptJob.Run(scriptsError)
         End If
 
     End Sub

@@ -63,11 +63,11 @@ TokenRefreshDone:
         End If
         ' ENDDESC
 
-        Dim downloadSecurityLevel As New OBRIVIA.Security.Impersonate
+        Dim impersonation As New OBRIVIA.Security.Impersonate
         ' The outer Finally undoes impersonation on every exit, including the early 404 and
         ' Expired returns.
         Try
-            downloadSecurityLevel.startImpersonation()
+            impersonation.startImpersonation()
 
             Dim token As String = context.Request.QueryString("token")
             Dim maxSize As String = context.Request.QueryString("maxsize")
@@ -158,7 +158,7 @@ TokenRefreshDone:
 
         Finally
 
-            downloadSecurityLevel.undoImpersonation()
+            impersonation.undoImpersonation()
 
         End Try
 

@@ -31,7 +31,7 @@ Public Class Page
     ''' Current skin to read the css and js
     ''' </summary>
     ''' <remarks></remarks>
-    Dim css As Environment.Skin
+    Dim skin As Environment.Skin
 
     ''' <summary>
     ''' Contains the missing files found on the page.
@@ -119,18 +119,18 @@ Public Class Page
         jsplgnnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
 
         'Check current user interface
-        Dim interface1 = GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface 'If interface is null, gets default interface
+        Dim activeInterface = GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface 'If interface is null, gets default interface
 
         'Get interface skin
-        Dim currentSkinName As String = interface1.Skin
+        Dim currentSkinName As String = activeInterface.Skin
 
         'Add reference to the skin css so we can use the css path and intellisense also.
-        css = GlobalVars.Skins(currentSkinName)
+        skin = GlobalVars.Skins(currentSkinName)
 
         Dim missingFiles As New System.Text.StringBuilder
 
         'Bundle Plugins (JS,CSS)
-        For Each plugin As OBRIVIA.User.Interface.UserNavigateNodes.plugin In interface1.Plugins
+        For Each plugin As OBRIVIA.User.Interface.UserNavigateNodes.plugin In activeInterface.Plugins
 
             If IO.File.Exists(MapPath(plugin.Path)) Then
 
@@ -169,7 +169,7 @@ Public Class Page
             End If
         Next
 
-        For Each cssfile In css.CssFiles
+        For Each cssfile In skin.CssFiles
 
             'Check if file exists
             If IO.File.Exists(MapPath(cssfile.FileName)) Then
@@ -194,13 +194,13 @@ Public Class Page
 
 
         'Add JS files
-        For Each JsItem As String In interface1.JSCollection
+        For Each JsItem As String In activeInterface.JSCollection
 
             If IO.File.Exists(MapPath(JsItem)) Then
                 'Set if file is designer or runtime
                 If JsItem = StringTable.GetString420() Then
                     If GlobalVars.ConfToken.UserSecurity.IsDesigner Then
-                        jsnocache.Include(JsItem) 'ignore to include flexydesignerjs from bundling, as this file is required file for non-loggerdin user too. tag: #r1496fltv25
+                        jsnocache.Include(JsItem) 'ignore to include flexydesignerjs from bundling, as this file is required file for non-loggerdin user too.
                     End If
                 Else
                     ' The remaining interface scripts go into jsnocache in collection order.
@@ -307,8 +307,8 @@ Public Class Page
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getSkinScripts() As String
-        ' css is set only by loadBundles. Calling this before it throws NullReferenceException.
-        Return StringTable.GetString426() + css.ScriptOverrides.ToString + StringTable.GetString427()
+        ' skin is set only by loadBundles. Calling this before it throws NullReferenceException.
+        Return StringTable.GetString426() + skin.ScriptOverrides.ToString + StringTable.GetString427()
     End Function
 
     ''' <summary>
@@ -317,7 +317,7 @@ Public Class Page
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getSkinCss() As String
-        Return StringTable.GetString428() + css.CssOverrides.ToString + StringTable.GetString429()
+        Return StringTable.GetString428() + skin.CssOverrides.ToString + StringTable.GetString429()
     End Function
 
     ''' <summary>

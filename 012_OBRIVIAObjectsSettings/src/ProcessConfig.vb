@@ -142,7 +142,7 @@ Public Class ProcessConfig
                             .ControlType = ParamsDr.Item(Consts.cpar_tp_id).ToString
                             .SQLSentence = ParamsDr.Item(Consts.cpar_sql_sentence).ToString()
 
-                            .Label = Trans.Translate(ParamsDr.Item(Consts.cpar_label).ToString, CType(11, eTranslation_Areas))
+                            .Label = Trans.Translate(ParamsDr.Item(Consts.cpar_label).ToString, eTranslation_Areas.ProcessParams)
                             .IsRequired = CBool(ParamsDr.Item(Consts.cpar_required))
                             .DefaultValue = ParamsDr.Item(Consts.cpar_default).ToString
                             ._OnChangeJsFunction = ParamsDr.Item(Consts.cpar_onchange).ToString

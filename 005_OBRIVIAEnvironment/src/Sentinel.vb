@@ -37,7 +37,7 @@ Partial Public Class Sentinel
                 ActionParameters, _
                 "", "", "", _
                 UserName, UserId, _
-                -1, _
+                Data.eDBAction.OTHER, _
                 "Blacklist Errors", _
                 MoreInfo)
     End Sub
@@ -94,7 +94,7 @@ Partial Public Class Sentinel
                 If UserName Is Nothing Then UserName = ""
                 If UserId Is Nothing Then UserId = ""
 
-                logErrors(exc, Severity, Utilities.SQL.eErrorLevel.Processes_Level, ProcessName, ProcessParams, ObjectName, ObjectWhere, ConnStringId, UserName, UserId, -1, "", MoreInfo)
+                logErrors(exc, Severity, Utilities.SQL.eErrorLevel.Processes_Level, ProcessName, ProcessParams, ObjectName, ObjectWhere, ConnStringId, UserName, UserId, Data.eDBAction.OTHER, "", MoreInfo)
             End If
         Catch ex As Exception
             'do nothing
@@ -116,7 +116,7 @@ Partial Public Class Sentinel
             ' Logs when bit value 1 or 4 is set. For example, level 2 And 5 = 0 skips. No
             ' Nothing-to-empty replacement is done here.
             If (Util.SentinelLevel And 5) Then
-                logErrors(exc, Severity, Utilities.SQL.eErrorLevel.Controllers_Level, ProcessName, Nothing, ObjectName, ObjectWhere, ConnStringId, UserName, UserId, -1, "", MoreInfo)
+                logErrors(exc, Severity, Utilities.SQL.eErrorLevel.Controllers_Level, ProcessName, Nothing, ObjectName, ObjectWhere, ConnStringId, UserName, UserId, Data.eDBAction.OTHER, "", MoreInfo)
             End If
         Catch ex As Exception
             Throw New LocalizedException(ex, "LogcontrollerErrorsErr", ControllerName)

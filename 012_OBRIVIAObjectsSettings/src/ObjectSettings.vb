@@ -1318,7 +1318,7 @@ Imports OBRIVIA.Web
         Dim _dm As DataManager = New DataManager(My.Resources.constants.OBRIVIA_OBJECTS, False, Nothing)
         Dim _criteria As BaseCollection = New BaseCollection
         Dim _dt As New DataTable
-        Dim _sql As String = Megadesk.staticValues.empty
+        Dim _rowPropertyName As String = Megadesk.staticValues.empty
 
         Try
             'Add here additional table's properties
@@ -1345,13 +1345,13 @@ Imports OBRIVIA.Web
                         _newProperty._dataType = resolveGenericPath(rw(Megadesk.StandardColumn.TypeId).ToString)
                         _properties.Add(_propertyName, _newProperty)
                     End If
-                    ' _sql, set on the next line, carries the current row's property name into
-                    ' the error message in the Catch. Despite its name it holds no SQL text.
+                    ' _rowPropertyName, set on the next line, carries the current row's property
+                    ' name into the error message in the Catch.
                     _current = _properties(_propertyName)
                     With _current
                         'Loads Primary Attributes
-                        _sql = rw(Megadesk.StandardColumn.PropertyName).ToString
-                        ._name = _sql
+                        _rowPropertyName = rw(Megadesk.StandardColumn.PropertyName).ToString
+                        ._name = _rowPropertyName
                         ._positionX = CInt(rw(Megadesk.StandardColumn.PositionX))
                         ._positionY = CInt(rw(Megadesk.StandardColumn.PositionY))
                         ._width = CInt(rw(Megadesk.StandardColumn.Width))
@@ -1470,7 +1470,7 @@ Imports OBRIVIA.Web
                 loadDependencies(_dm, ObjectName)
             End If
         Catch ex As Exception
-            Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingProperties_specific2, ObjectName, _sql)
+            Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingProperties_specific2, ObjectName, _rowPropertyName)
         Finally
             _dt = Nothing
             If _dm IsNot Nothing Then _dm.Close()

@@ -1342,7 +1342,7 @@ Imports OBRIVIA.Web
                         _newProperty.ObjectName = ObjectName
                         _newProperty.Name = _propertyName
                         _newProperty._locked = True
-                        _newProperty._dataType = resolveGenericPath(rw(Megadesk.StandardColumn.TypeId).ToString)
+                        _newProperty._dataType = resolveDataType(rw(Megadesk.StandardColumn.TypeId).ToString)
                         _properties.Add(_propertyName, _newProperty)
                     End If
                     ' _rowPropertyName, set on the next line, carries the current row's property
@@ -2064,7 +2064,7 @@ Imports OBRIVIA.Web
     ''' Every title resolves a specific data type.
     ''' </summary>
     ''' <param name="aTypeInstruction"></param>
-    Private Function resolveGenericPath(ByVal aTypeInstruction As String) As Type
+    Private Function resolveDataType(ByVal aTypeInstruction As String) As Type
         Dim _type As Type = GetType(String)
 
         ' The match ignores case. Any unknown text, including an empty one, yields String.

@@ -1810,14 +1810,14 @@ Imports OBRIVIA.Web
                         ' View properties are keyed by position as text, as in the search
                         ' settings.
                         Dim _idx As Integer = 0
-                        For Each _r_2 As DataRowView In _dvProps
+                        For Each _rowProp As DataRowView In _dvProps
                             Dim _prop As New ViewProperty
                             'Loads Primary Attributes
-                            _prop.ObjectPropertyName = _r_2(Megadesk.StandardColumn.ObjectPropertyName).ToString
-                            _prop.PropertyName = _r_2(Megadesk.StandardColumn.PropertyName).ToString
-                            _prop.ObjectPath = _r_2(Megadesk.StandardColumn.ObjectPath).ToString
-                            _prop.Order = CInt(_r_2(Megadesk.StandardColumn.Order))
-                            _prop.Label = _r_2(Megadesk.StandardColumn.Label).ToString
+                            _prop.ObjectPropertyName = _rowProp(Megadesk.StandardColumn.ObjectPropertyName).ToString
+                            _prop.PropertyName = _rowProp(Megadesk.StandardColumn.PropertyName).ToString
+                            _prop.ObjectPath = _rowProp(Megadesk.StandardColumn.ObjectPath).ToString
+                            _prop.Order = CInt(_rowProp(Megadesk.StandardColumn.Order))
+                            _prop.Label = _rowProp(Megadesk.StandardColumn.Label).ToString
                             .Properties.Add(_idx.ToString, _prop)
                             _idx += 1
                         Next

@@ -5,7 +5,7 @@ Namespace Global.OBRIVIA.Globalization.Localization
     ''' </summary>
     Public Module ConfTokenNames
         Public Const ConfConnStringKey As String = "ApplicationServices"
-        Public Const ConfDBTypeKey As String = "DataConnectionString"
+        Public Const MainDataConnStringKey As String = "DataConnectionString"
         Public Const ObjectsConfigCacheKey As String = "ObjectsConfiguration"
         Public Const ConfTokenErrMsg As String = "The configuration of user {0} could not be built."
         Public Const CommonIssueErrMsg As String = "The configuration could not be built."

@@ -50,7 +50,7 @@ Namespace Global.OBRIVIA.Web
             Get
                 Dim result As Environment.Skins = TryCast(MyCache.GetItem(SkinsCacheKey), Environment.Skins)
                 If result Is Nothing Then
-                    Dim connections As New UserConnectionCollection(ConfConnStringKey, ConfDBTypeKey)
+                    Dim connections As New UserConnectionCollection(ConfConnStringKey, MainDataConnStringKey)
                     result = New Environment.Skins(connections.ConfConnString, connections.ConfConnDbType)
                     MyCache.AddItem(SkinsCacheKey, result)
                 End If
@@ -61,7 +61,7 @@ Namespace Global.OBRIVIA.Web
 
         ''' <summary>Throws when the configuration or the main data database cannot be reached.</summary>
         Public Sub TestConnections()
-            For Each name As String In {ConfConnStringKey, ConfDBTypeKey}
+            For Each name As String In {ConfConnStringKey, MainDataConnStringKey}
                 If Not New DataManager(name).canConnect() Then
                     Throw New Exceptions.LocalizedException("The database of connection {0} cannot be reached.", name)
                 End If

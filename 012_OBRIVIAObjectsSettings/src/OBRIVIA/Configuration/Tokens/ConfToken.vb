@@ -31,7 +31,7 @@ Namespace Global.OBRIVIA.Configuration.Tokens
             SyncLock PadLock 'thread-safe execution of Function
                 Try
                     'Try to get Config from Cache
-                    Dim u As New UserConnectionCollection(ConfConnStringKey, ConfDBTypeKey)
+                    Dim u As New UserConnectionCollection(ConfConnStringKey, MainDataConnStringKey)
                     Dim objectConf As SystemObjectSettings
                     ' The object settings are shared by all users and kept for two hours. User
                     ' security and environment settings are rebuilt on every call.

@@ -157,12 +157,12 @@ Public Class DefaultTemplates
     ''' <summary>
     ''' The connection details are kept so Reload can query again.
     ''' </summary>
-    Private ecsc As String
-    Private dbt As eDBType
+    Private _confConnstr As String
+    Private _confDbType As eDBType
 
     Public Sub New(ConfConnstr As String, ConfDBType As eDBType)
-        ecsc = ConfConnstr
-        dbt = ConfDBType
+        _confConnstr = ConfConnstr
+        _confDbType = ConfDBType
         LoadDefaultTemplates()
     End Sub
 
@@ -181,7 +181,7 @@ Public Class DefaultTemplates
     Private Sub LoadDefaultTemplates()
         Dim dt As New BaseCollection
         Dim Ds As New DataTable
-        Dim DM As New DataManager(ecsc, dbt, 0)
+        Dim DM As New DataManager(_confConnstr, _confDbType, 0)
         Dim t As DefaultTemplate
         Try
             If DM.ExecuteStoredResult(TextResources.CachedText228(), dt, Ds) Then

@@ -658,10 +658,9 @@ Public Class SystemObjectSettings
 
     Private Function CheckRelatedTable(db As OBRIVIA.Data.DataManager, ObjectName As String, RelatedObjName As String) As Boolean
         Try
-            Dim ObjPk As String = Constants.CheckRelatedTableSql
             ' The first column of the first row is read as a Boolean. A DBNull there raises,
             ' and that error is wrapped as CantDoSelect.
-            Using dr As System.Data.Common.DbDataReader = db.DataReader(String.Format(ObjPk, ObjectName, RelatedObjName))
+            Using dr As System.Data.Common.DbDataReader = db.DataReader(String.Format(Constants.CheckRelatedTableSql, ObjectName, RelatedObjName))
                 If dr.Read() Then
                     Dim Result As Boolean = CBool(dr.Item(0))
                     dr.Close()

@@ -1318,7 +1318,7 @@ Imports OBRIVIA.Web
         Dim _dm As DataManager = New DataManager(My.Resources.constants.OBRIVIA_OBJECTS, False, Nothing)
         Dim _criteria As BaseCollection = New BaseCollection
         Dim _dt As New DataTable
-        Dim _sql As String = Megadesk.staticValues.empty
+        Dim _rowPropertyName As String = Megadesk.staticValues.empty
 
         Try
             'Add here additional table's properties
@@ -1342,16 +1342,16 @@ Imports OBRIVIA.Web
                         _newProperty.ObjectName = ObjectName
                         _newProperty.Name = _propertyName
                         _newProperty._locked = True
-                        _newProperty._dataType = resolveGenericPath(rw(Megadesk.StandardColumn.TypeId).ToString)
+                        _newProperty._dataType = resolveDataType(rw(Megadesk.StandardColumn.TypeId).ToString)
                         _properties.Add(_propertyName, _newProperty)
                     End If
-                    ' _sql, set on the next line, carries the current row's property name into
-                    ' the error message in the Catch. Despite its name it holds no SQL text.
+                    ' _rowPropertyName, set on the next line, carries the current row's property
+                    ' name into the error message in the Catch.
                     _current = _properties(_propertyName)
                     With _current
                         'Loads Primary Attributes
-                        _sql = rw(Megadesk.StandardColumn.PropertyName).ToString
-                        ._name = _sql
+                        _rowPropertyName = rw(Megadesk.StandardColumn.PropertyName).ToString
+                        ._name = _rowPropertyName
                         ._positionX = CInt(rw(Megadesk.StandardColumn.PositionX))
                         ._positionY = CInt(rw(Megadesk.StandardColumn.PositionY))
                         ._width = CInt(rw(Megadesk.StandardColumn.Width))
@@ -1470,7 +1470,7 @@ Imports OBRIVIA.Web
                 loadDependencies(_dm, ObjectName)
             End If
         Catch ex As Exception
-            Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingProperties_specific2, ObjectName, _sql)
+            Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingProperties_specific2, ObjectName, _rowPropertyName)
         Finally
             _dt = Nothing
             If _dm IsNot Nothing Then _dm.Close()
@@ -1810,14 +1810,14 @@ Imports OBRIVIA.Web
                         ' View properties are keyed by position as text, as in the search
                         ' settings.
                         Dim _idx As Integer = 0
-                        For Each _r_2 As DataRowView In _dvProps
+                        For Each _rowProp As DataRowView In _dvProps
                             Dim _prop As New ViewProperty
                             'Loads Primary Attributes
-                            _prop.ObjectPropertyName = _r_2(Megadesk.StandardColumn.ObjectPropertyName).ToString
-                            _prop.PropertyName = _r_2(Megadesk.StandardColumn.PropertyName).ToString
-                            _prop.ObjectPath = _r_2(Megadesk.StandardColumn.ObjectPath).ToString
-                            _prop.Order = CInt(_r_2(Megadesk.StandardColumn.Order))
-                            _prop.Label = _r_2(Megadesk.StandardColumn.Label).ToString
+                            _prop.ObjectPropertyName = _rowProp(Megadesk.StandardColumn.ObjectPropertyName).ToString
+                            _prop.PropertyName = _rowProp(Megadesk.StandardColumn.PropertyName).ToString
+                            _prop.ObjectPath = _rowProp(Megadesk.StandardColumn.ObjectPath).ToString
+                            _prop.Order = CInt(_rowProp(Megadesk.StandardColumn.Order))
+                            _prop.Label = _rowProp(Megadesk.StandardColumn.Label).ToString
                             .Properties.Add(_idx.ToString, _prop)
                             _idx += 1
                         Next
@@ -2064,7 +2064,7 @@ Imports OBRIVIA.Web
     ''' Every title resolves a specific data type.
     ''' </summary>
     ''' <param name="aTypeInstruction"></param>
-    Private Function resolveGenericPath(ByVal aTypeInstruction As String) As Type
+    Private Function resolveDataType(ByVal aTypeInstruction As String) As Type
         Dim _type As Type = GetType(String)
 
         ' The match ignores case. Any unknown text, including an empty one, yields String.

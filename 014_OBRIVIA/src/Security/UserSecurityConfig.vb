@@ -778,10 +778,10 @@ Namespace Security
                 If Not lRetVal._CanUpdate Then Return lRetVal._CanUpdate
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._displayName) Then Return lRetVal._CanUpdate
+                If Util.IsBlank(lRetVal._updateSmartFilter) Then Return lRetVal._CanUpdate
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._displayName), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._updateSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
 
             Catch ex As Exception
@@ -808,10 +808,10 @@ Namespace Security
                 If Not lRetVal._CanInsert Then Return lRetVal._CanInsert
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._category) Then Return lRetVal._CanInsert
+                If Util.IsBlank(lRetVal._insertSmartFilter) Then Return lRetVal._CanInsert
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._category), ObjectSettings, ObjectWhere, lDm, dataSentence)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._insertSmartFilter), ObjectSettings, ObjectWhere, lDm, dataSentence)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString81(), ObjectSettings.ObjectName)
@@ -837,10 +837,10 @@ Namespace Security
                 If Not lRetVal._CanDelete Then Return lRetVal._CanDelete
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._helpText) Then Return lRetVal._CanDelete
+                If Util.IsBlank(lRetVal._deleteSmartFilter) Then Return lRetVal._CanDelete
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._helpText), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._deleteSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString82(), ObjectSettings.ObjectName)
@@ -866,10 +866,10 @@ Namespace Security
                 Dim lRetVal As Objects.Security.UserObjectSecurity = ObjectSecurity.Item(ObjectSettings.ObjectName)
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._groupName) Then Return lRetVal._Visible
+                If Util.IsBlank(lRetVal._viewSmartFilter) Then Return lRetVal._Visible
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._groupName), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._viewSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString79(), ObjectSettings.ObjectName)
@@ -895,10 +895,10 @@ Namespace Security
                 If Not lObjectSecurity._CollectionVisible Then Return StringTable.GetString83()
 
                 'If there is no view filter, returns no filter
-                If Util.IsBlank(lObjectSecurity._tagName) Then Return StringTable.GetString52()
+                If Util.IsBlank(lObjectSecurity._collectionViewSmartFilter) Then Return StringTable.GetString52()
 
                 'In other case, returns the view filter
-                Return ReplaceVars(lObjectSecurity._tagName)
+                Return ReplaceVars(lObjectSecurity._collectionViewSmartFilter)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString84(), SecurityObjectSettings.ObjectName)
@@ -1083,7 +1083,7 @@ Namespace Security
                 If Not lRetVal._CollectionVisible Then Return StringTable.GetString83()
 
                 'In other case, returns the global configuration
-                Return ReplaceVars(lRetVal._tagName)
+                Return ReplaceVars(lRetVal._collectionViewSmartFilter)
 
 
             Catch ex As Exception
@@ -1479,11 +1479,11 @@ Namespace Security
             lObjectItem._Printable = CanPrint
             lObjectItem._CollectionVisible = CanViewCollection
 
-            lObjectItem._helpText = DeleteSmartFilter
-            lObjectItem._displayName = UpdateSmartFilter
-            lObjectItem._groupName = ViewSmartFilter
-            lObjectItem._category = InsertSmartFilter
-            lObjectItem._tagName = CollectionViewSmartFilter
+            lObjectItem._deleteSmartFilter = DeleteSmartFilter
+            lObjectItem._updateSmartFilter = UpdateSmartFilter
+            lObjectItem._viewSmartFilter = ViewSmartFilter
+            lObjectItem._insertSmartFilter = InsertSmartFilter
+            lObjectItem._collectionViewSmartFilter = CollectionViewSmartFilter
 
             'If exists remove it
             If _objectSecurity.Contains(ObjectName) Then _objectSecurity.Remove(ObjectName)

@@ -19,11 +19,11 @@ Namespace Objects.Security
     Public _Visible As Boolean = True
     Public _Printable As Boolean = True
     Public _CollectionVisible As Boolean = True
-    Friend _displayName As String
-    Friend _category As String
-    Friend _helpText As String
-    Friend _groupName As String
-    Friend _tagName As String
+    Friend _updateSmartFilter As String
+    Friend _insertSmartFilter As String
+    Friend _deleteSmartFilter As String
+    Friend _viewSmartFilter As String
+    Friend _collectionViewSmartFilter As String
 
 End Class
 

@@ -1102,7 +1102,7 @@ Namespace Security
             If Not GetPropertySecurity().Contains(objectName, PropertyName) Then Return True
 
             'In other case, returns the property security
-            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canWrite
+            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canView
 
         End Function
 
@@ -1116,7 +1116,7 @@ Namespace Security
             If Not GetPropertySecurity().Contains(objectName, PropertyName) Then Return True
 
             'In other case, returns the property security
-            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canRead
+            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canUpdate
 
         End Function
 
@@ -1604,8 +1604,8 @@ Namespace Security
             'Generates the object
             lDatasecurityItem._objectName = ObjectName
             lDatasecurityItem._propertyName = PropertyName
-            lDatasecurityItem._canWrite = CanView
-            lDatasecurityItem._canRead = CanUpdate
+            lDatasecurityItem._canView = CanView
+            lDatasecurityItem._canUpdate = CanUpdate
 
             'If exists remove it
             If _propertySecurity.Contains(ObjectName, PropertyName) Then _propertySecurity.Remove(ObjectName, PropertyName)

@@ -13,8 +13,8 @@ Namespace Objects.Security
 <Serializable> Public Class UserObjectPropertySecurity
     Friend _objectName As String
     Friend _propertyName As String
-    Friend _canRead As Boolean = True
-    Friend _canWrite As Boolean = True
+    Friend _canUpdate As Boolean = True
+    Friend _canView As Boolean = True
     ''' <summary>
     ''' The key is the object name, a separator, then the property name. The name-based Remove,
     ''' Contains and GetProperty build it the same way and must stay in step with this.

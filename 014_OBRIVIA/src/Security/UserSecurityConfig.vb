@@ -1145,7 +1145,7 @@ Namespace Security
             If Not GetReportSecurity().Contains(ReportName) Then Return True
 
             'In other case, returns the report security
-            Return Me.GetReportSecurity().GetReport(ReportName)._isVisible
+            Return Me.GetReportSecurity().GetReport(ReportName)._canPrint
 
 
         End Function
@@ -1837,7 +1837,7 @@ Namespace Security
 
             'Generates the object
             lReportSecurity._reportName = reportName
-            lReportSecurity._isVisible = canPrint
+            lReportSecurity._canPrint = canPrint
 
             'If exists remove it
             If _reportSecurity.Contains(reportName) Then _reportSecurity.Remove(reportName)

@@ -71,11 +71,11 @@ End Class
 
 #Region "User Report: UserReportSecurity"
 ''' <summary>
-''' _isVisible starts False, unlike the object flags, which start True.
+''' _canPrint starts False, unlike the object flags, which start True.
 ''' </summary>
 <Serializable> Public Class UserReportSecurity
     Friend _reportName As String
-    Friend _isVisible As Boolean
+    Friend _canPrint As Boolean
 End Class
 
 <Serializable> Public Class UserReportSecurityCollection

@@ -468,7 +468,7 @@ Namespace User.Interface
                             ' by process name alone.
                             If aUserSecurityConfig.GetProcessSecurity().Contains(aNavigationNode.ObjectName, aNavigationNode.ProcessName) Then Return aUserSecurityConfig.GetProcessSecurity().GetProcess(aNavigationNode.ObjectName, aNavigationNode.ProcessName)._isAllowed
                         Case eNodeType.ReportLink
-                            If aUserSecurityConfig.GetReportSecurity().Contains(aNavigationNode.ReportName) Then Return aUserSecurityConfig.GetReportSecurity().GetReport(aNavigationNode.ReportName)._isVisible
+                            If aUserSecurityConfig.GetReportSecurity().Contains(aNavigationNode.ReportName) Then Return aUserSecurityConfig.GetReportSecurity().GetReport(aNavigationNode.ReportName)._canPrint
                         Case eNodeType.MasterTable
                             If aUserSecurityConfig.MasterTablesSecurity.Contains(aNavigationNode.TableName) Then Return aUserSecurityConfig.MasterTablesSecurity(aNavigationNode.TableName)._canView
                         Case eNodeType.HelpLink

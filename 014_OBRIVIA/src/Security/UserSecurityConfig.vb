@@ -1734,7 +1734,7 @@ Namespace Security
             lProcessSecurity._objectName = ObjectName
             lProcessSecurity._processName = ProcessName
             lProcessSecurity._isAllowed = CanRun
-            lProcessSecurity._remarks = IIf(Not Util.IsBlank(SmartFilter), StringTable.GetString121() & SmartFilter & StringTable.GetString122(), StringTable.GetString52()).ToString
+            lProcessSecurity._smartFilter = IIf(Not Util.IsBlank(SmartFilter), StringTable.GetString121() & SmartFilter & StringTable.GetString122(), StringTable.GetString52()).ToString
 
             'If exists remove it
             If _processSecurity.Contains(ObjectName, ProcessName) Then _processSecurity.Remove(ObjectName, ProcessName)

@@ -139,7 +139,7 @@ End Class
     Friend _objectName As String
     Friend _processName As String
     Friend _isAllowed As Boolean
-    Friend _remarks As String
+    Friend _smartFilter As String
 
     ''' <summary>
     ''' The key is the object name, a separator, then the process name. Remove, Contains and

@@ -140,7 +140,7 @@ Namespace User.Interface
                             ' Negative3 selects the web interface's scripts and Negative2 the
                             ' mobile ones. LoadResources only fills a collection for these two
                             ' levels; any other level runs the query and adds nothing.
-                            LoadResources(Host.OffsetLevel.Negative3, loDataManager)
+                            LoadResources(Host.InterfaceLevel.Negative3, loDataManager)
                         End With
                     End If
                     If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.MobileInterface).Rows(0)) Then
@@ -160,7 +160,7 @@ Namespace User.Interface
                             .DefaultDropDownRows = CInt(row(My.Resources.Cls_Facade.DefaultDropDownRows))
                             .LoadMainNavigateNodes(aUserSecurityConfig, loDataManager)
                             .LoadNavigateNodes(aUserSecurityConfig, loDataManager)
-                            LoadResources(Host.OffsetLevel.Negative2, loDataManager)
+                            LoadResources(Host.InterfaceLevel.Negative2, loDataManager)
                         End With
                     Else
                         ' With no mobile row, the mobile interface takes the web interface's
@@ -180,17 +180,17 @@ Namespace User.Interface
             End Try
         End Sub
 
-        Private Sub LoadResources(aeInterface As Host.OffsetLevel, loDataManager As OBRIVIA.Data.DataManager)
+        Private Sub LoadResources(aeInterface As Host.InterfaceLevel, loDataManager As OBRIVIA.Data.DataManager)
             Dim loParameters As New OBRIVIA.Utilities.General.BaseCollection
             Dim loDT As New DataTable
             Try
                 loParameters.Add(My.Resources.Cls_Facade.eInterface, aeInterface)
                 If loDataManager.ExecuteStoredResult(My.Resources.Cls_Facade.spGetInterfaceJS, loParameters, loDT) Then
-                    If aeInterface = Host.OffsetLevel.Negative3 Then
+                    If aeInterface = Host.InterfaceLevel.Negative3 Then
                         For Each lrow As DataRow In loDT.Rows
                             mWebInterface.JSCollection.Add(lrow(My.Resources.Cls_Facade.JS).ToString())
                         Next
-                    ElseIf aeInterface = Host.OffsetLevel.Negative2 Then
+                    ElseIf aeInterface = Host.InterfaceLevel.Negative2 Then
                         For Each lrow As DataRow In loDT.Rows
                             mMobileInterface.JSCollection.Add(lrow(My.Resources.Cls_Facade.JS).ToString())
                         Next

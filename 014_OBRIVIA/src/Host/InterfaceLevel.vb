@@ -2,9 +2,9 @@ Imports OBRIVIA
 Namespace Global.Host
 
     ''' <summary>
-    ''' An unset OffsetLevel holds zero, which matches none of these members.
+    ''' An unset InterfaceLevel holds zero, which matches none of these members.
     ''' </summary>
-    Friend Enum OffsetLevel As Integer
+    Friend Enum InterfaceLevel As Integer
         Negative3 = -3
         Negative2 = -2
         Negative1 = -1

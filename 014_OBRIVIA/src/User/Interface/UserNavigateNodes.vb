@@ -308,7 +308,7 @@ Namespace User.Interface
                 Dim uiDataManager As OBRIVIA.Data.DataManager = Nothing
                 Try
                     uiDataManager = New OBRIVIA.Data.DataManager(aNavigateNode.SQLConStringId, False, Nothing)
-                    Dim RefreshXmlFormat As Boolean = False
+                    Dim isTreeResult As Boolean = False
                     If TypeOfSentencerow Is Nothing Then
                         ' The sentence runs without parameters. Values were already substituted as
                         ' text by ParseSQL.
@@ -316,13 +316,13 @@ Namespace User.Interface
                         ' Both columns must be present for the result to count as a tree. Missing
                         ' either one makes every row flat.
                         If Not subNodesDataView Is Nothing AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString137()) AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString257()) Then
-                            RefreshXmlFormat = True
+                            isTreeResult = True
                             ' The first level is selected with the auto node's ParentNodeId, so
                             ' its top rows take the auto node's place.
                             subNodesDataView.RowFilter = String.Format(StringTable.GetString291(), aNavigateNode.ParentNodeId)
                         End If
                     Else
-                        RefreshXmlFormat = True
+                        isTreeResult = True
                         ' Deeper levels reuse the caller's view and are selected with the current
                         ' generated node's id.
                         subNodesDataView = TypeOfSentencerow
@@ -334,7 +334,7 @@ Namespace User.Interface
                         node = New NavigationNode
                         node.Level = ReadLevel
                         With node
-                            If RefreshXmlFormat Then
+                            If isTreeResult Then
                                 .NodeId = nodeRow(StringTable.GetString137()).ToString
                                 .ParentNodeId = nodeRow(StringTable.GetString257()).ToString
                             Else
@@ -395,7 +395,7 @@ Namespace User.Interface
                             ' Unlike the top-level overload, the node is added before the depth
                             ' check. At mc_MaxLevel it is kept, but its children are not loaded.
                             If ReadLevel < mc_MaxLevel Then
-                                If RefreshXmlFormat Then
+                                If isTreeResult Then
                                     loadNavigationNodes(node.ChildNodes, node, aUserSecurityConfig, CallingDataManager, NodesDataView, ReadLevel + 1, subNodesDataView)
                                 Else
                                     ' A flat result has no tree of its own. Each generated node

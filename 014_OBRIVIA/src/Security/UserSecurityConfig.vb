@@ -1937,16 +1937,16 @@ Namespace Security
         ' ----------------------------------------------------------------
         ' Load menu security info from table  
         ' ----------------------------------------------------------------
-        Private Sub LoadMenuSecurity(ByVal folderName As String, ByVal canView As Boolean)
+        Private Sub LoadMenuSecurity(ByVal nodeId As String, ByVal canView As Boolean)
 
             Dim lNodeSecurity As New UserNodeSecurity
 
             'Generates the object
-            lNodeSecurity._nodeId = folderName
+            lNodeSecurity._nodeId = nodeId
             lNodeSecurity._canAccess = canView
 
             'If exists remove it
-            If _nodeSecurity.Contains(folderName) Then _nodeSecurity.Remove(folderName)
+            If _nodeSecurity.Contains(nodeId) Then _nodeSecurity.Remove(nodeId)
 
             'Add the element
             _nodeSecurity.Add(lNodeSecurity)

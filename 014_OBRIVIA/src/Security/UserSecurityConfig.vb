@@ -2748,7 +2748,7 @@ Namespace Security
         ' ----------------------------------------------------------------
         ' Loads the information from the DB
         ' ----------------------------------------------------------------
-        Private Sub Load(ByVal lUserid As String)
+        Private Sub Load(ByVal pUserName As String)
 
             Dim lDM As DataManager = Nothing
             Dim lParameters As New BaseCollection
@@ -2763,7 +2763,7 @@ Namespace Security
                 If lDM.ExecuteStoredResult(StringTable.GetString183(), lParameters, lData) Then
 
                     If lData.Rows.Count = 0 Then
-                        Throw New LocalizedException(StringTable.GetString184(), lUserid)
+                        Throw New LocalizedException(StringTable.GetString184(), pUserName)
                     End If
 
                     For Each lRowData As DataRow In lData.Rows
@@ -2807,7 +2807,7 @@ Namespace Security
 
                 Else
 
-                    Throw New LocalizedException(StringTable.GetString188(), lUserid, lDM.LastException.Message)
+                    Throw New LocalizedException(StringTable.GetString188(), pUserName, lDM.LastException.Message)
 
                 End If
 

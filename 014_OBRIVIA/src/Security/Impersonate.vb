@@ -12,8 +12,8 @@ Namespace Security
 ''' the same instance to end it.
 ''' </summary>
 Public Class Impersonate
-    Dim START_IMPERSONATION_FUNCTIONAL_VALUE As Integer = 2                     'Do not change this value.
-    Dim READ_IMPERSONATION_FUNCTIONAL_VALUE As Integer = 0                      'Do not change this value.
+    Dim LOGON32_LOGON_INTERACTIVE As Integer = 2                                'Do not change this value.
+    Dim LOGON32_PROVIDER_DEFAULT As Integer = 0                                 'Do not change this value.
     Dim impersonationHandle As System.Security.Principal.WindowsImpersonationContext 'This object holds the impersonation context after the windows user is impersonated
 
 #Region "Public Methods"
@@ -66,7 +66,7 @@ Public Class Impersonate
         results = False
 
         'Revert to the process identity, log on the given windows user and impersonate a duplicate of its token.
-        If NativeMethods.RevertToSelf() <> 0 AndAlso NativeMethods.LogonUserA(userName, domain, password, START_IMPERSONATION_FUNCTIONAL_VALUE, READ_IMPERSONATION_FUNCTIONAL_VALUE, tokenHandle) <> 0 AndAlso NativeMethods.DuplicateToken(tokenHandle, 2, dupeTokenHandle) <> 0 Then
+        If NativeMethods.RevertToSelf() <> 0 AndAlso NativeMethods.LogonUserA(userName, domain, password, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, tokenHandle) <> 0 AndAlso NativeMethods.DuplicateToken(tokenHandle, 2, dupeTokenHandle) <> 0 Then
             newId = New System.Security.Principal.WindowsIdentity(dupeTokenHandle)
             impersonationHandle = newId.Impersonate()
             If impersonationHandle IsNot Nothing Then results = True

@@ -18,9 +18,9 @@ Namespace My.Resources
 
         ' Result tables of Profile_GetComplete, in the order the procedure returns them.
         Public Const spGetCompleteProfileOutput As String = "Default_StartUp_Page,WebInterface,MobileInterface"
-        Public Const Default_StartUp_Page1 As String = "Default_StartUp_Page"
-        Public Const WebInterface1 As String = "WebInterface"
-        Public Const MobileInterface As String = "MobileInterface"
+        Public Const Default_StartUp_Page As String = "Default_StartUp_Page"
+        Public Const WebInterfaceTable As String = "WebInterface"
+        Public Const MobileInterfaceTable As String = "MobileInterface"
 
         ' Columns of the start page and interface rows.
         Public Const pageName As String = "PageName"
@@ -46,8 +46,8 @@ Namespace My.Resources
 
         ' Keys of the serialized profile.
         Public Const WebInterface As String = "WebInterface"
-        Public Const MobileInterface1 As String = "MobileInterface"
-        Public Const DefaultStartUpPageName1 As String = "DefaultStartUpPageName"
+        Public Const MobileInterface As String = "MobileInterface"
+        Public Const DefaultStartUpPageName As String = "DefaultStartUpPageName"
 
         ' Lower-case text looked for in the lower-cased user agent of a mobile browser.
         Public Const Android As String = "android"

@@ -81,15 +81,15 @@ Namespace User.Interface
         Protected Overridable Sub GetObjectData(info As SerializationInfo, context As StreamingContext) Implements ISerializable.GetObjectData
             info.AddValue(My.Resources.Cls_Facade.ProfileName, mProfileName)
             info.AddValue(My.Resources.Cls_Facade.WebInterface, mWebInterface)
-            info.AddValue(My.Resources.Cls_Facade.MobileInterface1, mMobileInterface)
-            info.AddValue(My.Resources.Cls_Facade.DefaultStartUpPageName1, mDefaultStartUpPageName)
+            info.AddValue(My.Resources.Cls_Facade.MobileInterface, mMobileInterface)
+            info.AddValue(My.Resources.Cls_Facade.DefaultStartUpPageName, mDefaultStartUpPageName)
         End Sub
 
         Protected Sub New(info As SerializationInfo, context As StreamingContext)
             mProfileName = info.GetString(My.Resources.Cls_Facade.ProfileName)
             mWebInterface = CType(info.GetValue(My.Resources.Cls_Facade.WebInterface, GetType(UserNavigateNodes.UserInterface)), UserNavigateNodes.UserInterface)
-            mMobileInterface = CType(info.GetValue(My.Resources.Cls_Facade.MobileInterface1, GetType(UserNavigateNodes.UserInterface)), UserNavigateNodes.UserInterface)
-            mDefaultStartUpPageName = info.GetString(My.Resources.Cls_Facade.DefaultStartUpPageName1)
+            mMobileInterface = CType(info.GetValue(My.Resources.Cls_Facade.MobileInterface, GetType(UserNavigateNodes.UserInterface)), UserNavigateNodes.UserInterface)
+            mDefaultStartUpPageName = info.GetString(My.Resources.Cls_Facade.DefaultStartUpPageName)
         End Sub
 #End Region
 
@@ -111,12 +111,12 @@ Namespace User.Interface
                 If loDataManager.ExecuteStoredResult(My.Resources.Cls_Facade.spGetCompleteProfile, loParameters, lds, My.Resources.Cls_Facade.spGetCompleteProfileOutput) Then
                     ' A result table with no rows throws on Rows(0), and the error surfaces as the
                     ' profile-loading exception below.
-                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.Default_StartUp_Page1).Rows(0)) Then
-                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.Default_StartUp_Page1).Rows(0)
+                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.Default_StartUp_Page).Rows(0)) Then
+                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.Default_StartUp_Page).Rows(0)
                         mDefaultStartUpPageName = row(My.Resources.Cls_Facade.pageName).ToString()
                     End If
-                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.WebInterface1).Rows(0)) Then
-                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.WebInterface1).Rows(0)
+                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.WebInterfaceTable).Rows(0)) Then
+                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.WebInterfaceTable).Rows(0)
                         With mWebInterface
                             .InterfaceName = row(My.Resources.Cls_Facade.InterfaceName).ToString()
                             .Logo = row(My.Resources.Cls_Facade.Logo).ToString()
@@ -128,7 +128,7 @@ Namespace User.Interface
                             ' The start page column is optional. Without it, StartUpPageName is
                             ' left unset and DefaultStartUpPageName falls back to the profile
                             ' default.
-                            If lds.Tables(My.Resources.Cls_Facade.WebInterface1).Columns.Contains(My.Resources.Cls_Facade.StartUpPage) Then
+                            If lds.Tables(My.Resources.Cls_Facade.WebInterfaceTable).Columns.Contains(My.Resources.Cls_Facade.StartUpPage) Then
                                 .StartUpPageName = row(My.Resources.Cls_Facade.StartUpPage).ToString()
                             End If
                             ' CInt throws on a null database value, so these columns must always
@@ -143,8 +143,8 @@ Namespace User.Interface
                             LoadResources(Host.InterfaceLevel.Negative3, loDataManager)
                         End With
                     End If
-                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.MobileInterface).Rows(0)) Then
-                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.MobileInterface).Rows(0)
+                    If Not Utilities.General.Util.IsBlank(lds.Tables(My.Resources.Cls_Facade.MobileInterfaceTable).Rows(0)) Then
+                        Dim row As DataRow = lds.Tables(My.Resources.Cls_Facade.MobileInterfaceTable).Rows(0)
                         With mMobileInterface
                             .InterfaceName = row(My.Resources.Cls_Facade.InterfaceName).ToString()
                             .Logo = row(My.Resources.Cls_Facade.Logo).ToString()
@@ -153,7 +153,7 @@ Namespace User.Interface
                             .Style = row(My.Resources.Cls_Facade.Style).ToString()
                             .MainNavigateId = row(My.Resources.Cls_Facade.MainNavigateId).ToString()
                             .NavigateId = row(My.Resources.Cls_Facade.NavigateId).ToString()
-                            If lds.Tables(My.Resources.Cls_Facade.MobileInterface).Columns.Contains(My.Resources.Cls_Facade.StartUpPage) Then
+                            If lds.Tables(My.Resources.Cls_Facade.MobileInterfaceTable).Columns.Contains(My.Resources.Cls_Facade.StartUpPage) Then
                                 .StartUpPageName = row(My.Resources.Cls_Facade.StartUpPage).ToString()
                             End If
                             .DefaultPageSize = CInt(row(My.Resources.Cls_Facade.DefaultPageSize))

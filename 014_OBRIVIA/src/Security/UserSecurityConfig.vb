@@ -778,10 +778,10 @@ Namespace Security
                 If Not lRetVal._CanUpdate Then Return lRetVal._CanUpdate
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._displayName) Then Return lRetVal._CanUpdate
+                If Util.IsBlank(lRetVal._updateSmartFilter) Then Return lRetVal._CanUpdate
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._displayName), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._updateSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
 
             Catch ex As Exception
@@ -808,10 +808,10 @@ Namespace Security
                 If Not lRetVal._CanInsert Then Return lRetVal._CanInsert
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._category) Then Return lRetVal._CanInsert
+                If Util.IsBlank(lRetVal._insertSmartFilter) Then Return lRetVal._CanInsert
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._category), ObjectSettings, ObjectWhere, lDm, dataSentence)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._insertSmartFilter), ObjectSettings, ObjectWhere, lDm, dataSentence)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString81(), ObjectSettings.ObjectName)
@@ -837,10 +837,10 @@ Namespace Security
                 If Not lRetVal._CanDelete Then Return lRetVal._CanDelete
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._helpText) Then Return lRetVal._CanDelete
+                If Util.IsBlank(lRetVal._deleteSmartFilter) Then Return lRetVal._CanDelete
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._helpText), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._deleteSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString82(), ObjectSettings.ObjectName)
@@ -866,10 +866,10 @@ Namespace Security
                 Dim lRetVal As Objects.Security.UserObjectSecurity = ObjectSecurity.Item(ObjectSettings.ObjectName)
 
                 'If the smart filter does not exists, returns the global configuration
-                If Util.IsBlank(lRetVal._groupName) Then Return lRetVal._Visible
+                If Util.IsBlank(lRetVal._viewSmartFilter) Then Return lRetVal._Visible
 
                 'In other case, check the smart filter
-                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._groupName), ObjectSettings, ObjectWhere, lDm, Nothing)
+                Return SQLStatementMeetsConstraints(ReplaceVars(lRetVal._viewSmartFilter), ObjectSettings, ObjectWhere, lDm, Nothing)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString79(), ObjectSettings.ObjectName)
@@ -895,10 +895,10 @@ Namespace Security
                 If Not lObjectSecurity._CollectionVisible Then Return StringTable.GetString83()
 
                 'If there is no view filter, returns no filter
-                If Util.IsBlank(lObjectSecurity._tagName) Then Return StringTable.GetString52()
+                If Util.IsBlank(lObjectSecurity._collectionViewSmartFilter) Then Return StringTable.GetString52()
 
                 'In other case, returns the view filter
-                Return ReplaceVars(lObjectSecurity._tagName)
+                Return ReplaceVars(lObjectSecurity._collectionViewSmartFilter)
 
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString84(), SecurityObjectSettings.ObjectName)
@@ -1083,7 +1083,7 @@ Namespace Security
                 If Not lRetVal._CollectionVisible Then Return StringTable.GetString83()
 
                 'In other case, returns the global configuration
-                Return ReplaceVars(lRetVal._tagName)
+                Return ReplaceVars(lRetVal._collectionViewSmartFilter)
 
 
             Catch ex As Exception
@@ -1102,7 +1102,7 @@ Namespace Security
             If Not GetPropertySecurity().Contains(objectName, PropertyName) Then Return True
 
             'In other case, returns the property security
-            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canWrite
+            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canView
 
         End Function
 
@@ -1116,7 +1116,7 @@ Namespace Security
             If Not GetPropertySecurity().Contains(objectName, PropertyName) Then Return True
 
             'In other case, returns the property security
-            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canRead
+            Return Me.GetPropertySecurity().GetProperty(objectName, PropertyName)._canUpdate
 
         End Function
 
@@ -1145,7 +1145,7 @@ Namespace Security
             If Not GetReportSecurity().Contains(ReportName) Then Return True
 
             'In other case, returns the report security
-            Return Me.GetReportSecurity().GetReport(ReportName)._isVisible
+            Return Me.GetReportSecurity().GetReport(ReportName)._canPrint
 
 
         End Function
@@ -1479,11 +1479,11 @@ Namespace Security
             lObjectItem._Printable = CanPrint
             lObjectItem._CollectionVisible = CanViewCollection
 
-            lObjectItem._helpText = DeleteSmartFilter
-            lObjectItem._displayName = UpdateSmartFilter
-            lObjectItem._groupName = ViewSmartFilter
-            lObjectItem._category = InsertSmartFilter
-            lObjectItem._tagName = CollectionViewSmartFilter
+            lObjectItem._deleteSmartFilter = DeleteSmartFilter
+            lObjectItem._updateSmartFilter = UpdateSmartFilter
+            lObjectItem._viewSmartFilter = ViewSmartFilter
+            lObjectItem._insertSmartFilter = InsertSmartFilter
+            lObjectItem._collectionViewSmartFilter = CollectionViewSmartFilter
 
             'If exists remove it
             If _objectSecurity.Contains(ObjectName) Then _objectSecurity.Remove(ObjectName)
@@ -1604,8 +1604,8 @@ Namespace Security
             'Generates the object
             lDatasecurityItem._objectName = ObjectName
             lDatasecurityItem._propertyName = PropertyName
-            lDatasecurityItem._canWrite = CanView
-            lDatasecurityItem._canRead = CanUpdate
+            lDatasecurityItem._canView = CanView
+            lDatasecurityItem._canUpdate = CanUpdate
 
             'If exists remove it
             If _propertySecurity.Contains(ObjectName, PropertyName) Then _propertySecurity.Remove(ObjectName, PropertyName)
@@ -1734,7 +1734,7 @@ Namespace Security
             lProcessSecurity._objectName = ObjectName
             lProcessSecurity._processName = ProcessName
             lProcessSecurity._isAllowed = CanRun
-            lProcessSecurity._remarks = IIf(Not Util.IsBlank(SmartFilter), StringTable.GetString121() & SmartFilter & StringTable.GetString122(), StringTable.GetString52()).ToString
+            lProcessSecurity._smartFilter = IIf(Not Util.IsBlank(SmartFilter), StringTable.GetString121() & SmartFilter & StringTable.GetString122(), StringTable.GetString52()).ToString
 
             'If exists remove it
             If _processSecurity.Contains(ObjectName, ProcessName) Then _processSecurity.Remove(ObjectName, ProcessName)
@@ -1837,7 +1837,7 @@ Namespace Security
 
             'Generates the object
             lReportSecurity._reportName = reportName
-            lReportSecurity._isVisible = canPrint
+            lReportSecurity._canPrint = canPrint
 
             'If exists remove it
             If _reportSecurity.Contains(reportName) Then _reportSecurity.Remove(reportName)
@@ -1937,16 +1937,16 @@ Namespace Security
         ' ----------------------------------------------------------------
         ' Load menu security info from table  
         ' ----------------------------------------------------------------
-        Private Sub LoadMenuSecurity(ByVal folderName As String, ByVal canView As Boolean)
+        Private Sub LoadMenuSecurity(ByVal nodeId As String, ByVal canView As Boolean)
 
             Dim lNodeSecurity As New UserNodeSecurity
 
             'Generates the object
-            lNodeSecurity._nodeId = folderName
+            lNodeSecurity._nodeId = nodeId
             lNodeSecurity._canAccess = canView
 
             'If exists remove it
-            If _nodeSecurity.Contains(folderName) Then _nodeSecurity.Remove(folderName)
+            If _nodeSecurity.Contains(nodeId) Then _nodeSecurity.Remove(nodeId)
 
             'Add the element
             _nodeSecurity.Add(lNodeSecurity)
@@ -2748,7 +2748,7 @@ Namespace Security
         ' ----------------------------------------------------------------
         ' Loads the information from the DB
         ' ----------------------------------------------------------------
-        Private Sub Load(ByVal lUserid As String)
+        Private Sub Load(ByVal pUserName As String)
 
             Dim lDM As DataManager = Nothing
             Dim lParameters As New BaseCollection
@@ -2763,7 +2763,7 @@ Namespace Security
                 If lDM.ExecuteStoredResult(StringTable.GetString183(), lParameters, lData) Then
 
                     If lData.Rows.Count = 0 Then
-                        Throw New LocalizedException(StringTable.GetString184(), lUserid)
+                        Throw New LocalizedException(StringTable.GetString184(), pUserName)
                     End If
 
                     For Each lRowData As DataRow In lData.Rows
@@ -2807,7 +2807,7 @@ Namespace Security
 
                 Else
 
-                    Throw New LocalizedException(StringTable.GetString188(), lUserid, lDM.LastException.Message)
+                    Throw New LocalizedException(StringTable.GetString188(), pUserName, lDM.LastException.Message)
 
                 End If
 

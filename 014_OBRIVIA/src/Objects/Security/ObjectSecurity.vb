@@ -19,11 +19,11 @@ Namespace Objects.Security
     Public _Visible As Boolean = True
     Public _Printable As Boolean = True
     Public _CollectionVisible As Boolean = True
-    Friend _displayName As String
-    Friend _category As String
-    Friend _helpText As String
-    Friend _groupName As String
-    Friend _tagName As String
+    Friend _updateSmartFilter As String
+    Friend _insertSmartFilter As String
+    Friend _deleteSmartFilter As String
+    Friend _viewSmartFilter As String
+    Friend _collectionViewSmartFilter As String
 
 End Class
 
@@ -71,11 +71,11 @@ End Class
 
 #Region "User Report: UserReportSecurity"
 ''' <summary>
-''' _isVisible starts False, unlike the object flags, which start True.
+''' _canPrint starts False, unlike the object flags, which start True.
 ''' </summary>
 <Serializable> Public Class UserReportSecurity
     Friend _reportName As String
-    Friend _isVisible As Boolean
+    Friend _canPrint As Boolean
 End Class
 
 <Serializable> Public Class UserReportSecurityCollection
@@ -139,7 +139,7 @@ End Class
     Friend _objectName As String
     Friend _processName As String
     Friend _isAllowed As Boolean
-    Friend _remarks As String
+    Friend _smartFilter As String
 
     ''' <summary>
     ''' The key is the object name, a separator, then the process name. Remove, Contains and

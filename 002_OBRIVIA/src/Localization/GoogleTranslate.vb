@@ -82,7 +82,9 @@ Namespace Localization
                 End If
             Next
 
-            Dim response As TranslationsListResponse = service.Translations.List(srcText, toLang).Execute()
+            Dim request = service.Translations.List(srcText, toLang)
+            request.Source = fromLang
+            Dim response As TranslationsListResponse = request.Execute()
             Dim tList As New List(Of String)
             ' Results are taken in response order. Callers index them by position against srcText.
             For Each trans In response.Translations
@@ -112,8 +114,7 @@ Namespace Localization
 
                 Dim cmd As New SqlCommand(sSql)
 
-                ' ExucuteQuery returns Nothing on any database error, which ends the loop the same
-                ' way an empty result does.
+                ' ExucuteQuery throws on any database error, which the catch below wraps.
                 dt = ExucuteQuery(cmd)
 
                 Dim TextList As New List(Of String)
@@ -211,8 +212,7 @@ Namespace Localization
         End Sub
 
         ''' <summary>
-        ''' Returns Nothing instead of throwing on any open or fill failure, so callers must check
-        ''' for Nothing.
+        ''' Rethrows any open or fill failure to the caller.
         ''' </summary>
         Private Shared Function ExucuteQuery(ByVal cmd As SqlCommand) As DataTable
 
@@ -235,7 +235,7 @@ Namespace Localization
 
             Catch ex As Exception
 
-                Return Nothing
+                Throw
 
             Finally
 

@@ -463,7 +463,7 @@ Public Class Search
 
             dict.Add(StringTable.GetStringEntry68(), UserId)
 
-            datam.ExecuteStoredResult(StringTable.GetStringEntry86(), dict, dt)
+            If Not datam.ExecuteStoredResult(StringTable.GetStringEntry86(), dict, dt) Then Throw datam.LastException
 
             Dim iOrder As Integer = 0
             For Each row As DataRow In dt.Rows
@@ -714,7 +714,7 @@ Public Class Search
                 ' Callers only get here when the view has at least one row.
                 saveParams.Add(StringTable.GetStringEntry70(), fview(0)(StringTable.GetStringEntry70()).ToString)
                 saveParams.Add(StringTable.GetStringEntry108(), result)
-                dmSave.ExecuteStored(StringTable.GetStringEntry109(), saveParams)
+                If Not dmSave.ExecuteStored(StringTable.GetStringEntry109(), saveParams) Then Throw dmSave.LastException
                 Return result
             Catch ex As Exception
                 ' A save failure is wrapped here and then wrapped again by the outer catch.
@@ -753,7 +753,7 @@ Public Class Search
                 Next
             End If
             result.Append(String.Format(StringTable.GetStringEntry97(),
-                                                    dm.QuoteName(cnf.TableName, parentTable.Schema, parentTable.ConnStringId), onjoin.ToString) & StringTable.GetStringEntry21())
+                                                    dm.QuoteName(cnf.TableName, cnf.Schema, cnf.ConnStringId), onjoin.ToString) & StringTable.GetStringEntry21())
         End If
 
         For Each table As ObjectAditionalTableSettings In cnf.AdditionalTables.Values

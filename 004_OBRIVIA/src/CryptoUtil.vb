@@ -29,11 +29,16 @@ Friend Class CryptoUtil
             aProvider.Padding = PaddingMode.Zeros
             aProvider.IV = aIV
             aProvider.Key = Key
-            Dim aEncrypted As Byte() = aProvider.CreateEncryptor().TransformFinalBlock(aBytes, 0, aBytes.Length)
+            Dim aEncrypted As Byte()
+            Using aEncryptor As ICryptoTransform = aProvider.CreateEncryptor()
+                aEncrypted = aEncryptor.TransformFinalBlock(aBytes, 0, aBytes.Length)
+            End Using
             aProvider.Clear()
             Return aEncrypted
         Catch ex As CryptographicException
             Throw New CryptographicException(ex.Message)
+        Finally
+            aProvider.Dispose()
         End Try
     End Function
 

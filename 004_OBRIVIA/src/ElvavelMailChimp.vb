@@ -309,7 +309,10 @@ Public Class ElvavelMailChimp
 
             ' upload to Mailchimp list
             If Not Util.IsBlank(ListId) Then
-                UploadPotentialContacts(New EntityCollection(fg.c_e_, String.Format(fg.c_F, EscapeSql(EmailAddress)), Ret.ConfToken), Ret, ListId)
+                If Not UploadPotentialContacts(New EntityCollection(fg.c_e_, String.Format(fg.c_F, EscapeSql(EmailAddress)), Ret.ConfToken), Ret, ListId) Then
+                    Ret.Success = False
+                    Return False
+                End If
             End If
 
             Ret.Success = True
@@ -735,7 +738,7 @@ Public Class ElvavelMailChimp
                     client_campaigns = GetReportSentTo(apikey, aCampaign.Id)
                     ' Recipients go to the stored procedure as one table. Its result is not
                     ' checked, so a failure here adds nothing to strError.
-                    If client_campaigns.Count > 0 Then
+                    If client_campaigns IsNot Nothing AndAlso client_campaigns.Count > 0 Then
                         Dim dt As DataTable = SQLUtilities.ArrayToDatatable(client_campaigns.ToList)
                         pars.Clear()
                         pars.Add(fg.c_Y, dt)
@@ -843,7 +846,7 @@ Public Class ElvavelMailChimp
 
                 'Campaign to reach insert process
                 client_campaigns = GetReportSentTo(apikey, aCampaign.Id)
-                If client_campaigns.Count > 0 Then
+                If client_campaigns IsNot Nothing AndAlso client_campaigns.Count > 0 Then
                     Dim dt As DataTable = SQLUtilities.ArrayToDatatable(client_campaigns.ToList)
                     pars.Clear()
                     pars.Add(fg.c_Y, dt)
@@ -852,7 +855,7 @@ Public Class ElvavelMailChimp
                 End If
 
                 campaign_opens = GetReportOpens(apikey, aCampaign.Id)
-                For Each Row In campaign_opens
+                For Each Row In If(campaign_opens, Enumerable.Empty(Of Open)())
                     exp = New EntityObject(fg.Di_, fg.DJ & EscapeSql(aCampaign.Id) & fg.Dj_ & EscapeSql(Row.EmailAddress) & fg.a_G, Ret.ConfToken, SubDs)
                     exp(fg.DK) = aCampaign.Id
                     exp(fg.CX) = Row.EmailAddress
@@ -871,7 +874,7 @@ Public Class ElvavelMailChimp
                 Next
 
                 campaign_clicked_urls = GetReportUrlClicks(apikey, aCampaign.Id)
-                For Each clickedU In campaign_clicked_urls
+                For Each clickedU In If(campaign_clicked_urls, Enumerable.Empty(Of UrlClicked)())
                     ' One extra request per clicked link. The time a refresh takes grows with the
                     ' number of links in the campaign.
                     campaign_clicks_members = GetClickReportMembers(apikey, aCampaign.Id, clickedU.Id)
@@ -1401,7 +1404,7 @@ Public Class ElvavelMailChimp
             If Not Util.IsBlank(PreviewText) Then newcampaign(fg.c_t_) = PreviewText
             newcampaign(fg.a_L) = Title
             newcampaign(fg.c_q_) = [Type]
-            If Not Util.IsBlank(Folder) Then newcampaign(fg.d_A) = Folder
+            If Not Util.IsBlank(Folder) Then newcampaign(fg.c_u_) = Folder
             newcampaign(fg.c_v_) = ListId
             newcampaign(fg.k_) = FromName
             newcampaign(fg.j_) = ReplyTo
@@ -1435,6 +1438,8 @@ Public Class ElvavelMailChimp
         Catch UnhandledException As Exception
             Ret.LastException = UnhandledException
             Return False
+        Finally
+            If subdsData IsNot Nothing Then subdsData.Close()
         End Try
     End Function
 
@@ -2065,9 +2070,8 @@ Public Class ElvavelMailChimp
 
             Dim manager As New MailChimpManager(apikey)
             ' The same status goes into StatusIfNew and Status, so a new member and an existing
-            ' member end in the same state. CStr throws on DBNull, so a contact with no language
-            ' fails here; the catch below records the error and returns Nothing.
-            Dim objContact As New Member With {.EmailAddress = CStr(enty(fg.CX)), .StatusIfNew = newStatus, .Language = CStr(enty(fg.c_b_)), .Status = newStatus}
+            ' member end in the same state. A contact with no language is sent without one.
+            Dim objContact As New Member With {.EmailAddress = CStr(enty(fg.CX)), .StatusIfNew = newStatus, .Language = If(Util.IsBlank(enty(fg.c_b_)), Nothing, CStr(enty(fg.c_b_))), .Status = newStatus}
             objContact.MergeFields.Add(fg.d_Y, enty(fg.Cx_))
             If Not Util.IsBlank(enty(fg.d_y_)) Then objContact.MergeFields.Add(fg.d_Z, enty(fg.d_y_))
             'filling address info

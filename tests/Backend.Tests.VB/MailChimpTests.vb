@@ -50,6 +50,7 @@ Public Class MailChimpTests
         Api(key, "POST", "templates", New With {.name = "Plain", .html = "<p>*|FNAME|*</p>"})
         Dim campaignId As String = CStr(Api(key, "POST", "campaigns", New With {.type = "regular", .recipients = New With {.list_id = listId},
             .settings = New With {.subject_line = "Winter", .title = "Winter sale", .from_name = "Shop", .reply_to = "shop@example.org"}})("id"))
+        Dim draftId As String = CStr(Api(key, "POST", "campaigns", New With {.type = "regular", .recipients = New With {.list_id = listId}, .settings = New With {.title = "Spring"}})("id"))
 
         ' A key MailChimp did not issue is refused before anything is stored or imported.
         Dim settings As New EntityObject("MailChimpSetting", "SettingKey = 'ApiKey'", Token)
@@ -63,6 +64,8 @@ Public Class MailChimpTests
         Assert.Equal("Customers", Database.Scalar("SELECT Name FROM MailChimpLists WHERE MailChimpId = @p0", listId))
         Assert.Equal("Plain", Database.Scalar("SELECT Name FROM MailChimpTemplates WHERE Name = 'Plain' AND Active = 1"))
         Assert.Equal("save", Database.Scalar("SELECT Status FROM MailChimpCampaigns WHERE MailChimpId = @p0", campaignId))
+        ' A draft has no reports yet; the campaigns after it are imported all the same.
+        Assert.Equal("save", Database.Scalar("SELECT Status FROM MailChimpCampaigns WHERE MailChimpId = @p0", draftId))
 
         ' A contact uploaded to the list becomes a subscribed member there.
         Dim email As String = "ana." & key.Substring(0, 6) & "@example.org"

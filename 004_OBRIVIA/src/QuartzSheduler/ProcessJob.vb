@@ -135,6 +135,9 @@ Namespace QuartzSheduler
                 BaseCollection.Item(Description) = Message
                 DataManager.ExecuteStored(My.Resources.PRJOBSTARTLOG, BaseCollection)
                 DataManager.Close()
+                If DataManager.LastException IsNot Nothing Then
+                    Throw New InvalidOperationException(DataManager.LastException.Message, DataManager.LastException)
+                End If
             Catch ex As Exception
                 LogError(String.Format(My.Resources.PrJobEndLogError, JobName, Message, ex.Message), Constants.QUARTZLOG)
             End Try

@@ -159,9 +159,9 @@ Public Class SysImports
 
                     Dim di As DirectoryInfo = New DirectoryInfo(Ret.ConfToken.MapPath(Path))
 
-                    ' Files are counted before deleting. If this file is the only match in its
+                    ' Entries are counted before deleting. If this file is the only match in its
                     ' folder, the folder is removed as well.
-                    If di.Parent.GetFiles(LocalizedApplication.Current.Strings.SearchAllString).Length > 1 Then
+                    If di.Parent.GetFileSystemInfos(LocalizedApplication.Current.Strings.SearchAllString).Length > 1 Then
                         File.Delete(Ret.ConfToken.MapPath(Path))
                     Else
                         File.Delete(Ret.ConfToken.MapPath(Path))

@@ -945,7 +945,11 @@ Public Class SysProcess
             Dim myalternateView As AlternateView = AlternateView.CreateAlternateViewFromString(Body, Nothing, MediaTypeNames.Text.Plain)
             Mail.AlternateViews.Add(myalternateView)
             Mail.IsBodyHtml = False
-            smtpClient.Send(Mail)
+            Try
+                smtpClient.Send(Mail)
+            Finally
+                smtpClient.Dispose()
+            End Try
             Ret.Success = True
             Ret.SuccessMessage = String.Format(OBRIVIA_APP_MESSAGES.APP_MESSAGE_MAIL_SENT)
             Return True

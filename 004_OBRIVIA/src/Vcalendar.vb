@@ -138,10 +138,14 @@ Public Class Vcalendar
                 SmtpM.EnableSsl = oConf.UseSSL
                 mailMsg.From = New System.Net.Mail.MailAddress(oConf.Account, oConf.VisibleName)
             End If
-            SmtpM.Send(mailMsg)
-            ' Disposing the message also disposes its attachments and views, which releases the
-            ' attachment file.
-            mailMsg.Dispose()
+            Try
+                SmtpM.Send(mailMsg)
+            Finally
+                ' Disposing the message also disposes its attachments and views, which releases the
+                ' attachment file.
+                mailMsg.Dispose()
+                SmtpM.Dispose()
+            End Try
         Catch ex As Exception
             Throw New InvalidOperationException(ex.Message)
         End Try
@@ -335,13 +339,13 @@ Public Class Vcalendar
         Dim hours As Integer = 0
         Dim minutes As Integer = 0
         weeks = DateDiff(DateInterval.Weekday, tmp, ReminderDate)
-        tmp = DateAdd(DateInterval.Weekday, weeks, tmp)
+        tmp = DateAdd(DateInterval.WeekOfYear, weeks, tmp)
         days = DateDiff(DateInterval.Day, tmp, ReminderDate)
         tmp = DateAdd(DateInterval.Day, days, tmp)
         hours = DateDiff(DateInterval.Hour, tmp, ReminderDate)
         tmp = DateAdd(DateInterval.Hour, hours, tmp)
         minutes = DateDiff(DateInterval.Minute, tmp, ReminderDate)
-        Return "TRIGGER:-P" & Math.Abs(days) & "DT" & Math.Abs(hours) & "H" & Math.Abs(minutes) & "M" & "S"
+        Return "TRIGGER:-P" & Math.Abs(weeks * 7 + days) & "DT" & Math.Abs(hours) & "H" & Math.Abs(minutes) & "M"
     End Function
 
 End Class

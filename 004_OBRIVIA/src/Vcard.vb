@@ -101,9 +101,13 @@ Public Class VCard
                 oSMTPClient.EnableSsl = oConf.UseSSL
                 mailMsg.From = New System.Net.Mail.MailAddress(oConf.Account, oConf.VisibleName)
             End If
-            oSMTPClient.Send(mailMsg)
-            ' Disposing the message also disposes the attachment and its memory stream.
-            mailMsg.Dispose()
+            Try
+                oSMTPClient.Send(mailMsg)
+            Finally
+                ' Disposing the message also disposes the attachment and its memory stream.
+                mailMsg.Dispose()
+                oSMTPClient.Dispose()
+            End Try
 
         Catch ex As Exception
             Throw New InvalidOperationException(ex.Message)

@@ -305,7 +305,7 @@ Public Class MasterTable
             Return SQLUtilities.DataTableToList(dt, Nothing)
 
         Catch ex As Exception
-            Throw New LocalizedException(eFwErrorMessages.MastertableSelectFailed, _TableName, Where)
+            Throw New LocalizedException(ex, eFwErrorMessages.MastertableSelectFailed, _TableName, Where)
         Finally
             dm.Close()
         End Try
@@ -609,7 +609,9 @@ Public Class MasterTable
             Dim result As DataTable = dm.DataTable(String.Format(My.Resources.Queries.MASTERTABLE_SELECT_LIST_POSIBLEDESCRIP, _TableName, Field.ColumnName))
 
             If result IsNot Nothing AndAlso result.Rows.Count > 0 Then
+                Dim dmList As DataManager = dm
                 dm = New DataManager(result.Rows(0)(My.Resources.VALUE_DATASET).ToString, False, Nothing)
+                dmList.Close()
                 result = dm.DataTable(_userSecurity.ParseDefaultVars(result.Rows(0)(My.Resources.COMMAND_TEXT).ToString))
 
                 For Each dr As DataRow In result.Rows

@@ -231,11 +231,12 @@ Public Class ModuleToolbar
     ''' keep it. A blank ConnStringId keeps the button without running any query.
     ''' </summary>
     Public Shared Function _checkToolbarButtonSqlDisable(ByVal toolBarButton As ToolBarButton, ByVal aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig) As Boolean
+        Dim oManager As OBRIVIA.Data.DataManager = Nothing
         Try
             If Util.IsBlank(toolBarButton.ConnStringId) Then
                 Return False
             End If
-            Dim oManager As New OBRIVIA.Data.DataManager(toolBarButton.ConnStringId)
+            oManager = New OBRIVIA.Data.DataManager(toolBarButton.ConnStringId)
             ' When ConnStringId is set, SQLEnabled must not be Nothing, or Contains throws and
             ' the error is rethrown for this button. Text containing "I{" is expanded with the
             ' user's default variables and written back into the button.
@@ -253,6 +254,8 @@ Public Class ModuleToolbar
             ' Wraps every failure with the button id, so one failing query aborts loading of
             ' the whole toolbar.
             Throw New Exceptions.LocalizedException(ex, TextResources.CachedText141(), toolBarButton.ButtonId)
+        Finally
+            If oManager IsNot Nothing Then oManager.Close()
         End Try
     End Function
     ''' <summary>

@@ -160,6 +160,7 @@ Namespace OBRIVIA.Reporting
                     End If
                 End If
             Catch ex As Exception
+                ReportDoc.Dispose()
                 Throw New InvalidOperationException(String.Format(StringTable.Text22(), ReportPath), ex)
             End Try
         End Sub

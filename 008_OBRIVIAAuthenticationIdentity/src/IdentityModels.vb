@@ -68,7 +68,7 @@ Public Class AspNetUsers_Tokens
                         Next
                     End Using
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End Using
@@ -80,13 +80,15 @@ Public Class AspNetUsers_Tokens
         Dim connInfo As System.Configuration.ConnectionStringSettings = System.Web.Configuration.WebConfigurationManager.ConnectionStrings(resAccount.database_conn_string)
         Dim sRefreshData As String = Serialize(RefreshTicket.Identity)
         Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
-            For Each o In Items
-                If o.AccessToken = AccessToken Then
-                    o.RefreshData = sRefreshData
-                    o.RefreshToken = RefreshToken
-                    Exit For
-                End If
-            Next
+            SyncLock Items
+                For Each o In Items
+                    If o.AccessToken = AccessToken Then
+                        o.RefreshData = sRefreshData
+                        o.RefreshToken = RefreshToken
+                        Exit For
+                    End If
+                Next
+            End SyncLock
             conn.Open()
             Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_update,
                                                                           SqlText(RefreshToken),
@@ -103,14 +105,18 @@ Public Class AspNetUsers_Tokens
         Using conn = OBRIVIA.Utilities.SQL.DbProvider.CreateConnection(connInfo)
 
             Dim Row As AspNetUsers_Token = Nothing
-            For Each o In Items
-                If o.RefreshToken = RefreshToken Then
-                    Row = o
-                    Exit For
-                End If
-            Next
+            SyncLock Items
+                For Each o In Items
+                    If o.RefreshToken = RefreshToken Then
+                        Row = o
+                        Exit For
+                    End If
+                Next
+            End SyncLock
             If Not Row Is Nothing Then
-                Items.Remove(Row)
+                SyncLock Items
+                    Items.Remove(Row)
+                End SyncLock
                 conn.Open()
                 Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.AspNetUsers_Tokens_delete,
                          SqlText(RefreshToken)
@@ -143,7 +149,9 @@ Public Class AspNetUsers_Tokens
                 .InsertedDate = Date.Now,
                 .AppName = AppName
             }
-            Items.Add(token)
+            SyncLock Items
+                Items.Add(token)
+            End SyncLock
             Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(String.Format(resAccount.insert_token,
                                                             SqlText(UserId),
                                                             SqlText(AccessToken),
@@ -218,7 +226,9 @@ Public Class BasicRefreshTokenProvider
            .IssuedUtc = context.Ticket.Properties.IssuedUtc,
            .ExpiresUtc = DateTime.UtcNow.AddMinutes(Config.AppSettings!tokenExpirationTime.Value)
        }
-        context.Ticket.Identity.AddClaim(New System.Security.Claims.Claim(resAccount.textRefreshToken, RefreshToken))
+        If context.Ticket.Identity.FindFirst(resAccount.textRefreshToken) Is Nothing Then
+            context.Ticket.Identity.AddClaim(New System.Security.Claims.Claim(resAccount.textRefreshToken, RefreshToken))
+        End If
         Dim refreshTokenTicket As New Microsoft.Owin.Security.AuthenticationTicket(context.Ticket.Identity, refreshTokenProperties)
         AspNetUsers_Tokens.UpdateRefreshToken(context.OwinContext.Get(Of String)(My.Resources.Settings.ACCESS_TOKEN_NAME), RefreshToken, refreshTokenTicket)
 
@@ -229,12 +239,14 @@ Public Class BasicRefreshTokenProvider
 
         Try
             Dim token As AspNetUsers_Token = Nothing
-            For Each o In AspNetUsers_Tokens.Items
-                If o.RefreshToken = context.Token Then
-                    token = o
-                    Exit For
-                End If
-            Next
+            SyncLock AspNetUsers_Tokens.Items
+                For Each o In AspNetUsers_Tokens.Items
+                    If o.RefreshToken = context.Token Then
+                        token = o
+                        Exit For
+                    End If
+                Next
+            End SyncLock
             If Not token Is Nothing Then
                 Dim info As System.Security.Claims.ClaimsIdentity = AspNetUsers_Tokens.RemoveTokenFromRefresh(token.RefreshToken)
                 Dim refreshTokenProperties As New Microsoft.Owin.Security.AuthenticationProperties() With {
@@ -273,16 +285,16 @@ Public Class QueryStringOAuthBearerProvider
 End Class
 Public Class EmailService
     Implements Microsoft.AspNet.Identity.IIdentityMessageService
-    Public Function SendAsync(message As Microsoft.AspNet.Identity.IdentityMessage) As Task Implements Microsoft.AspNet.Identity.IIdentityMessageService.SendAsync
+    Public Async Function SendAsync(message As Microsoft.AspNet.Identity.IdentityMessage) As Task Implements Microsoft.AspNet.Identity.IIdentityMessageService.SendAsync
 
-        Dim smtp As New System.Net.Mail.SmtpClient()
-        Dim nwMsg As New System.Net.Mail.MailMessage
+        Using smtp As New System.Net.Mail.SmtpClient(), nwMsg As New System.Net.Mail.MailMessage
 
-        nwMsg.To.Add(message.Destination)
-        nwMsg.Subject = message.Subject
-        nwMsg.Body = message.Body
+            nwMsg.To.Add(message.Destination)
+            nwMsg.Subject = message.Subject
+            nwMsg.Body = message.Body
 
-        Return smtp.SendMailAsync(nwMsg)
+            Await smtp.SendMailAsync(nwMsg)
+        End Using
 
     End Function
 End Class

@@ -432,11 +432,13 @@ Namespace WebApiControllers
             Protected Overrides Function IsAuthorized(ByVal actionContext As HttpActionContext) As Boolean
                 If actionContext.Request.Headers.Authorization IsNot Nothing Then
                     Dim _found As Boolean = False
-                    For Each _token In AspNetUsers_Tokens.Items
-                        If _token.AccessToken = actionContext.Request.Headers.Authorization.Parameter Then
-                            _found = True
-                        End If
-                    Next
+                    SyncLock AspNetUsers_Tokens.Items
+                        For Each _token In AspNetUsers_Tokens.Items
+                            If _token.AccessToken = actionContext.Request.Headers.Authorization.Parameter Then
+                                _found = True
+                            End If
+                        Next
+                    End SyncLock
                     If Not _found Then
                         Return False
                     End If

@@ -95,7 +95,7 @@ Public Class Startup
     Private Shared Sub ReceiveAuthenticationCode(context As AuthenticationTokenReceiveContext)
         Dim accessToken As String = Nothing
 
-        If AccessTokens.TryGetValue(context.Token, accessToken) Then
+        If AccessTokens.TryRemove(context.Token, accessToken) Then
             context.DeserializeTicket(accessToken)
         End If
 

@@ -68,6 +68,7 @@ Public Class Utils
                 End Using
             End Using
         Catch myError As Exception
+            Return lResult
         End Try
         MyCache.AddItem(OBRIVIA.Utilities.Constants.PasswordValidator, lResult, -1)
         Return lResult

@@ -23,6 +23,12 @@ Public Class DataManagerTests
     End Sub
 
     <Fact>
+    Public Sub OneConnectionNamedForTheConfigurationAndTheDataServesBoth()
+        Dim both As New UserConnectionCollection("ApplicationServices", "ApplicationServices")
+        Assert.Equal(both.ConfConnString, both.MainDataConnString)
+    End Sub
+
+    <Fact>
     Public Sub ReadsRowsValuesAndPages()
         Dim dm As New DataManager("ApplicationServices")
         Dim table As String = NewTable(dm)

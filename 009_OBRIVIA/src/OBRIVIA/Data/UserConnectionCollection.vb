@@ -82,7 +82,8 @@ Namespace OBRIVIA.Data
                 For Each aConnectionStringSettings As ConnectionStringSettings In System.Configuration.ConfigurationManager.ConnectionStrings
                     If aConnectionStringSettings.Name.ToLower = ConfUserConnName.ToLower Then
                         aConfConnFound = True
-                    ElseIf aConnectionStringSettings.Name.ToLower = MainDataUserConnName.ToLower Then
+                    End If
+                    If aConnectionStringSettings.Name.ToLower = MainDataUserConnName.ToLower Then
                         aMainDataConnFound = True
                     End If
                 Next

@@ -57,8 +57,8 @@ Partial Public Class Extends
         Private Sub LoadLinkedServers()
             Dim rels As DataTable
             Try
-                ' GetDataRelations returns Nothing on any failure. The loop then throws, and the
-                ' error surfaces through the wrapped exception below.
+                ' GetDataRelations rethrows any failure, and the error surfaces through the
+                ' wrapped exception below.
                 rels = GetDataRelations()
 
 
@@ -92,7 +92,7 @@ Partial Public Class Extends
                 dataAdapt.Fill(dt)
                 Return dt
             Catch ex As Exception
-                Return Nothing
+                Throw
             Finally
                 conn.Close()
                 dataAdapt.Dispose()

@@ -120,11 +120,13 @@ Public Class AjaxError
         If (Not GlobalVars.ConfToken.UserSecurity.IsAdministrator AndAlso
         Config.AppSettings.Contains(Resources.StringTable.GetString600()) AndAlso
         Config.AppSettings(Resources.StringTable.GetString600()).Value.ToString.ToLower = Resources.StringTable.GetString601()) Then
-            ' Only the stack trace is hidden for non-administrators. innermessage still
-            ' carries the inner exception messages.
+            ' The stack trace and the inner exception messages are hidden for
+            ' non-administrators.
             err.stackTrace = Resources.StringTable.CachedText56()
+            err.innermessage = Resources.StringTable.CachedText56()
+        Else
+            err.innermessage = msg.ToString
         End If
-        err.innermessage = msg.ToString
         'Registra la excepción en el log
         LogMessage(Exception, True)
         Return err
@@ -212,8 +214,10 @@ Public Class AjaxError
         Config.AppSettings.Contains(Resources.StringTable.GetString600()) AndAlso
         Config.AppSettings(Resources.StringTable.GetString600()).Value.ToString.ToLower = Resources.StringTable.GetString601()) Then
             err.stackTrace = Resources.StringTable.CachedText56()
+            err.innermessage = Resources.StringTable.CachedText56()
+        Else
+            err.innermessage = msg.ToString
         End If
-        err.innermessage = msg.ToString
 
         'Registra la excepción en el log
         LogMessage(Exception, False)

@@ -34,16 +34,21 @@ Public Class LoginService
     Public Function PasswordSignIn(userName As String, Password As String, RememberMe As Boolean, shouldLockOut As Boolean, ByRef errorMessage As String) As SignInStatus
 
         Dim objUserManager = Context.GetOwinContext().GetUserManager(Of ApplicationUserManager)()
-        Dim result As SignInStatus = Context.GetOwinContext().GetUserManager(Of ApplicationSignInManager)().PasswordSignIn(userName, Password, RememberMe, shouldLockOut)
+        Dim result As SignInStatus = Context.GetOwinContext().GetUserManager(Of ApplicationSignInManager)().PasswordSignIn(userName, Password, RememberMe, True)
 
         If result = SignInStatus.Success Then
             MySession.UserSession(userName).Clear()
             Dim oConfToken As Configuration.Tokens.ConfToken = GlobalVars.CreateConfToken(objUserManager.FindByEmailOrUserName(userName).UserName)
 
             'CheckIPGroup.
-            If Not CheckIPFromUser(oConfToken.UserSecurity.UserName) Then
-                Throw New Exception(StringTable.CachedText152())
-            End If
+            Try
+                If Not CheckIPFromUser(oConfToken.UserSecurity.UserName) Then
+                    Throw New Exception(StringTable.CachedText152())
+                End If
+            Catch
+                Me.logOut()
+                Throw
+            End Try
 
             If oConfToken.UserSecurity.IsLocked Then
                 Me.logOut()
@@ -434,8 +439,8 @@ Public Class LoginService
 
             Dim userManagment As ApplicationUserManager = HttpContext.Current.GetOwinContext().GetUserManager(Of ApplicationUserManager)()
             Dim appUser = New ApplicationUser With {
-                .Name = IIf(userInfo.ContainsKey(StringTable.CachedText203()), userInfo.Item(StringTable.CachedText203()).ToString(), userInfo.Item(StringTable.CachedText45()).ToString).ToString,
-                .SurName = IIf(userInfo.ContainsKey(StringTable.CachedText204()), userInfo.Item(StringTable.CachedText204()).ToString(), userInfo.Item(StringTable.CachedText45()).ToString).ToString,
+                .Name = If(userInfo.ContainsKey(StringTable.CachedText203()), userInfo.Item(StringTable.CachedText203()).ToString(), userInfo.Item(StringTable.CachedText45()).ToString).ToString,
+                .SurName = If(userInfo.ContainsKey(StringTable.CachedText204()), userInfo.Item(StringTable.CachedText204()).ToString(), userInfo.Item(StringTable.CachedText45()).ToString).ToString,
                 .Email = userInfo.Item(StringTable.CachedText45()).ToString,
                 .UserName = userInfo.Item(StringTable.CachedText45()).ToString,
                 .Avatar = StringTable.CachedText205()

@@ -63,7 +63,9 @@ Public Class CalendarToken
                 objParams.Add(Resources.StringTable.CachedText25(), Resources.StringTable.GetString618() & ExtensionId)
                 objParams.Add(Resources.StringTable.CachedText31(), Scope)
                 objParams.Add(Resources.StringTable.CachedText26(), tokenResponse(Resources.StringTable.CachedText27()).ToString)
-                objParams.Add(Resources.StringTable.CachedText29(), tokenResponse(Resources.StringTable.CachedText28()).ToString)
+                If tokenResponse.ContainsKey(Resources.StringTable.CachedText28()) Then
+                    objParams.Add(Resources.StringTable.CachedText29(), tokenResponse(Resources.StringTable.CachedText28()).ToString)
+                End If
                 ' The expiry is the server's local now plus the returned number of seconds. For
                 ' example, 3600 gives one hour from now. A non-numeric value makes CDbl throw, and
                 ' nothing is stored.

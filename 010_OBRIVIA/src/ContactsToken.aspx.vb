@@ -70,7 +70,9 @@ Public Class ContactsToken
                 parms.Add("UserId", ConfToken.UserSecurity.UserId)
                 parms.Add("AccountTypeId", "Contacts" + SearchType)
                 parms.Add("AccessToken", jsonresp("access_token").ToString)
-                parms.Add("RefreshToken", jsonresp("refresh_token").ToString)
+                If jsonresp.ContainsKey("refresh_token") Then
+                    parms.Add("RefreshToken", jsonresp("refresh_token").ToString)
+                End If
                 If SearchType = "Work" Then
                     parms.Add("Scopes", "Contacts.Read")
                 ElseIf SearchType = "Personal" Then

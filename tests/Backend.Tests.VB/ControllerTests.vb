@@ -44,6 +44,15 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub EntityControllerGivesNoRecordOfAnObjectTheUserMayNotView()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView) VALUES ('System', '', @p0, 0)", t)
+        SignIn()
+        Assert.IsType(Of OBRIVIA.Jerror)(DirectCast(New EntityController().GetView(t, "Name = 'a'", Nothing, Nothing, Nothing, Nothing, Nothing), JsonResult).Data)
+    End Sub
+
+    <Fact>
     Public Sub ASaveRunsTheObjectsProcessesBeforeAndAfterIt()
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")

@@ -594,6 +594,7 @@ Namespace Controlers.UI
                         Return Json(DataTableToList(tableCol, GlobalVars.ConfToken))
                     Else
                         Dim Entity As New EntityObject(ObjectName, ObjectWhere, GlobalVars.ConfToken)
+                        If Not Entity.CanView Then Throw New InvalidOperationException(LNG.GetErrNoAccessToObject)
                         If Not Entity.IsNew Then
                             Dim tableView As DataTable = Entity.GetData.Tables(0)
                             ConnSTId = Entity.Configuration.ConnStringId

@@ -203,6 +203,18 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub SysControllerTriesTheSqlOfAViewOnlyForADesigner()
+        Dim t As String = ObjectsTests.NewObject()
+        Dim user As String = Database.Mark("u" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Database.Execute("INSERT INTO AspNetUsers (Id, UserName) VALUES (@p0, @p0)", user)
+        SignIn(user)
+        Dim refused = DirectCast(DirectCast(New SysController().validateView(t, "SELECT Id, Name FROM " & t), JsonResult).Data, OBRIVIA.Jerror)
+        Assert.Equal(OBRIVIA.AjaxError.EajaxExceptionType.SecurityMsg, refused.msgtype)
+        SignIn()
+        Assert.True(Data(Of Boolean)(New SysController().validateView(t, "SELECT Id, Name FROM " & t)))
+    End Sub
+
+    <Fact>
     Public Sub SysControllerOffersASearchThatTheDesignerSaves()
         Dim t As String = ObjectsTests.NewObject()
         SignIn()

@@ -101,8 +101,10 @@ Namespace Controlers.UI
         Function IsObserverModule(UserId As String, ModuleName As String, ObjectName As String, ObjectWhere As String, Optional RemoveElement As Boolean = False) As System.Web.Mvc.ActionResult
             Try
                 If RemoveElement Then
-                    SysController.observersUsers.RemoveAll(Function(s) s.userId = UserId AndAlso s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere)
-                    Return Me.Json(SysController.observersUsers)
+                    SyncLock SysController.observersLock
+                        SysController.observersUsers.RemoveAll(Function(s) s.userId = UserId AndAlso s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere)
+                        Return Me.Json(New List(Of SysController.moduleObserver)(SysController.observersUsers))
+                    End SyncLock
                 End If
                 Return New SysController With {.ControllerContext = ControllerContext}.IsObserverModule(UserId, ModuleName, ObjectName, ObjectWhere)
             Catch ex As LocalizedException

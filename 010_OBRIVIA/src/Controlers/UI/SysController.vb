@@ -31,6 +31,7 @@ Namespace Controlers.UI
     End Class
 
     Public Shared Property observersUsers As New System.Collections.Generic.List(Of moduleObserver)
+    Friend Shared ReadOnly observersLock As New Object
 
     <BlacklistCheck()>
     <Compress()>
@@ -383,10 +384,11 @@ Namespace Controlers.UI
     <BlacklistCheck()>
     <Compress()>
     Function getFilters(ByVal ObjectName As String) As ActionResult
+      Dim dm As DataManager = Nothing
       Try
         Dim o As New FilterManagerHelper
         Dim d As New System.Data.DataSet
-        Dim dm As New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
+        dm = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
         dm.ExecuteStoredResult(StringTable.CachedString844(), New BaseCollection, d, StringTable.CachedString845())
         If ObjectName Is Nothing OrElse ObjectName.Length = 0 Then
           o.Filters = New SearchSettingsCollection
@@ -400,6 +402,8 @@ Namespace Controlers.UI
       Catch ex As Exception
         Sentinel.logControllerErrors(ex, Sentinel.eErrorSeverity.eWarning, StringTable.CachedString816(), ObjectName, StringTable.CachedText56(), StringTable.CachedText23(), StringTable.CachedString848(), ConfToken.UserSecurity.UserName, ConfToken.UserSecurity.UserId, StringTable.CachedText56())
         Return Json(AjaxError.AjaxException(StringTable.CachedString849(), ex, Response))
+      Finally
+        If dm IsNot Nothing Then dm.Close()
       End Try
     End Function
 
@@ -414,8 +418,9 @@ Namespace Controlers.UI
     <BlacklistCheck()>
     Function saveFilter(ByVal SearchId As String, ByVal FilterName As String, ByVal ObjectName As String,
                         ByVal [Type] As String, ByVal Generic As Boolean, ByVal Properties() As FilterSaveHelper) As ActionResult
+      Dim dm As DataManager = Nothing
       Try
-        Dim dm As New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
+        dm = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
         Dim bc As New BaseCollection
         Dim sTableToReload As String = ObjectName
 
@@ -446,19 +451,22 @@ Namespace Controlers.UI
       Catch ex As Exception
         Sentinel.logControllerErrors(ex, Sentinel.eErrorSeverity.eWarning, StringTable.CachedString816(), ObjectName, StringTable.CachedText56(), StringTable.CachedText23(), StringTable.CachedString856(), ConfToken.UserSecurity.UserName, ConfToken.UserSecurity.UserId, StringTable.CachedString857() & FilterName)
         Return Json(AjaxError.AjaxException(StringTable.CachedString858(), ex, Response))
+      Finally
+        If dm IsNot Nothing Then dm.Close()
       End Try
     End Function
 
     <Compress()>
     <BlacklistCheck()>
     Function saveView(ByVal ObjectName As String, ByVal ViewName As String, ByVal Mode As String, ByVal Properties() As FilterSaveHelper, ByVal SQL As String) As ActionResult
+      Dim mt As DataManager = Nothing
       Try
         If ConfToken.UserSecurity.IsDesigner = False Then
           Return Json(AjaxError.AjaxSecurityException(StringTable.CachedString799(), StringTable.CachedString859(), Response))
         End If
 
         If ConfToken.UserSecurity.IsDesigner = True Then
-          Dim mt As New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
+          mt = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
           Dim base As New BaseCollection
 
           If Util.IsBlank(SQL) Then SQL = getSqlFromProps(ObjectName, Properties)
@@ -491,6 +499,8 @@ Namespace Controlers.UI
       Catch ex As Exception
         Sentinel.logControllerErrors(ex, Sentinel.eErrorSeverity.eWarning, StringTable.CachedString816(), ObjectName, StringTable.CachedText56(), StringTable.CachedText23(), StringTable.CachedString865(), ConfToken.UserSecurity.UserName, ConfToken.UserSecurity.UserId, StringTable.CachedString842() & ViewName)
         Return Json(AjaxError.AjaxException(StringTable.CachedString866(), ex, Response))
+      Finally
+        If mt IsNot Nothing Then mt.Close()
       End Try
     End Function
 
@@ -498,6 +508,9 @@ Namespace Controlers.UI
     <BlacklistCheck()>
     Function validateView(ByVal ObjectName As String, ByVal SQL As String) As ActionResult
       Try
+        If ConfToken.UserSecurity.IsDesigner = False Then
+          Return Json(AjaxError.AjaxSecurityException(StringTable.CachedString799(), StringTable.CachedString859(), Response))
+        End If
         testView(ObjectName, SQL)
         Return Json(True)
       Catch ex As Exception
@@ -509,6 +522,7 @@ Namespace Controlers.UI
     <Compress()>
     Public Shared Function testView(ByVal ObjectName As String, ByVal SQL As String) As Boolean
       Dim dm As New DataManager(ConfToken.UserSecurity.ConnectionStrings(ConfToken.ObjectsConfiguration(ObjectName).ConnStringId))
+      Try
       If SQL.Contains(StringTable.CachedString870()) Then
         SQL = ConfToken.UserSecurity.ParseDefaultVars(SQL)
       End If
@@ -524,6 +538,9 @@ Namespace Controlers.UI
       Else
         Throw dm.LastException
       End If
+      Finally
+        dm.Close()
+      End Try
     End Function
 
     Public Shared Function getSqlFromProps(ByVal ObjectName As String, ByVal Properties() As FilterSaveHelper) As String
@@ -771,9 +788,10 @@ Namespace Controlers.UI
     End Function
 
     Private Function GetPendingReview(ByVal crVersion As String) As Generic.List(Of VersionPendingChangeHelper)
+      Dim dm As DataManager = Nothing
       Try
 
-        Dim dm As New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
+        dm = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
         Dim params As New BaseCollection
         params.Add(StringTable.CachedString922(), crVersion)
 
@@ -787,6 +805,8 @@ Namespace Controlers.UI
 
       Catch ex As Exception
         Throw New InvalidOperationException(StringTable.CachedString925() & ex.Message)
+      Finally
+        If dm IsNot Nothing Then dm.Close()
       End Try
     End Function
 
@@ -834,6 +854,7 @@ Namespace Controlers.UI
     <Compress()>
     <BlacklistCheck()>
     Function updateChanges(version As String, changes As Generic.List(Of VersionPendingChangeHelper)) As ActionResult
+      Dim dm As DataManager = Nothing
       Try
 
         If ConfToken.UserSecurity.IsDesigner = False Then
@@ -842,7 +863,7 @@ Namespace Controlers.UI
 
         If ConfToken.UserSecurity.IsDesigner = True Then
 
-          Dim dm As New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
+          dm = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
 
           For Each change As VersionPendingChangeHelper In changes
             If change.Revised Then
@@ -876,7 +897,8 @@ Namespace Controlers.UI
       Catch ex As Exception
         Sentinel.logControllerErrors(ex, Sentinel.eErrorSeverity.eInfo, StringTable.CachedString816(), StringTable.CachedText56(), StringTable.CachedText56(), StringTable.CachedText23(), StringTable.CachedString920(), ConfToken.UserSecurity.UserName, ConfToken.UserSecurity.UserId, StringTable.CachedString911() & version)
         Return Json(AjaxError.AjaxException(StringTable.CachedString921(), ex, Response))
-
+      Finally
+        If dm IsNot Nothing Then dm.Close()
       End Try
     End Function
 
@@ -1086,6 +1108,7 @@ Namespace Controlers.UI
 
         Dim userName As Object = dm.GetValue(String.Format(StringTable.CachedString935(), If(UserId, String.Empty).Replace("'", "''")))
 
+        SyncLock observersLock
         If observersUsers.Exists(Function(s) s.userId = UserId AndAlso s.moduleName = ModuleName AndAlso s.objectName = ObjectName AndAlso s.objectWhere = ObjectWhere) = False Then
           'afegir
           observersUsers.Add(New moduleObserver() With {.userId = UserId, .userName = If(userName, String.Empty).ToString, .moduleName = ModuleName, .objectName = ObjectName, .objectWhere = ObjectWhere, .lastView = dt})
@@ -1105,7 +1128,8 @@ Namespace Controlers.UI
 
         End If
 
-        Return Json(observersUsers)
+        Return Json(New List(Of moduleObserver)(observersUsers))
+        End SyncLock
 
       Catch ex As Exception
         Return Json(AjaxError.AjaxException(StringTable.CachedString936(), ex, Me.Response))

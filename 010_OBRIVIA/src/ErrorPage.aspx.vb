@@ -64,11 +64,11 @@ Public Class ErrorPage
         End If
 
         If InnerMessage.Text.ToLower.StartsWith("<br>") Then
-            InnerMessage.Text = InnerMessage.Text.Substring(5)
+            InnerMessage.Text = InnerMessage.Text.Substring(4)
         End If
 
         If InnerTrace.Text.ToLower.StartsWith("<br>") Then
-            InnerTrace.Text = InnerTrace.Text.Substring(5)
+            InnerTrace.Text = InnerTrace.Text.Substring(4)
         End If
 
         If ErrorHandler.Text.ToLower.StartsWith("<br>") Then

@@ -134,9 +134,9 @@ Public Class Global_asax
                 For Each refAssemb In Assembly.GetExecutingAssembly.GetReferencedAssemblies
                     Util.LogInformation(k.GetString496() & refAssemb.ToString, k.CachedText177())
                     If refAssemb.Name.ToLower.Equals(infoName.Name.ToLower) Then
-                        Util.LogInformation(k.GetString497() & If(coreName.GetPublicKeyToken Is Nothing, k.GetString498(), coreName.GetPublicKeyToken.ToString), k.CachedText177())
-                        Util.LogInformation(k.GetString499() & If(infoName.GetPublicKeyToken Is Nothing, k.GetString498(), infoName.GetPublicKeyToken.ToString), k.CachedText177())
-                        Util.LogInformation(k.GetString500() & If(refAssemb.GetPublicKeyToken Is Nothing, k.GetString498(), refAssemb.GetPublicKeyToken.ToString), k.CachedText177())
+                        Util.LogInformation(k.GetString497() & If(coreName.GetPublicKeyToken Is Nothing, k.GetString498(), System.BitConverter.ToString(coreName.GetPublicKeyToken)), k.CachedText177())
+                        Util.LogInformation(k.GetString499() & If(infoName.GetPublicKeyToken Is Nothing, k.GetString498(), System.BitConverter.ToString(infoName.GetPublicKeyToken)), k.CachedText177())
+                        Util.LogInformation(k.GetString500() & If(refAssemb.GetPublicKeyToken Is Nothing, k.GetString498(), System.BitConverter.ToString(refAssemb.GetPublicKeyToken)), k.CachedText177())
                         If coreName.GetPublicKeyToken IsNot Nothing AndAlso infoName.GetPublicKeyToken IsNot Nothing AndAlso refAssemb.GetPublicKeyToken IsNot Nothing AndAlso coreName.GetPublicKeyToken.SequenceEqual(infoName.GetPublicKeyToken) AndAlso infoName.GetPublicKeyToken.SequenceEqual(refAssemb.GetPublicKeyToken) Then
                             Return Assembly.Load(refAssemb)
                         End If

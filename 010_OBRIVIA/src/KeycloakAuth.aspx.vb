@@ -141,8 +141,8 @@ Public Class AzureAuth
         If Not OBRIVIA.Utilities.General.Util.IsBlank(Request.QueryString(Global.Resources.StringTable.CachedText2())) AndAlso Web.GlobalVars.ConfToken IsNot Nothing AndAlso Web.MySession.UserSession(Web.GlobalVars.ConfToken.UserSecurity.UserName).ContainsKey(Request.QueryString(Global.Resources.StringTable.CachedText2())) Then
             authParams = CType(Web.MySession.UserSession(Web.GlobalVars.ConfToken.UserSecurity.UserName)(Request.QueryString(Global.Resources.StringTable.CachedText2())), OBRIVIA.Utilities.General.BaseCollection)
         End If
-        Dim AzureResource As String = getValue(Global.Resources.StringTable.CachedText6(), authParams)
-        Dim KeycloakRedirectUri As String = getValue(Global.Resources.StringTable.CachedText39(), authParams)
+        Dim AzureResource As String = getConfiguredValue(Global.Resources.StringTable.CachedText6(), authParams)
+        Dim KeycloakRedirectUri As String = getConfiguredValue(Global.Resources.StringTable.CachedText39(), authParams)
         Dim accounttype As String = getValue(Global.Resources.StringTable.CachedText25(), authParams)
         KeycloakRedirectUri = KeycloakRedirectUri.Replace(Global.Resources.StringTable.CachedText12(), AzureResource)
 
@@ -200,7 +200,7 @@ Public Class AzureAuth
         Else
             If code Is Nothing Then
                 Dim key As String = Request.QueryString(Global.Resources.StringTable.CachedText2())
-                CType(Web.MySession.UserSession(Web.GlobalVars.ConfToken.UserSecurity.UserName), Dictionary(Of String, Object)).Add(key, authParams)
+                CType(Web.MySession.UserSession(Web.GlobalVars.ConfToken.UserSecurity.UserName), Dictionary(Of String, Object))(key) = authParams
                 Dim uri As System.Uri = New System.Uri(KeycloakLoginUrl & Global.Resources.StringTable.CachedText53() & key)
                 Response.Redirect(uri.AbsoluteUri)
             Else

@@ -72,8 +72,7 @@ Public Class CalendarToken
                 objParams.Add(Resources.StringTable.CachedText33(), DateAdd(DateInterval.Second, CDbl(tokenResponse(Resources.StringTable.CachedText32())), Date.Now))
                 objParams.Add(Resources.StringTable.CachedText34(), DBNull.Value)
                 If db.ExecuteStored(Resources.StringTable.CachedText35(), objParams) Then
-                    ' The token is shown, HTML-encoded, only after it was stored successfully.
-                    TokenText.Text = HttpUtility.HtmlEncode(AuthenticationToken)
+                    TokenText.Text = strNothing
                     Response.Write(Resources.StringTable.GetString619())
                 Else
                     TokenText.Text = HttpUtility.HtmlEncode(db.LastException.ToString)

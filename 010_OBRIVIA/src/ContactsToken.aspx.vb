@@ -87,7 +87,7 @@ Public Class ContactsToken
                     TokenText.Text = DM.LastException.ToString()
                 Else
                     'Mensaje para el usuario cuando se guarda el token de manera correcta
-                    TokenText.Text = ApiToken
+                    TokenText.Text = "Token desat correctament"
                     Response.Write(Mails.fnControls.MailTokenFiltered)
                 End If
             Else

@@ -75,7 +75,7 @@ Public Class MailToken
                     TokenText.Text = DM.LastException.ToString()
                 Else
                     'Mensaje para el usuario cuando se guarda el token de manera correcta
-                    TokenText.Text = ApiToken
+                    TokenText.Text = "Token desat correctament"
                     Response.Write(Mails.fnControls.MailTokenFiltered)
 
                     Dim EventHelper As New ObriVia.SignalR.Events.EventHelper(ObriVia.SignalR.Events.EventHelper.eEventClass.Push, ObriVia.SignalR.Events.EventHelper.eEventType.Notify)

@@ -61,11 +61,13 @@ Public Class RedSys
                 Dim RedSysGoal As String = If(Not Util.IsBlank(EntityObjectRedSysSettings), EntityObjectRedSysSettings.Rows(0)("ProcessFlow").ToString, String.Empty)
                 Dim RedTragBuildPMT As Boolean = If(Not Util.IsBlank(EntityObjectRedSysSettings), CBool(EntityObjectRedSysSettings.Rows(0)("TragBuildPMT").ToString), False)
 
+                Dim RedSysEnv As String = Config.AppSettings("RedSysEnvironment").Value
+                Dim MerchantSigntureNotif = RedSysHandler.createMerchantSignatureNotif(RedSysEnv, parameters)
+                If MerchantSigntureNotif Is Nothing OrElse Not MerchantSigntureNotif.Equals(signature) Then Return
+
                 updateRedSysLog(TokenId, ResponseCode, "Response", String.Empty)
 
                 If (CInt(ResponseCode) >= 0 AndAlso CInt(ResponseCode) <= 99) OrElse (Not RedTragBuildPMT) Then
-                    Dim RedSysEnv As String = Config.AppSettings("RedSysEnvironment").Value
-                    Dim MerchantSigntureNotif = RedSysHandler.createMerchantSignatureNotif(RedSysEnv, parameters)
 
                     If MerchantSigntureNotif IsNot Nothing AndAlso MerchantSigntureNotif.Equals(signature) Then
                         Dim TokenConf As Tokens.ConfToken = GlobalVars.CreateConfToken(TokenObject)

@@ -1541,16 +1541,19 @@ Public Class SysProcess
                 'Delete files. Import Templates and Log
                 Dim imp = New Impersonate
                 imp.startImpersonation()
-                'Check the dorectories.
-                Dim DirLog = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR + Entity.Name.ToString + OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR_).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
-                Dim DirTemplate = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_TEMPLATE_DIR).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
-                If Directory.Exists(Ret.ConfToken.MapPath(DirLog)) Then
-                    Directory.Delete(Ret.ConfToken.MapPath(DirLog), True)
-                End If
-                If Directory.Exists(Ret.ConfToken.MapPath(DirTemplate)) Then
-                    Directory.Delete(Ret.ConfToken.MapPath(DirTemplate), True)
-                End If
-                imp.undoImpersonation()
+                Try
+                    'Check the dorectories.
+                    Dim DirLog = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR + Entity.Name.ToString + OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_LOG_DIR_).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
+                    Dim DirTemplate = Entity.DataManager.GetValue(OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORT_TEMPLATE_DIR).ToString.Replace(OBRIVIA_APP_MESSAGES.APP_MESSAGE_REPLACE_PATTERN, Entity(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_AGENT_ID).ToString)
+                    If Directory.Exists(Ret.ConfToken.MapPath(DirLog)) Then
+                        Directory.Delete(Ret.ConfToken.MapPath(DirLog), True)
+                    End If
+                    If Directory.Exists(Ret.ConfToken.MapPath(DirTemplate)) Then
+                        Directory.Delete(Ret.ConfToken.MapPath(DirTemplate), True)
+                    End If
+                Finally
+                    imp.undoImpersonation()
+                End Try
                 Call MyCache.Clear()
                 Call MySession.Clear()
                 Ret.JSCode = OBRIVIA_APP_MESSAGES.APP_MESSAGE_GO_IMPORTS_SCREEN

@@ -110,7 +110,13 @@ Public Class Reports
         End If
 
 
-        Dim crReportDoc = entity.GetCrystalReportDocument(ReportName, CultureUI, _reportMode, ParamsDefaults)
+        Dim crReportDoc As Reporting.CrystalReportDocument
+        Try
+            crReportDoc = entity.GetCrystalReportDocument(ReportName, CultureUI, _reportMode, ParamsDefaults)
+        Catch
+            impersonate.undoImpersonation()
+            Throw
+        End Try
 
         Dim reportDoc = crReportDoc.ReportDoc
         Dim reportDescription = crReportDoc.ReportDescrip

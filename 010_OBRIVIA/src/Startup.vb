@@ -24,7 +24,7 @@ Public Class Startup
             WebApiConfig.Register(httpConfig)
             ' CORS is added before Web API so the policy is applied, and preflight requests
             ' are answered, before requests reach the API.
-            app.UseCors(CreateCorsOptions(Config.AppSettings(Resources.StringTable.CachedText232()).Value.ToString))
+            app.UseCors(CreateCorsOptions(If(Config.AppSettings.Contains(Resources.StringTable.CachedText232()), Config.AppSettings(Resources.StringTable.CachedText232()).Value.ToString, Nothing)))
             app.UseWebApi(httpConfig)
         End If
         ' Mono's System.Web has no asynchronous flush (HttpResponseBase.BeginFlush), which SignalR's FlushAsync calls.

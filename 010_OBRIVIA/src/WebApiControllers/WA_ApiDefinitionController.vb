@@ -793,18 +793,23 @@ Namespace WebApiControllers
             If Util.IsBlank(sIn) Then
                 ret = Nothing
             Else
-                ' The VB conversions throw InvalidCastException on text that does not parse. CInt
+                ' The VB conversions throw InvalidCastException on text that does not parse, and
+                ' such a default is left unset. CInt
                 ' rounds to even, so "2.5" becomes 2 and "3.5" becomes 4. CDbl parses using the
                 ' current culture.
-                If stype.Contains(StringTable.CachedText283()) Then
-                    ret = New OpenApiInteger(CInt(sIn))
-                ElseIf stype.Contains(StringTable.CachedText302()) Then
-                    ret = New OpenApiBoolean(CBool(sIn))
-                ElseIf stype.Contains(StringTable.CachedText303()) Then
-                    ret = New OpenApiDouble(CDbl(sIn))
-                Else
-                    ret = New OpenApiString(sIn)
-                End If
+                Try
+                    If stype.Contains(StringTable.CachedText283()) Then
+                        ret = New OpenApiInteger(CInt(sIn))
+                    ElseIf stype.Contains(StringTable.CachedText302()) Then
+                        ret = New OpenApiBoolean(CBool(sIn))
+                    ElseIf stype.Contains(StringTable.CachedText303()) Then
+                        ret = New OpenApiDouble(CDbl(sIn))
+                    Else
+                        ret = New OpenApiString(sIn)
+                    End If
+                Catch ex As InvalidCastException
+                    ret = Nothing
+                End Try
             End If
 
             Return ret
@@ -845,11 +850,10 @@ Namespace WebApiControllers
             Dim ucc As UserConnectionCollection = New UserConnectionCollection(StringTable.CachedText23(), StringTable.CachedText308())
             Dim so As SystemObjectSettings
 
-            If MyCache.GetItem(StringTable.CachedText309()) Is Nothing Then
+            so = MyCache.GetItem(StringTable.CachedText309())
+            If so Is Nothing Then
                 so = New SystemObjectSettings(ucc.ConfConnString, ucc.ConfConnDbType)
                 MyCache.AddItem(StringTable.CachedText309(), so, New TimeSpan(2, 0, 0), True)
-            Else
-                so = MyCache.GetItem(StringTable.CachedText309())
             End If
 
             Return so
@@ -1121,8 +1125,8 @@ Namespace WebApiControllers
                         Else
                             ' This path has the same shape as the one for parent-collection
                             ' processes below. A process that appears in both lists with the same
-                            ' names would register a second POST on one path, which AddRoute
-                            ' rejects.
+                            ' names is registered here only, as the loop below skips a path that
+                            ' already has a POST.
                             Dim post = AddRoute(doc, StringTable.CachedText326() & oPro.ProcessName & StringTable.CachedText238() & oPro.ObjectName, StringTable.CachedText269(),
                                                                         OperationType.Post, os.ObjectName)
                             post.Parameters.Add(New OpenApiParameter() With {
@@ -1145,8 +1149,9 @@ Namespace WebApiControllers
                 ' the query-based selection, even for objects with a single key field.
                 For Each oPro As ObjectProcess In so.Collections(os.ParentName).ProcessCollection().Values
                     Dim ProcesCfg As ProcessConfig = New ProcessConfig(oPro.ProcessName)
-                    If ProcesCfg.WebApiCanView Then
-                        Dim post = AddRoute(doc, StringTable.CachedText326() & oPro.ProcessName & StringTable.CachedText238() & oPro.ObjectName, StringTable.CachedText327(),
+                    Dim sProcRoute As String = StringTable.CachedText326() & oPro.ProcessName & StringTable.CachedText238() & oPro.ObjectName
+                    If ProcesCfg.WebApiCanView AndAlso Not (doc.Paths.ContainsKey(sProcRoute) AndAlso doc.Paths(sProcRoute).Operations.ContainsKey(OperationType.Post)) Then
+                        Dim post = AddRoute(doc, sProcRoute, StringTable.CachedText327(),
                                                                     OperationType.Post, os.ObjectName)
                         post.Parameters.Add(New OpenApiParameter() With {
                     .Name = StringTable.CachedText254(),

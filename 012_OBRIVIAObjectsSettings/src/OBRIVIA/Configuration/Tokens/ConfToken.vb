@@ -35,12 +35,10 @@ Namespace Global.OBRIVIA.Configuration.Tokens
                     Dim objectConf As SystemObjectSettings
                     ' The object settings are shared by all users and kept for two hours. User
                     ' security and environment settings are rebuilt on every call.
-                    If (Caching.MyCache.GetItem(ObjectsConfigCacheKey) Is Nothing) Then
+                    objectConf = DirectCast(Caching.MyCache.GetItem(ObjectsConfigCacheKey), SystemObjectSettings)
+                    If objectConf Is Nothing Then
                         objectConf = New SystemObjectSettings(u.ConfConnString, u.ConfConnDbType, False)
                         Caching.MyCache.AddItem(ObjectsConfigCacheKey, objectConf, New TimeSpan(2, 0, 0), True)
-                    Else
-                        'Get Configuration from Cache
-                        objectConf = DirectCast(Caching.MyCache.GetItem(ObjectsConfigCacheKey), SystemObjectSettings)
                     End If
                     Return New ConfToken(u, UserName, objectConf)
                 Catch ex As Exception

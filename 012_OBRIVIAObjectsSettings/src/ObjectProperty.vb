@@ -654,7 +654,9 @@ Public Class ObjectProperty
 
             ' Runs on success, on a failed call and on an exception alike, so the
             ' configuration connection opened above is released on each of those paths.
-            dm.Close()
+            If Not dm Is Nothing Then
+                dm.Close()
+            End If
 
         End Try
 
@@ -2168,6 +2170,7 @@ Public Class ObjectProperty
                 Parameters.Add(LNG.tokEpText, Errormsg)
 
                 AjaxDropDownValues.Add(Parameters)
+                Me._DropDownValues = AjaxDropDownValues
 
                 ' CssClass and PlaceHolder are overwritten and stay that way. This method's
                 ' success path never touches either, so a later successful load does not

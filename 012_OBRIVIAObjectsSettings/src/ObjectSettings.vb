@@ -1833,7 +1833,7 @@ Imports OBRIVIA.Web
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingViews, LocalizedException.SeverityTypes.Severe, Nothing)
         Finally
             _ds.Dispose()
-            _dm.Close()
+            If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
 
@@ -1913,7 +1913,7 @@ Imports OBRIVIA.Web
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingTemplates, _objectName)
         Finally
             dsTmp.Dispose()
-            _dm.Close()
+            If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
 #End Region
@@ -2305,7 +2305,7 @@ Imports OBRIVIA.Web
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingProcess, _objectName)
         Finally
             _ds.Dispose()
-            _dm.Close()
+            If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
 
@@ -2362,7 +2362,7 @@ Imports OBRIVIA.Web
             Throw New LocalizedException(ex, My.Resources.objectConfigErrors.ErrorLoadingReports, _objectName)
         Finally
             _dt.Dispose()
-            _dm.Close()
+            If _dm IsNot Nothing Then _dm.Close()
         End Try
     End Sub
 

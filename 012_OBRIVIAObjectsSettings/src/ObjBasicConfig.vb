@@ -747,8 +747,8 @@ End Class
     ''' <summary>
     ''' Shallow copy. Data, TableData, Groups, GroupList and TableColumns are shared with the
     ''' source, so adding a group or row to the clone also changes the original. IsDefault,
-    ''' IsDefaultGrid, RemoveKeys, ScriptText and CSSText are not copied and keep their default
-    ''' values in the clone.
+    ''' IsDefaultGrid, RemoveKeys, ScriptText and CSSText are copied as stored, without being
+    ''' processed again.
     ''' </summary>
     Public Function Clone() As Template
         Dim Template As New Template
@@ -775,6 +775,11 @@ End Class
         Template.Empty = Empty
         Template.TableColumns = TableColumns
         Template.UserDefinedGroups = UserDefinedGroups
+        Template._Script = _Script
+        Template._CSS = _CSS
+        Template.IsDefault = IsDefault
+        Template.IsDefaultGrid = IsDefaultGrid
+        Template.RemoveKeys = RemoveKeys
 
         Return Template
     End Function

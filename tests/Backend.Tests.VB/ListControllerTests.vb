@@ -46,6 +46,7 @@ Public Class ListControllerTests
         HttpContextManager.MockConfToken = GlobalVars.CreateConfToken("admin")
         Dim tpl As Template = Data(Of Template)(New ViewController().GetViewTemplate(t, "Id = 2", Nothing, Nothing, Nothing))
         Assert.Equal("<b>a</b>", tpl.Body)
+        Assert.True(tpl.IsDefault)
         Assert.Equal("a", tpl.Data("Name").Value)
     End Sub
 

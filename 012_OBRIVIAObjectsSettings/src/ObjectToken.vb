@@ -61,7 +61,7 @@ Public Class ObjectToken
                 Dim lArray() As String = ObjectTokenString.Split(New String() {Consts.dollar, Nothing}, StringSplitOptions.RemoveEmptyEntries)
 
                 If lArray.GetUpperBound(0) > 0 Then
-                    Return lArray(1)
+                    Return Consts.empty
                 Else
                     Return Consts.empty
                 End If

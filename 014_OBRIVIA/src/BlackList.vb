@@ -51,6 +51,7 @@ Public Class BlackList
     Public Function GetChekData(dv As DataView, Method As String, Param As String) As CheckData
         ' This overwrites the view's RowFilter. The caller's view keeps whichever filter was tried
         ' last.
+        SyncLock _lock
         dv.RowFilter = String.Format(StringTable.GetString209(), Method, Param)
         If dv.Count > 0 Then
             Return New CheckData(dv(0).Item(StringTable.GetString210()).ToString, dv(0).Item(StringTable.GetString211()).ToString)
@@ -68,6 +69,7 @@ Public Class BlackList
             Return New CheckData(dv(0).Item(StringTable.GetString210()).ToString, dv(0).Item(StringTable.GetString211()).ToString)
         End If
         Return Nothing
+        End SyncLock
     End Function
 
     ''' <summary>

@@ -74,7 +74,7 @@ Namespace Security
             ' this one.
             Throw New LocalizedException(ex, StringTable.GetString205(), LocalizedException.SeverityTypes.Fault, Nothing)
         Finally
-            d.Close()
+            If d IsNot Nothing Then d.Close()
         End Try
 
 

@@ -1449,7 +1449,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -1586,7 +1586,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -1716,7 +1716,7 @@ Namespace Security
                 Finally
                     lData.Dispose()
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
                 End Try
 
             End SyncLock
@@ -1821,7 +1821,7 @@ Namespace Security
                 Finally
                     lData.Dispose()
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
                 End Try
 
             End SyncLock
@@ -1926,7 +1926,7 @@ Namespace Security
                 Finally
                     lData.Dispose()
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
                 End Try
 
             End SyncLock
@@ -2015,7 +2015,7 @@ Namespace Security
                 Finally
                     lData.Dispose()
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
                 End Try
 
             End SyncLock
@@ -2123,7 +2123,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -2241,7 +2241,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -2354,7 +2354,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -2465,7 +2465,7 @@ Namespace Security
                     lData.Dispose()
 
                     'close de connection
-                    lDM.Close()
+                    If lDM IsNot Nothing Then lDM.Close()
 
                 End Try
 
@@ -2814,7 +2814,7 @@ Namespace Security
             Catch ex As Exception
                 Throw New LocalizedException(ex, StringTable.GetString189(), LocalizedException.SeverityTypes.Error, Nothing)
             Finally
-                lDM.Close()
+                If lDM IsNot Nothing Then lDM.Close()
             End Try
 
         End Sub

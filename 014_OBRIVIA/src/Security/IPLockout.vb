@@ -58,6 +58,7 @@ Public Class IPLockout
     ''' </summary>
     Public Shared Function IsIPBlocked(IP As String) As Boolean
         Dim results As Boolean
+        SyncLock lock 'Row filters build indexes on the shared cached table, so filtering and reading are synchronized as well.
         Dim dv As DataView = getAllLockouts()
         ' Doubling single quotes escapes them for the RowFilter expression syntax.
         dv.RowFilter = String.Format(StringTable.GetString4(), If(IP, String.Empty).Replace("'", "''"))
@@ -79,6 +80,7 @@ Public Class IPLockout
         Else
             results = False
         End If
+        End SyncLock
         Return results
     End Function
 

@@ -15,6 +15,7 @@ Public Class Impersonate
     Dim LOGON32_LOGON_INTERACTIVE As Integer = 2                                'Do not change this value.
     Dim LOGON32_PROVIDER_DEFAULT As Integer = 0                                 'Do not change this value.
     Dim impersonationHandle As System.Security.Principal.WindowsImpersonationContext 'This object holds the impersonation context after the windows user is impersonated
+    Dim impersonatedId As System.Security.Principal.WindowsIdentity
 
 #Region "Public Methods"
 
@@ -69,6 +70,7 @@ Public Class Impersonate
         If NativeMethods.RevertToSelf() <> 0 AndAlso NativeMethods.LogonUserA(userName, domain, password, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, tokenHandle) <> 0 AndAlso NativeMethods.DuplicateToken(tokenHandle, 2, dupeTokenHandle) <> 0 Then
             newId = New System.Security.Principal.WindowsIdentity(dupeTokenHandle)
             impersonationHandle = newId.Impersonate()
+            impersonatedId = newId
             If impersonationHandle IsNot Nothing Then results = True
         End If
 
@@ -88,6 +90,7 @@ Public Class Impersonate
             If impersonationHandle IsNot Nothing Then
                 impersonationHandle.Undo()
             End If
+            If impersonatedId IsNot Nothing Then impersonatedId.Dispose()
         Catch
         End Try
     End Sub

@@ -44,6 +44,17 @@ Public Class PageControllerTests
     End Sub
 
     <Fact>
+    Public Sub AnAutoNodeGivesEachGeneratedBranchItsChildren()
+        Dim t As String = Tag()
+        Dim tree As String = String.Format("SELECT '{0}1' AS NodeId, '{0}' AS ParentNodeId, 'One' AS Title, 'group' AS NodeType, 'ApplicationServices' AS SQLConStringId UNION ALL SELECT '{0}2', '{0}', 'Two', 'group', 'ApplicationServices' UNION ALL SELECT '{0}1c', '{0}1', 'A', 'action', 'ApplicationServices' UNION ALL SELECT '{0}2c', '{0}2', 'B', 'action', 'ApplicationServices'", t)
+        Database.Execute("INSERT INTO NavigationNodes (NodeId, ParentNodeId, NodeOrder, Title, NodeType, SQLSentence, SQLConStringId) VALUES (@p0, NULL, 0, 'Root', 'group', NULL, NULL), (@p1, @p0, 0, 'Auto', 'auto', @p2, 'ApplicationServices')", t, t & "x", tree)
+        SignIn()
+        Dim nodes = Data(Of UserNavigateNodes.NavigationNodes)(New NavigationController().GetNodesById(t, False))
+        Assert.True(nodes(t & "1").ChildNodes.Contains(t & "1c"))
+        Assert.True(nodes(t & "2").ChildNodes.Contains(t & "2c"))
+    End Sub
+
+    <Fact>
     Public Sub MenuManagerControllerAddsMovesAndDeletesTheMenusOfAnApplication()
         Dim t As String = Tag()
         Database.Execute("INSERT INTO NavigationNodes (NodeId, ParentNodeId, NodeOrder, Title, NodeType) VALUES (@p0, NULL, 0, 'Root', 'group'), (@p1, @p0, 0, 'A', 'group')", t, t & "a")

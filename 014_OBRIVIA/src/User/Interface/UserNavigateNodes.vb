@@ -274,9 +274,9 @@ Namespace User.Interface
                                 If node.Type = eNodeType.AutoGenerateObjects AndAlso Not HideAutoSQLNodes Then
                                     If Not Util.IsBlank(node.SQLSentence) Then
                                         ' Placeholders are filled from TypeOfSentenceRow, the row
-                                        ' passed down by the caller, not from this node's own row
-                                        ' as the top-level overload does.
-                                        node.SQLSentence = ParseSQL(node.SQLSentence, TypeOfSentenceRow, aUserSecurityConfig)
+                                        ' passed down by the caller, or from this node's own row,
+                                        ' as the top-level overload does, when there is none.
+                                        node.SQLSentence = ParseSQL(node.SQLSentence, If(TypeOfSentenceRow, nodeRow), aUserSecurityConfig)
                                         loadNavigationNodes(aNavigationNodes, node, aUserSecurityConfig, CallingDataManager, NodesDataView, ReadLevel + 1)
                                     End If
                                 Else
@@ -373,11 +373,11 @@ Namespace User.Interface
                             If subNodesDataView.Table.Columns.Contains(StringTable.GetString276()) Then .Url = nodeRow(StringTable.GetString276()).ToString
                             If subNodesDataView.Table.Columns.Contains(StringTable.GetString277()) Then .Enabled = CBool(nodeRow(StringTable.GetString277()).ToString)
                             If subNodesDataView.Table.Columns.Contains(StringTable.GetString287()) Then .Descrip = nodeRow(StringTable.GetString287()).ToString
-                            If .Type = eNodeType.ProcessLink AndAlso Not Util.IsBlank(nodeRow(StringTable.GetString131())) Then  'Is a process
+                            If .Type = eNodeType.ProcessLink AndAlso Not Util.IsBlank(.ProcessName) Then  'Is a process
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString278()) Then .ProcessHasParams = CInt(nodeRow(StringTable.GetString278())) > 0
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString293()) Then .TargetId = nodeRow(StringTable.GetString293()).ToString
                             End If
-                            If .Type = eNodeType.ReportLink AndAlso Not Util.IsBlank(.ReportName) AndAlso Not Util.IsBlank(nodeRow(StringTable.GetString280())) Then
+                            If .Type = eNodeType.ReportLink AndAlso Not Util.IsBlank(.ReportName) AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString280()) AndAlso Not Util.IsBlank(nodeRow(StringTable.GetString280())) Then
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString280()) Then .ReportHasParams = CInt(nodeRow(StringTable.GetString280())) > 0
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString281()) Then .TargetId = nodeRow(StringTable.GetString281()).ToString
                             End If
@@ -419,8 +419,8 @@ Namespace User.Interface
                     ' the menu. Nodes already added before the failure stay in the list.
                     aNavigationNodes.Add(CreateErrorNode(ex, aNavigateNode.NodeId, ReadLevel))
                 Finally
-                    uiDataManager.Close()
-                    subNodesDataView.Dispose()
+                    If uiDataManager IsNot Nothing Then uiDataManager.Close()
+                    If TypeOfSentencerow Is Nothing Then subNodesDataView.Dispose()
                 End Try
             End Sub
             ''' <summary>
@@ -627,9 +627,10 @@ Namespace User.Interface
             ''' </summary>
             Public Shared Function _checkNodeSqlEnable(ByVal Node As OBRIVIA.User.Interface.UserNavigateNodes.NavigationNode,
                                       ByVal aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig) As Boolean
+                Dim nodeDataManager As DataManager = Nothing
                 Try
 
-                    Dim nodeDataManager As New DataManager(Node.ConnStringId, False, Nothing)
+                    nodeDataManager = New DataManager(Node.ConnStringId, False, Nothing)
                     ' The parsed text is written back into Node.SQLEnabled, so a later call with
                     ' the same node works on the already substituted sentence.
                     If Node.SQLEnabled.Contains(StringTable.GetString60()) Then Node.SQLEnabled = aUserSecurityConfig.ParseDefaultVars(Node.SQLEnabled)
@@ -643,6 +644,8 @@ Namespace User.Interface
                     End If
                 Catch ex As Exception
                     Throw New LocalizedException(ex, StringTable.GetString315(), {Node.NodeId})
+                Finally
+                    If nodeDataManager IsNot Nothing Then nodeDataManager.Close()
                 End Try
             End Function
         End Class

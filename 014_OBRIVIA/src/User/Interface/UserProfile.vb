@@ -218,7 +218,7 @@ Namespace User.Interface
                         plugin.Bundle = CBool(loRow(My.Resources.Cls_Facade.bundle))
                         plugin.Id = loRow(My.Resources.Cls_Facade.PlugInId).ToString()
                         mWebInterface.Plugins.Add(plugin)
-                        mMobileInterface.Plugins.Add(plugin)
+                        If mMobileInterface IsNot mWebInterface Then mMobileInterface.Plugins.Add(plugin)
                     Next
                 End If
             Catch ex As Exception

@@ -70,7 +70,9 @@ Public Class ContactsToken
                 parms.Add("UserId", ConfToken.UserSecurity.UserId)
                 parms.Add("AccountTypeId", "Contacts" + SearchType)
                 parms.Add("AccessToken", jsonresp("access_token").ToString)
-                parms.Add("RefreshToken", jsonresp("refresh_token").ToString)
+                If jsonresp.ContainsKey("refresh_token") Then
+                    parms.Add("RefreshToken", jsonresp("refresh_token").ToString)
+                End If
                 If SearchType = "Work" Then
                     parms.Add("Scopes", "Contacts.Read")
                 ElseIf SearchType = "Personal" Then
@@ -85,7 +87,7 @@ Public Class ContactsToken
                     TokenText.Text = DM.LastException.ToString()
                 Else
                     'Mensaje para el usuario cuando se guarda el token de manera correcta
-                    TokenText.Text = ApiToken
+                    TokenText.Text = "Token desat correctament"
                     Response.Write(Mails.fnControls.MailTokenFiltered)
                 End If
             Else

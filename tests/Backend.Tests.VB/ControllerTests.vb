@@ -44,6 +44,15 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub EntityControllerGivesNoRecordOfAnObjectTheUserMayNotView()
+        Dim t As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView) VALUES ('System', '', @p0, 0)", t)
+        SignIn()
+        Assert.IsType(Of OBRIVIA.Jerror)(DirectCast(New EntityController().GetView(t, "Name = 'a'", Nothing, Nothing, Nothing, Nothing, Nothing), JsonResult).Data)
+    End Sub
+
+    <Fact>
     Public Sub ASaveRunsTheObjectsProcessesBeforeAndAfterIt()
         Dim t As String = ObjectsTests.NewObject()
         Database.Execute("INSERT INTO " & t & " (Name) VALUES ('a')")
@@ -191,6 +200,18 @@ Public Class ControllerTests
         Assert.Equal("Short", Data(Of OBRIVIA.Objects.Settings.ObjectDataViewSettings)(c.saveView(t, "Short", "save", {column}, "SELECT Id, Name FROM " & t)).Name)
         Assert.Equal("N", Database.Scalar("SELECT Label FROM ConfigObjectViewProperties WHERE ObjectName = @p0 AND ViewName = 'Short'", t))
         Assert.True(Data(Of Boolean)(c.resetSkinCacheVars()))
+    End Sub
+
+    <Fact>
+    Public Sub SysControllerTriesTheSqlOfAViewOnlyForADesigner()
+        Dim t As String = ObjectsTests.NewObject()
+        Dim user As String = Database.Mark("u" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Database.Execute("INSERT INTO AspNetUsers (Id, UserName) VALUES (@p0, @p0)", user)
+        SignIn(user)
+        Dim refused = DirectCast(DirectCast(New SysController().validateView(t, "SELECT Id, Name FROM " & t), JsonResult).Data, OBRIVIA.Jerror)
+        Assert.Equal(OBRIVIA.AjaxError.EajaxExceptionType.SecurityMsg, refused.msgtype)
+        SignIn()
+        Assert.True(Data(Of Boolean)(New SysController().validateView(t, "SELECT Id, Name FROM " & t)))
     End Sub
 
     <Fact>

@@ -50,9 +50,9 @@ Public Class Search
                         ' is always one fewer join than there are names.
                         Dim pathObj() As String = filter.ObjectPath.ToString.Split("|"c)
                         For i As Integer = 0 To pathObj.Count - 2
-                            Dim childObj As String = pathObj(i)
-                            Dim parentObj As String = pathObj(i + 1)
-                            Dim relString As String = childObj & StringTable.GetStringEntry4() & parentObj
+                            Dim parentObj As String = pathObj(i)
+                            Dim childObj As String = pathObj(i + 1)
+                            Dim relString As String = parentObj & StringTable.GetStringEntry4() & childObj
                             ' objectList holds the main object and every pair already joined. Two
                             ' filters that share part of a path therefore join each pair only
                             ' once.
@@ -61,8 +61,8 @@ Public Class Search
                                 ' cnfChild, and those for the first go into cnfParent. The
                                 ' relation is then read from the first object, keyed by the second
                                 ' object's ParentName.
-                                Dim cnfChild As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(parentObj)
-                                Dim cnfParent As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(childObj)
+                                Dim cnfChild As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(childObj)
+                                Dim cnfParent As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(parentObj)
 
                                 Dim sOnJoin As New StringBuilder
                                 ' Relation is a "|" list of left=right column pairs. Each pair
@@ -583,12 +583,12 @@ Public Class Search
                 If view(StringTable.GetStringEntry96()).ToString.Contains(StringTable.GetStringEntry4()) Then
                     Dim pathObj() As String = view(StringTable.GetStringEntry96()).ToString.Split("|"c)
                     For i As Integer = 0 To pathObj.Count - 2
-                        Dim childObj As String = pathObj(i)
-                        Dim parentObj As String = pathObj(i + 1)
-                        Dim relString As String = childObj & StringTable.GetStringEntry4() & parentObj
+                        Dim parentObj As String = pathObj(i)
+                        Dim childObj As String = pathObj(i + 1)
+                        Dim relString As String = parentObj & StringTable.GetStringEntry4() & childObj
                         If Not objectList.Contains(relString) Then
-                            Dim cnfChild As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(parentObj)
-                            Dim cnfParent As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(childObj)
+                            Dim cnfChild As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(childObj)
+                            Dim cnfParent As ObjectSettings = GlobalVars.ConfToken.ObjectsConfiguration(parentObj)
 
                             Dim sOnJoin As New StringBuilder
                             For Each rel As String In cnfParent.RelatedObjects(cnfChild.ParentName).Relation.Split("|"c)

@@ -89,14 +89,14 @@ namespace OBRIVIA.Caching
 
         public static void Clear()
         {
-			System.Collections.Generic.List<string> List;
+			System.Collections.Generic.List<string> keys;
 			try
 			{
                 
 				if (!disable)
 				{
-					List = MemoryCache.Default.Select(entry => entry.Key).ToList();
-                    foreach (var item in List)
+					keys = MemoryCache.Default.Select(entry => entry.Key).ToList();
+                    foreach (var item in keys)
                     {
                         MemoryCache.Default.Remove(item);
                     }

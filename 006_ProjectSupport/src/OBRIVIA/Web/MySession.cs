@@ -34,23 +34,23 @@ namespace OBRIVIA.Web
 		{
 			get
 			{
-				bool flag;
+				bool hasSession;
 				if (!disable)
 				{
 					if (HttpContextManager.Current == null)
 					{
-						flag = false;
+						hasSession = false;
 					}
 					else
 					{
-						flag = true;
+						hasSession = true;
 					}
 				}
 				else
 				{
-					flag = false;
+					hasSession = false;
 				}
-				return flag;
+				return hasSession;
 			}
 		}
         [SpecialName]

@@ -260,7 +260,7 @@ Namespace OBRIVIA.Reporting
                         ' The second segment must convert to a DbType. With no separator left,
                         ' Substring gets a length of -1 and throws, and the error is wrapped
                         ' below.
-                        Dim fieldIndex As DbType = CType(fieldData.Substring(0, fieldData.IndexOf(StringTable.Text38())), DbType)
+                        Dim fieldType As DbType = CType(fieldData.Substring(0, fieldData.IndexOf(StringTable.Text38())), DbType)
                         fieldData = fieldData.Substring(fieldData.IndexOf(StringTable.Text38()) + 1)
                         fieldData = fieldData.Substring(fieldData.IndexOf(StringTable.Text38()) + 1)
 
@@ -270,7 +270,7 @@ Namespace OBRIVIA.Reporting
                         Dim fieldValue As String = fieldData
                         ' Replace swaps every occurrence of the matched text, so repeated
                         ' identical placeholders are all formatted at once.
-                        SQLFilter = SQLFilter.Replace(filterMatch.Value, FormatField(fieldIndex, fieldValue, True, True, StringTable.Text6()))
+                        SQLFilter = SQLFilter.Replace(filterMatch.Value, FormatField(fieldType, fieldValue, True, True, StringTable.Text6()))
                     Next
                 End If
             Catch ex As Exception

@@ -22,9 +22,9 @@ Public Class IdentityHelper
 
     Public Shared Function GetResetPasswordRedirectUrl(code As String, request As HttpRequest) As String
 
-        Dim userId = HttpUtility.UrlEncode(code)
+        Dim lCode = HttpUtility.UrlEncode(code)
         Dim applicationPath As String = ""
-        Dim lPostFix As String = "/Account/ResetPassword?code=" & userId
+        Dim lPostFix As String = "/Account/ResetPassword?code=" & lCode
 
         If request.ApplicationPath = "/" = False Then
             applicationPath = request.ApplicationPath

@@ -224,11 +224,11 @@ Namespace Localization
 
             Dim adap = DbProvider.CreateDataAdapter(cs)
 
-            Dim sql = DbProvider.CreateCommand(cmd.CommandText, cn)
+            Dim command = DbProvider.CreateCommand(cmd.CommandText, cn)
 
             Try
                 cn.Open()
-                adap.SelectCommand = sql
+                adap.SelectCommand = command
                 adap.Fill(dt)
 
                 Return dt

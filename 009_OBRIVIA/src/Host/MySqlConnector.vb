@@ -115,12 +115,12 @@ Namespace Host
         Public Function GetObjectSchema(pDataManager As DataManager, pTableName As String) As DataTable Implements IDataManagerConnector.GetObjectSchema
             Dim vReturnTable As DataTable
             Try
-                Dim prms As DataTable = Nothing
+                Dim schemaTable As DataTable = Nothing
                 ' SchemaOnly together with KeyInfo returns column metadata without fetching rows.
                 ' The reader is closed before the key and index queries run on the same connection.
                 Using reader As DbDataReader = GetDbCommand(String.Format(Resources.StringTable.GetString207(), pTableName), pDataManager.OpenConnection(True)) _
                                .ExecuteReader(System.Data.CommandBehavior.SchemaOnly Or System.Data.CommandBehavior.KeyInfo)
-                    prms = reader.GetSchemaTable()
+                    schemaTable = reader.GetSchemaTable()
                     reader.Close()
                 End Using
                 Dim primarykeys As New DataView(pDataManager.DataTable(Resources.StringTable.GetString208() & pTableName & Resources.StringTable.GetString209()))
@@ -128,9 +128,9 @@ Namespace Host
                 ' The key and index flag columns are added only when the schema table lacks them.
                 ' If the provider already supplies a column, its values are kept and the lookup is
                 ' skipped.
-                If prms.Columns.Contains(Resources.StringTable.GetString181()) = False Then
-                    prms.Columns.Add(Resources.StringTable.GetString181(), GetType(System.Boolean))
-                    For Each dr As DataRow In prms.Rows
+                If schemaTable.Columns.Contains(Resources.StringTable.GetString181()) = False Then
+                    schemaTable.Columns.Add(Resources.StringTable.GetString181(), GetType(System.Boolean))
+                    For Each dr As DataRow In schemaTable.Rows
                         dr(Resources.StringTable.GetString181()) = False
                         For Each pk As DataRowView In primarykeys
                             ' Names are compared case-insensitively through ToLower. The first
@@ -143,9 +143,9 @@ Namespace Host
                         Next
                     Next
                 End If
-                If prms.Columns.Contains(Resources.StringTable.GetString184()) = False Then
-                    prms.Columns.Add(Resources.StringTable.GetString184(), GetType(System.Boolean))
-                    For Each dr As DataRow In prms.Rows
+                If schemaTable.Columns.Contains(Resources.StringTable.GetString184()) = False Then
+                    schemaTable.Columns.Add(Resources.StringTable.GetString184(), GetType(System.Boolean))
+                    For Each dr As DataRow In schemaTable.Rows
                         dr(Resources.StringTable.GetString184()) = False
                         For Each ix As DataRowView In indexes
                             If ix(Resources.StringTable.GetString182()).ToString.ToLower.Equals(dr(Resources.StringTable.GetString183()).ToString.ToLower) Then
@@ -155,7 +155,7 @@ Namespace Host
                         Next
                     Next
                 End If
-                vReturnTable = prms
+                vReturnTable = schemaTable
             Catch ex As Exception
                 Throw New InvalidOperationException(Resources.StringTable.GetString211() & ex.Message, ex)
             End Try

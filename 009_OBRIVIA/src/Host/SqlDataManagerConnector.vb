@@ -228,8 +228,8 @@ Namespace Host
 
         End Function
 
-        Function ConvertFunctionString(ByVal aSQLString As String, ByVal aFunctionString As String) As String Implements IDataManagerConnector.ConvertFunctionString
-            Return Resources.StringTable.GetString186() & aSQLString & Resources.StringTable.GetString4() & aFunctionString & Resources.StringTable.GetString11()
+        Function ConvertFunctionString(ByVal aDataType As String, ByVal aDataField As String) As String Implements IDataManagerConnector.ConvertFunctionString
+            Return Resources.StringTable.GetString186() & aDataType & Resources.StringTable.GetString4() & aDataField & Resources.StringTable.GetString11()
         End Function
 
         Function IsSelect(sql As String, ByRef aErrorMessage As String) As Boolean Implements IDataManagerConnector.IsSelect

@@ -1666,10 +1666,10 @@ Namespace OBRIVIA.Data
         End Function
 
         ''' <summary>
-        ''' Despite their names, startpage and pagesize receive row bounds: the first and the last
-        ''' row, for example 100 and 150 for page 2 of 50.
+        ''' startRow and endRow are row bounds: the first and the last row, for example 100 and 150
+        ''' for page 2 of 50.
         ''' </summary>
-        Private Function _getRowNumberPaginatedSql(ByVal sentence As String, ByVal startpage As Integer, ByVal pagesize As Integer, ByVal [params] As List(Of Common.DbParameter)) As String
+        Private Function _getRowNumberPaginatedSql(ByVal sentence As String, ByVal startRow As Integer, ByVal endRow As Integer, ByVal [params] As List(Of Common.DbParameter)) As String
             Dim result, Cadena, CadenaOrderBy As String
             Dim probe As DataSet
             Dim resultado, columnasFormato As StringBuilder
@@ -1750,7 +1750,7 @@ Namespace OBRIVIA.Data
 
                 RANDOM_DATA = StringTable.GetString78() & CStr(Util.RandomNumber())
 
-                result = String.Format(StringTable.GetString81(), columnasFormato.ToString.Trim(","c), CadenaFinal2, RANDOM_DATA, FINCopias_Y_Orderby, startpage, pagesize)
+                result = String.Format(StringTable.GetString81(), columnasFormato.ToString.Trim(","c), CadenaFinal2, RANDOM_DATA, FINCopias_Y_Orderby, startRow, endRow)
             Catch ex As Exception
                 result = StringTable.GetString5()
             End Try

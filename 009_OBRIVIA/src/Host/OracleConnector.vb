@@ -153,8 +153,8 @@ Friend Class OracleConnector
         End Try
     End Function
 
-    Public Function ConvertFunctionString(Expression As String, Prefix As String) As String Implements IDataManagerConnector.ConvertFunctionString
-        Return Resources.StringTable.GetString186() & Prefix & Resources.StringTable.GetString4() & Expression & Resources.StringTable.GetString11()
+    Public Function ConvertFunctionString(DataType As String, DataField As String) As String Implements IDataManagerConnector.ConvertFunctionString
+        Return Resources.StringTable.GetString186() & DataField & Resources.StringTable.GetString4() & DataType & Resources.StringTable.GetString11()
     End Function
     Public Function IsSelect(SQL As String, ByRef ErrorDescription As String) As Boolean Implements IDataManagerConnector.IsSelect
         Return True

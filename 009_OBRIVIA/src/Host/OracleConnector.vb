@@ -91,8 +91,7 @@ Friend Class OracleConnector
             Dim labelid As String = CStr(DataManager.GetValue(sql)).Replace(Resources.StringTable.GetString170(), Resources.StringTable.GetString5())
             ' The scalar is converted implicitly to Integer, so an identity beyond the 32-bit
             ' range throws and is rewrapped by the handler below.
-            Dim result As Integer = DataManager.GetValue(Resources.StringTable.GetString171() & labelid & Resources.StringTable.GetString172())
-            Return result
+            Return DataManager.GetValue(Resources.StringTable.GetString171() & labelid & Resources.StringTable.GetString172())
 
         Catch ex As Exception
             Throw New InvalidOperationException(Resources.StringTable.GetString173() & ex.Message, ex)

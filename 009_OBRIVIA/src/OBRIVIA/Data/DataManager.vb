@@ -1537,12 +1537,12 @@ Namespace OBRIVIA.Data
                     ' [params] is ByRef, so a Nothing list is replaced by a new one that the
                     ' caller then sees.
                     If [params] Is Nothing Then [params] = New List(Of Common.DbParameter)
-                    Dim IsLocalConnection As Object = Nothing
+                    Dim localConnectionName As Object = Nothing
                     ' The current connection's name is the last configuration entry whose
                     ' connection string equals ConnectString, ignoring case. If none matches,
                     ' linked references get no linked-server prefix.
                     For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
-                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then IsLocalConnection = cnnStr.Name
+                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then localConnectionName = cnnStr.Name
                     Next
                     For Each m As System.Text.RegularExpressions.Match In matchPattern.Matches(SqlSentence)
 
@@ -1564,9 +1564,9 @@ Namespace OBRIVIA.Data
                                 ' lists the target, the catalog is prefixed with that related
                                 ' value and GetString19. For example, related value SRV2 and
                                 ' catalog Sales give SRV2, GetString19, Sales.
-                                If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
-                                   Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
+                                If localConnectionName IsNot Nothing AndAlso Extends.LinkedServers.Contains(localConnectionName.ToString) AndAlso
+                                   Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections.Contains(tmpConn) Then
+                                    strCatalog = Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' With ParseLinkedServers off, linked references are recognised
@@ -1620,9 +1620,9 @@ Namespace OBRIVIA.Data
             Try
                 If SqlSentence.ToLower.Contains(StringTable.GetString20()) Then
                     Dim matchPattern As New Text.RegularExpressions.Regex(StringTable.GetString64())
-                    Dim IsLocalConnection As Object = Nothing
+                    Dim localConnectionName As Object = Nothing
                     For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
-                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then IsLocalConnection = cnnStr.Name
+                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then localConnectionName = cnnStr.Name
                     Next
                     For Each m As System.Text.RegularExpressions.Match In matchPattern.Matches(SqlSentence)
                         Dim tmpConn As String = m.Value.TrimStart("{"c).TrimEnd("}"c).TrimStart("~"c).TrimEnd("~"c)
@@ -1630,9 +1630,9 @@ Namespace OBRIVIA.Data
                             If tmpConn.ToLower = cnnStr.Name.ToLower Then
                                 Dim strCatalog As String = DbProvider.InitialCatalog(cnnStr)
 
-                                If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
-                                   Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
+                                If localConnectionName IsNot Nothing AndAlso Extends.LinkedServers.Contains(localConnectionName.ToString) AndAlso
+                                   Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections.Contains(tmpConn) Then
+                                    strCatalog = Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' Every occurrence is replaced, and a reference to the current

@@ -1758,10 +1758,10 @@ Namespace OBRIVIA.Data
         End Function
 
         ''' <summary>Indica si el campo existe entre las columnas de la primera tabla del DataSet.</summary>
-        Private Function _existField(ByVal aTable As DataSet, ByVal atributo As String) As Boolean
-            For Each column_name As DataColumn In aTable.Tables(0).Columns
+        Private Function _existField(ByVal aDataSet As DataSet, ByVal atributo As String) As Boolean
+            For Each column As DataColumn In aDataSet.Tables(0).Columns
                 ' Names compare trimmed and ignoring case, and a blank name never matches.
-                If Not Util.IsBlank(atributo.Trim) AndAlso column_name.ColumnName.ToLower = atributo.Trim.ToLower Then
+                If Not Util.IsBlank(atributo.Trim) AndAlso column.ColumnName.ToLower = atributo.Trim.ToLower Then
                     Return True
                 End If
             Next

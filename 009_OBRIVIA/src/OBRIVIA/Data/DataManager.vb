@@ -1770,7 +1770,7 @@ Namespace OBRIVIA.Data
 
         Private Function _executeStored(ByVal aStored As String, ByVal aList As Utilities.General.BaseCollection, ByVal aSetReturnFailValues As Boolean, Optional ByRef aExists As Boolean = True) As Boolean
             Dim adoComObj As Common.DbCommand = Nothing
-            Dim entero As Integer
+            Dim rowsAffected As Integer
             Try
                 _lastError = Nothing
                 adoComObj = _createStored(aStored, aExists)
@@ -1786,7 +1786,7 @@ Namespace OBRIVIA.Data
                 If Not _setParameters(adoComObj, aList, aSetReturnFailValues) Then Return False
 
                 If Not InTrans AndAlso adoComObj.Connection.State = ConnectionState.Closed Then adoComObj.Connection.Open()
-                entero = adoComObj.ExecuteNonQuery()
+                rowsAffected = adoComObj.ExecuteNonQuery()
                 ' Output parameter values stay readable after the connection is disposed, so they
                 ' are still read below.
                 If Not InTrans AndAlso Not KeepOpen Then adoComObj.Connection.Dispose()
@@ -1801,7 +1801,7 @@ Namespace OBRIVIA.Data
                 ' ExecuteNonQuery returns -1 when no row count is reported, and in that case only
                 ' the absence of a message decides. With a message and no affected rows, the
                 ' result is False and output parameters are not read.
-                If entero > 0 OrElse _lastError Is Nothing Then
+                If rowsAffected > 0 OrElse _lastError Is Nothing Then
                     Return _getOutputParameters(adoComObj, aList, aSetReturnFailValues)
                 Else
                     Return False

@@ -1537,12 +1537,12 @@ Namespace OBRIVIA.Data
                     ' [params] is ByRef, so a Nothing list is replaced by a new one that the
                     ' caller then sees.
                     If [params] Is Nothing Then [params] = New List(Of Common.DbParameter)
-                    Dim IsLocalConnection As Object = Nothing
+                    Dim localConnectionName As Object = Nothing
                     ' The current connection's name is the last configuration entry whose
                     ' connection string equals ConnectString, ignoring case. If none matches,
                     ' linked references get no linked-server prefix.
                     For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
-                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then IsLocalConnection = cnnStr.Name
+                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then localConnectionName = cnnStr.Name
                     Next
                     For Each m As System.Text.RegularExpressions.Match In matchPattern.Matches(SqlSentence)
 
@@ -1564,9 +1564,9 @@ Namespace OBRIVIA.Data
                                 ' lists the target, the catalog is prefixed with that related
                                 ' value and GetString19. For example, related value SRV2 and
                                 ' catalog Sales give SRV2, GetString19, Sales.
-                                If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
-                                   Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
+                                If localConnectionName IsNot Nothing AndAlso Extends.LinkedServers.Contains(localConnectionName.ToString) AndAlso
+                                   Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections.Contains(tmpConn) Then
+                                    strCatalog = Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' With ParseLinkedServers off, linked references are recognised
@@ -1620,9 +1620,9 @@ Namespace OBRIVIA.Data
             Try
                 If SqlSentence.ToLower.Contains(StringTable.GetString20()) Then
                     Dim matchPattern As New Text.RegularExpressions.Regex(StringTable.GetString64())
-                    Dim IsLocalConnection As Object = Nothing
+                    Dim localConnectionName As Object = Nothing
                     For Each cnnStr As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
-                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then IsLocalConnection = cnnStr.Name
+                        If cnnStr.ConnectionString.ToLower() = ConnectString.ToLower() Then localConnectionName = cnnStr.Name
                     Next
                     For Each m As System.Text.RegularExpressions.Match In matchPattern.Matches(SqlSentence)
                         Dim tmpConn As String = m.Value.TrimStart("{"c).TrimEnd("}"c).TrimStart("~"c).TrimEnd("~"c)
@@ -1630,9 +1630,9 @@ Namespace OBRIVIA.Data
                             If tmpConn.ToLower = cnnStr.Name.ToLower Then
                                 Dim strCatalog As String = DbProvider.InitialCatalog(cnnStr)
 
-                                If IsLocalConnection IsNot Nothing AndAlso Extends.LinkedServers.Contains(IsLocalConnection.ToString) AndAlso
-                                   Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections.Contains(tmpConn) Then
-                                    strCatalog = Extends.LinkedServers(IsLocalConnection.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
+                                If localConnectionName IsNot Nothing AndAlso Extends.LinkedServers.Contains(localConnectionName.ToString) AndAlso
+                                   Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections.Contains(tmpConn) Then
+                                    strCatalog = Extends.LinkedServers(localConnectionName.ToString()).RelatedConnections(tmpConn).ToString() & StringTable.GetString19() & DbProvider.InitialCatalog(cnnStr)
                                 End If
 
                                 ' Every occurrence is replaced, and a reference to the current
@@ -1666,10 +1666,10 @@ Namespace OBRIVIA.Data
         End Function
 
         ''' <summary>
-        ''' Despite their names, startpage and pagesize receive row bounds: the first and the last
-        ''' row, for example 100 and 150 for page 2 of 50.
+        ''' startRow and endRow are row bounds: the first and the last row, for example 100 and 150
+        ''' for page 2 of 50.
         ''' </summary>
-        Private Function _getRowNumberPaginatedSql(ByVal sentence As String, ByVal startpage As Integer, ByVal pagesize As Integer, ByVal [params] As List(Of Common.DbParameter)) As String
+        Private Function _getRowNumberPaginatedSql(ByVal sentence As String, ByVal startRow As Integer, ByVal endRow As Integer, ByVal [params] As List(Of Common.DbParameter)) As String
             Dim result, Cadena, CadenaOrderBy As String
             Dim probe As DataSet
             Dim resultado, columnasFormato As StringBuilder
@@ -1750,7 +1750,7 @@ Namespace OBRIVIA.Data
 
                 RANDOM_DATA = StringTable.GetString78() & CStr(Util.RandomNumber())
 
-                result = String.Format(StringTable.GetString81(), columnasFormato.ToString.Trim(","c), CadenaFinal2, RANDOM_DATA, FINCopias_Y_Orderby, startpage, pagesize)
+                result = String.Format(StringTable.GetString81(), columnasFormato.ToString.Trim(","c), CadenaFinal2, RANDOM_DATA, FINCopias_Y_Orderby, startRow, endRow)
             Catch ex As Exception
                 result = StringTable.GetString5()
             End Try
@@ -1758,10 +1758,10 @@ Namespace OBRIVIA.Data
         End Function
 
         ''' <summary>Indica si el campo existe entre las columnas de la primera tabla del DataSet.</summary>
-        Private Function _existField(ByVal aTable As DataSet, ByVal atributo As String) As Boolean
-            For Each column_name As DataColumn In aTable.Tables(0).Columns
+        Private Function _existField(ByVal aDataSet As DataSet, ByVal atributo As String) As Boolean
+            For Each column As DataColumn In aDataSet.Tables(0).Columns
                 ' Names compare trimmed and ignoring case, and a blank name never matches.
-                If Not Util.IsBlank(atributo.Trim) AndAlso column_name.ColumnName.ToLower = atributo.Trim.ToLower Then
+                If Not Util.IsBlank(atributo.Trim) AndAlso column.ColumnName.ToLower = atributo.Trim.ToLower Then
                     Return True
                 End If
             Next
@@ -1770,7 +1770,7 @@ Namespace OBRIVIA.Data
 
         Private Function _executeStored(ByVal aStored As String, ByVal aList As Utilities.General.BaseCollection, ByVal aSetReturnFailValues As Boolean, Optional ByRef aExists As Boolean = True) As Boolean
             Dim adoComObj As Common.DbCommand = Nothing
-            Dim entero As Integer
+            Dim rowsAffected As Integer
             Try
                 _lastError = Nothing
                 adoComObj = _createStored(aStored, aExists)
@@ -1786,7 +1786,7 @@ Namespace OBRIVIA.Data
                 If Not _setParameters(adoComObj, aList, aSetReturnFailValues) Then Return False
 
                 If Not InTrans AndAlso adoComObj.Connection.State = ConnectionState.Closed Then adoComObj.Connection.Open()
-                entero = adoComObj.ExecuteNonQuery()
+                rowsAffected = adoComObj.ExecuteNonQuery()
                 ' Output parameter values stay readable after the connection is disposed, so they
                 ' are still read below.
                 If Not InTrans AndAlso Not KeepOpen Then adoComObj.Connection.Dispose()
@@ -1801,7 +1801,7 @@ Namespace OBRIVIA.Data
                 ' ExecuteNonQuery returns -1 when no row count is reported, and in that case only
                 ' the absence of a message decides. With a message and no affected rows, the
                 ' result is False and output parameters are not read.
-                If entero > 0 OrElse _lastError Is Nothing Then
+                If rowsAffected > 0 OrElse _lastError Is Nothing Then
                     Return _getOutputParameters(adoComObj, aList, aSetReturnFailValues)
                 Else
                     Return False

@@ -586,8 +586,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetCampaign(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task1 = manager.Campaigns.GetAsync(campaignId)
-            GetCampaign = task1.Result
+            Dim task = manager.Campaigns.GetAsync(campaignId)
+            GetCampaign = task.Result
         Catch ex As Exception
             GetCampaign = Nothing
         End Try
@@ -600,8 +600,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllCampaigns(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task2 = manager.Campaigns.GetAllAsync()
-            GetAllCampaigns = task2.Result
+            Dim task = manager.Campaigns.GetAllAsync()
+            GetAllCampaigns = task.Result
 
         Catch ex As Exception
             GetAllCampaigns = Nothing
@@ -611,8 +611,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllReports(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task3 = manager.Reports.GetAllReportsAsync()
-            GetAllReports = task3.Result
+            Dim task = manager.Reports.GetAllReportsAsync()
+            GetAllReports = task.Result
 
         Catch ex As Exception
             GetAllReports = Nothing
@@ -622,8 +622,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReport(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task4 = manager.Reports.GetReportAsync(campaignId)
-            GetReport = task4.Result
+            Dim task = manager.Reports.GetReportAsync(campaignId)
+            GetReport = task.Result
 
         Catch ex As Exception
             GetReport = Nothing
@@ -633,8 +633,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportSentTo(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task5 = manager.Reports.GetSentToRecipientsAsync(campaignId)
-            GetReportSentTo = task5.Result
+            Dim task = manager.Reports.GetSentToRecipientsAsync(campaignId)
+            GetReportSentTo = task.Result
 
         Catch ex As Exception
             GetReportSentTo = Nothing
@@ -644,8 +644,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportOpens(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task6 = manager.Reports.GetCampaignOpenReportAsync(campaignId)
-            GetReportOpens = task6.Result
+            Dim task = manager.Reports.GetCampaignOpenReportAsync(campaignId)
+            GetReportOpens = task.Result
 
         Catch ex As Exception
             GetReportOpens = Nothing
@@ -655,8 +655,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportUrlClicks(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task9 = manager.Reports.GetClickReportAsync(campaignId)
-            GetReportUrlClicks = task9.Result
+            Dim task = manager.Reports.GetClickReportAsync(campaignId)
+            GetReportUrlClicks = task.Result
 
         Catch ex As Exception
             GetReportUrlClicks = Nothing
@@ -666,8 +666,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetClickReportMembers(ByVal apikey As String, ByVal campaignId As String, ByVal linkID As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task10 = manager.Reports.GetClickReportMembersAsync(campaignId, linkID)
-            GetClickReportMembers = task10.Result
+            Dim task = manager.Reports.GetClickReportMembersAsync(campaignId, linkID)
+            GetClickReportMembers = task.Result
 
         Catch ex As Exception
             GetClickReportMembers = Nothing
@@ -1517,8 +1517,8 @@ Public Class ElvavelMailChimp
             Dim manager = New MailChimpManager(apikey)
             ' At most 1000 templates are requested. Any further templates are not imported.
             options = New TemplateRequest With {.Count = 1000}
-            Dim task11 = manager.Templates.GetAllAsync(options)
-            GetAllTemplates = task11.Result
+            Dim task = manager.Templates.GetAllAsync(options)
+            GetAllTemplates = task.Result
         Catch ex As Exception
             GetAllTemplates = Nothing
         End Try
@@ -1734,8 +1734,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllLists(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task7 = manager.Lists.GetAllAsync(Nothing)
-            GetAllLists = task7.Result
+            Dim task = manager.Lists.GetAllAsync(Nothing)
+            GetAllLists = task.Result
         Catch ex As Exception
             GetAllLists = Nothing
         End Try
@@ -1744,8 +1744,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllMembers(ByVal apikey As String, ByVal listId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task8 = manager.Members.GetAllAsync(listId)
-            GetAllMembers = task8.Result
+            Dim task = manager.Members.GetAllAsync(listId)
+            GetAllMembers = task.Result
         Catch ex As Exception
             GetAllMembers = Nothing
         End Try

@@ -1385,7 +1385,7 @@ Public Class ElvavelMailChimp
                     ' Blank addresses are skipped here. The one-by-one path below adds a condition
                     ' for every selected record.
                     If Not Util.IsBlank(aRowValue) Then
-                        conditionList.Add(New [Condition] With {.Type = CType(46, ConditionType), .Field = fg.DY, .Operator = CType(14, [Operator]), .Value = aRowValue})
+                        conditionList.Add(New [Condition] With {.Type = ConditionType.EmailAddress, .Field = fg.DY, .Operator = [Operator].Is, .Value = aRowValue})
                     End If
                 Next
             Else  'no need to go deeper to select records
@@ -1393,7 +1393,7 @@ Public Class ElvavelMailChimp
                     ' KeyFields is split on a pipe and element 1 is used, so every key must have
                     ' at least two parts or this line throws.
                     Dim ent As New EntityObject(fg.Dy_, fg.DZ & EscapeSql(e.KeyFields.Split("|"c)(1)) & fg.Dz_ & EscapeSql(e.Name) & fg.a_G, Ret.ConfToken, subdsData)
-                    conditionList.Add(New [Condition] With {.Type = CType(46, ConditionType), .Field = fg.DY, .Operator = CType(14, [Operator]), .Value = ent(fg.CX)})
+                    conditionList.Add(New [Condition] With {.Type = ConditionType.EmailAddress, .Field = fg.DY, .Operator = [Operator].Is, .Value = ent(fg.CX)})
                 Next
             End If
             querymake.Conditions = conditionList

@@ -2101,7 +2101,7 @@ Public Class ElvavelMailChimp
     Public Shared Function GetContactsFromMailChimp(ByVal Entity As EntityCollection, ByRef Ret As ProcessHelper) As Boolean
 
         Dim apikey As String = fg.i_
-        Dim aTransl As String = fg.i_
+        Dim apiErrorMsg As String = fg.i_
         Dim members As IEnumerable(Of Member) = Nothing
         Dim pars As New BaseCollection
 
@@ -2110,8 +2110,8 @@ Public Class ElvavelMailChimp
             apikey = GetAPIKey(Entity.DataManager)
 
             'check api connection -> MailChimpManager throws exception if apikey is wrong
-            If Not TestMailChimpApi(apikey, aTransl) Then
-                Throw New ArgumentException(aTransl)
+            If Not TestMailChimpApi(apikey, apiErrorMsg) Then
+                Throw New ArgumentException(apiErrorMsg)
             End If
 
             'get client lists

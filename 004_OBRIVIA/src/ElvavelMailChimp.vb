@@ -1847,26 +1847,26 @@ Public Class ElvavelMailChimp
             Dim listManager As New MailChimpManager(apikey)
 
             ' create user-editable list data 
-            Dim cp As New List With {.Name = CStr(Entity(fg.d_E)), .Contact = New Contact With {.Company = CStr(Entity(fg.d_m_))}, _
+            Dim listData As New List With {.Name = CStr(Entity(fg.d_E)), .Contact = New Contact With {.Company = CStr(Entity(fg.d_m_))}, _
                                               .PermissionReminder = CStr(Entity(fg.d_O)), .CampaignDefaults = New CampaignDefaults With {.FromEmail = CStr(Entity(fg.d_P)), .FromName = CStr(Entity(fg.d_o_))}, _
                                               .EmailTypeOption = CBool(Entity(fg.d_q_))}
-            If Not Entity.IsNew Then cp.Id = CStr(Entity(fg.F))
-            If Not Util.IsBlank(Entity(fg.d_N)) Then cp.Contact.Address1 = CStr(Entity(fg.d_N))
-            If Not Util.IsBlank(Entity(fg.d_n_)) Then cp.Contact.Address2 = CStr(Entity(fg.d_n_))
-            If Not Util.IsBlank(Entity(fg.Cz_)) Then cp.Contact.City = CStr(Entity(fg.Cz_))
-            If Not Util.IsBlank(Entity(fg.c_A)) Then cp.Contact.State = CStr(Entity(fg.c_A))
-            If Not Util.IsBlank(Entity(fg.c_a_)) Then cp.Contact.Zip = CStr(Entity(fg.c_a_))
-            If Not Util.IsBlank(Entity(fg.c_B)) Then cp.Contact.Country = CStr(Entity(fg.c_B))
-            If Not Util.IsBlank(Entity(fg.O)) Then cp.Contact.Phone = CStr(Entity(fg.O))
-            If Not Util.IsBlank(Entity(fg.d_Q)) Then cp.CampaignDefaults.Language = CStr(Entity(fg.d_Q))
-            If Not Util.IsBlank(Entity(fg.d_p_)) Then cp.CampaignDefaults.Subject = CStr(Entity(fg.d_p_))
+            If Not Entity.IsNew Then listData.Id = CStr(Entity(fg.F))
+            If Not Util.IsBlank(Entity(fg.d_N)) Then listData.Contact.Address1 = CStr(Entity(fg.d_N))
+            If Not Util.IsBlank(Entity(fg.d_n_)) Then listData.Contact.Address2 = CStr(Entity(fg.d_n_))
+            If Not Util.IsBlank(Entity(fg.Cz_)) Then listData.Contact.City = CStr(Entity(fg.Cz_))
+            If Not Util.IsBlank(Entity(fg.c_A)) Then listData.Contact.State = CStr(Entity(fg.c_A))
+            If Not Util.IsBlank(Entity(fg.c_a_)) Then listData.Contact.Zip = CStr(Entity(fg.c_a_))
+            If Not Util.IsBlank(Entity(fg.c_B)) Then listData.Contact.Country = CStr(Entity(fg.c_B))
+            If Not Util.IsBlank(Entity(fg.O)) Then listData.Contact.Phone = CStr(Entity(fg.O))
+            If Not Util.IsBlank(Entity(fg.d_Q)) Then listData.CampaignDefaults.Language = CStr(Entity(fg.d_Q))
+            If Not Util.IsBlank(Entity(fg.d_p_)) Then listData.CampaignDefaults.Subject = CStr(Entity(fg.d_p_))
             If Not Util.IsBlank(Entity(fg.d_R)) Then
                 ' Only the one matching stored value gives visibility 1; every other non-blank
                 ' value gives 0.
-                cp.Visibility = CType(IIf(Entity(fg.d_R) = fg.d_u_, 1, 0), Visibility)
+                listData.Visibility = CType(IIf(Entity(fg.d_R) = fg.d_u_, 1, 0), Visibility)
             End If
             ' create list
-            Dim aList = listManager.Lists.AddOrUpdateAsync(cp).Result
+            Dim aList = listManager.Lists.AddOrUpdateAsync(listData).Result
 
             ' update list external id
             Entity(fg.F) = aList.Id
@@ -2212,27 +2212,27 @@ Public Class ElvavelMailChimp
     ''' Message.
     ''' </summary>
     Private Shared Function CatchAggregateException(ByVal ex As System.AggregateException) As String
-        Dim lparam As New StringBuilder
+        Dim errorText As New StringBuilder
         If ex.InnerExceptions.Count > 0 Then
             For Each innerEx In ex.InnerExceptions
                 Dim apiEx = TryCast(innerEx, MailChimpException)
 
                 If apiEx Is Nothing Then
-                    lparam.Append(innerEx.Message)
+                    errorText.Append(innerEx.Message)
                 ElseIf apiEx.Errors.Count > 0 Then
                     For Each apiError In apiEx.Errors
-                        lparam.Append(fg.Ef_ & apiError.Field & fg.EG & apiError.Message & fg.Eg_)
+                        errorText.Append(fg.Ef_ & apiError.Field & fg.EG & apiError.Message & fg.Eg_)
                     Next
                 Else
                     ' A service error with no field list still carries Detail, which is used so
                     ' the text is not empty.
-                    lparam.Append(apiEx.Detail)
+                    errorText.Append(apiEx.Detail)
                 End If
             Next
         Else
-            lparam.Append(ex.Message)
+            errorText.Append(ex.Message)
         End If
-        Return lparam.ToString
+        Return errorText.ToString
     End Function
 
 #End Region

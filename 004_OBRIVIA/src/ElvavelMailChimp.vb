@@ -2085,9 +2085,7 @@ Public Class ElvavelMailChimp
                 If Not Util.IsBlank(enty(fg.c_B)) Then dict.Add(fg.EC, enty(fg.c_B))
                 objContact.MergeFields.Add(fg.Ec_, dict)
             End If
-            Dim ancontact As Member = manager.Members.AddOrUpdateAsync(listId, objContact).Result ' mailchimp response
-
-            Return ancontact
+            Return manager.Members.AddOrUpdateAsync(listId, objContact).Result ' mailchimp response
         Catch ex2 As Exception
             strError.AppendLine(ex2.ToString)
             Return Nothing

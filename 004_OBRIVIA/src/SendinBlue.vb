@@ -88,7 +88,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -97,14 +97,14 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ' Every property of options becomes a query parameter named after its key. CStr on
                 ' a JToken works only for primitive values; a nested object or array throws, and
@@ -150,7 +150,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -160,20 +160,20 @@ Public Class SendinBlue
         Try
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
                 ' Null properties of the contact are left out of the body rather than sent as JSON
                 ' null, because of NullValueHandling.Ignore.
                 stringJsonObject = JsonConvert.SerializeObject(nContact, cSerializerSettings)
@@ -213,7 +213,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
@@ -239,14 +239,14 @@ Public Class SendinBlue
                     Throw New ArgumentException("Ids or Emails Contacts are required.")
                 End If
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(String.Format(API_URL, strContact), headers, Params, "DELETE")
 
@@ -281,7 +281,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/smtp/templates"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -290,14 +290,14 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 For Each o In options
 
@@ -343,7 +343,7 @@ Public Class SendinBlue
         Const API_URL_FOLDER As String = "https://api.sendinblue.com/v3/contacts/folders/{0}/lists"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -352,14 +352,14 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 For Each o In options
 
@@ -416,7 +416,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/lists"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -431,20 +431,20 @@ Public Class SendinBlue
                     {"folderId", folderId}
                 }
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
@@ -483,7 +483,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/lists/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -496,20 +496,20 @@ Public Class SendinBlue
                     {"folderId", newFolderId}
                 }
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
@@ -547,7 +547,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/lists/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
@@ -555,14 +555,14 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(String.Format(API_URL, listId), headers, Params, "DELETE")
 
@@ -595,7 +595,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/lists/{0}/contacts/add"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -621,20 +621,20 @@ Public Class SendinBlue
 
                 End If
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
@@ -672,7 +672,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/lists/{0}/contacts/remove"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -708,20 +708,20 @@ Public Class SendinBlue
 
                 End If
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
@@ -761,21 +761,21 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/attributes"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
         Try
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
                 response = APIActions(API_URL, headers, Params)
 
             Else
@@ -808,7 +808,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/contacts/attributes/{0}/{1}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -816,20 +816,20 @@ Public Class SendinBlue
         Dim stringJsonObject As String
         Try
             If CheckApiKey(sbApiKey, errorMsg) Then
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
                 ' Null properties of the options object are omitted from the body.
                 stringJsonObject = JsonConvert.SerializeObject(attributeOptions, cSerializerSettings)
                 ApiParam = New ParamApi()
@@ -869,7 +869,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/senders"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
@@ -877,15 +877,15 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(API_URL, headers, Params)
 
@@ -920,7 +920,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -929,15 +929,15 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 For Each o In options
 
@@ -979,7 +979,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
@@ -987,15 +987,15 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(String.Format(API_URL, campaignId), headers, Params)
 
@@ -1028,7 +1028,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -1039,20 +1039,20 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 stringJsonObject = JsonConvert.SerializeObject(nEmailCampaign, cSerializerSettings)
 
@@ -1093,7 +1093,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -1104,20 +1104,20 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 stringJsonObject = JsonConvert.SerializeObject(nEmailCampaign, cSerializerSettings)
 
@@ -1159,7 +1159,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}/status"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -1173,20 +1173,20 @@ Public Class SendinBlue
                     {"status", status}
                 }
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
@@ -1224,7 +1224,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}/sendNow"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
         Dim cSerializerSettings As New JsonSerializerSettings With {.NullValueHandling = NullValueHandling.Ignore}
@@ -1233,15 +1233,15 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(String.Format(API_URL, emailCampaignId), headers, Params, "POST")
 
@@ -1274,7 +1274,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim Params As New List(Of ParamApi)
 
@@ -1282,15 +1282,15 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 response = APIActions(String.Format(API_URL, emailCampaignId), headers, Params, "DELETE")
 
@@ -1324,7 +1324,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/emailCampaigns/{0}/sendReport"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -1335,20 +1335,20 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 stringJsonObject = JsonConvert.SerializeObject(emails, cSerializerSettings)
 
@@ -1390,7 +1390,7 @@ Public Class SendinBlue
         Const API_URL As String = "https://api.sendinblue.com/v3/smtp/email"
         Dim sbApiKey As String = String.Empty
         Dim errorMsg As String = String.Empty
-        Dim API_KEY As HeaderApi
+        Dim header As HeaderApi
         Dim headers As New List(Of HeaderApi)
         Dim ApiParam As ParamApi
         Dim Params As New List(Of ParamApi)
@@ -1401,20 +1401,20 @@ Public Class SendinBlue
 
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Accept"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Accept"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "Content-Type"
-                API_KEY.Value = "application/json"
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "Content-Type"
+                header.Value = "application/json"
+                headers.Add(header)
 
-                API_KEY = New HeaderApi()
-                API_KEY.Name = "api-key"
-                API_KEY.Value = sbApiKey
-                headers.Add(API_KEY)
+                header = New HeaderApi()
+                header.Name = "api-key"
+                header.Value = sbApiKey
+                headers.Add(header)
 
                 ' The field names are rewritten on the serialized text after serialization. Every
                 ' occurrence of "bccEmail" anywhere in the JSON string, whether a key or a value,

@@ -179,7 +179,7 @@ Public Class SendinBlue
                 stringJsonObject = JsonConvert.SerializeObject(nContact, cSerializerSettings)
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
                 response = APIActions(API_URL, headers, Params, "POST")
 
@@ -834,7 +834,7 @@ Public Class SendinBlue
                 stringJsonObject = JsonConvert.SerializeObject(attributeOptions, cSerializerSettings)
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
                 response = APIActions(String.Format(API_URL, attributeCategory, attributeName), headers, Params, "POST")
 
@@ -1058,7 +1058,7 @@ Public Class SendinBlue
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
 
                 response = APIActions(API_URL, headers, Params, "POST")
@@ -1123,7 +1123,7 @@ Public Class SendinBlue
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
 
                 ' The HTTP method used here is PUT, the one the service updates a campaign with.
@@ -1354,7 +1354,7 @@ Public Class SendinBlue
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
 
                 response = APIActions(String.Format(API_URL, campaignId), headers, Params, "POST")
@@ -1423,7 +1423,7 @@ Public Class SendinBlue
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = stringJsonObject.ToString
+                ApiParam.Value = stringJsonObject
                 Params.Add(ApiParam)
 
                 response = APIActions(API_URL, headers, Params, "POST")

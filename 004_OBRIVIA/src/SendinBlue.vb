@@ -1544,10 +1544,8 @@ Public Class SendinBlue
             Next
         End If
 
-        Dim response As IRestResponse = nClient.Execute(nRequest)
-
         'Return result
-        Return response
+        Return nClient.Execute(nRequest)
 
     End Function
 #End Region

@@ -491,7 +491,7 @@ Public Class SendinBlue
         Try
             If CheckApiKey(sbApiKey, errorMsg) Then
 
-                Dim objCreateList As New JObject From {
+                Dim objUpdateList As New JObject From {
                     {"name", newListName},
                     {"folderId", newFolderId}
                 }
@@ -513,7 +513,7 @@ Public Class SendinBlue
 
                 ApiParam = New ParamApi()
                 ApiParam.Name = "application/json"
-                ApiParam.Value = objCreateList.ToString
+                ApiParam.Value = objUpdateList.ToString
                 Params.Add(ApiParam)
 
                 response = APIActions(String.Format(API_URL, listId), headers, Params, "PUT")

@@ -307,15 +307,15 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function ReadDocument(EndPoint As String, SubscriptionKey As String, SasUrl As String, ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -328,21 +328,21 @@ Public Class FormRecognizer
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
             ' The SAS URL is sent in the "source" field. A "+" in it is sent as %20.
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint & "/formrecognizer/v2.0/layout/asyncBatchAnalyze", Headers, Params1, "POST")
+            Response = APIActions(EndPoint & "/formrecognizer/v2.0/layout/asyncBatchAnalyze", Headers, BodyParams, "POST")
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/layout/analyze", Headers, Params1, "POST")
+            Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/layout/analyze", Headers, BodyParams, "POST")
 
         End If
 
@@ -352,36 +352,36 @@ Public Class FormRecognizer
             ' URL in the Operation-Location header, and the name match here is exact and
             ' case-sensitive.
             If Response.Headers(i).Name = "Operation-Location" Then
-                Modified = Response.Headers(i).Value
+                OperationUrl = Response.Headers(i).Value
             End If
 
         Next
 
-        If Not Util.IsBlank(Modified) Then
+        If Not Util.IsBlank(OperationUrl) Then
 
             Dim serializer As New JsonSerializerSettings
 
             ' The GET to the operation URL reuses Headers, so the subscription key goes with
             ' every poll.
             Response =
-            APIActions(Modified, Headers, Params2)
+            APIActions(OperationUrl, Headers, PollParams)
 
-            Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+            OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             ' Polls at most ten more times, three seconds apart, so about 30 seconds of
             ' waiting in all. Any status other than "succeeded", including a failed one, keeps
             ' polling. After the last try the method returns True whatever the status was, so
             ' callers must read the status in Response.Content.
-            Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+            Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                 cnt += 1
 
                 System.Threading.Thread.Sleep(3000)
 
                 Response =
-                 APIActions(Modified, Headers, Params2)
+                 APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             Loop
 
@@ -408,15 +408,15 @@ Public Class FormRecognizer
                                                    EndPoint As String, SubscriptionKey As String, SasUrl As String,
                                                    ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -428,51 +428,51 @@ Public Class FormRecognizer
 
             If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.0/prebuilt/invoice/asyncBatchAnalyze", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.0/prebuilt/invoice/asyncBatchAnalyze", Headers, BodyParams, "POST")
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/prebuilt/invoice/analyze", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/prebuilt/invoice/analyze", Headers, BodyParams, "POST")
 
             End If
 
             For i = 0 To Response.Headers.Count - 1
 
                 If Response.Headers(i).Name = "Operation-Location" Then
-                    Modified = Response.Headers(i).Value
+                    OperationUrl = Response.Headers(i).Value
                 End If
 
             Next
 
-            If Not Util.IsBlank(Modified) Then
+            If Not Util.IsBlank(OperationUrl) Then
 
                 Dim serializer As New JsonSerializerSettings
 
                 Response =
-                APIActions(Modified, Headers, Params2)
+                APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
-                Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+                Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                     cnt += 1
 
                     System.Threading.Thread.Sleep(3000)
 
                     Response =
-                     APIActions(Modified, Headers, Params2)
+                     APIActions(OperationUrl, Headers, PollParams)
 
-                    Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                    OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 Loop
 
@@ -502,15 +502,15 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function ReadDocumentWithModelId(EndPoint As String, SubscriptionKey As String, SasUrl As String, ModelId As String, ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -520,51 +520,51 @@ Public Class FormRecognizer
 
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.0/custom/models/{0}/analyze", ModelId), Headers, Params1, "POST")
+            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.0/custom/models/{0}/analyze", ModelId), Headers, BodyParams, "POST")
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/{0}/analyze", ModelId), Headers, Params1, "POST")
+            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/{0}/analyze", ModelId), Headers, BodyParams, "POST")
 
         End If
 
         For i = 0 To Response.Headers.Count - 1
 
             If Response.Headers(i).Name = "Operation-Location" Then
-                Modified = Response.Headers(i).Value
+                OperationUrl = Response.Headers(i).Value
             End If
 
         Next
 
-        If Not Util.IsBlank(Modified) Then
+        If Not Util.IsBlank(OperationUrl) Then
 
             Dim serializer As New JsonSerializerSettings
 
             Response =
-            APIActions(Modified, Headers, Params2)
+            APIActions(OperationUrl, Headers, PollParams)
 
-            Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+            OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
-            Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+            Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                 cnt += 1
 
                 System.Threading.Thread.Sleep(3000)
 
                 Response =
-                 APIActions(Modified, Headers, Params2)
+                 APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             Loop
 
@@ -584,13 +584,13 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function TrainModel(Entity As OBRIVIA.Objects.EntityObject, ByRef Ret As OBRIVIA.Processing.ProcessManager.ProcessHelper, EndPoint As String, SubscriptionKey As String, SasUrl As String, ByRef Response As IRestResponse, apiVersion As String, Optional UseLabelFile As Boolean = False) As Boolean
 
-        Dim Modified = ""
+        Dim ModelUrl = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
         Dim cnt As Integer = 0
 
@@ -604,28 +604,28 @@ Public Class FormRecognizer
 
                 If UseLabelFile = True Then
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value =
+                    BodyParam = New ParamApi With {.Name = "application/json", .Value =
                     "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """, ""useLabelFile"": ""true""}"}
 
                 Else
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value =
+                    BodyParam = New ParamApi With {.Name = "application/json", .Value =
                        "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
                 End If
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.0/custom/models", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.0/custom/models", Headers, BodyParams, "POST")
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"":  { ""urlSource"": """ & Replace(SasUrl, "+", "%20") & """ } }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/custom/models", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/custom/models", Headers, BodyParams, "POST")
 
             End If
 
@@ -633,19 +633,19 @@ Public Class FormRecognizer
 
                 ' Training reports its model URL in Location, not Operation-Location.
                 If Response.Headers(i).Name = "Location" Then
-                    Modified = Response.Headers(i).Value
+                    ModelUrl = Response.Headers(i).Value
                 End If
 
             Next
 
-            If Not Util.IsBlank(Modified) Then
+            If Not Util.IsBlank(ModelUrl) Then
 
                 Dim serializer As New JsonSerializerSettings
 
                 Response =
-                APIActions(Modified, Headers, Params2)
+                APIActions(ModelUrl, Headers, PollParams)
 
-                Dim Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                Dim ModelResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 ' Training is polled on the HTTP status code of the model URL, not on a status
                 ' field. The limit is ten retries of three seconds each.
@@ -656,9 +656,9 @@ Public Class FormRecognizer
                     System.Threading.Thread.Sleep(3000)
 
                     Response =
-                     APIActions(Modified, Headers, Params2)
+                     APIActions(ModelUrl, Headers, PollParams)
 
-                    Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                    ModelResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 Loop
 

@@ -145,9 +145,9 @@ Public Class FormRecognizer
 
                     Dim FilesDeserialized = JsonConvert.DeserializeObject(Files, serializer)
 
-                    Dim Content As String = String.Empty
+                    Dim BlobName As String = String.Empty
 
-                    Dim FileContents As String
+                    Dim FileContentsLength As String
 
                     Dim cnt = 0
 
@@ -163,53 +163,53 @@ Public Class FormRecognizer
                             ' The blob name is Name plus Extension, e.g. "scan" + ".pdf" gives
                             ' "scan.pdf". The same text is used as the blob path, in the
                             ' signed resource and in the notices.
-                            Content = File("Name") + File("Extension")
+                            BlobName = File("Name") + File("Extension")
 
-                            Dim _toByte As Byte()
+                            Dim blobNameBytes As Byte()
 
-                            _toByte = System.Text.Encoding.GetEncoding("UTF-8").GetBytes(Content)
+                            blobNameBytes = System.Text.Encoding.GetEncoding("UTF-8").GetBytes(BlobName)
 
-                            Content = System.Text.Encoding.UTF8.GetString(_toByte)
+                            BlobName = System.Text.Encoding.UTF8.GetString(blobNameBytes)
 
                             ' Only a data:image/...;base64, prefix is stripped. Any other data
                             ' URI prefix leaves invalid Base64, and FromBase64String throws;
                             ' the outer Catch turns that into a False return.
-                            Dim fileStream() As Byte = Convert.FromBase64String(Regex.Replace(File("Content"), "^data:image/[a-zA-Z]+;base64,", String.Empty))
+                            Dim FileContents() As Byte = Convert.FromBase64String(Regex.Replace(File("Content"), "^data:image/[a-zA-Z]+;base64,", String.Empty))
 
                             ' The Integer length is stored as text because GetSharedKey takes
                             ' Content-Length as a string.
-                            FileContents = fileStream.Length
+                            FileContentsLength = FileContents.Length
 
                             ' Sends a progress notice to the requesting user before the upload
                             ' starts.
                             Dim SignalREvent As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
-                            SignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", Content}, {"Title", "Upload Azure Storage"}}
+                            SignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", BlobName}, {"Title", "Upload Azure Storage"}}
                             SignalREvent.masterIdentity = General.SignalrGlobals.LocalMessage
                             SignalR.Events.FireGenericUserEvent(SignalREvent, Ret.ConfToken.UserSecurity.UserName)
 
                             ' Upload failures throw instead of returning False, so this Return
                             ' False is reached only through a False return.
-                            If Not CreateFileInAzureStorage(fileStream, FileContents, Content, storageName, storageKey,
+                            If Not CreateFileInAzureStorage(FileContents, FileContentsLength, BlobName, storageName, storageKey,
                                                      containerName, Response) Then
                                 Return False
                             End If
 
                             SasUrl = String.Format(
                                 BlobHost & "/{1}/{2}?{3}", storageName,
-                                containerName, Content, GetSASToken(storageKey, storageName, containerName, Content))
+                                containerName, BlobName, GetSASToken(storageKey, storageName, containerName, BlobName))
 
                             ' The delete response goes into this separate variable so that
                             ' Response still holds the analysis result the caller reads.
-                            Dim Response1 As IRestResponse = Nothing
+                            Dim DeleteResponse As IRestResponse = Nothing
 
                             ' A non-blank ModelId selects a custom model; otherwise the file
                             ' is read with the layout endpoint.
                             If Not Util.IsBlank(ModelId) Then
 
-                                Dim SignalREvent1 As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
-                                SignalREvent1.sender = New Dictionary(Of String, Object) From {{"Message", Content}, {"Title", "Read Document Model Id"}}
-                                SignalREvent1.masterIdentity = General.SignalrGlobals.LocalMessage
-                                SignalR.Events.FireGenericUserEvent(SignalREvent1, Ret.ConfToken.UserSecurity.UserName)
+                                Dim ModelSignalREvent As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
+                                ModelSignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", BlobName}, {"Title", "Read Document Model Id"}}
+                                ModelSignalREvent.masterIdentity = General.SignalrGlobals.LocalMessage
+                                SignalR.Events.FireGenericUserEvent(ModelSignalREvent, Ret.ConfToken.UserSecurity.UserName)
 
                                 If ReadDocumentWithModelId(Endpoint, SubscriptionKey, SasUrl, ModelId, Response, apiVersion) Then
 
@@ -218,7 +218,7 @@ Public Class FormRecognizer
                                     ' the container. If the delete does not get a 202, it
                                     ' throws, and the method returns False even though the
                                     ' analysis succeeded.
-                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, Content, Response1)
+                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, BlobName, DeleteResponse)
 
                                 Else
 
@@ -230,7 +230,7 @@ Public Class FormRecognizer
 
                                 If ReadDocument(Endpoint, SubscriptionKey, SasUrl, Response, apiVersion) Then
 
-                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, Content, Response1)
+                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, BlobName, DeleteResponse)
 
                                 Else
 
@@ -761,7 +761,7 @@ Public Class FormRecognizer
         Header = New HeaderApi With {.Name = "Content-Type", .Value = "application/octet-stream"}
         Headers.Add(Header)
 
-        ' The signed Content-Length is the byte count of fileStream. It must equal the body
+        ' The signed Content-Length is the byte count of FileContents. It must equal the body
         ' that is actually sent, or the signature check fails.
         Header = New HeaderApi With {.Name = "Authorization",
                 .Value = String.Format("SharedKey {0}:{1}", StorageName,

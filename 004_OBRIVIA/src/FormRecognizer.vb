@@ -44,8 +44,6 @@ Public Class FormRecognizer
     ''' </summary>
     Shared Function APIActions(API_URL As String, Headers As List(Of HeaderApi), Params As List(Of ParamApi), Optional MethodType As String = "GET") As IRestResponse
 
-        Dim Response As IRestResponse
-
         Dim Client As New RestClient(API_URL)
         Dim Request As New RestRequest
 
@@ -86,9 +84,7 @@ Public Class FormRecognizer
             Next
         End If
 
-        Response = Client.Execute(Request)
-
-        Return Response
+        Return Client.Execute(Request)
 
     End Function
 

@@ -42,7 +42,7 @@ Public Class Google
     ' The redirect address is the application's own token end point, where the authorization code
     ' comes back.
     Dim Path As String = Ret.ConfToken.AppFullPath & ConstGoogle.GoogleTokenEndPointPath
-    Dim code As String = String.Empty
+    Dim access_token As String = String.Empty
     Try
       '====================================================================================================================
       '=== Get the code
@@ -54,11 +54,11 @@ Public Class Google
       Dim errorMsg As String = ConstGoogle.EmptyText
       Dim scopeString As String = ConstGoogle.EmptyText
 
-      ' Passing Nothing as the user reads the logged-in user's token. Only whether code comes back
+      ' Passing Nothing as the user reads the logged-in user's token. Only whether access_token comes back
       ' non-blank is used, not the return value.
-      ReadToken(ConstGoogle.BaseToken & Service, Nothing, errorMsg, code, Ret.ConfToken)
+      ReadToken(ConstGoogle.BaseToken & Service, Nothing, errorMsg, access_token, Ret.ConfToken)
 
-      If General.Util.IsBlank(code) Then
+      If General.Util.IsBlank(access_token) Then
 
         ' Any other service leaves the scope empty.
         If Service = "googlecontacts" Then
@@ -217,7 +217,7 @@ Public Class Google
     Dim Params As New List(Of ParamApi)
     Dim param As ParamApi
     ' Null properties are left out of the request JSON.
-    Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
+    Dim tmpContactsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
     Try
       ' A Nothing request is not an error. Nothing is sent, response is left as is and the method
       ' returns True.
@@ -234,7 +234,7 @@ Public Class Google
 
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
-          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpEventsSer)
+          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpContactsSer)
           ' Named after the content type so that APIActions sends the JSON as the raw body.
           param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
           Params.Add(param)
@@ -270,7 +270,7 @@ Public Class Google
     Dim header As HeaderApi
     Dim Params As New List(Of ParamApi)
     Dim param As ParamApi
-    Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
+    Dim tmpContactsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
     Try
       If Not General.Util.IsBlank(ContactsRequest) Then
         If ContactsRequest.contacts.Count = 0 Then Throw New ArgumentException(ConstGoogle.AtLeastOneMessage)
@@ -283,7 +283,7 @@ Public Class Google
 
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
-          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpEventsSer)
+          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpContactsSer)
           param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
           Params.Add(param)
 
@@ -315,7 +315,7 @@ Public Class Google
     Dim header As HeaderApi
     Dim Params As New List(Of ParamApi)
     Dim param As ParamApi
-    Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
+    Dim tmpContactsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
     Try
       If Not General.Util.IsBlank(ContactsToDelete) Then
         If ContactsToDelete.resourceNames.Count = 0 Then Throw New ArgumentException(ConstGoogle.AtLeastOneMessage)
@@ -328,7 +328,7 @@ Public Class Google
 
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
-          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsToDelete, tmpEventsSer)
+          Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsToDelete, tmpContactsSer)
           param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
           Params.Add(param)
 
@@ -513,7 +513,7 @@ Public Class Google
   ''' </summary>
   Public Shared Function GetEventBody(Events As List(Of GoogleResourceTypes.GoogleEvent), calendarId As String, Optional deleteEvent As Boolean = False) As Object
 
-    Dim responseEventApi As String = ConstGoogle.EmptyText
+    Dim eventsBody As String = ConstGoogle.EmptyText
     ' Parts are numbered from 1 in list order, one per event, whichever branch builds them.
     Dim ContNum As Integer = 1
     Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
@@ -522,7 +522,7 @@ Public Class Google
       ' sent as a new event.
       If deleteEvent And Not General.Util.IsBlank(item.id) Then
 
-        responseEventApi = responseEventApi & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
+        eventsBody = eventsBody & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
         ConstGoogle.SaltoLinea & String.Format(ConstGoogle.GoogleEventsApiPartDeleteItem, calendarId, item.id) & ConstGoogle.SaltoLinea
       Else
         If Not General.Util.IsBlank(item.start) Then
@@ -540,12 +540,12 @@ Public Class Google
         Dim GoogleEventObj As String = JsonConvert.SerializeObject(tmpEvent, tmpEventsSer)
         'En caso de ser un registro nuevo
         If General.Util.IsBlank(item.id) Then
-          responseEventApi = responseEventApi & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
+          eventsBody = eventsBody & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
           ConstGoogle.SaltoLinea & String.Format(ConstGoogle.GoogleEventsApiPartPost, calendarId) & ConstGoogle.GoogleEventsApiPartContentType & String.Format(ConstGoogle.GoogleEventsApiPartGoogleEventObj,
                                                                                                                                                             GoogleEventObj) & ConstGoogle.SaltoLinea
           'En caso de ser una actualización
         Else
-          responseEventApi = responseEventApi & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
+          eventsBody = eventsBody & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
           ConstGoogle.SaltoLinea & String.Format(ConstGoogle.GoogleEventsApiPartPatch, calendarId, item.id) & ConstGoogle.GoogleEventsApiPartContentTypePatch &
           String.Format(ConstGoogle.GoogleEventsApiPartGoogleEventObj, GoogleEventObj) & ConstGoogle.SaltoLinea
 
@@ -555,9 +555,9 @@ Public Class Google
     Next
 
     ' The closing part is appended once, after all events.
-    responseEventApi = responseEventApi + ConstGoogle.GoogleEventsApiPartFinal
+    eventsBody = eventsBody + ConstGoogle.GoogleEventsApiPartFinal
 
-    Return responseEventApi
+    Return eventsBody
   End Function
 
   Public Shared Function GetJsonResponseEvent(str As String) As Object

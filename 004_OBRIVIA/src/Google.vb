@@ -81,7 +81,7 @@ Public Class Google
 
           ' The same URL is handed to the page as script in JSCode, which opens it in a new
           ' window.
-          Ret.JSCode = ConstGoogle.WindowOpen & callUrl.ToString & ConstGoogle.Authentication_google
+          Ret.JSCode = ConstGoogle.WindowOpen & callUrl & ConstGoogle.Authentication_google
 
         Else
 
@@ -236,7 +236,7 @@ Public Class Google
           Headers.Add(header)
           Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpContactsSer)
           ' Named after the content type so that APIActions sends the JSON as the raw body.
-          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
+          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr}
           Params.Add(param)
 
 
@@ -284,7 +284,7 @@ Public Class Google
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
           Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsRequest, tmpContactsSer)
-          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
+          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr}
           Params.Add(param)
 
 
@@ -329,7 +329,7 @@ Public Class Google
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
           Dim ContactsReqStr As String = Newtonsoft.Json.JsonConvert.SerializeObject(ContactsToDelete, tmpContactsSer)
-          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr.ToString}
+          param = New ParamApi With {.Name = ConstGoogle.application, .Value = ContactsReqStr}
           Params.Add(param)
 
 
@@ -422,7 +422,7 @@ Public Class Google
         Else
           header = New HeaderApi With {.Name = ConstGoogle.Authorization, .Value = String.Format(ConstGoogle.FormatAccesToken, access_token)}
           Headers.Add(header)
-          DeserialCalendars = JsonConvert.DeserializeObject(CStr(CObj(APIActions(ConstGoogle.GoogleCalendarApi, Headers, Params)).Content))
+          DeserialCalendars = JsonConvert.DeserializeObject(APIActions(ConstGoogle.GoogleCalendarApi, Headers, Params).Content)
           ' If no entry is primary, calendarId keeps the value it came in with, and that value is
           ' stored.
           For Each item In DeserialCalendars(ConstGoogle.itemsList)

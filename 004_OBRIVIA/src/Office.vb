@@ -22,7 +22,7 @@ Public Class Office
             Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim cfsn As String = AppSettings(La.le.EM()).Value
             Dim jd As Dictionary(Of String, Object)
-            Dim ra As String = La.le.i()
+            Dim accessToken As String = La.le.i()
             Dim rqc As New RestClient(OfficeUrl(String.Format(La.le.Em_(), cftfn)))
             Dim rqar As New RestRequest(Method.POST)
             rqar.AddHeader(La.le.ba(), La.le.bB())
@@ -34,10 +34,10 @@ Public Class Office
             If rp.StatusCode = HttpStatusCode.OK Then
                 jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rp.Content)
                 If jd.ContainsKey(La.le.Ck()) Then
-                    ra = jd(La.le.Ck()).ToString()
+                    accessToken = jd(La.le.Ck()).ToString()
                     Dim rq As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
                     Dim rqa As New RestRequest(Method.GET)
-                    rqa.AddHeader(La.le.bf(), ra)
+                    rqa.AddHeader(La.le.bf(), accessToken)
                     Dim rpa As IRestResponse = rq.Execute(rqa)
                     If rpa.StatusCode = HttpStatusCode.OK Then
                         jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rpa.Content)
@@ -47,19 +47,19 @@ Public Class Office
                             Return True
                         Else
                             CallByName(jd(La.le.Eq())(La.le.ER()), La.le.Er_(), CallType.Method, Ret.ConfToken.AppFullPath + La.le.Ep())
-                            Dim v As String = jd(La.le.Eq())(La.le.ER()).ToString()
-                            Dim rq2 As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
-                            Dim rqa2 As New RestRequest(Method.PATCH)
-                            rqa2.AddHeader(La.le.bf(), ra)
-                            rqa2.AddHeader(La.le.ba(), La.le.bk())
-                            rqa2.AddParameter(La.le.bk(), La.le.ES() + v + La.le.Es_(), ParameterType.RequestBody)
-                            Dim rp2 As IRestResponse = rq2.Execute(rqa2)
-                            If rp2.StatusCode = HttpStatusCode.OK OrElse rp2.StatusCode = HttpStatusCode.NoContent Then
+                            Dim redirectUris As String = jd(La.le.Eq())(La.le.ER()).ToString()
+                            Dim patchClient As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
+                            Dim patchRequest As New RestRequest(Method.PATCH)
+                            patchRequest.AddHeader(La.le.bf(), accessToken)
+                            patchRequest.AddHeader(La.le.ba(), La.le.bk())
+                            patchRequest.AddParameter(La.le.bk(), La.le.ES() + redirectUris + La.le.Es_(), ParameterType.RequestBody)
+                            Dim patchResponse As IRestResponse = patchClient.Execute(patchRequest)
+                            If patchResponse.StatusCode = HttpStatusCode.OK OrElse patchResponse.StatusCode = HttpStatusCode.NoContent Then
                                 Ret.Success = True
                                 Return True
                             Else
                                 Ret.Success = False
-                                Ret.LastException = New LocalizedException(GetApiError(rp2))
+                                Ret.LastException = New LocalizedException(GetApiError(patchResponse))
                                 Return False
                             End If
                         End If
@@ -89,10 +89,10 @@ Public Class Office
             Dim cftfn As String = AppSettings(La.le.EL()).Value
             Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim stateID As String = RandomNumber().ToString()
-            Dim ra As String = La.le.i()
+            Dim accessToken As String = La.le.i()
             Dim errMsg As String = La.le.i()
-            ReadToken(La.le.ET() + Service, Nothing, errMsg, ra, Ret.ConfToken)
-            If IsBlank(ra) Then
+            ReadToken(La.le.ET() + Service, Nothing, errMsg, accessToken, Ret.ConfToken)
+            If IsBlank(accessToken) Then
                 Dim rte As String = La.le.Et_()
                 If Not IsBlank(AppSettings(La.le.EU()).Value) Then
                     rte = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)

@@ -41,7 +41,7 @@ Public Class Office
                     Dim rpa As IRestResponse = rq.Execute(rqa)
                     If rpa.StatusCode = HttpStatusCode.OK Then
                         jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rpa.Content)
-                        If rpa.Content.ToString().IndexOf(Ret.ConfToken.AppFullPath + La.le.Ep(), StringComparison.CurrentCultureIgnoreCase) <> -1 Then
+                        If rpa.Content.IndexOf(Ret.ConfToken.AppFullPath + La.le.Ep(), StringComparison.CurrentCultureIgnoreCase) <> -1 Then
                             Ret.Success = True
                             Ret.WarningMessage = tnsl.Translate(La.le.EQ_())
                             Return True
@@ -480,7 +480,7 @@ Public Class Office
                 End If
             Else
                 If Not IsBlank(rp.ErrorMessage) Then
-                    Return rp.ErrorMessage.ToString()
+                    Return rp.ErrorMessage
                 Else
                     Return La.le.e_o_()
                 End If

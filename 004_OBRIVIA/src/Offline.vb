@@ -477,9 +477,9 @@ Public Class Offline
                     _bc.Add(él.eValue, _row(él.eValue))
                     _bc.Add(él.eActionJsFunction, _row(él.eActionJsFunction))
                     Try
-                        Dim _am As New PushService.AhoraPushServiceFCMClient
+                        Dim _pushClient As New PushService.AhoraPushServiceFCMClient
                         Dim _arrToken As String() = New String() {_row(él.eDeviceToken)}
-                        Dim _retval As PushService.returnClass = _am.SendMessageFCM(_arrToken, _row(él.eDevicePlatform), _row(él.eEntityGUID), _row(él.eTitle), _row(él.eDeviceID),
+                        Dim _retval As PushService.returnClass = _pushClient.SendMessageFCM(_arrToken, _row(él.eDevicePlatform), _row(él.eEntityGUID), _row(él.eTitle), _row(él.eDeviceID),
                                                                        _row(él.ePushData), _row(él.eCausesSync), _AppId, 60, False)
 
                         If Not Util.IsBlank(_retval.ErrorMsg) Then
@@ -512,9 +512,9 @@ Public Class Offline
             If Util.IsBlank(_AppId) Then Throw New Exceptions.LocalizedException(él.PushServiceNotConfigure, Exceptions.LocalizedException.SeverityTypes.Private, Nothing)
 
             ' Send De Push Notificaiones aqui....
-            Dim _am As New PushService.AhoraPushServiceFCMClient
+            Dim _pushClient As New PushService.AhoraPushServiceFCMClient
             Dim _arrToken As String() = New String() {token}
-            _am.SendMessageFCM(_arrToken, platform, id, title, text, jscode.ToString(), causesSync, _AppId, 60, False)
+            _pushClient.SendMessageFCM(_arrToken, platform, id, title, text, jscode.ToString(), causesSync, _AppId, 60, False)
 
 
             Ret.Success = True
@@ -734,18 +734,18 @@ Public Class Offline
     ''' added to its statement.
     ''' </summary>
     Private Shared Sub AppendByTable(sb As System.Text.StringBuilder, view As DataView, filter As String)
-        Dim _FieldName As String = él.Vacío
+        Dim _TableName As String = él.Vacío
         view.RowFilter = filter
         If view.Count = 0 Then Return
         For Each _Row As DataRowView In view
-            If _FieldName = él.Vacío Then
+            If _TableName = él.Vacío Then
                 sb.Append(él.eInsertInto & _Row(él.eTable) & él.TermIn)
                 sb.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                _FieldName = _Row(él.eTable)
-            ElseIf _FieldName <> _Row(él.eTable) Then
+                _TableName = _Row(él.eTable)
+            ElseIf _TableName <> _Row(él.eTable) Then
                 sb.Append(él.eInsertIntoNext & _Row(él.eTable) & él.TermIn)
                 sb.Append(_Row(él.eJsonValue).ToString.TrimEnd("]"c))
-                _FieldName = _Row(él.eTable)
+                _TableName = _Row(él.eTable)
             Else
                 sb.Append(él.eAddQuery + _Row(él.eJsonValue).ToString.TrimStart("["c).TrimEnd("]"c))
             End If

@@ -588,7 +588,7 @@ Public Class Offline
 
         Try
 
-            Dim _AllowedApps As List(Of String) = CType(CObj(System.Web.HttpContext.Current.ApplicationInstance).Application("AllowedApps"), List(Of String))
+            Dim _AllowedApps As List(Of String) = CType(System.Web.HttpContext.Current.ApplicationInstance.Application("AllowedApps"), List(Of String))
             If (Not _AllowedApps Is Nothing AndAlso _AllowedApps.Count > 0 AndAlso _AllowedApps.Contains("FLEXY GO")) OrElse Ret.ConfToken.UserSecurity.UserName.ToLower = "siteminder" Then
 
                 Dim _DataManager As Data.DataManager = New Data.DataManager(Config.FULLCON, False, Nothing)

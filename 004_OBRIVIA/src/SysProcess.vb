@@ -913,9 +913,9 @@ Public Class SysProcess
                 Dim vecEmails As String()
 
                 vecEmails = EMail.Split(";"c)
-                For Each mail1 As String In vecEmails
-                    If Trim(mail1).Length > 0 Then
-                        Mail.To.Add(Trim(mail1))
+                For Each address As String In vecEmails
+                    If Trim(address).Length > 0 Then
+                        Mail.To.Add(Trim(address))
                     End If
                 Next
             Else
@@ -1168,15 +1168,15 @@ Public Class SysProcess
 
         'Enviem un missatge a tots els usuaris o a un usuari
 
-        Dim event1 As New EventHelper(EventHelper.eEventClass.Push, EventHelper.eEventType.Notify)
+        Dim evh As New EventHelper(EventHelper.eEventClass.Push, EventHelper.eEventType.Notify)
         Dim sender As New Dictionary(Of String, Object)
         sender.Add(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_MESSAGE_VALUE, APP_MESSAGE_SIGNAL_R)
-        event1.sender = sender
-        event1.masterIdentity = APP_PARAMETER_SIGNAL_REPUSH_MESSAGE
+        evh.sender = sender
+        evh.masterIdentity = APP_PARAMETER_SIGNAL_REPUSH_MESSAGE
         If IsBlank(Username) Then
-            FireGenericAllUserEvent(event1)
+            FireGenericAllUserEvent(evh)
         Else
-            FireGenericUserEvent(event1, Username)
+            FireGenericUserEvent(evh, Username)
         End If
 
         Ret.Success = True

@@ -1391,8 +1391,7 @@ Public Class SysProcess
                 Dim Data As DataManager = New DataManager(aSender.FormValues(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_CONNECTION_ID).ToString, False, Nothing)
                 dt = Data.DataTable(OBRIVIA_QUERIES.OBRIVIA_SQL_GET_CONFIGURATION)
                 For Each row As DataRow In dt.Rows
-                    Dim ls2 As List(Of BaseCollection) = ls_value
-                    ls2.Add(New BaseCollection From {
+                    ls_value.Add(New BaseCollection From {
                             {Web.GlobalVars.ConfToken.ObjectsConfiguration(APP_PARAMETER_VALUES_FROM_QUERY).Properties(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_FIELD_NAME).SQLValueField, row(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_NAME)},
                             {OBRIVIA_APP_PARAMETERS.APP_PARAMETER_DESCRIPTION_FIELD, row(OBRIVIA_APP_PARAMETERS.APP_PARAMETER_DESCRIPTION_FIELD)}
                         })

@@ -580,7 +580,7 @@ Public Class CronProcesses
 
         Dim sIn As New Text.StringBuilder
         Dim mAttachments As New Collection
-        Dim sbSql As String
+        Dim sql As String
         Dim dt As DataTable
 
         Try
@@ -593,8 +593,8 @@ Public Class CronProcesses
             ' Split always yields at least one name, so the builder is never empty here.
             ' Dropping its last character removes the final character of the last
             ' sqlQuoteComma.
-            sbSql = String.Format(Strings.sqlGetDocumentsPath, sIn.ToString.Substring(0, sIn.Length - 1))
-            dt = entity.DataManager.DataTable(sbSql)
+            sql = String.Format(Strings.sqlGetDocumentsPath, sIn.ToString.Substring(0, sIn.Length - 1))
+            dt = entity.DataManager.DataTable(sql)
 
             For Each drow As DataRow In dt.Rows
                 Dim mAtt As New mAttachment
@@ -917,15 +917,15 @@ Public Class CronProcesses
     Private Shared Function ResolveCheckUserId(idCheckc As String) As String
 
         Dim dm As New DataManager(Strings.dBJalsaliaAdmin)
-        Dim sbSql As String
+        Dim sql As String
         Dim retId As String = CStr(-1)
         Try
 
             If Not Utilities.General.Util.IsBlank(idCheckc) Then
 
                 ' Single quotes are doubled before the code is placed in the query.
-                sbSql = String.Format(Strings.sqlGetUserId, idCheckc.Replace("'", "''"))
-                retId = CStr(dm.GetValue(sbSql))
+                sql = String.Format(Strings.sqlGetUserId, idCheckc.Replace("'", "''"))
+                retId = CStr(dm.GetValue(sql))
 
             End If
 

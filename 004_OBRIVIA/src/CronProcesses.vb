@@ -933,7 +933,7 @@ Public Class CronProcesses
 
         Catch ex As Exception
 
-            Throw New InvalidOperationException(Strings.errGetPenetId, ex)
+            Throw New InvalidOperationException(Strings.errGetCheckUserId, ex)
         End Try
 
     End Function
@@ -1013,7 +1013,7 @@ Public Class CronProcesses
         Try
 
             If Not Entity.CanUpdate Then
-                Ret.LastException = New LocalizedException(Strings.ProcCronErrUpdCanInsert, LocalizedException.SeverityTypes.Information)
+                Ret.LastException = New LocalizedException(Strings.ProcCronErrUpdCanUpdate, LocalizedException.SeverityTypes.Information)
                 Return False
             End If
 

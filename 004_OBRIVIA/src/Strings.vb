@@ -143,9 +143,9 @@ Friend NotInheritable Class Strings
     Public Const errNoti07 As String = "The notice entry query returns no Target column."
     Public Const errNotiInsert As String = "The notices could not be created."
     Public Const errNotiUs01 As String = "The recipients of the notice could not be created."
-    Public Const errGetPenetId As String = "The user of a check code could not be read."
+    Public Const errGetCheckUserId As String = "The user of a check code could not be read."
     Public Const ProcCronErrInsCanInsert As String = "You may not add scheduled tasks."
-    Public Const ProcCronErrUpdCanInsert As String = "You may not change scheduled tasks."
+    Public Const ProcCronErrUpdCanUpdate As String = "You may not change scheduled tasks."
 #End Region
 
 End Class

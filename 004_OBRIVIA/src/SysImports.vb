@@ -122,7 +122,7 @@ Public Class SysImports
                             For Each excelCell As Cell In excelRow.Descendants(Of Cell)()
                                 ' Gives the zero-based column index from the cell reference. Cells
                                 ' beyond the header's columns are dropped.
-                                Dim pos As Integer = GetValue(excelCell)
+                                Dim pos As Integer = GetColumnIndex(excelCell)
                                 If pos < dt.Columns.Count Then
                                     dt.Rows(dt.Rows.Count - 1)(pos) = GetValue(doc, excelCell)
                                     ' Empty text becomes DBNull so that it serializes as JSON
@@ -238,7 +238,7 @@ Public Class SysImports
     ''' Converts the letters of a reference such as "AB12" to a zero-based column index returned as
     ''' text: A is 0, Z is 25, AA is 26, AB is 27, BA is 52. It stops at the first non-letter.
     ''' </summary>
-    Private Shared Function GetValue(excelCell As Cell) As String
+    Private Shared Function GetColumnIndex(excelCell As Cell) As String
         Dim n As Integer = 0
         Dim name As String = excelCell.CellReference.ToString().ToUpper
         Dim count As Integer = 0

@@ -133,8 +133,8 @@ Public Class StructuresObjects
             dm.Close()
 
             ' The cache reload result goes to a separate helper, so it does not change Ret.
-            Dim Ret2 As ProcessManager.ProcessHelper = New ProcessManager.ProcessHelper
-            SysProcess.ReloadCache(Nothing, Ret2)
+            Dim CacheRet As ProcessManager.ProcessHelper = New ProcessManager.ProcessHelper
+            SysProcess.ReloadCache(Nothing, CacheRet)
 
             Ret.JSCode = LocalizedApplication.Current.Strings.ReloadPageScript
             Ret.Success = True
@@ -150,10 +150,10 @@ Public Class StructuresObjects
                 dm.Close()
                 dm = Nothing
             End If
-            For Each DtObj As DataManager In coll.Values
-                If DtObj IsNot Nothing Then
-                    DtObj.Close()
-                    DtObj = Nothing
+            For Each DataObj As DataManager In coll.Values
+                If DataObj IsNot Nothing Then
+                    DataObj.Close()
+                    DataObj = Nothing
                 End If
 
             Next

@@ -42,9 +42,9 @@ Namespace QuartzSheduler
                     Return False
                 End If
 
-                Dim aDeletedJobData = Entity.GetData.Tables(0).GetChanges
-                Dim aOldJobName = CStr(aDeletedJobData.Rows(0).Item(Name, DataRowVersion.Original))
-                Dim aOldJobGroup = CStr(aDeletedJobData.Rows(0).Item(JobGroup, DataRowVersion.Original))
+                Dim aChangedJobData = Entity.GetData.Tables(0).GetChanges
+                Dim aOldJobName = CStr(aChangedJobData.Rows(0).Item(Name, DataRowVersion.Original))
+                Dim aOldJobGroup = CStr(aChangedJobData.Rows(0).Item(JobGroup, DataRowVersion.Original))
 
                 If Entity.UpdateProcess(Objects.Settings.ObjectSettings.eUpdateType.Standard, Constants.DEFAULT_VALUE) Then
                     ClearJob(aOldJobName, aOldJobGroup)

@@ -212,13 +212,13 @@ Public Class Vcalendar
     ''' </summary>
     Public Function VCalendarBody() As String
         Dim ReturnValue As String
-        Dim ReminderDate As String = ""
+        Dim ReminderTrigger As String = ""
         Dim minutes As Integer = 0
         ' Example: start 10:00 and reminder 09:45 give -15 minutes, which becomes
         ' "TRIGGER:-PT15M", an alarm 15 minutes before the start. The value is used only in the
         ' reminder template.
         minutes = DateDiff(DateInterval.Minute, Me.dtStartDate, Me.ReminderDate)
-        ReminderDate = "TRIGGER:-PT" & Math.Abs(minutes) & "M"
+        ReminderTrigger = "TRIGGER:-PT" & Math.Abs(minutes) & "M"
         ' The GUID is created once and stored, so every later call produces the same UID.
         If Utilities.General.Util.IsBlank(Me.strGuid) Then
             Me.strGuid = System.Guid.NewGuid.ToString
@@ -265,7 +265,7 @@ Public Class Vcalendar
                                          Me.strSubject.Replace(vbCrLf, "\n"), _
                                          Now.ToUniversalTime.ToString("yyyyMMddTHHmmssZ"), _
                                          Me.strAttendeeEmail, _
-                                         ReminderDate)
+                                         ReminderTrigger)
         Else
             ReturnValue = String.Format("BEGIN:VCALENDAR" & vbCrLf & _
                                           "PRODID:-//ELNEZA//NONSGML v1.0//EN" & vbCrLf & _

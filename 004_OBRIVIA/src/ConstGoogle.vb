@@ -139,7 +139,7 @@ Friend NotInheritable Class ConstGoogle
     Public Const ValueExpirationDate As String = "SELECT COALESCE(t.ExpirationDate, '1900-01-01') FROM UserMailTokens t WHERE t.UserId = @UserId AND t.AccountTypeId = @TokenType AND t.MailAccountId = ''"
     Public Const ValueRefreshToken As String = "SELECT t.RefreshToken FROM UserMailTokens t WHERE t.UserId = @UserId AND t.AccountTypeId = @TokenType AND t.MailAccountId = ''"
     Public Const ValueCalendarId As String = "SELECT c.CalendarId FROM UserGoogleCalendars c WHERE c.UserId = @UserId"
-    Public Const usp_Update_Table_Users As String = "INSERT INTO UserGoogleCalendars (UserId, CalendarId) VALUES (@UserId, @calendarId) ON DUPLICATE KEY UPDATE CalendarId = VALUES(CalendarId)"
+    Public Const WriteCalendarId As String = "INSERT INTO UserGoogleCalendars (UserId, CalendarId) VALUES (@UserId, @calendarId) ON DUPLICATE KEY UPDATE CalendarId = VALUES(CalendarId)"
     Public Const usp_write_googletoken As String = "usp_write_googletoken"
     Public Const UserIdField As String = "UserId"
     Public Const TokenTypeField As String = "AccountTypeId"

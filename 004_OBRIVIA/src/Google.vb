@@ -435,7 +435,7 @@ Public Class Google
           Dim paramsWriteCalendar As New List(Of System.Data.Common.DbParameter) From {
                dm.Parameter(ConstGoogle.calendarIdimp, calendarId),
               dm.Parameter(ConstGoogle.UserId, userId)}
-          dm.ExecuteSql(ConstGoogle.usp_Update_Table_Users, paramsWriteCalendar)
+          dm.ExecuteSql(ConstGoogle.WriteCalendarId, paramsWriteCalendar)
 
 
         End If

@@ -93,11 +93,11 @@ Public Class Office
             Dim errMsg As String = La.le.i()
             ReadToken(La.le.ET() + Service, Nothing, errMsg, accessToken, Ret.ConfToken)
             If IsBlank(accessToken) Then
-                Dim rte As String = La.le.Et_()
+                Dim consentUrl As String = La.le.Et_()
                 If Not IsBlank(AppSettings(La.le.EU()).Value) Then
-                    rte = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)
+                    consentUrl = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)
                 End If
-                Dim rq As New RestClient(rte) 'URL App
+                Dim rq As New RestClient(consentUrl) 'URL App
                 Dim rqa As New RestRequest(Method.GET)
                 rqa.AddParameter(La.le.Ci(), cfc)
                 rqa.AddParameter(La.le.EV_(), La.le.bC())
@@ -514,13 +514,13 @@ Public Class Office
                     If expiresAt >= Date.Now Then
                         Return True
                     Else
-                        Dim rqa As String = La.le.e_q_()
+                        Dim tokenUrl As String = La.le.e_q_()
                         If Not IsBlank(AppSettings(La.le.e_R()).Value) Then
-                            rqa = AppSettings(La.le.e_R()).Value.Replace(La.le.Eu_(), cftfn)
+                            tokenUrl = AppSettings(La.le.e_R()).Value.Replace(La.le.Eu_(), cftfn)
                         End If
                         'Expired?
                         '-. Get new access and refresh tokens 
-                        Dim rq As New RestClient(rqa) 'URL App
+                        Dim rq As New RestClient(tokenUrl) 'URL App
                         Dim rqr As New RestRequest(Method.POST) 'Get consent response
 
                         rqr.AddHeader(La.le.ba(), La.le.bB())

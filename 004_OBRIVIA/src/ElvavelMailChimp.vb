@@ -586,8 +586,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetCampaign(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task1 = manager.Campaigns.GetAsync(campaignId)
-            GetCampaign = task1.Result
+            Dim task = manager.Campaigns.GetAsync(campaignId)
+            GetCampaign = task.Result
         Catch ex As Exception
             GetCampaign = Nothing
         End Try
@@ -600,8 +600,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllCampaigns(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task2 = manager.Campaigns.GetAllAsync()
-            GetAllCampaigns = task2.Result
+            Dim task = manager.Campaigns.GetAllAsync()
+            GetAllCampaigns = task.Result
 
         Catch ex As Exception
             GetAllCampaigns = Nothing
@@ -611,8 +611,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllReports(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task3 = manager.Reports.GetAllReportsAsync()
-            GetAllReports = task3.Result
+            Dim task = manager.Reports.GetAllReportsAsync()
+            GetAllReports = task.Result
 
         Catch ex As Exception
             GetAllReports = Nothing
@@ -622,8 +622,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReport(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task4 = manager.Reports.GetReportAsync(campaignId)
-            GetReport = task4.Result
+            Dim task = manager.Reports.GetReportAsync(campaignId)
+            GetReport = task.Result
 
         Catch ex As Exception
             GetReport = Nothing
@@ -633,8 +633,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportSentTo(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task5 = manager.Reports.GetSentToRecipientsAsync(campaignId)
-            GetReportSentTo = task5.Result
+            Dim task = manager.Reports.GetSentToRecipientsAsync(campaignId)
+            GetReportSentTo = task.Result
 
         Catch ex As Exception
             GetReportSentTo = Nothing
@@ -644,8 +644,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportOpens(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task6 = manager.Reports.GetCampaignOpenReportAsync(campaignId)
-            GetReportOpens = task6.Result
+            Dim task = manager.Reports.GetCampaignOpenReportAsync(campaignId)
+            GetReportOpens = task.Result
 
         Catch ex As Exception
             GetReportOpens = Nothing
@@ -655,8 +655,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetReportUrlClicks(ByVal apikey As String, ByVal campaignId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task9 = manager.Reports.GetClickReportAsync(campaignId)
-            GetReportUrlClicks = task9.Result
+            Dim task = manager.Reports.GetClickReportAsync(campaignId)
+            GetReportUrlClicks = task.Result
 
         Catch ex As Exception
             GetReportUrlClicks = Nothing
@@ -666,8 +666,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetClickReportMembers(ByVal apikey As String, ByVal campaignId As String, ByVal linkID As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task10 = manager.Reports.GetClickReportMembersAsync(campaignId, linkID)
-            GetClickReportMembers = task10.Result
+            Dim task = manager.Reports.GetClickReportMembersAsync(campaignId, linkID)
+            GetClickReportMembers = task.Result
 
         Catch ex As Exception
             GetClickReportMembers = Nothing
@@ -1385,7 +1385,7 @@ Public Class ElvavelMailChimp
                     ' Blank addresses are skipped here. The one-by-one path below adds a condition
                     ' for every selected record.
                     If Not Util.IsBlank(aRowValue) Then
-                        conditionList.Add(New [Condition] With {.Type = CType(46, ConditionType), .Field = fg.DY, .Operator = CType(14, [Operator]), .Value = aRowValue})
+                        conditionList.Add(New [Condition] With {.Type = ConditionType.EmailAddress, .Field = fg.DY, .Operator = [Operator].Is, .Value = aRowValue})
                     End If
                 Next
             Else  'no need to go deeper to select records
@@ -1393,7 +1393,7 @@ Public Class ElvavelMailChimp
                     ' KeyFields is split on a pipe and element 1 is used, so every key must have
                     ' at least two parts or this line throws.
                     Dim ent As New EntityObject(fg.Dy_, fg.DZ & EscapeSql(e.KeyFields.Split("|"c)(1)) & fg.Dz_ & EscapeSql(e.Name) & fg.a_G, Ret.ConfToken, subdsData)
-                    conditionList.Add(New [Condition] With {.Type = CType(46, ConditionType), .Field = fg.DY, .Operator = CType(14, [Operator]), .Value = ent(fg.CX)})
+                    conditionList.Add(New [Condition] With {.Type = ConditionType.EmailAddress, .Field = fg.DY, .Operator = [Operator].Is, .Value = ent(fg.CX)})
                 Next
             End If
             querymake.Conditions = conditionList
@@ -1517,8 +1517,8 @@ Public Class ElvavelMailChimp
             Dim manager = New MailChimpManager(apikey)
             ' At most 1000 templates are requested. Any further templates are not imported.
             options = New TemplateRequest With {.Count = 1000}
-            Dim task11 = manager.Templates.GetAllAsync(options)
-            GetAllTemplates = task11.Result
+            Dim task = manager.Templates.GetAllAsync(options)
+            GetAllTemplates = task.Result
         Catch ex As Exception
             GetAllTemplates = Nothing
         End Try
@@ -1734,8 +1734,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllLists(ByVal apikey As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task7 = manager.Lists.GetAllAsync(Nothing)
-            GetAllLists = task7.Result
+            Dim task = manager.Lists.GetAllAsync(Nothing)
+            GetAllLists = task.Result
         Catch ex As Exception
             GetAllLists = Nothing
         End Try
@@ -1744,8 +1744,8 @@ Public Class ElvavelMailChimp
     Private Shared Function GetAllMembers(ByVal apikey As String, ByVal listId As String) As Object
         Try
             Dim manager = New MailChimpManager(apikey)
-            Dim task8 = manager.Members.GetAllAsync(listId)
-            GetAllMembers = task8.Result
+            Dim task = manager.Members.GetAllAsync(listId)
+            GetAllMembers = task.Result
         Catch ex As Exception
             GetAllMembers = Nothing
         End Try
@@ -1847,26 +1847,26 @@ Public Class ElvavelMailChimp
             Dim listManager As New MailChimpManager(apikey)
 
             ' create user-editable list data 
-            Dim cp As New List With {.Name = CStr(Entity(fg.d_E)), .Contact = New Contact With {.Company = CStr(Entity(fg.d_m_))}, _
+            Dim listData As New List With {.Name = CStr(Entity(fg.d_E)), .Contact = New Contact With {.Company = CStr(Entity(fg.d_m_))}, _
                                               .PermissionReminder = CStr(Entity(fg.d_O)), .CampaignDefaults = New CampaignDefaults With {.FromEmail = CStr(Entity(fg.d_P)), .FromName = CStr(Entity(fg.d_o_))}, _
                                               .EmailTypeOption = CBool(Entity(fg.d_q_))}
-            If Not Entity.IsNew Then cp.Id = CStr(Entity(fg.F))
-            If Not Util.IsBlank(Entity(fg.d_N)) Then cp.Contact.Address1 = CStr(Entity(fg.d_N))
-            If Not Util.IsBlank(Entity(fg.d_n_)) Then cp.Contact.Address2 = CStr(Entity(fg.d_n_))
-            If Not Util.IsBlank(Entity(fg.Cz_)) Then cp.Contact.City = CStr(Entity(fg.Cz_))
-            If Not Util.IsBlank(Entity(fg.c_A)) Then cp.Contact.State = CStr(Entity(fg.c_A))
-            If Not Util.IsBlank(Entity(fg.c_a_)) Then cp.Contact.Zip = CStr(Entity(fg.c_a_))
-            If Not Util.IsBlank(Entity(fg.c_B)) Then cp.Contact.Country = CStr(Entity(fg.c_B))
-            If Not Util.IsBlank(Entity(fg.O)) Then cp.Contact.Phone = CStr(Entity(fg.O))
-            If Not Util.IsBlank(Entity(fg.d_Q)) Then cp.CampaignDefaults.Language = CStr(Entity(fg.d_Q))
-            If Not Util.IsBlank(Entity(fg.d_p_)) Then cp.CampaignDefaults.Subject = CStr(Entity(fg.d_p_))
+            If Not Entity.IsNew Then listData.Id = CStr(Entity(fg.F))
+            If Not Util.IsBlank(Entity(fg.d_N)) Then listData.Contact.Address1 = CStr(Entity(fg.d_N))
+            If Not Util.IsBlank(Entity(fg.d_n_)) Then listData.Contact.Address2 = CStr(Entity(fg.d_n_))
+            If Not Util.IsBlank(Entity(fg.Cz_)) Then listData.Contact.City = CStr(Entity(fg.Cz_))
+            If Not Util.IsBlank(Entity(fg.c_A)) Then listData.Contact.State = CStr(Entity(fg.c_A))
+            If Not Util.IsBlank(Entity(fg.c_a_)) Then listData.Contact.Zip = CStr(Entity(fg.c_a_))
+            If Not Util.IsBlank(Entity(fg.c_B)) Then listData.Contact.Country = CStr(Entity(fg.c_B))
+            If Not Util.IsBlank(Entity(fg.O)) Then listData.Contact.Phone = CStr(Entity(fg.O))
+            If Not Util.IsBlank(Entity(fg.d_Q)) Then listData.CampaignDefaults.Language = CStr(Entity(fg.d_Q))
+            If Not Util.IsBlank(Entity(fg.d_p_)) Then listData.CampaignDefaults.Subject = CStr(Entity(fg.d_p_))
             If Not Util.IsBlank(Entity(fg.d_R)) Then
                 ' Only the one matching stored value gives visibility 1; every other non-blank
                 ' value gives 0.
-                cp.Visibility = CType(IIf(Entity(fg.d_R) = fg.d_u_, 1, 0), Visibility)
+                listData.Visibility = CType(IIf(Entity(fg.d_R) = fg.d_u_, 1, 0), Visibility)
             End If
             ' create list
-            Dim aList = listManager.Lists.AddOrUpdateAsync(cp).Result
+            Dim aList = listManager.Lists.AddOrUpdateAsync(listData).Result
 
             ' update list external id
             Entity(fg.F) = aList.Id
@@ -2085,9 +2085,7 @@ Public Class ElvavelMailChimp
                 If Not Util.IsBlank(enty(fg.c_B)) Then dict.Add(fg.EC, enty(fg.c_B))
                 objContact.MergeFields.Add(fg.Ec_, dict)
             End If
-            Dim ancontact As Member = manager.Members.AddOrUpdateAsync(listId, objContact).Result ' mailchimp response
-
-            Return ancontact
+            Return manager.Members.AddOrUpdateAsync(listId, objContact).Result ' mailchimp response
         Catch ex2 As Exception
             strError.AppendLine(ex2.ToString)
             Return Nothing
@@ -2101,7 +2099,7 @@ Public Class ElvavelMailChimp
     Public Shared Function GetContactsFromMailChimp(ByVal Entity As EntityCollection, ByRef Ret As ProcessHelper) As Boolean
 
         Dim apikey As String = fg.i_
-        Dim aTransl As String = fg.i_
+        Dim apiErrorMsg As String = fg.i_
         Dim members As IEnumerable(Of Member) = Nothing
         Dim pars As New BaseCollection
 
@@ -2110,8 +2108,8 @@ Public Class ElvavelMailChimp
             apikey = GetAPIKey(Entity.DataManager)
 
             'check api connection -> MailChimpManager throws exception if apikey is wrong
-            If Not TestMailChimpApi(apikey, aTransl) Then
-                Throw New ArgumentException(aTransl)
+            If Not TestMailChimpApi(apikey, apiErrorMsg) Then
+                Throw New ArgumentException(apiErrorMsg)
             End If
 
             'get client lists
@@ -2212,27 +2210,27 @@ Public Class ElvavelMailChimp
     ''' Message.
     ''' </summary>
     Private Shared Function CatchAggregateException(ByVal ex As System.AggregateException) As String
-        Dim lparam As New StringBuilder
+        Dim errorText As New StringBuilder
         If ex.InnerExceptions.Count > 0 Then
             For Each innerEx In ex.InnerExceptions
                 Dim apiEx = TryCast(innerEx, MailChimpException)
 
                 If apiEx Is Nothing Then
-                    lparam.Append(innerEx.Message)
+                    errorText.Append(innerEx.Message)
                 ElseIf apiEx.Errors.Count > 0 Then
                     For Each apiError In apiEx.Errors
-                        lparam.Append(fg.Ef_ & apiError.Field & fg.EG & apiError.Message & fg.Eg_)
+                        errorText.Append(fg.Ef_ & apiError.Field & fg.EG & apiError.Message & fg.Eg_)
                     Next
                 Else
                     ' A service error with no field list still carries Detail, which is used so
                     ' the text is not empty.
-                    lparam.Append(apiEx.Detail)
+                    errorText.Append(apiEx.Detail)
                 End If
             Next
         Else
-            lparam.Append(ex.Message)
+            errorText.Append(ex.Message)
         End If
-        Return lparam.ToString
+        Return errorText.ToString
     End Function
 
 #End Region

@@ -44,8 +44,6 @@ Public Class FormRecognizer
     ''' </summary>
     Shared Function APIActions(API_URL As String, Headers As List(Of HeaderApi), Params As List(Of ParamApi), Optional MethodType As String = "GET") As IRestResponse
 
-        Dim Response As IRestResponse
-
         Dim Client As New RestClient(API_URL)
         Dim Request As New RestRequest
 
@@ -86,9 +84,7 @@ Public Class FormRecognizer
             Next
         End If
 
-        Response = Client.Execute(Request)
-
-        Return Response
+        Return Client.Execute(Request)
 
     End Function
 
@@ -145,9 +141,9 @@ Public Class FormRecognizer
 
                     Dim FilesDeserialized = JsonConvert.DeserializeObject(Files, serializer)
 
-                    Dim Content As String = String.Empty
+                    Dim BlobName As String = String.Empty
 
-                    Dim FileContents As String
+                    Dim FileContentsLength As String
 
                     Dim cnt = 0
 
@@ -163,53 +159,53 @@ Public Class FormRecognizer
                             ' The blob name is Name plus Extension, e.g. "scan" + ".pdf" gives
                             ' "scan.pdf". The same text is used as the blob path, in the
                             ' signed resource and in the notices.
-                            Content = File("Name") + File("Extension")
+                            BlobName = File("Name") + File("Extension")
 
-                            Dim _toByte As Byte()
+                            Dim blobNameBytes As Byte()
 
-                            _toByte = System.Text.Encoding.GetEncoding("UTF-8").GetBytes(Content)
+                            blobNameBytes = System.Text.Encoding.GetEncoding("UTF-8").GetBytes(BlobName)
 
-                            Content = System.Text.Encoding.UTF8.GetString(_toByte)
+                            BlobName = System.Text.Encoding.UTF8.GetString(blobNameBytes)
 
                             ' Only a data:image/...;base64, prefix is stripped. Any other data
                             ' URI prefix leaves invalid Base64, and FromBase64String throws;
                             ' the outer Catch turns that into a False return.
-                            Dim fileStream() As Byte = Convert.FromBase64String(Regex.Replace(File("Content"), "^data:image/[a-zA-Z]+;base64,", String.Empty))
+                            Dim FileContents() As Byte = Convert.FromBase64String(Regex.Replace(File("Content"), "^data:image/[a-zA-Z]+;base64,", String.Empty))
 
                             ' The Integer length is stored as text because GetSharedKey takes
                             ' Content-Length as a string.
-                            FileContents = fileStream.Length
+                            FileContentsLength = FileContents.Length
 
                             ' Sends a progress notice to the requesting user before the upload
                             ' starts.
                             Dim SignalREvent As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
-                            SignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", Content}, {"Title", "Upload Azure Storage"}}
+                            SignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", BlobName}, {"Title", "Upload Azure Storage"}}
                             SignalREvent.masterIdentity = General.SignalrGlobals.LocalMessage
                             SignalR.Events.FireGenericUserEvent(SignalREvent, Ret.ConfToken.UserSecurity.UserName)
 
                             ' Upload failures throw instead of returning False, so this Return
                             ' False is reached only through a False return.
-                            If Not CreateFileInAzureStorage(fileStream, FileContents, Content, storageName, storageKey,
+                            If Not CreateFileInAzureStorage(FileContents, FileContentsLength, BlobName, storageName, storageKey,
                                                      containerName, Response) Then
                                 Return False
                             End If
 
                             SasUrl = String.Format(
                                 BlobHost & "/{1}/{2}?{3}", storageName,
-                                containerName, Content, GetSASToken(storageKey, storageName, containerName, Content))
+                                containerName, BlobName, GetSASToken(storageKey, storageName, containerName, BlobName))
 
                             ' The delete response goes into this separate variable so that
                             ' Response still holds the analysis result the caller reads.
-                            Dim Response1 As IRestResponse = Nothing
+                            Dim DeleteResponse As IRestResponse = Nothing
 
                             ' A non-blank ModelId selects a custom model; otherwise the file
                             ' is read with the layout endpoint.
                             If Not Util.IsBlank(ModelId) Then
 
-                                Dim SignalREvent1 As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
-                                SignalREvent1.sender = New Dictionary(Of String, Object) From {{"Message", Content}, {"Title", "Read Document Model Id"}}
-                                SignalREvent1.masterIdentity = General.SignalrGlobals.LocalMessage
-                                SignalR.Events.FireGenericUserEvent(SignalREvent1, Ret.ConfToken.UserSecurity.UserName)
+                                Dim ModelSignalREvent As New SignalR.Events.EventHelper(ObriVia.Signalr.Events.EventHelper.eEventClass.Push, ObriVia.Signalr.Events.EventHelper.eEventType.Notify)
+                                ModelSignalREvent.sender = New Dictionary(Of String, Object) From {{"Message", BlobName}, {"Title", "Read Document Model Id"}}
+                                ModelSignalREvent.masterIdentity = General.SignalrGlobals.LocalMessage
+                                SignalR.Events.FireGenericUserEvent(ModelSignalREvent, Ret.ConfToken.UserSecurity.UserName)
 
                                 If ReadDocumentWithModelId(Endpoint, SubscriptionKey, SasUrl, ModelId, Response, apiVersion) Then
 
@@ -218,7 +214,7 @@ Public Class FormRecognizer
                                     ' the container. If the delete does not get a 202, it
                                     ' throws, and the method returns False even though the
                                     ' analysis succeeded.
-                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, Content, Response1)
+                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, BlobName, DeleteResponse)
 
                                 Else
 
@@ -230,7 +226,7 @@ Public Class FormRecognizer
 
                                 If ReadDocument(Endpoint, SubscriptionKey, SasUrl, Response, apiVersion) Then
 
-                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, Content, Response1)
+                                    DeleteFileInAzureStorage(storageName, storageKey, containerName, BlobName, DeleteResponse)
 
                                 Else
 
@@ -307,15 +303,15 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function ReadDocument(EndPoint As String, SubscriptionKey As String, SasUrl As String, ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -328,21 +324,21 @@ Public Class FormRecognizer
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
             ' The SAS URL is sent in the "source" field. A "+" in it is sent as %20.
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint & "/formrecognizer/v2.0/layout/asyncBatchAnalyze", Headers, Params1, "POST")
+            Response = APIActions(EndPoint & "/formrecognizer/v2.0/layout/asyncBatchAnalyze", Headers, BodyParams, "POST")
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/layout/analyze", Headers, Params1, "POST")
+            Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/layout/analyze", Headers, BodyParams, "POST")
 
         End If
 
@@ -352,36 +348,36 @@ Public Class FormRecognizer
             ' URL in the Operation-Location header, and the name match here is exact and
             ' case-sensitive.
             If Response.Headers(i).Name = "Operation-Location" Then
-                Modified = Response.Headers(i).Value
+                OperationUrl = Response.Headers(i).Value
             End If
 
         Next
 
-        If Not Util.IsBlank(Modified) Then
+        If Not Util.IsBlank(OperationUrl) Then
 
             Dim serializer As New JsonSerializerSettings
 
             ' The GET to the operation URL reuses Headers, so the subscription key goes with
             ' every poll.
             Response =
-            APIActions(Modified, Headers, Params2)
+            APIActions(OperationUrl, Headers, PollParams)
 
-            Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+            OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             ' Polls at most ten more times, three seconds apart, so about 30 seconds of
             ' waiting in all. Any status other than "succeeded", including a failed one, keeps
             ' polling. After the last try the method returns True whatever the status was, so
             ' callers must read the status in Response.Content.
-            Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+            Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                 cnt += 1
 
                 System.Threading.Thread.Sleep(3000)
 
                 Response =
-                 APIActions(Modified, Headers, Params2)
+                 APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             Loop
 
@@ -408,15 +404,15 @@ Public Class FormRecognizer
                                                    EndPoint As String, SubscriptionKey As String, SasUrl As String,
                                                    ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -428,51 +424,51 @@ Public Class FormRecognizer
 
             If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.0/prebuilt/invoice/asyncBatchAnalyze", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.0/prebuilt/invoice/asyncBatchAnalyze", Headers, BodyParams, "POST")
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/prebuilt/invoice/analyze", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/prebuilt/invoice/analyze", Headers, BodyParams, "POST")
 
             End If
 
             For i = 0 To Response.Headers.Count - 1
 
                 If Response.Headers(i).Name = "Operation-Location" Then
-                    Modified = Response.Headers(i).Value
+                    OperationUrl = Response.Headers(i).Value
                 End If
 
             Next
 
-            If Not Util.IsBlank(Modified) Then
+            If Not Util.IsBlank(OperationUrl) Then
 
                 Dim serializer As New JsonSerializerSettings
 
                 Response =
-                APIActions(Modified, Headers, Params2)
+                APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
-                Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+                Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                     cnt += 1
 
                     System.Threading.Thread.Sleep(3000)
 
                     Response =
-                     APIActions(Modified, Headers, Params2)
+                     APIActions(OperationUrl, Headers, PollParams)
 
-                    Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                    OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 Loop
 
@@ -502,15 +498,15 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function ReadDocumentWithModelId(EndPoint As String, SubscriptionKey As String, SasUrl As String, ModelId As String, ByRef Response As IRestResponse, apiVersion As String) As Boolean
 
-        Dim Modified As String = ""
+        Dim OperationUrl As String = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
-        Dim Response1 As Object
+        Dim OperationResult As Object
 
         Dim cnt As Integer = 0
 
@@ -520,51 +516,51 @@ Public Class FormRecognizer
 
         If Util.IsBlank(apiVersion) OrElse apiVersion = "v2.0" Then
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.0/custom/models/{0}/analyze", ModelId), Headers, Params1, "POST")
+            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.0/custom/models/{0}/analyze", ModelId), Headers, BodyParams, "POST")
 
         Else
 
-            Param1 = New ParamApi With {.Name = "application/json", .Value =
+            BodyParam = New ParamApi With {.Name = "application/json", .Value =
             "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
-            Params1.Add(Param1)
+            BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/{0}/analyze", ModelId), Headers, Params1, "POST")
+            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/{0}/analyze", ModelId), Headers, BodyParams, "POST")
 
         End If
 
         For i = 0 To Response.Headers.Count - 1
 
             If Response.Headers(i).Name = "Operation-Location" Then
-                Modified = Response.Headers(i).Value
+                OperationUrl = Response.Headers(i).Value
             End If
 
         Next
 
-        If Not Util.IsBlank(Modified) Then
+        If Not Util.IsBlank(OperationUrl) Then
 
             Dim serializer As New JsonSerializerSettings
 
             Response =
-            APIActions(Modified, Headers, Params2)
+            APIActions(OperationUrl, Headers, PollParams)
 
-            Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+            OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
-            Do While Response1("status") <> "succeeded" AndAlso cnt < 10
+            Do While OperationResult("status") <> "succeeded" AndAlso cnt < 10
 
                 cnt += 1
 
                 System.Threading.Thread.Sleep(3000)
 
                 Response =
-                 APIActions(Modified, Headers, Params2)
+                 APIActions(OperationUrl, Headers, PollParams)
 
-                Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                OperationResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
             Loop
 
@@ -584,13 +580,13 @@ Public Class FormRecognizer
     ''' </summary>
     Public Shared Function TrainModel(Entity As OBRIVIA.Objects.EntityObject, ByRef Ret As OBRIVIA.Processing.ProcessManager.ProcessHelper, EndPoint As String, SubscriptionKey As String, SasUrl As String, ByRef Response As IRestResponse, apiVersion As String, Optional UseLabelFile As Boolean = False) As Boolean
 
-        Dim Modified = ""
+        Dim ModelUrl = ""
 
         Dim Headers As New List(Of HeaderApi)
         Dim Header As HeaderApi
-        Dim Params1 As New List(Of ParamApi)
-        Dim Param1 As ParamApi
-        Dim Params2 As New List(Of ParamApi)
+        Dim BodyParams As New List(Of ParamApi)
+        Dim BodyParam As ParamApi
+        Dim PollParams As New List(Of ParamApi)
 
         Dim cnt As Integer = 0
 
@@ -604,28 +600,28 @@ Public Class FormRecognizer
 
                 If UseLabelFile = True Then
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value =
+                    BodyParam = New ParamApi With {.Name = "application/json", .Value =
                     "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """, ""useLabelFile"": ""true""}"}
 
                 Else
 
-                    Param1 = New ParamApi With {.Name = "application/json", .Value =
+                    BodyParam = New ParamApi With {.Name = "application/json", .Value =
                        "{ ""source"": """ & Replace(SasUrl, "+", "%20") & """ }"}
 
                 End If
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.0/custom/models", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.0/custom/models", Headers, BodyParams, "POST")
 
             Else
 
-                Param1 = New ParamApi With {.Name = "application/json", .Value =
+                BodyParam = New ParamApi With {.Name = "application/json", .Value =
                 "{ ""source"":  { ""urlSource"": """ & Replace(SasUrl, "+", "%20") & """ } }"}
 
-                Params1.Add(Param1)
+                BodyParams.Add(BodyParam)
 
-                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/custom/models", Headers, Params1, "POST")
+                Response = APIActions(EndPoint & "/formrecognizer/v2.1-preview.2/custom/models", Headers, BodyParams, "POST")
 
             End If
 
@@ -633,19 +629,19 @@ Public Class FormRecognizer
 
                 ' Training reports its model URL in Location, not Operation-Location.
                 If Response.Headers(i).Name = "Location" Then
-                    Modified = Response.Headers(i).Value
+                    ModelUrl = Response.Headers(i).Value
                 End If
 
             Next
 
-            If Not Util.IsBlank(Modified) Then
+            If Not Util.IsBlank(ModelUrl) Then
 
                 Dim serializer As New JsonSerializerSettings
 
                 Response =
-                APIActions(Modified, Headers, Params2)
+                APIActions(ModelUrl, Headers, PollParams)
 
-                Dim Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                Dim ModelResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 ' Training is polled on the HTTP status code of the model URL, not on a status
                 ' field. The limit is ten retries of three seconds each.
@@ -656,9 +652,9 @@ Public Class FormRecognizer
                     System.Threading.Thread.Sleep(3000)
 
                     Response =
-                     APIActions(Modified, Headers, Params2)
+                     APIActions(ModelUrl, Headers, PollParams)
 
-                    Response1 = JsonConvert.DeserializeObject(Response.Content, serializer)
+                    ModelResult = JsonConvert.DeserializeObject(Response.Content, serializer)
 
                 Loop
 
@@ -761,7 +757,7 @@ Public Class FormRecognizer
         Header = New HeaderApi With {.Name = "Content-Type", .Value = "application/octet-stream"}
         Headers.Add(Header)
 
-        ' The signed Content-Length is the byte count of fileStream. It must equal the body
+        ' The signed Content-Length is the byte count of FileContents. It must equal the body
         ' that is actually sent, or the signature check fails.
         Header = New HeaderApi With {.Name = "Authorization",
                 .Value = String.Format("SharedKey {0}:{1}", StorageName,

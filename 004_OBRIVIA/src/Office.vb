@@ -22,7 +22,7 @@ Public Class Office
             Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim cfsn As String = AppSettings(La.le.EM()).Value
             Dim jd As Dictionary(Of String, Object)
-            Dim ra As String = La.le.i()
+            Dim accessToken As String = La.le.i()
             Dim rqc As New RestClient(OfficeUrl(String.Format(La.le.Em_(), cftfn)))
             Dim rqar As New RestRequest(Method.POST)
             rqar.AddHeader(La.le.ba(), La.le.bB())
@@ -34,32 +34,32 @@ Public Class Office
             If rp.StatusCode = HttpStatusCode.OK Then
                 jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rp.Content)
                 If jd.ContainsKey(La.le.Ck()) Then
-                    ra = jd(La.le.Ck()).ToString()
+                    accessToken = jd(La.le.Ck()).ToString()
                     Dim rq As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
                     Dim rqa As New RestRequest(Method.GET)
-                    rqa.AddHeader(La.le.bf(), ra)
+                    rqa.AddHeader(La.le.bf(), accessToken)
                     Dim rpa As IRestResponse = rq.Execute(rqa)
                     If rpa.StatusCode = HttpStatusCode.OK Then
                         jd = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rpa.Content)
-                        If rpa.Content.ToString().IndexOf(Ret.ConfToken.AppFullPath + La.le.Ep(), StringComparison.CurrentCultureIgnoreCase) <> -1 Then
+                        If rpa.Content.IndexOf(Ret.ConfToken.AppFullPath + La.le.Ep(), StringComparison.CurrentCultureIgnoreCase) <> -1 Then
                             Ret.Success = True
                             Ret.WarningMessage = tnsl.Translate(La.le.EQ_())
                             Return True
                         Else
                             CallByName(jd(La.le.Eq())(La.le.ER()), La.le.Er_(), CallType.Method, Ret.ConfToken.AppFullPath + La.le.Ep())
-                            Dim v As String = jd(La.le.Eq())(La.le.ER()).ToString()
-                            Dim rq2 As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
-                            Dim rqa2 As New RestRequest(Method.PATCH)
-                            rqa2.AddHeader(La.le.bf(), ra)
-                            rqa2.AddHeader(La.le.ba(), La.le.bk())
-                            rqa2.AddParameter(La.le.bk(), La.le.ES() + v + La.le.Es_(), ParameterType.RequestBody)
-                            Dim rp2 As IRestResponse = rq2.Execute(rqa2)
-                            If rp2.StatusCode = HttpStatusCode.OK OrElse rp2.StatusCode = HttpStatusCode.NoContent Then
+                            Dim redirectUris As String = jd(La.le.Eq())(La.le.ER()).ToString()
+                            Dim patchClient As New RestClient(OfficeUrl(String.Format(La.le.Eo(), La.le.EP_())))
+                            Dim patchRequest As New RestRequest(Method.PATCH)
+                            patchRequest.AddHeader(La.le.bf(), accessToken)
+                            patchRequest.AddHeader(La.le.ba(), La.le.bk())
+                            patchRequest.AddParameter(La.le.bk(), La.le.ES() + redirectUris + La.le.Es_(), ParameterType.RequestBody)
+                            Dim patchResponse As IRestResponse = patchClient.Execute(patchRequest)
+                            If patchResponse.StatusCode = HttpStatusCode.OK OrElse patchResponse.StatusCode = HttpStatusCode.NoContent Then
                                 Ret.Success = True
                                 Return True
                             Else
                                 Ret.Success = False
-                                Ret.LastException = New LocalizedException(GetApiError(rp2))
+                                Ret.LastException = New LocalizedException(GetApiError(patchResponse))
                                 Return False
                             End If
                         End If
@@ -89,15 +89,15 @@ Public Class Office
             Dim cftfn As String = AppSettings(La.le.EL()).Value
             Dim cfc As String = AppSettings(La.le.El_()).Value
             Dim stateID As String = RandomNumber().ToString()
-            Dim ra As String = La.le.i()
+            Dim accessToken As String = La.le.i()
             Dim errMsg As String = La.le.i()
-            ReadToken(La.le.ET() + Service, Nothing, errMsg, ra, Ret.ConfToken)
-            If IsBlank(ra) Then
-                Dim rte As String = La.le.Et_()
+            ReadToken(La.le.ET() + Service, Nothing, errMsg, accessToken, Ret.ConfToken)
+            If IsBlank(accessToken) Then
+                Dim consentUrl As String = La.le.Et_()
                 If Not IsBlank(AppSettings(La.le.EU()).Value) Then
-                    rte = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)
+                    consentUrl = AppSettings(La.le.EU()).Value.Replace(La.le.Eu_(), cftfn)
                 End If
-                Dim rq As New RestClient(rte) 'URL App
+                Dim rq As New RestClient(consentUrl) 'URL App
                 Dim rqa As New RestRequest(Method.GET)
                 rqa.AddParameter(La.le.Ci(), cfc)
                 rqa.AddParameter(La.le.EV_(), La.le.bC())
@@ -480,7 +480,7 @@ Public Class Office
                 End If
             Else
                 If Not IsBlank(rp.ErrorMessage) Then
-                    Return rp.ErrorMessage.ToString()
+                    Return rp.ErrorMessage
                 Else
                     Return La.le.e_o_()
                 End If
@@ -514,13 +514,13 @@ Public Class Office
                     If expiresAt >= Date.Now Then
                         Return True
                     Else
-                        Dim rqa As String = La.le.e_q_()
+                        Dim tokenUrl As String = La.le.e_q_()
                         If Not IsBlank(AppSettings(La.le.e_R()).Value) Then
-                            rqa = AppSettings(La.le.e_R()).Value.Replace(La.le.Eu_(), cftfn)
+                            tokenUrl = AppSettings(La.le.e_R()).Value.Replace(La.le.Eu_(), cftfn)
                         End If
                         'Expired?
                         '-. Get new access and refresh tokens 
-                        Dim rq As New RestClient(rqa) 'URL App
+                        Dim rq As New RestClient(tokenUrl) 'URL App
                         Dim rqr As New RestRequest(Method.POST) 'Get consent response
 
                         rqr.AddHeader(La.le.ba(), La.le.bB())

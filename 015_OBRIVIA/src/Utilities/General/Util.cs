@@ -688,8 +688,8 @@ namespace OBRIVIA.Utilities.General
         public static WorkbookStylesPart Worksheet_Style(SpreadsheetDocument document)
         {
             // Create a Stylesheet.
-            WorkbookStylesPart stylesheet1 = document.WorkbookPart.AddNewPart<WorkbookStylesPart>();
-            Stylesheet stylesheet2 = new Stylesheet();
+            WorkbookStylesPart stylesPart = document.WorkbookPart.AddNewPart<WorkbookStylesPart>();
+            Stylesheet stylesheet = new Stylesheet();
 
             // To refer the available styles.
             // 0 – Normal
@@ -707,23 +707,23 @@ namespace OBRIVIA.Utilities.General
             Font fontBold = new();
             Bold boldFont = new();
             fontBold.Append(boldFont);
-            Fonts fonts1 = new();
-            fonts1.Append(fontDefault);
-            fonts1.Append(fontBold);
+            Fonts fonts = new();
+            fonts.Append(fontDefault);
+            fonts.Append(fontBold);
 
             // Declare fills
             Fill fill = new();
 
-            Fills fills1 = new();
-            fills1.Append(fill);
+            Fills fills = new();
+            fills.Append(fill);
 
             // Declare borders
             Border border = new();
-            Borders borders1 = new();
-            borders1.Append(border);
+            Borders borders = new();
+            borders.Append(border);
 
             // Declare cell formats
-            CellFormats cellFormats1 = new();
+            CellFormats cellFormats = new();
 
             CellFormat cellFormatDefault = new()
             {
@@ -764,22 +764,22 @@ namespace OBRIVIA.Utilities.General
                 FormatId = 0,
                 ApplyNumberFormat = true
             };
-            cellFormats1.Append(cellFormatDefault);
-            cellFormats1.Append(cellFormatBold);
-            cellFormats1.Append(cellFormatDate);
-            cellFormats1.Append(cellFormatNumber);
-            cellFormats1.Append(cellFormatInteger);
+            cellFormats.Append(cellFormatDefault);
+            cellFormats.Append(cellFormatBold);
+            cellFormats.Append(cellFormatDate);
+            cellFormats.Append(cellFormatNumber);
+            cellFormats.Append(cellFormatInteger);
 
 
-            stylesheet2.Append(fonts1);
-            stylesheet2.Append(fills1);
-            stylesheet2.Append(borders1);
-            stylesheet2.Append(cellFormats1);
+            stylesheet.Append(fonts);
+            stylesheet.Append(fills);
+            stylesheet.Append(borders);
+            stylesheet.Append(cellFormats);
 
-            stylesheet1.Stylesheet = stylesheet2;
-            stylesheet1.Stylesheet.Save();
+            stylesPart.Stylesheet = stylesheet;
+            stylesPart.Stylesheet.Save();
 
-            return stylesheet1;
+            return stylesPart;
         }
 
         public static bool DataSetToExcel(string Path, DataSet ds)

@@ -177,20 +177,20 @@ namespace OBRIVIA.Utilities.General
             return strResult;
         }
 
-        static int ri = 0;
+        static int randomOffset = 0;
         /// <summary>
         /// Random Number from 0 to 1000000000
         /// </summary>
         /// <returns></returns>
         public static int RandomNumber()
         {
-            Random rA = new Random();
-            ri += 1;
-            if (ri == 1000)
+            Random random = new Random();
+            randomOffset += 1;
+            if (randomOffset == 1000)
             {
-                ri = 0;
+                randomOffset = 0;
             }
-            return rA.Next(0, 1000000000) + ri;
+            return random.Next(0, 1000000000) + randomOffset;
         }
 
         public static string ParseStringFromRow(string str, DataRow row)
@@ -545,16 +545,16 @@ namespace OBRIVIA.Utilities.General
 
         public static string GetHtmlFromXML(string xsltPath, XsltArgumentList arguments, string xml)
         {
-            MemoryStream oStringReader1 = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml));
-            XPathDocument xpathdocument = new XPathDocument(XmlReader.Create(oStringReader1, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null }));
-            StringWriter oStringWriter1 = new StringWriter();
+            MemoryStream xmlStream = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml));
+            XPathDocument xpathdocument = new XPathDocument(XmlReader.Create(xmlStream, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null }));
+            StringWriter htmlWriter = new StringWriter();
             XslCompiledTransform transform = new XslCompiledTransform();
 
             try
             {
                 transform.Load(xsltPath);
-                transform.Transform(xpathdocument, arguments, oStringWriter1);
-                return oStringWriter1.ToString();
+                transform.Transform(xpathdocument, arguments, htmlWriter);
+                return htmlWriter.ToString();
             }
             catch (Exception ex)
             {
@@ -562,8 +562,8 @@ namespace OBRIVIA.Utilities.General
             }
             finally
             {
-                oStringReader1.Dispose();
-                oStringWriter1.Dispose();
+                xmlStream.Dispose();
+                htmlWriter.Dispose();
             }
         }
         public static XmlDocument GetXMLFromUrl(string xmlUrl)

@@ -268,7 +268,7 @@ namespace OBRIVIA.Utilities.General
                             break;
                         case "case":
                             bool found = false;
-                            string cVal = text.ToString().Trim();
+                            string cVal = text.Trim();
                             cVal = cVal.Substring(1, cVal.Length - 2);
                             string[] sCases = cVal.Split(',');
                             BaseCollection dictCases = new BaseCollection();
@@ -280,7 +280,7 @@ namespace OBRIVIA.Utilities.General
                             }
                             for (int i = 0; i <= dictCases.Count - 1; i++)
                             {
-                                if (dictCases.Keys.ToArray<string>()[i].ToString().ToLower() == newValue.ToString().ToLower())
+                                if (dictCases.Keys.ToArray<string>()[i].ToLower() == newValue.ToString().ToLower())
                                 {
                                     newValue = dictCases.Values.ToArray<Object>()[i];
                                     found = true;
@@ -300,7 +300,7 @@ namespace OBRIVIA.Utilities.General
                             {
                                 newValue = newValue.ToString().ToUpper();
                             }
-                            else if (int.TryParse(text.ToString(), out var iResult))
+                            else if (int.TryParse(text, out var iResult))
                             {
                                 if ((newValue.ToString().Length > Convert.ToInt32(text)))
                                 {
@@ -826,7 +826,7 @@ namespace OBRIVIA.Utilities.General
                             {
                                 DataType = CellValues.String,
                                 CellValue = new CellValue(column.ColumnName),
-                                StyleIndex = Convert.ToUInt32(1)
+                                StyleIndex = 1U
                             };
                             _ = row.AppendChild(cell);
                         }
@@ -846,7 +846,7 @@ namespace OBRIVIA.Utilities.General
                                 {
                                     case "DateTime":
                                         cell.DataType = CellValues.Date;
-                                        cell.StyleIndex = Convert.ToUInt32(2);
+                                        cell.StyleIndex = 2U;
                                         cell.CellValue = new CellValue(((DateTime)dsrow[col]).ToString("s", CultureInfo.InvariantCulture));
                                         break;
 
@@ -866,23 +866,21 @@ namespace OBRIVIA.Utilities.General
                                     case "UInt32":
                                     case "UInt64":
                                         cell.DataType = CellValues.Number;
-                                        cell.StyleIndex = Convert.ToUInt32(4);
-                                        var iValue = Convert.ToString(dsrow[col]);
-                                        cell.CellValue = new CellValue(iValue.ToString());
+                                        cell.StyleIndex = 4U;
+                                        cell.CellValue = new CellValue(Convert.ToString(dsrow[col]));
                                         break;
 
                                     case "Double":
                                     case "Decimal":
                                         cell.DataType = CellValues.Number;
-                                        cell.StyleIndex = Convert.ToUInt32(3);
+                                        cell.StyleIndex = 3U;
                                         cell.CellValue = new CellValue(Convert.ToString(dsrow[col], CultureInfo.InvariantCulture.NumberFormat));
                                         break;
 
                                     default:
                                         cell.DataType = CellValues.String;
-                                        var sValue = Convert.ToString(dsrow[col]);
-                                        cell.StyleIndex = Convert.ToUInt32(0);
-                                        cell.CellValue = new CellValue(sValue.ToString());
+                                        cell.StyleIndex = 0U;
+                                        cell.CellValue = new CellValue(Convert.ToString(dsrow[col]));
                                         break;
                                 }
                                 _ = row.AppendChild(cell);

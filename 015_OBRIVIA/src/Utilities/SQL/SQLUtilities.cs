@@ -671,9 +671,9 @@ namespace OBRIVIA.Utilities.SQL
                 }
                 else
                 {
-                    OrderBy[i] = aTableName + StringTable.GetString49() + OrderBy[i].ToString().Trim();
+                    OrderBy[i] = aTableName + StringTable.GetString49() + OrderBy[i].Trim();
                 }
-                OrderByNuevo.Append((OrderByNuevo.Length > 0 ? StringTable.GetString14().ToString() : StringTable.GetString10()) + OrderBy[i]);
+                OrderByNuevo.Append((OrderByNuevo.Length > 0 ? StringTable.GetString14() : StringTable.GetString10()) + OrderBy[i]);
             }
             return StringTable.GetString105() + OrderByNuevo.ToString();
         }
@@ -1060,11 +1060,11 @@ namespace OBRIVIA.Utilities.SQL
                     if (aEscapeQuotes)
                     {
                         string value = aValue.ToString();
-                        return (Nvarchar ? StringTable.GetString130().ToString() : StringTable.GetString10()) + StringTable.GetString5() + value.Replace(StringTable.GetString5(), StringTable.GetString46()) + StringTable.GetString5();
+                        return (Nvarchar ? StringTable.GetString130() : StringTable.GetString10()) + StringTable.GetString5() + value.Replace(StringTable.GetString5(), StringTable.GetString46()) + StringTable.GetString5();
                     }
                     else
                     {
-                        return (Nvarchar ? StringTable.GetString130().ToString() : StringTable.GetString10()) + StringTable.GetString5() + aValue.ToString() + StringTable.GetString5();
+                        return (Nvarchar ? StringTable.GetString130() : StringTable.GetString10()) + StringTable.GetString5() + aValue.ToString() + StringTable.GetString5();
                     }
                 case TypeCode.Single:
                 case TypeCode.Double:
@@ -1290,7 +1290,7 @@ namespace OBRIVIA.Utilities.SQL
              {
               for (int i = 0; i< SubQueries.Count; i++)
               {
-               aSQL = aSQL.Replace(StringTable.GetString133() + Convert.ToString(i), SubQueries[i].ToString());
+               aSQL = aSQL.Replace(StringTable.GetString133() + Convert.ToString(i), SubQueries[i]);
               }
              }
 

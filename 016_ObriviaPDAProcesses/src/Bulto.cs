@@ -17,14 +17,14 @@ namespace ObriviaPDA_Processes
                 DataManager dataManager = new DataManager("DataConnectionString", false, ret.ConfToken.UserSecurity.ConnectionStrings["DataConnectionString"].SQLContext);
                 DataSet ds = new DataSet();
 
-                terminalCollection.Add("CodBarrasUbic", Convert.ToString(Codigo));
+                terminalCollection.Add("CodBarrasUbic", Codigo);
 
                 if (dataManager.ExecuteStoredResult("pSGA_PDA_LeerBultoDestino", terminalCollection, ref ds, "SQLInstruction,ErrorMsg"))
                 {
 
-                    terminalCollection["UbicLeida"] = "Ubicación leida : " + Convert.ToString(Codigo) + "-" + terminalCollection["DescUbicResult"] ;
+                    terminalCollection["UbicLeida"] = "Ubicación leida : " + Codigo + "-" + terminalCollection["DescUbicResult"] ;
                     
-                    terminalCollection["CodUbicLeida"] = Convert.ToString(Codigo);
+                    terminalCollection["CodUbicLeida"] = Codigo;
 
                     ret.Success = true;
                     ret.Data = terminalCollection;

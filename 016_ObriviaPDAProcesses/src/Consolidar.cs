@@ -160,7 +160,7 @@ namespace ObriviaPDA_Processes
                 {
                     oColl.Add("CodBarras", Convert.ToString(CodBarras1));
                     oColl.Add("IdArticulo", IdArticulo);
-                    oColl.Add("DescripArticulo", Convert.ToString(Descrip));
+                    oColl.Add("DescripArticulo", Descrip);
                     oColl.Add("P1", "");
                     oColl.Add("DescripP1", "");
                     oColl.Add("IdEmbalaje", "");

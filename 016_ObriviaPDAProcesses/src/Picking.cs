@@ -35,7 +35,7 @@ namespace ObriviaPDA_Processes
                 {
                     IdDefProd = Convert.ToString(dt.Rows[0][0]);
                 }
-                if (!Lote && Convert.ToString(IdDefProd) != "")
+                if (!Lote && IdDefProd != "")
                 {
                     dt = dm.DataTable("SELECT ISNULL(LoteInterno,'') FROM DefinicionProd WHERE IdDefProd = @IdDefProd", new List<DbParameter> { dm.Parameter("@IdDefProd", IdDefProd) });
                     if (dt.Rows.Count != 0)

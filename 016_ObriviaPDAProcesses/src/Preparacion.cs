@@ -879,7 +879,7 @@ Params.Add("CodigoUbic", CodigoUbic);
 				SqlCommand cmd = new SqlCommand(procedureName, con);
 				cmd.CommandType = CommandType.StoredProcedure;
 				
-				cmd.Parameters.AddWithValue("@CodBarrasUbic", Convert.ToString(Codigo)); 
+				cmd.Parameters.AddWithValue("@CodBarrasUbic", Codigo); 
 
 				
 				
@@ -895,7 +895,7 @@ Params.Add("CodigoUbic", CodigoUbic);
 				{
 					con.Close();
 					con.Dispose();
-					throw new InvalidOperationException("Ubicación no válida: " + Convert.ToString(Codigo));
+					throw new InvalidOperationException("Ubicación no válida: " + Codigo);
 				}
 				
 				string DescrUbica = "";
@@ -903,8 +903,8 @@ Params.Add("CodigoUbic", CodigoUbic);
 					
 					DescrUbica = Convert.ToString(Param_DescUbicResult.Value);
 
-				Params.Add("UbicLeida", "Ubicación leida : " + Convert.ToString(Codigo) + "-" + DescrUbica);
-				Params.Add("CodUbicLeida", Convert.ToString(Codigo));
+				Params.Add("UbicLeida", "Ubicación leida : " + Codigo + "-" + DescrUbica);
+				Params.Add("CodUbicLeida", Codigo);
 
 				ret.Data = Params;
 				con.Close();

@@ -307,7 +307,7 @@ namespace ObriviaPDA_Processes
                 {
                     if (string.IsNullOrEmpty(coll["Mensaje"].ToString()) == false)
                     {
-                        ret.WarningMessage = ((string)coll["Mensaje"].ToString());
+                        ret.WarningMessage = coll["Mensaje"].ToString();
                         ret.JSCode = "obrivia.nav.execProcess('AfterLogin', '', '', null, null, 'current', false, null);";
                     }
                     ret.Success = true;

@@ -179,13 +179,13 @@ Public Class DefaultTemplates
     End Function
 
     Private Sub LoadDefaultTemplates()
-        Dim dt As New BaseCollection
-        Dim Ds As New DataTable
+        Dim parameters As New BaseCollection
+        Dim table As New DataTable
         Dim DM As New DataManager(_confConnstr, _confDbType, 0)
         Dim t As DefaultTemplate
         Try
-            If DM.ExecuteStoredResult(TextResources.CachedText228(), dt, Ds) Then
-                For Each r As DataRow In Ds.Rows
+            If DM.ExecuteStoredResult(TextResources.CachedText228(), parameters, table) Then
+                For Each r As DataRow In table.Rows
                     t = New DefaultTemplate()
                     t.TemplateType = r(TextResources.CachedText70()).ToString()
                     t.Description = r(TextResources.CachedText61()).ToString()
@@ -200,7 +200,7 @@ Public Class DefaultTemplates
         Catch ex As Exception
             Throw New LocalizedException(ex, TextResources.CachedText230(), LocalizedException.SeverityTypes.Critical, Nothing)
         Finally
-            Ds.Dispose()
+            table.Dispose()
             DM.Close()
         End Try
     End Sub

@@ -22,7 +22,7 @@ Public Class Skins
     ''' </summary>
     Public Function Add(Skin As Skin) As Boolean
         Try
-            MyBase.Add(Skin.SkinId.ToString(), Skin)
+            MyBase.Add(Skin.SkinId, Skin)
             Return True
         Catch ex As Exception
             Return False
@@ -31,7 +31,7 @@ Public Class Skins
 
     Public Function Remove(Skin As Skin) As Boolean
         Try
-            MyBase.Remove(Skin.SkinId.ToString())
+            MyBase.Remove(Skin.SkinId)
             Return True
         Catch ex As Exception
             Return False
@@ -194,7 +194,7 @@ Public Class DefaultTemplates
                     t.Footer = r(TextResources.CachedText83()).ToString()
                     t.UserDefinedGroups = False
                     ' Templates are keyed by TemplateType.
-                    Add(t.TemplateType.ToString(), t)
+                    Add(t.TemplateType, t)
                 Next
             End If
         Catch ex As Exception

@@ -114,7 +114,7 @@ End Class
     ''' <remarks></remarks>
     Public Overloads Function Add(ByVal aModulePager As ModulePager) As Boolean
         Try
-            MyBase.Add(aModulePager.PagerId.ToString(), aModulePager)
+            MyBase.Add(aModulePager.PagerId, aModulePager)
             Return True
         Catch ex As Exception
             Return False

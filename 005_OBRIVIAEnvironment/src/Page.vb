@@ -134,7 +134,7 @@ Public Class Modules
     ''' </summary>
     Public Function Add(ByVal aModule As ModuleDefinition) As Boolean
         Try
-            MyBase.Add(aModule.ModuleName.ToString, aModule)
+            MyBase.Add(aModule.ModuleName, aModule)
             Return True
         Catch ex As Exception
             Return False
@@ -142,7 +142,7 @@ Public Class Modules
     End Function
     Public Function Remove(ByVal aModule As ModuleDefinition) As Boolean
         Try
-            MyBase.Remove(aModule.ModuleName.ToString)
+            MyBase.Remove(aModule.ModuleName)
             Return True
         Catch ex As Exception
             Return False
@@ -264,7 +264,7 @@ Public Class ModuleToolbar
     ''' </summary>
     Public Function Add(ByVal aToolBarButton As ToolBarButton) As Boolean
         Try
-            MyBase.Add(aToolBarButton.ButtonId.ToString, aToolBarButton)
+            MyBase.Add(aToolBarButton.ButtonId, aToolBarButton)
             Return True
         Catch ex As Exception
             Return False
@@ -272,7 +272,7 @@ Public Class ModuleToolbar
     End Function
     Public Function Remove(ByVal aToolBarButton As ToolBarButton) As Boolean
         Try
-            MyBase.Remove(aToolBarButton.ButtonId.ToString)
+            MyBase.Remove(aToolBarButton.ButtonId)
             Return True
         Catch ex As Exception
             Return False

@@ -177,8 +177,8 @@ Public Class Pages
                         ' The module is dropped when its page is not in this collection or the
                         ' user cannot view it. Events of a dropped module are skipped below by
                         ' the same test.
-                        If Contains(.PageName.ToString()) AndAlso UserSecurity.CanViewModule(.ModuleName) Then
-                            Me(.PageName.ToString()).Modules.Add(.ModuleName, oModule)
+                        If Contains(.PageName) AndAlso UserSecurity.CanViewModule(.ModuleName) Then
+                            Me(.PageName).Modules.Add(.ModuleName, oModule)
                         End If
                     End With
                 Next
@@ -201,8 +201,8 @@ Public Class Pages
                         .MethodFilter = oRow(TextResources.CachedText181()).ToString()
                         ' The lookup by ModuleName relies on the module row having been added
                         ' in the loop above under the same page and name.
-                        If Contains(.PageName.ToString()) AndAlso UserSecurity.CanViewModule(.ModuleName) Then
-                            Dim oPageModule As PageModule = Me(.PageName.ToString()).Modules(.ModuleName)
+                        If Contains(.PageName) AndAlso UserSecurity.CanViewModule(.ModuleName) Then
+                            Dim oPageModule As PageModule = Me(.PageName).Modules(.ModuleName)
                             oPageModule.Events.Add(.ModuleEventId, oEvent)
                             ' On Edit pages, events of this particular class and type record
                             ' their PropertyFilter on the module.
@@ -309,7 +309,7 @@ Public Class Pages
     ''' </summary>
     Public Overloads Function Add(ByVal Page As Page) As Boolean
         Try
-            MyBase.Add(Page.PageName.ToString(), Page)
+            MyBase.Add(Page.PageName, Page)
             Return True
         Catch ex As Exception
             Return False
@@ -321,7 +321,7 @@ Public Class Pages
     ''' </summary>
     Public Overloads Function Remove(ByVal Page As Page) As Boolean
         Try
-            MyBase.Remove(Page.PageName.ToString())
+            MyBase.Remove(Page.PageName)
             Return True
         Catch ex As Exception
             Return False

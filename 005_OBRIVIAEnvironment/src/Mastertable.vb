@@ -526,20 +526,20 @@ Public Class MasterTable
     ''' <returns>string "field(n)=value(n) [and field(n+1)=value(n+1)...] "</returns>
     ''' <remarks>string by keys values</remarks>
     Private Function GetPKWhere(ByVal keys As MasterTableProperties) As String
-        Dim dic As New StringBuilder
+        Dim whereText As New StringBuilder
         Dim aField As MasterTableField
 
         Dim dm As New DataManager(_strConnStringId, False, Nothing)
         For Each keyvalue In keys.Values
 
-            If dic.ToString() <> My.Resources.EmptyText Then
-                dic.Append(My.Resources.AND_CONDITION)
+            If whereText.ToString() <> My.Resources.EmptyText Then
+                whereText.Append(My.Resources.AND_CONDITION)
             End If
             aField = TableSchema(keyvalue.name)
-            dic.Append(String.Format(dm.OpenQuote & My.Resources.MasterTable_COLUMN_NAME & dm.CloseQuote & My.Resources.EQUAL_PARAMETER, keyvalue.name, SQLUtilities.FormatField(Type.GetType(aField.DataType), keyvalue.value, 0, True, True, My.Resources.EmptyText)))
+            whereText.Append(String.Format(dm.OpenQuote & My.Resources.MasterTable_COLUMN_NAME & dm.CloseQuote & My.Resources.EQUAL_PARAMETER, keyvalue.name, SQLUtilities.FormatField(Type.GetType(aField.DataType), keyvalue.value, 0, True, True, My.Resources.EmptyText)))
         Next
         dm.Close()
-        Return dic.ToString()
+        Return whereText.ToString()
     End Function
 
     ''' <summary>
@@ -550,21 +550,21 @@ Public Class MasterTable
     ''' <remarks>string by keys values</remarks>
     Private Function GetUpdateValues(ByVal keys As MasterTableProperties) As String
 
-        Dim dic As New StringBuilder
+        Dim setText As New StringBuilder
         Dim aField As MasterTableField
 
         Dim dm As New DataManager(_strConnStringId, False, Nothing)
         For Each keyvalue In keys.Values
             aField = TableSchema(keyvalue.name)
             If Not aField.ReadOnly Then
-                If Not Util.IsBlank(dic.ToString) Then
-                    dic.Append(My.Resources.COMMA_PARAMETER)
+                If Not Util.IsBlank(setText.ToString) Then
+                    setText.Append(My.Resources.COMMA_PARAMETER)
                 End If
-                dic.Append(String.Format(dm.OpenQuote & My.Resources.MasterTable_COLUMN_NAME & dm.CloseQuote & My.Resources.EQUAL_PARAMETER, keyvalue.name, SQLUtilities.FormatField(Type.GetType(aField.DataType), keyvalue.value, 0, True, True, My.Resources.EmptyText)))
+                setText.Append(String.Format(dm.OpenQuote & My.Resources.MasterTable_COLUMN_NAME & dm.CloseQuote & My.Resources.EQUAL_PARAMETER, keyvalue.name, SQLUtilities.FormatField(Type.GetType(aField.DataType), keyvalue.value, 0, True, True, My.Resources.EmptyText)))
             End If
         Next
         dm.Close()
-        Return dic.ToString()
+        Return setText.ToString()
     End Function
 
     ''' <summary>

@@ -76,18 +76,18 @@ End Class
     ''' <param name="ConfDBType"></param>
     ''' <remarks></remarks>
     Private Sub LoadMPagers(ByVal ConfConnstr As String, ByVal ConfDBType As eDBType, Optional ByVal ModulePagerId As String = "")
-        Dim strFilters As New BaseCollection
+        Dim filters As New BaseCollection
         Dim tbl As New DataTable
         Dim dm As New DataManager(ConfConnstr, ConfDBType, 0)
         Dim auxModulePager As ModulePager
         Try
             If Util.IsBlank(ModulePagerId) Then
-                strFilters.Add("PagerId", DBNull.Value)
+                filters.Add("PagerId", DBNull.Value)
             Else
-                strFilters.Add("PagerId", ModulePagerId)
+                filters.Add("PagerId", ModulePagerId)
             End If
 
-            If dm.ExecuteStoredResult("load_modulepager", strFilters, tbl) = True Then
+            If dm.ExecuteStoredResult("load_modulepager", filters, tbl) = True Then
                 For Each dr As DataRow In tbl.Rows
                     auxModulePager = New ModulePager
                     auxModulePager.PagerId = dr.Item("PagerId").ToString()

@@ -207,7 +207,7 @@ Namespace Global.OBRIVIA.Configuration.Tokens
                     mapPth = HttpContextManager.Current.Server.MapPath(RelativePath)
                 End If
                 If Util.IsBlank(mapPth) Then
-                    mapPth = AppDomain.CurrentDomain.BaseDirectory.ToString().Replace("\bin", "~") & RelativePath.Replace("~", "~").Replace("/", "\")
+                    mapPth = AppDomain.CurrentDomain.BaseDirectory.Replace("\bin", "~") & RelativePath.Replace("~", "~").Replace("/", "\")
 
                 End If
 

@@ -48,10 +48,10 @@ Namespace User.Interface
             Friend Sub LoadMainNavigateNodes(ByVal aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig, ByVal CallingDataManager As OBRIVIA.Data.DataManager)
                 If Not Util.IsBlank(Me.MainNavigateId) Then
                     Dim nodesTable As New DataTable
-                    Dim BaseCollection As New BaseCollection
+                    Dim parameters As New BaseCollection
                     Dim NodesDataView As DataView
-                    BaseCollection.Add(StringTable.GetString137(), Me.MainNavigateId)
-                    CallingDataManager.ExecuteStoredResult(StringTable.GetString252(), BaseCollection, nodesTable)
+                    parameters.Add(StringTable.GetString137(), Me.MainNavigateId)
+                    CallingDataManager.ExecuteStoredResult(StringTable.GetString252(), parameters, nodesTable)
                     NodesDataView = New DataView(nodesTable)
                     loadNavigationNodes(Me.MainNavigationNodes, Me.MainNavigateId, aUserSecurityConfig, CallingDataManager, NodesDataView, False)
                 End If
@@ -62,10 +62,10 @@ Namespace User.Interface
             Friend Sub LoadNavigateNodes(ByVal aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig, ByVal CallingDataManager As OBRIVIA.Data.DataManager)
                 If Not Util.IsBlank(Me.NavigateId) Then
                     Dim nodesTable As New DataTable
-                    Dim BaseCollection As New BaseCollection
+                    Dim parameters As New BaseCollection
                     Dim NodesDataView As DataView
-                    BaseCollection.Add(StringTable.GetString137(), Me.NavigateId)
-                    CallingDataManager.ExecuteStoredResult(StringTable.GetString252(), BaseCollection, nodesTable)
+                    parameters.Add(StringTable.GetString137(), Me.NavigateId)
+                    CallingDataManager.ExecuteStoredResult(StringTable.GetString252(), parameters, nodesTable)
                     NodesDataView = New DataView(nodesTable)
                     loadNavigationNodes(Me.NavigationNodes, Me.NavigateId, aUserSecurityConfig, CallingDataManager, NodesDataView, False)
                 End If
@@ -490,10 +490,10 @@ Namespace User.Interface
                 Dim nodesDataView As New DataView
                 Dim aNavigateNodes As New NavigationNodes
                 Dim nodesTable As New DataTable
-                Dim BaseCollection As New BaseCollection
+                Dim parameters As New BaseCollection
                 Try
-                    BaseCollection.Add(StringTable.GetString137(), parentNodeId)
-                    configDataManager.ExecuteStoredResult(StringTable.GetString252(), BaseCollection, nodesTable)
+                    parameters.Add(StringTable.GetString137(), parentNodeId)
+                    configDataManager.ExecuteStoredResult(StringTable.GetString252(), parameters, nodesTable)
                     nodesDataView = New DataView(nodesTable)
                     loadNavigationNodes(aNavigateNodes, parentNodeId, securityConfig, configDataManager, Nothing, nodesDataView, IncludeParentNode, HideAutoSQLNodes, 0)
                     Return aNavigateNodes
@@ -513,10 +513,10 @@ Namespace User.Interface
             ''' </summary>
             Public Function deleteNode(aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig, ByVal nodeId As String) As Boolean
                 Dim configDataManager As New DataManager(StringTable.GetString1(), False, Nothing)
-                Dim BaseCollection As New BaseCollection
+                Dim parameters As New BaseCollection
                 Try
-                    BaseCollection.Add(StringTable.GetString137(), nodeId)
-                    If configDataManager.ExecuteStored(StringTable.GetString297(), BaseCollection) Then
+                    parameters.Add(StringTable.GetString137(), nodeId)
+                    If configDataManager.ExecuteStored(StringTable.GetString297(), parameters) Then
                         Return refreshNodes(aUserSecurityConfig)
                     Else
                         Throw New InvalidOperationException(configDataManager.LastException.Message)
@@ -556,12 +556,12 @@ Namespace User.Interface
             ''' </summary>
             Public Function relocateNode(aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig, ByVal nodeId As String, ByVal parentNodeId As String, ByVal order As Integer) As Boolean
                 Dim configDataManager As New DataManager(StringTable.GetString1(), False, Nothing)
-                Dim BaseCollection As New BaseCollection
+                Dim parameters As New BaseCollection
                 Try
-                    BaseCollection.Add(StringTable.GetString137(), nodeId)
-                    BaseCollection.Add(StringTable.GetString300(), parentNodeId)
-                    BaseCollection.Add(StringTable.GetString301(), order)
-                    If configDataManager.ExecuteStored(StringTable.GetString302(), BaseCollection) Then
+                    parameters.Add(StringTable.GetString137(), nodeId)
+                    parameters.Add(StringTable.GetString300(), parentNodeId)
+                    parameters.Add(StringTable.GetString301(), order)
+                    If configDataManager.ExecuteStored(StringTable.GetString302(), parameters) Then
                         Return refreshNodes(aUserSecurityConfig)
                     Else
                         Throw New InvalidOperationException(configDataManager.LastException.Message)
@@ -584,14 +584,14 @@ Namespace User.Interface
                 Dim aNodes As New NavigationNodes
                 Dim nodesTable As New DataTable
                 Dim aNode As NavigationNode, nodeRow As DataRow
-                Dim BaseCollection As New BaseCollection
+                Dim parameters As New BaseCollection
                 Try
                     If parentAreaId.ToLower = StringTable.GetString304() Then
-                        BaseCollection.Add(StringTable.GetString305(), DBNull.Value)
+                        parameters.Add(StringTable.GetString305(), DBNull.Value)
                     Else
-                        BaseCollection.Add(StringTable.GetString305(), parentAreaId)
+                        parameters.Add(StringTable.GetString305(), parentAreaId)
                     End If
-                    configDataManager.ExecuteStoredResult(StringTable.GetString306(), BaseCollection, nodesTable)
+                    configDataManager.ExecuteStoredResult(StringTable.GetString306(), parameters, nodesTable)
                     Dim nodeTranslator As New Translator
                     For Each nodeRow In nodesTable.Rows
                         aNode = New NavigationNode
@@ -724,10 +724,10 @@ Namespace User.Interface
             Public Sub BuildNodeFromNotice(ByVal NoticeId As String, aUserSecurityConfig As OBRIVIA.Security.UserSecurityConfig)
                 Dim configDataManager As New DataManager(StringTable.GetString1(), False, Nothing)
                 Dim nodesTable As New DataTable
-                Dim BaseCollection As New BaseCollection
+                Dim parameters As New BaseCollection
                 Try
-                    BaseCollection.Add(StringTable.GetString316(), NoticeId)
-                    configDataManager.ExecuteStoredResult(StringTable.GetString317(), BaseCollection, nodesTable)
+                    parameters.Add(StringTable.GetString316(), NoticeId)
+                    configDataManager.ExecuteStoredResult(StringTable.GetString317(), parameters, nodesTable)
                     If nodesTable.Rows.Count = 0 Then Throw New LocalizedException(StringTable.GetString318(), {NoticeId})
                     Dim nodeRow As DataRow = nodesTable.Rows(0)
                     Dim nodeTranslator As New Translator

@@ -177,20 +177,20 @@ namespace OBRIVIA.Utilities.General
             return strResult;
         }
 
-        static int ri = 0;
+        static int randomOffset = 0;
         /// <summary>
         /// Random Number from 0 to 1000000000
         /// </summary>
         /// <returns></returns>
         public static int RandomNumber()
         {
-            Random rA = new Random();
-            ri += 1;
-            if (ri == 1000)
+            Random random = new Random();
+            randomOffset += 1;
+            if (randomOffset == 1000)
             {
-                ri = 0;
+                randomOffset = 0;
             }
-            return rA.Next(0, 1000000000) + ri;
+            return random.Next(0, 1000000000) + randomOffset;
         }
 
         public static string ParseStringFromRow(string str, DataRow row)
@@ -268,7 +268,7 @@ namespace OBRIVIA.Utilities.General
                             break;
                         case "case":
                             bool found = false;
-                            string cVal = text.ToString().Trim();
+                            string cVal = text.Trim();
                             cVal = cVal.Substring(1, cVal.Length - 2);
                             string[] sCases = cVal.Split(',');
                             BaseCollection dictCases = new BaseCollection();
@@ -280,7 +280,7 @@ namespace OBRIVIA.Utilities.General
                             }
                             for (int i = 0; i <= dictCases.Count - 1; i++)
                             {
-                                if (dictCases.Keys.ToArray<string>()[i].ToString().ToLower() == newValue.ToString().ToLower())
+                                if (dictCases.Keys.ToArray<string>()[i].ToLower() == newValue.ToString().ToLower())
                                 {
                                     newValue = dictCases.Values.ToArray<Object>()[i];
                                     found = true;
@@ -300,7 +300,7 @@ namespace OBRIVIA.Utilities.General
                             {
                                 newValue = newValue.ToString().ToUpper();
                             }
-                            else if (int.TryParse(text.ToString(), out var iResult))
+                            else if (int.TryParse(text, out var iResult))
                             {
                                 if ((newValue.ToString().Length > Convert.ToInt32(text)))
                                 {
@@ -545,16 +545,16 @@ namespace OBRIVIA.Utilities.General
 
         public static string GetHtmlFromXML(string xsltPath, XsltArgumentList arguments, string xml)
         {
-            MemoryStream oStringReader1 = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml));
-            XPathDocument xpathdocument = new XPathDocument(XmlReader.Create(oStringReader1, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null }));
-            StringWriter oStringWriter1 = new StringWriter();
+            MemoryStream xmlStream = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml));
+            XPathDocument xpathdocument = new XPathDocument(XmlReader.Create(xmlStream, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null }));
+            StringWriter htmlWriter = new StringWriter();
             XslCompiledTransform transform = new XslCompiledTransform();
 
             try
             {
                 transform.Load(xsltPath);
-                transform.Transform(xpathdocument, arguments, oStringWriter1);
-                return oStringWriter1.ToString();
+                transform.Transform(xpathdocument, arguments, htmlWriter);
+                return htmlWriter.ToString();
             }
             catch (Exception ex)
             {
@@ -562,8 +562,8 @@ namespace OBRIVIA.Utilities.General
             }
             finally
             {
-                oStringReader1.Dispose();
-                oStringWriter1.Dispose();
+                xmlStream.Dispose();
+                htmlWriter.Dispose();
             }
         }
         public static XmlDocument GetXMLFromUrl(string xmlUrl)
@@ -688,8 +688,8 @@ namespace OBRIVIA.Utilities.General
         public static WorkbookStylesPart Worksheet_Style(SpreadsheetDocument document)
         {
             // Create a Stylesheet.
-            WorkbookStylesPart stylesheet1 = document.WorkbookPart.AddNewPart<WorkbookStylesPart>();
-            Stylesheet stylesheet2 = new Stylesheet();
+            WorkbookStylesPart stylesPart = document.WorkbookPart.AddNewPart<WorkbookStylesPart>();
+            Stylesheet stylesheet = new Stylesheet();
 
             // To refer the available styles.
             // 0 – Normal
@@ -707,23 +707,23 @@ namespace OBRIVIA.Utilities.General
             Font fontBold = new();
             Bold boldFont = new();
             fontBold.Append(boldFont);
-            Fonts fonts1 = new();
-            fonts1.Append(fontDefault);
-            fonts1.Append(fontBold);
+            Fonts fonts = new();
+            fonts.Append(fontDefault);
+            fonts.Append(fontBold);
 
             // Declare fills
             Fill fill = new();
 
-            Fills fills1 = new();
-            fills1.Append(fill);
+            Fills fills = new();
+            fills.Append(fill);
 
             // Declare borders
             Border border = new();
-            Borders borders1 = new();
-            borders1.Append(border);
+            Borders borders = new();
+            borders.Append(border);
 
             // Declare cell formats
-            CellFormats cellFormats1 = new();
+            CellFormats cellFormats = new();
 
             CellFormat cellFormatDefault = new()
             {
@@ -764,22 +764,22 @@ namespace OBRIVIA.Utilities.General
                 FormatId = 0,
                 ApplyNumberFormat = true
             };
-            cellFormats1.Append(cellFormatDefault);
-            cellFormats1.Append(cellFormatBold);
-            cellFormats1.Append(cellFormatDate);
-            cellFormats1.Append(cellFormatNumber);
-            cellFormats1.Append(cellFormatInteger);
+            cellFormats.Append(cellFormatDefault);
+            cellFormats.Append(cellFormatBold);
+            cellFormats.Append(cellFormatDate);
+            cellFormats.Append(cellFormatNumber);
+            cellFormats.Append(cellFormatInteger);
 
 
-            stylesheet2.Append(fonts1);
-            stylesheet2.Append(fills1);
-            stylesheet2.Append(borders1);
-            stylesheet2.Append(cellFormats1);
+            stylesheet.Append(fonts);
+            stylesheet.Append(fills);
+            stylesheet.Append(borders);
+            stylesheet.Append(cellFormats);
 
-            stylesheet1.Stylesheet = stylesheet2;
-            stylesheet1.Stylesheet.Save();
+            stylesPart.Stylesheet = stylesheet;
+            stylesPart.Stylesheet.Save();
 
-            return stylesheet1;
+            return stylesPart;
         }
 
         public static bool DataSetToExcel(string Path, DataSet ds)
@@ -826,7 +826,7 @@ namespace OBRIVIA.Utilities.General
                             {
                                 DataType = CellValues.String,
                                 CellValue = new CellValue(column.ColumnName),
-                                StyleIndex = Convert.ToUInt32(1)
+                                StyleIndex = 1U
                             };
                             _ = row.AppendChild(cell);
                         }
@@ -846,7 +846,7 @@ namespace OBRIVIA.Utilities.General
                                 {
                                     case "DateTime":
                                         cell.DataType = CellValues.Date;
-                                        cell.StyleIndex = Convert.ToUInt32(2);
+                                        cell.StyleIndex = 2U;
                                         cell.CellValue = new CellValue(((DateTime)dsrow[col]).ToString("s", CultureInfo.InvariantCulture));
                                         break;
 
@@ -866,23 +866,21 @@ namespace OBRIVIA.Utilities.General
                                     case "UInt32":
                                     case "UInt64":
                                         cell.DataType = CellValues.Number;
-                                        cell.StyleIndex = Convert.ToUInt32(4);
-                                        var iValue = Convert.ToString(dsrow[col]);
-                                        cell.CellValue = new CellValue(iValue.ToString());
+                                        cell.StyleIndex = 4U;
+                                        cell.CellValue = new CellValue(Convert.ToString(dsrow[col]));
                                         break;
 
                                     case "Double":
                                     case "Decimal":
                                         cell.DataType = CellValues.Number;
-                                        cell.StyleIndex = Convert.ToUInt32(3);
+                                        cell.StyleIndex = 3U;
                                         cell.CellValue = new CellValue(Convert.ToString(dsrow[col], CultureInfo.InvariantCulture.NumberFormat));
                                         break;
 
                                     default:
                                         cell.DataType = CellValues.String;
-                                        var sValue = Convert.ToString(dsrow[col]);
-                                        cell.StyleIndex = Convert.ToUInt32(0);
-                                        cell.CellValue = new CellValue(sValue.ToString());
+                                        cell.StyleIndex = 0U;
+                                        cell.CellValue = new CellValue(Convert.ToString(dsrow[col]));
                                         break;
                                 }
                                 _ = row.AppendChild(cell);

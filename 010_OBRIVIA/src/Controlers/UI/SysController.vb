@@ -83,18 +83,18 @@ Namespace Controlers.UI
 
             mt = New DataManager(ConfToken.UserSecurity.ConnectionStrings(StringTable.CachedText23()))
 
-            Dim __embedded_SQL_Delete = StringTable.CachedString810()
-            Dim __embedded_SQL_Update = StringTable.CachedString809()
-            Dim __embedded_SQL_Except = StringTable.CachedString811()
+            Dim sqlDelete = StringTable.CachedString810()
+            Dim sqlUpdate = StringTable.CachedString809()
+            Dim sqlExcept = StringTable.CachedString811()
             Dim sEntity As String = base.Item(StringTable.CachedString807()).ToString.Replace("'", "''")
             'funcio que comprova els registres de la taula a clonar
-            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Update & sEntity & StringTable.CachedText165())) = True AndAlso
-               Convert.ToInt16(dm.GetValue(__embedded_SQL_Except & sEntity & StringTable.CachedText165())) = 0 Then
+            If Convert.ToBoolean(dm.GetValue(sqlUpdate & sEntity & StringTable.CachedText165())) = True AndAlso
+               Convert.ToInt16(dm.GetValue(sqlExcept & sEntity & StringTable.CachedText165())) = 0 Then
               Throw New LocalizedException(StringTable.CachedString812(),
                                          LocalizedException.SeverityTypes.eError, Nothing)
             End If
 
-            If Convert.ToBoolean(dm.GetValue(__embedded_SQL_Delete & sEntity & StringTable.CachedText165())) = True AndAlso
+            If Convert.ToBoolean(dm.GetValue(sqlDelete & sEntity & StringTable.CachedText165())) = True AndAlso
               Util.IsBlank(base.Item(StringTable.CachedString806()).ToString) = True Then
               Throw New LocalizedException(StringTable.CachedString813(),
                                           LocalizedException.SeverityTypes.eError, Nothing)

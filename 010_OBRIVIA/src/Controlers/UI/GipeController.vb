@@ -44,8 +44,7 @@ Namespace Controlers.UI
             Try
                 Dim _man As New Data.DataManager(Global.Resources.StringTable.CachedText23(), False, Nothing)
                 Dim _dt As DataTable = _man.DataTable(Global.Resources.StringTable.CachedString1013())
-                Dim _result As List(Of GipeTemplateHelper) = Utilities.SQL.SQLUtilities.DataTableToTypedList(Of GipeTemplateHelper)(_dt)
-                Return Json(_result)
+                Return Json(Utilities.SQL.SQLUtilities.DataTableToTypedList(Of GipeTemplateHelper)(_dt))
             Catch ex As Exception
                 Return Json(AjaxError.AjaxException(Global.Resources.StringTable.CachedString1014(), ex, Response))
             End Try
@@ -142,7 +141,6 @@ Namespace Controlers.UI
         End Function
         Private Function CheckWorkflowNodes(workflowId As String, version As Integer, workflowData As String) As String
             Try
-                Dim _params As New ArrayList()
                 Dim _man As New Data.DataManager(Global.Resources.StringTable.CachedText23(), False, Nothing)
                 Dim _coll As New Utilities.General.BaseCollection
                 _coll.Add(Global.Resources.StringTable.CachedString1015(), workflowId)
@@ -261,8 +259,7 @@ Namespace Controlers.UI
                 Dim _obj As New Objects.EntityObject(Global.Resources.StringTable.CachedString1022(), String.Format(Global.Resources.StringTable.CachedString1048(), Replace(workflowId, "'", "''"), version), GlobalVars.ConfToken)
                 If _obj.IsNew Then Throw New ArgumentException(Global.Resources.StringTable.CachedString1031())
                 If Not CBool(_obj.Item(Global.Resources.StringTable.CachedString1019())) Then Throw New InvalidOperationException(Global.Resources.StringTable.CachedString1049())
-                Dim _id As Integer = Gipe.GipeExecutor.StartNewExecution(Nothing, GlobalVars.ConfToken, workflowId, GlobalVars.ConfToken.UserSecurity.UserId, False, False)
-                Return Json(_id)
+                Return Json(Gipe.GipeExecutor.StartNewExecution(Nothing, GlobalVars.ConfToken, workflowId, GlobalVars.ConfToken.UserSecurity.UserId, False, False))
             Catch ex As Exception
                 Return Json(AjaxError.AjaxException(Global.Resources.StringTable.CachedString1032(), ex, Response))
             End Try

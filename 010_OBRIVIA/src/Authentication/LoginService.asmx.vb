@@ -473,13 +473,13 @@ Public Class LoginService
     <BlacklistCheck>
     Public Shared Function ResendConfirmationToken(Entity As Objects.EntityObject, Ret As ProcessManager.ProcessHelper) As Boolean
         Try
-            Dim email As String = Entity(StringTable.CachedText24()).ToString()
-            Dim EmailFrom As String = Entity(StringTable.CachedText82()).ToString()
-            Dim callbackUrl = IdentityHelper.GetUserConfirmationRedirectUrl(HttpContext.Current.GetOwinContext().GetUserManager(Of ApplicationUserManager)().GenerateEmailConfirmationToken(email), email, HttpContext.Current.Request)
-            Dim subject As String = String.Format(StringTable.CachedText197(), Entity(StringTable.CachedText210()).ToString(), callbackUrl)
+            Dim userId As String = Entity(StringTable.CachedText24()).ToString()
+            Dim sendTo As String = Entity(StringTable.CachedText82()).ToString()
+            Dim callbackUrl = IdentityHelper.GetUserConfirmationRedirectUrl(HttpContext.Current.GetOwinContext().GetUserManager(Of ApplicationUserManager)().GenerateEmailConfirmationToken(userId), userId, HttpContext.Current.Request)
+            Dim body As String = String.Format(StringTable.CachedText197(), Entity(StringTable.CachedText210()).ToString(), callbackUrl)
 
-            Dim body As String = String.Format(StringTable.CachedText198(), Entity(StringTable.CachedText210()).ToString(), callbackUrl)
-            Mails.Mail.SendTemplateMail(EmailFrom, StringTable.CachedText199(), subject, body, StringTable.CachedText200(), Nothing, StringTable.CachedText56(), Nothing, Entity, Nothing, Nothing, StringTable.CachedText56(), Nothing)
+            Dim htmlbody As String = String.Format(StringTable.CachedText198(), Entity(StringTable.CachedText210()).ToString(), callbackUrl)
+            Mails.Mail.SendTemplateMail(sendTo, StringTable.CachedText199(), body, htmlbody, StringTable.CachedText200(), Nothing, StringTable.CachedText56(), Nothing, Entity, Nothing, Nothing, StringTable.CachedText56(), Nothing)
             Ret.Success = True
             Return True
         Catch ex As Exception
@@ -497,13 +497,13 @@ Public Class LoginService
             If Entity.Count > 0 Then
                 For Each oObjUser As Objects.EntityObject In Entity
                     If oObjUser(StringTable.CachedText211()).ToString() = StringTable.CachedText212() Then
-                        Dim email As String = oObjUser(StringTable.CachedText24()).ToString()
-                        Dim EmailFrom As String = oObjUser(StringTable.CachedText82()).ToString()
-                        Dim callbackUrl = IdentityHelper.GetUserConfirmationRedirectUrl(aspManager.GenerateEmailConfirmationToken(email), email, HttpContext.Current.Request)
-                        Dim subject As String = String.Format(StringTable.CachedText197(), oObjUser(StringTable.CachedText210()).ToString(), callbackUrl)
-                        Dim body As String = String.Format(StringTable.CachedText198(), oObjUser(StringTable.CachedText210()).ToString(), callbackUrl)
+                        Dim userId As String = oObjUser(StringTable.CachedText24()).ToString()
+                        Dim sendTo As String = oObjUser(StringTable.CachedText82()).ToString()
+                        Dim callbackUrl = IdentityHelper.GetUserConfirmationRedirectUrl(aspManager.GenerateEmailConfirmationToken(userId), userId, HttpContext.Current.Request)
+                        Dim body As String = String.Format(StringTable.CachedText197(), oObjUser(StringTable.CachedText210()).ToString(), callbackUrl)
+                        Dim htmlbody As String = String.Format(StringTable.CachedText198(), oObjUser(StringTable.CachedText210()).ToString(), callbackUrl)
 
-                        Mails.Mail.SendTemplateMail(EmailFrom, StringTable.CachedText199(), subject, body, StringTable.CachedText200(), Nothing, StringTable.CachedText56(), Nothing, oObjUser, Nothing, Nothing, StringTable.CachedText56(), Nothing)
+                        Mails.Mail.SendTemplateMail(sendTo, StringTable.CachedText199(), body, htmlbody, StringTable.CachedText200(), Nothing, StringTable.CachedText56(), Nothing, oObjUser, Nothing, Nothing, StringTable.CachedText56(), Nothing)
                     End If
                 Next
             End If

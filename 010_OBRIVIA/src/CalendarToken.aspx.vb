@@ -23,23 +23,23 @@ Public Class CalendarToken
         Dim tokenResponse As Dictionary(Of String, Object)
         Dim AuthenticationToken As String
         Dim ExtensionId As String
-        Dim eventId As String
-        Dim DiscoveryName As String
-        Dim DiscoveryURL As String
+        Dim AuthorizationCode As String
+        Dim ClientId As String
+        Dim ClientSecret As String
         Dim request As RestRequest
         ' This local hides the Scope label field, so every later use of Scope in this method means
         ' the query-string value.
         Dim Scope As String
 
         Try
-            eventId = HttpContext.Current.Request.QueryString(Resources.StringTable.CachedText3())
+            AuthorizationCode = HttpContext.Current.Request.QueryString(Resources.StringTable.CachedText3())
             Scope = HttpContext.Current.Request.QueryString(Resources.StringTable.CachedText30())
             ' ExtensionId is the last piece of Scope after splitting on the characters of this
             ' string. If Scope is Nothing, Split throws and the Catch shows that message.
             ExtensionId = Scope.Split(CType(Resources.StringTable.CachedText238(), Char()))(Scope.Split(CType(Resources.StringTable.CachedText238(), Char())).Length - 1)
 
-            DiscoveryName = Config.AppSettings(Resources.StringTable.GetString612()).Value
-            DiscoveryURL = Config.AppSettings(Resources.StringTable.GetString613()).Value
+            ClientId = Config.AppSettings(Resources.StringTable.GetString612()).Value
+            ClientSecret = Config.AppSettings(Resources.StringTable.GetString613()).Value
             AuthenticationToken = Resources.StringTable.CachedText56()
             'Aquí se crea un token a fin de interactuar con la API del dispositivo receptor de mensajes.
             'Aunque en este caso is uno de Google, mediante una clase ellos hacen funcionar un API de tipo REST
@@ -47,9 +47,9 @@ Public Class CalendarToken
             Dim client As New RestClient(Resources.StringTable.GetString614())
             request = New RestRequest(Method.POST)
             request.AddHeader(Resources.StringTable.GetString615(), Resources.StringTable.GetString616())
-            request.AddParameter(Resources.StringTable.CachedText17(), DiscoveryName)
-            request.AddParameter(Resources.StringTable.CachedText18(), DiscoveryURL)
-            request.AddParameter(Resources.StringTable.CachedText3(), eventId)
+            request.AddParameter(Resources.StringTable.CachedText17(), ClientId)
+            request.AddParameter(Resources.StringTable.CachedText18(), ClientSecret)
+            request.AddParameter(Resources.StringTable.CachedText3(), AuthorizationCode)
             request.AddParameter(Resources.StringTable.CachedText16(), GetURL() & Resources.StringTable.GetString617())
             request.AddParameter(Resources.StringTable.CachedText14(), Resources.StringTable.CachedText15())
 

@@ -43,9 +43,9 @@ Partial Public Class Register
             If (result.Succeeded) Then
                 'Send mail with link to register
                 Dim CallbackUrl As String = IdentityHelper.GetUserConfirmationRedirectUrl(manager.GenerateEmailConfirmationToken(user.Id), user.Id, Request)
-                Dim HtmlBody = String.Format(Resources.StringTable.CachedText197(), UserName.Text, CallbackUrl)
-                Dim CERBody As String = String.Format(Resources.StringTable.CachedText198(), UserName.Text, CallbackUrl)
-                Mail.SendTemplateMail(Email.Text, Resources.StringTable.CachedText199(), HtmlBody, CERBody, Resources.StringTable.CachedText200(), Nothing, Resources.StringTable.CachedText56(), Nothing, Nothing, Nothing, Nothing, Resources.StringTable.CachedText56(), Nothing)
+                Dim Body = String.Format(Resources.StringTable.CachedText197(), UserName.Text, CallbackUrl)
+                Dim HtmlBody As String = String.Format(Resources.StringTable.CachedText198(), UserName.Text, CallbackUrl)
+                Mail.SendTemplateMail(Email.Text, Resources.StringTable.CachedText199(), Body, HtmlBody, Resources.StringTable.CachedText200(), Nothing, Resources.StringTable.CachedText56(), Nothing, Nothing, Nothing, Nothing, Resources.StringTable.CachedText56(), Nothing)
 
                 ' Disabling the button and key fields stops the same form from being sent again
                 ' after success.

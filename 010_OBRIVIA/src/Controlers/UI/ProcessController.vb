@@ -26,12 +26,12 @@ Namespace Controlers.UI
             Try
                 Return Json(ExecuteProcessChain(ProcessName, ObjectName, ObjectWhere, ProcessParams, LastProcessName))
             Catch ex As Exception
-                Dim ML As New Localization.Translator()
+                Dim translator As New Localization.Translator()
                 Dim ErrorMessage As String = String.Empty
                 If ex.InnerException IsNot Nothing AndAlso ex.InnerException.Message <> ex.Message Then
                     ErrorMessage = ex.InnerException.Message
                 Else
-                    ErrorMessage = String.Format(ML.Translate("AdvN_ErrCommonPTR", Localization.eTranslation_Areas.Process), ProcessName)
+                    ErrorMessage = String.Format(translator.Translate("AdvN_ErrCommonPTR", Localization.eTranslation_Areas.Process), ProcessName)
                 End If
                 Return Json(AjaxError.AjaxMessageException(ex.Message, ErrorMessage, ex, Response))
             End Try

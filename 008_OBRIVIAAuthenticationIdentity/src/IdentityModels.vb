@@ -47,29 +47,25 @@ Public Class AspNetUsers_Tokens
             Using sqlCmd = OBRIVIA.Utilities.SQL.DbProvider.CreateCommand(resAccount.AspNetUsers_Tokens_select_all, conn)
                 sqlCmd.CommandType = CommandType.StoredProcedure
                 conn.Open()
-                Try
-                    Using reader As System.Data.Common.DbDataReader = sqlCmd.ExecuteReader()
-                        Dim dst As New DataSet
-                        dst.Load(reader, LoadOption.OverwriteChanges, resAccount.tb_AspNetUsers_Tokens)
-                        reader.Close()
-                        For Each dRow As DataRow In dst.Tables(0).Rows
-                            Dim token As New AspNetUsers_Token With {
-                                .userId = dRow.Item(resAccount.tb_hdr_userId),
-                                .TokenType = dRow.Item(resAccount.tb_hdr_TokenType).ToString,
-                                .AccessToken = dRow.Item(resAccount.tb_hdr_AccessToken).ToString,
-                                .RefreshToken = dRow.Item(resAccount.tb_hdr_RefreshToken).ToString,
-                                .RefreshData = dRow.Item(resAccount.tb_hdr_RefreshData).ToString,
-                                .Scope = dRow.Item(resAccount.tb_hdr_Scope).ToString,
-                                .ExpiryDate = dRow.Item(resAccount.tb_hdr_ExpiryDate),
-                                .InsertedDate = dRow.Item(resAccount.tb_hdr_Inserted),
-                                .AppName = dRow.Item(resAccount.tb_hdr_AppName).ToString
-                            }
-                            result.Add(token)
-                        Next
-                    End Using
-                Catch ex As Exception
-                    Throw
-                End Try
+                Using reader As System.Data.Common.DbDataReader = sqlCmd.ExecuteReader()
+                    Dim dst As New DataSet
+                    dst.Load(reader, LoadOption.OverwriteChanges, resAccount.tb_AspNetUsers_Tokens)
+                    reader.Close()
+                    For Each dRow As DataRow In dst.Tables(0).Rows
+                        Dim token As New AspNetUsers_Token With {
+                            .userId = dRow.Item(resAccount.tb_hdr_userId),
+                            .TokenType = dRow.Item(resAccount.tb_hdr_TokenType).ToString,
+                            .AccessToken = dRow.Item(resAccount.tb_hdr_AccessToken).ToString,
+                            .RefreshToken = dRow.Item(resAccount.tb_hdr_RefreshToken).ToString,
+                            .RefreshData = dRow.Item(resAccount.tb_hdr_RefreshData).ToString,
+                            .Scope = dRow.Item(resAccount.tb_hdr_Scope).ToString,
+                            .ExpiryDate = dRow.Item(resAccount.tb_hdr_ExpiryDate),
+                            .InsertedDate = dRow.Item(resAccount.tb_hdr_Inserted),
+                            .AppName = dRow.Item(resAccount.tb_hdr_AppName).ToString
+                        }
+                        result.Add(token)
+                    Next
+                End Using
 
             End Using
         End Using

@@ -69,31 +69,27 @@ Public Class RedSys
 
                 If (CInt(ResponseCode) >= 0 AndAlso CInt(ResponseCode) <= 99) OrElse (Not RedTragBuildPMT) Then
 
-                    If MerchantSigntureNotif IsNot Nothing AndAlso MerchantSigntureNotif.Equals(signature) Then
-                        Dim TokenConf As Tokens.ConfToken = GlobalVars.CreateConfToken(TokenObject)
-                        Dim RedSysSysPayObj As New EntityObject(PaymentEntityName, PaymentObject, TokenConf)
+                    Dim TokenConf As Tokens.ConfToken = GlobalVars.CreateConfToken(TokenObject)
+                    Dim RedSysSysPayObj As New EntityObject(PaymentEntityName, PaymentObject, TokenConf)
 
-                        If Not Util.IsBlank(RedSysGoal) Then
+                    If Not Util.IsBlank(RedSysGoal) Then
 
-                            ' run the GOAL
-                            Dim params() As KeyValuePairs = {New KeyValuePairs("ProcessParameter", ResponseCode)}
-                            Dim ProcessResult As ProcessHelper = New Processing.ProcessManager(RedSysGoal, TokenConf).run(RedSysSysPayObj, params, True)
+                        ' run the GOAL
+                        Dim params() As KeyValuePairs = {New KeyValuePairs("ProcessParameter", ResponseCode)}
+                        Dim ProcessResult As ProcessHelper = New Processing.ProcessManager(RedSysGoal, TokenConf).run(RedSysSysPayObj, params, True)
 
-                            If Not ProcessResult.Success Then
-                                InfoText.Text = ProcessResult.LastException.ToString()
-                                updateRedSysLog(TokenId, ResponseCode, "Error", ProcessResult.LastException.ToString())
-                            Else
-                                If CInt(ResponseCode) >= 0 AndAlso CInt(ResponseCode) <= 99 Then
-                                    updateRedSysLog(TokenId, ResponseCode, "OK", String.Empty)
-                                Else
-                                    updateRedSysLog(TokenId, ResponseCode, "Error", String.Empty)
-                                End If
-                            End If
+                        If Not ProcessResult.Success Then
+                            InfoText.Text = ProcessResult.LastException.ToString()
+                            updateRedSysLog(TokenId, ResponseCode, "Error", ProcessResult.LastException.ToString())
                         Else
-                            updateRedSysLog(TokenId, ResponseCode, "Error", String.Empty)
+                            If CInt(ResponseCode) >= 0 AndAlso CInt(ResponseCode) <= 99 Then
+                                updateRedSysLog(TokenId, ResponseCode, "OK", String.Empty)
+                            Else
+                                updateRedSysLog(TokenId, ResponseCode, "Error", String.Empty)
+                            End If
                         End If
                     Else
-                        updateRedSysLog(TokenId, ResponseCode, "Error", "The signature of the notification is wrong.")
+                        updateRedSysLog(TokenId, ResponseCode, "Error", String.Empty)
                     End If
 
                 Else

@@ -56,19 +56,7 @@ Public Class ObjectToken
                 Return Consts.empty
             End If
         Catch ex As Exception
-
-            Try
-                Dim lArray() As String = ObjectTokenString.Split(New String() {Consts.dollar, Nothing}, StringSplitOptions.RemoveEmptyEntries)
-
-                If lArray.GetUpperBound(0) > 0 Then
-                    Return Consts.empty
-                Else
-                    Return Consts.empty
-                End If
-            Catch
-                Return Consts.empty
-            End Try
-
+            Return Consts.empty
         End Try
     End Function
 

@@ -233,10 +233,6 @@ Namespace Localization
 
                 Return dt
 
-            Catch ex As Exception
-
-                Throw
-
             Finally
 
                 cn.Close()

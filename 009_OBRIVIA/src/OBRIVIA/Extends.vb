@@ -91,8 +91,6 @@ Partial Public Class Extends
                 dataAdapt.SelectCommand = cmd
                 dataAdapt.Fill(dt)
                 Return dt
-            Catch ex As Exception
-                Throw
             Finally
                 conn.Close()
                 dataAdapt.Dispose()

@@ -378,7 +378,7 @@ Namespace User.Interface
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString293()) Then .TargetId = nodeRow(StringTable.GetString293()).ToString
                             End If
                             If .Type = eNodeType.ReportLink AndAlso Not Util.IsBlank(.ReportName) AndAlso subNodesDataView.Table.Columns.Contains(StringTable.GetString280()) AndAlso Not Util.IsBlank(nodeRow(StringTable.GetString280())) Then
-                                If subNodesDataView.Table.Columns.Contains(StringTable.GetString280()) Then .ReportHasParams = CInt(nodeRow(StringTable.GetString280())) > 0
+                                .ReportHasParams = CInt(nodeRow(StringTable.GetString280())) > 0
                                 If subNodesDataView.Table.Columns.Contains(StringTable.GetString281()) Then .TargetId = nodeRow(StringTable.GetString281()).ToString
                             End If
                         End With

@@ -52,15 +52,15 @@ Public Class BlackList
         ' This overwrites the view's RowFilter. The caller's view keeps whichever filter was tried
         ' last.
         SyncLock _lock
-        dv.RowFilter = String.Format(StringTable.GetString209(), Method, Param)
+        dv.RowFilter = String.Format(StringTable.GetString209(), Replace(Method, "'", "''"), Replace(Param, "'", "''"))
         If dv.Count > 0 Then
             Return New CheckData(dv(0).Item(StringTable.GetString210()).ToString, dv(0).Item(StringTable.GetString211()).ToString)
         End If
-        dv.RowFilter = String.Format(StringTable.GetString212(), Param)
+        dv.RowFilter = String.Format(StringTable.GetString212(), Replace(Param, "'", "''"))
         If dv.Count > 0 Then
             Return New CheckData(dv(0).Item(StringTable.GetString210()).ToString, dv(0).Item(StringTable.GetString211()).ToString)
         End If
-        dv.RowFilter = String.Format(StringTable.GetString213(), Method)
+        dv.RowFilter = String.Format(StringTable.GetString213(), Replace(Method, "'", "''"))
         If dv.Count > 0 Then
             Return New CheckData(dv(0).Item(StringTable.GetString210()).ToString, dv(0).Item(StringTable.GetString211()).ToString)
         End If

@@ -19,10 +19,10 @@ Public Class SecurityTests
     End Class
 
     ''' <summary>A user of the test's own in a role of its own, with the profile the program seeds.</summary>
-    Private Shared Function NewUser(ByRef roleId As String) As String
+    Private Shared Function NewUser(ByRef roleId As String, Optional suffix As String = "") As String
         Dim id As String = Database.Mark(Guid.NewGuid().ToString())
         roleId = Database.Mark(Guid.NewGuid().ToString())
-        Dim name As String = Database.Mark("s" & id.Substring(0, 8))
+        Dim name As String = Database.Mark("s" & id.Substring(0, 8)) & suffix
         Database.Execute("INSERT INTO AspNetRoles (Id, Name) VALUES (@p0, @p1)", roleId, "r" & roleId.Substring(0, 8))
         Database.Execute("INSERT INTO AspNetUsers (Id, UserName, Email, RoleId, ProfileName, SecurityStamp) VALUES (@p0, @p1, @p2, @p3, 'Default', 'x')", id, name, name & "@example.org", roleId)
         Return name
@@ -80,6 +80,9 @@ Public Class SecurityTests
         Assert.Equal("ACME-" & name, user(var))
         Assert.Equal("login " & name, user.ParseDefaultVars("login I{currentUserLogin}I"))
         Assert.Equal("x = '" & roleId & "'", user.ReplaceVars("x = 'I{currentRoleId}I'"))
+        Dim quoted As String = NewUser(roleId, "o'k")
+        Assert.Equal("ACME-" & quoted, Load(quoted)(var))
+        Assert.Equal("x = '" & quoted.Replace("'", "''") & "'", Load(quoted).ReplaceVars("x = 'I{currentUserLogin}I'"))
     End Sub
 
     <Fact>
@@ -119,6 +122,7 @@ Public Class SecurityTests
         Assert.Contains("drop", list.LastError)
         Assert.True(list.Check("Login", New Dictionary(Of String, Object) From {{"UserName", "dropper"}}))
         Assert.False(list.Check("Other", New Dictionary(Of String, Object) From {{"Comment", "hi <script>"}}))
+        Assert.True(list.Check("Login", New Dictionary(Of String, Object) From {{"User's", "x"}}))
         Dim net As String = "10." & New Random().Next(1, 250) & "." & New Random().Next(1, 250) & "."
         Database.AtEnd("DELETE FROM IPLockout WHERE IPAddress LIKE @p0", net & "%")
         Database.Execute("INSERT INTO IPLockout (IPAddress, LockoutStart, LockoutExpiry) VALUES (@p0, NOW() - INTERVAL 1 HOUR, NULL), (@p1, NOW() - INTERVAL 2 HOUR, NOW() - INTERVAL 1 HOUR), (@p2, NOW() + INTERVAL 1 HOUR, NULL)", net & "1", net & "2", net & "3")

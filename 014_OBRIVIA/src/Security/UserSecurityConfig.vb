@@ -2609,7 +2609,7 @@ Namespace Security
                 While Str.Contains(StringTable.GetString60())
                     lVar = Str.Substring(Str.IndexOf(StringTable.GetString60()))
                     lVar = lVar.Substring(0, lVar.IndexOf(StringTable.GetString61()) + 2)
-                    Str = Str.Replace(lVar, CStr(DefaultVars(lVar.Replace(StringTable.GetString165(), StringTable.GetString52()).Replace(StringTable.GetString166(), StringTable.GetString52()))))
+                    Str = Str.Replace(lVar, Replace(CStr(DefaultVars(lVar.Replace(StringTable.GetString165(), StringTable.GetString52()).Replace(StringTable.GetString166(), StringTable.GetString52()))), "'", "''"))
                 End While
 
                 Return Str
@@ -2695,7 +2695,7 @@ Namespace Security
 
                         'Replace default aliases
                         For i As Integer = 0 To lRetVal.Count - 1
-                            lSentence = lSentence.Replace(StringTable.GetString60() & lRetVal.Keys(i) & StringTable.GetString61(), lRetVal.Values(i).ToString)
+                            lSentence = lSentence.Replace(StringTable.GetString60() & lRetVal.Keys(i) & StringTable.GetString61(), lRetVal.Values(i).ToString.Replace("'", "''"))
                         Next
 
                         Try

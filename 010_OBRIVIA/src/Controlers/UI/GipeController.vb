@@ -226,6 +226,7 @@ Namespace Controlers.UI
             Try
                 Dim _obj As New Objects.EntityObject(objectName, objectWhere, Web.GlobalVars.ConfToken)
                 If _obj Is Nothing OrElse _obj.IsNew Then Throw New ArgumentException(Global.Resources.StringTable.CachedString1047())
+                If Not _obj.CanView Then Throw New InvalidOperationException(LNG.GetErrNoAccessToObject)
                 Gipe.GipeExecutor.SetWorkflowStepEntity(ExecId, StepId, _obj)
                 Return Json(True)
             Catch ex As Exception

@@ -166,7 +166,7 @@ Namespace WebApiControllers
 
                 Return Ok(GetEntityResponse(Controlers.UI.EntityController.GetEntityProperties(ObjectName, GetObjectWhere(ObjectName, Id, filter))))
             Catch ex As Exception
-                Return Content(HttpStatusCode.InternalServerError, ex)
+                Return Content(HttpStatusCode.InternalServerError, ex.Message)
             End Try
         End Function
 
@@ -191,7 +191,7 @@ Namespace WebApiControllers
 
                 Return Ok(GetEntityResponse(Controlers.UI.EntityController.InsertEntity(ObjectName, PrepareJSonData(data), Nothing, Nothing)))
             Catch ex As Exception
-                Return Content(HttpStatusCode.InternalServerError, ex)
+                Return Content(HttpStatusCode.InternalServerError, ex.Message)
             End Try
 
         End Function
@@ -216,7 +216,7 @@ Namespace WebApiControllers
 
                 Return Ok(GetEntityResponse(Controlers.UI.EntityController.UpdateEntity(ObjectName, GetObjectWhere(ObjectName, Id, filter), PrepareJSonData(data), Nothing, Nothing)))
             Catch ex As Exception
-                Return Content(HttpStatusCode.InternalServerError, ex)
+                Return Content(HttpStatusCode.InternalServerError, ex.Message)
             End Try
         End Function
 
@@ -240,7 +240,7 @@ Namespace WebApiControllers
 
                 Return Ok(GetEntityResponse(Controlers.UI.EntityController.DeleteEntity(ObjectName, GetObjectWhere(ObjectName, Id, filter), Nothing, Nothing)))
             Catch ex As Exception
-                Return Content(HttpStatusCode.InternalServerError, ex)
+                Return Content(HttpStatusCode.InternalServerError, ex.Message)
             End Try
         End Function
 
@@ -259,7 +259,7 @@ Namespace WebApiControllers
 
                 Return Ok(Processing.ProcessManager.execProcess(ProcessName, ObjectName, GetObjectWhere(ObjectName, Id, filter), PrepareJSonData(data), GlobalVars.ConfToken))
             Catch ex As Exception
-                Return Content(HttpStatusCode.InternalServerError, ex)
+                Return Content(HttpStatusCode.InternalServerError, ex.Message)
             End Try
         End Function
 

@@ -243,6 +243,8 @@ Public Class ControllerTests
         SignIn()
         Dim ok = Assert.IsType(Of OkNegotiatedContentResult(Of WA_EntityController.WebApiHelper))(New WA_EntityController().GetEntity(t, id))
         Assert.Equal("rest", ok.Content.Properties("Name").Value)
+        Dim failed = Assert.IsType(Of NegotiatedContentResult(Of String))(New WA_EntityController().GetEntity(t, "", "NoColumn = 1"))
+        Assert.Equal(HttpStatusCode.InternalServerError, failed.StatusCode)
     End Sub
 
     <Fact>
@@ -280,6 +282,9 @@ Public Class ControllerTests
         Dim xml As String = "<Workflow Id='" & wf & "'><Nodes><Node Id='1' Type='start' Next='2' />" &
             "<Node Id='2' Type='process' Name='" & wf & "Stamp' Next='3'><Param Name='Label' Value='x' /></Node>" &
             "<Node Id='3' Type='question' Text='Go on?' Next='4' /><Node Id='4' Type='end' /></Nodes></Workflow>"
+        Dim hidden As String = ObjectsTests.NewObject()
+        Database.Execute("INSERT INTO " & hidden & " (Name) VALUES ('a')")
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView) VALUES ('System', '', @p0, 0)", hidden)
         SignIn()
         Dim c As New GipeController()
         Dim saved = Data(Of GipeController.GipeWorkflow)(c.saveWorkflow(New GipeController.GipeWorkflow With {.WorkflowId = wf, .Version = 0, .AreaId = "a", .ModuleId = "m", .Descrip = "Test", .WorkflowData = xml, .Active = True}))
@@ -290,6 +295,8 @@ Public Class ControllerTests
         Assert.Equal("waiting", run.Status)
         Assert.Equal(3, run.NextStep.GraphId)
         Assert.Equal("stamped x", Database.Scalar("SELECT Message FROM GipeExecutionSteps WHERE ExecutionId = @p0 AND GraphId = 2", id))
+        Assert.IsType(Of OBRIVIA.Jerror)(DirectCast(c.setWorkflowStepEntity(id, run.NextStep.StepId, hidden, "Name = 'a'"), JsonResult).Data)
+        Assert.Equal("waiting", OBRIVIA.Gipe.GipeExecutor.GetExecution(id).Status)
         OBRIVIA.Gipe.GipeExecutor.SetWorkflowStepResponse(id, run.NextStep.StepId, "yes")
         Assert.Equal("finished", OBRIVIA.Gipe.GipeExecutor.GetExecution(id).Status)
     End Sub

@@ -11,6 +11,7 @@ Friend NotInheritable Class elvavelAccountCodes
     Public Const s_RevelatorTokenType As String = "TokenType"
     Public Const RevelatorToken_Database As String = "database"
     Public Const s_AccessTokenExpireTimeSpan As String = "AccessTokenExpireTimeSpan"
+    Public Const s_AllowInsecureHttp As String = "AllowInsecureHttp"
     Public Const AuthorizeEndpointPath As String = "/api/Account/Authorize"
     Public Const TokenEndpointPath As String = "/Token"
     Public Const Guid_toString As String = "N"

@@ -28,7 +28,7 @@ Public Class ApplicationOAuthProvider
 
     Public Overrides Function ValidateClientRedirectUri(context As OAuthValidateClientRedirectUriContext) As Task
         context.OwinContext.Response.Headers.Add(Access_Control_Allow_Origin_ctrl, {Config.AppSettings(cms_site_ctrl).Value.ToString})
-        context.Validated()
+        If context.RedirectUri IsNot Nothing AndAlso context.RedirectUri.StartsWith(Config.AppSettings(cms_site_ctrl).Value.ToString.TrimEnd("/"c) & "/", StringComparison.OrdinalIgnoreCase) Then context.Validated()
         Return Task.FromResult(0)
     End Function
 
@@ -163,7 +163,7 @@ Public Class ApplicationOAuthProvider
             Using conn = DbProvider.CreateConnection(conn_string)      ' Create oSqlConnection 
                 Using cmd = DbProvider.CreateCommand(String.Format(password_where_user_name_obrivia_users_ctrl, Replace(uname, "'", "''")), conn) ' Creates a SqlCommand of type text 
                     conn.Open()        ' Open the connection 
-                    If CStr(cmd.ExecuteScalar()).ToLower = pass.ToLower Then
+                    If CStr(cmd.ExecuteScalar()) = pass Then
                         _valid = True
                     End If
                 End Using

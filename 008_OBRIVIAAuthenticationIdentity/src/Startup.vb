@@ -68,7 +68,7 @@ Public Class Startup
                 .TokenEndpointPath = New PathString(elvavelAccountCodes.TokenEndpointPath),
                 .AccessTokenExpireTimeSpan = TimeSpan.FromMinutes(CDbl(Config.AppSettings(elvavelAccountCodes.s_AccessTokenExpireTimeSpan).Value)),
                 .ApplicationCanDisplayErrors = True,
-                .AllowInsecureHttp = True,
+                .AllowInsecureHttp = Config.AppSettings.Contains(elvavelAccountCodes.s_AllowInsecureHttp) AndAlso Config.AppSettings(elvavelAccountCodes.s_AllowInsecureHttp).Value.ToString.ToLower = "true",
                 .Provider = New ApplicationOAuthProvider(),
                 .AuthorizationCodeProvider = New AuthenticationTokenProvider() With {
                     .OnCreate = AddressOf CreateAuthenticationCode,

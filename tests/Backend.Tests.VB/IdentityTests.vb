@@ -78,10 +78,15 @@ Public Class IdentityTests
                 Assert.False(String.IsNullOrEmpty(CStr(JObject.Parse(refreshed.Content.ReadAsStringAsync().Result)("access_token"))))
 
                 Database.Execute("UPDATE Users SET Password = 'Pass-1' WHERE UserName = @p0", user.UserName)
-                Assert.Equal(HttpStatusCode.OK, Post(client, url, "grant_type=client_credentials&silent=1&scope=read&client_id=" & user.UserName & "&client_secret=PASS-1").StatusCode)
-                Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=client_credentials&silent=1&client_id=" & user.UserName & "&client_secret=other").StatusCode)
+                Assert.Equal(HttpStatusCode.OK, Post(client, url, "grant_type=client_credentials&silent=1&scope=read&client_id=" & user.UserName & "&client_secret=Pass-1").StatusCode)
+                Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=client_credentials&silent=1&client_id=" & user.UserName & "&client_secret=PASS-1").StatusCode)
                 Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=password&username=" & user.UserName & "&password=Wrong%231").StatusCode)
                 Assert.Equal(HttpStatusCode.BadRequest, Post(client, url, "grant_type=password&username=" & unlisted.UserName & "&password=Secret%231").StatusCode)
+            End Using
+            Using client As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
+                Dim authorize As String = url & "/api/Account/Authorize?response_type=code&client_id=cms&redirect_uri="
+                Assert.Equal(HttpStatusCode.Redirect, client.GetAsync(authorize & "http://127.0.0.1/cb").Result.StatusCode)
+                Assert.NotEqual(HttpStatusCode.Redirect, client.GetAsync(authorize & "http://example.org/cb").Result.StatusCode)
             End Using
         End Using
     End Sub

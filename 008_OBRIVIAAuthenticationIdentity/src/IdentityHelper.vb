@@ -30,7 +30,7 @@ Public Class IdentityHelper
             applicationPath = request.ApplicationPath
         End If
 
-        If (request.UrlReferrer Is Nothing = False) Then
+        If (request.UrlReferrer Is Nothing = False) AndAlso request.UrlReferrer.Host = request.Url.Host Then
             Return request.UrlReferrer.GetLeftPart(UriPartial.Authority) & applicationPath & lPostFix
         End If
         Return request.Url.GetLeftPart(UriPartial.Authority) & applicationPath & lPostFix
@@ -55,7 +55,7 @@ Public Class IdentityHelper
                 applicationPath = request.ApplicationPath
             End If
 
-            If (request.UrlReferrer Is Nothing = False) Then
+            If (request.UrlReferrer Is Nothing = False) AndAlso request.UrlReferrer.Host = request.Url.Host Then
                 Return request.UrlReferrer.GetLeftPart(UriPartial.Authority) & applicationPath & lPostFix
             End If
             Return request.Url.GetLeftPart(UriPartial.Authority) & applicationPath & lPostFix

@@ -14,6 +14,8 @@
         <asp:RequiredFieldValidator ID="PasswordRequired" runat="server" ControlToValidate="NewPassword" Display="Dynamic" />
         <asp:TextBox ID="ConfirmPassword" runat="server" TextMode="Password" />
         <asp:RequiredFieldValidator ID="ConfirmPasswordRequired" runat="server" ControlToValidate="ConfirmPassword" Display="Dynamic" />
+        <asp:CompareValidator ID="ValidatorPassword" runat="server" ControlToValidate="ConfirmPassword" ControlToCompare="NewPassword" Display="Dynamic"
+            ErrorMessage="The password and its confirmation do not match." />
         <asp:LinkButton ID="MainButton" runat="server" />
         <asp:HyperLink ID="GotoLogin" runat="server" NavigateUrl="~/login1.aspx" />
     </form>

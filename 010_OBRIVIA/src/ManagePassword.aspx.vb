@@ -14,7 +14,7 @@ Public Class ManagePassword
 
     Protected Sub ChangePassword_Click(sender As Object, e As EventArgs) Handles MainButton.Click
         ' IsValid reflects the page validators, so nothing is changed when a required field is
-        ' empty.
+        ' empty or the confirmation differs from the new password.
         If IsValid Then
             Dim LoginService As LoginService = New LoginService()
             Dim result As IdentityResult = LoginService.changePassword(CurrentPassword.Text, NewPassword.Text, False, False)

@@ -191,9 +191,12 @@ Public Class SysImports
                 Dim styleIndexValue = CInt(excelCell.StyleIndex.Value)
                 Dim formatId As UInt32
                 formatId = TryCast(doc.WorkbookPart.WorkbookStylesPart.Stylesheet.CellFormats.ChildElements.Item(Integer.Parse(excelCell.StyleIndex.InnerText)), CellFormat).NumberFormatId.Value
+                ' A custom format (164 onward) is a date only when its code, without quoted text and bracketed parts, holds day, month, year or time letters.
+                Dim customFormat As NumberingFormat = If(doc.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats Is Nothing, Nothing, doc.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats.Elements(Of NumberingFormat)().FirstOrDefault(Function(n) n.NumberFormatId.Value = formatId))
+                If formatId >= 164 AndAlso customFormat IsNot Nothing AndAlso Not Regex.IsMatch(Regex.Replace(customFormat.FormatCode.Value, """[^""]*""|\[[^\]]*\]", ""), "[dmyhs]", RegexOptions.IgnoreCase) Then Return value
 
                 Select Case formatId
-                    ' These are the built-in date/time format ids plus custom ids from 164 onward.
+                    ' These are the built-in date/time format ids plus custom date ids from 164 onward.
                     ' A cell with any of these ids is converted as an OLE Automation date.
                     Case 14, 15, 16, 17, 18, 19, 20, 21, 22, 30, 34, 45, 46, 47, 51, 52, 53, 55, 56, 58, 164, 165, 166, 167, 168, 169, 170, 171, 172, 173, 174, 175, 176, 177, 178, 179, 180, 181, 182, 183, 184, 185, 186, 187
                         Dim intPart As Decimal = Math.Truncate(Convert.ToDecimal(value.Replace(LocalizedApplication.Current.Strings.DotReplaceString, LocalizedApplication.Current.Strings.DotReplacementString)))

@@ -18,18 +18,20 @@ End Class
 Public Class ImportTests
     Inherits ProgramTest
 
-    ''' <summary>A workbook with the sheet "Hoja 1": a header row and rows of text (shared or not) and numbers.</summary>
+    ''' <summary>A workbook with the sheet "Hoja 1": a header row and rows of text (shared or not) and numbers, one in a custom currency format.</summary>
     Private Shared Sub WriteWorkbook(path As String)
         Using doc As SpreadsheetDocument = SpreadsheetDocument.Create(path, SpreadsheetDocumentType.Workbook)
             Dim book As WorkbookPart = doc.AddWorkbookPart()
             book.Workbook = New Workbook()
             book.AddNewPart(Of SharedStringTablePart)().SharedStringTable = New SharedStringTable(New SharedStringItem(New DocumentFormat.OpenXml.Spreadsheet.Text("Ana")))
+            book.AddNewPart(Of WorkbookStylesPart)().Stylesheet = New Stylesheet(New NumberingFormats(New NumberingFormat With {.NumberFormatId = 164UI, .FormatCode = "#,##0.00 ""€"""}),
+                New CellFormats(New CellFormat With {.NumberFormatId = 0UI}, New CellFormat With {.NumberFormatId = 164UI}))
             Dim sheet As WorksheetPart = book.AddNewPart(Of WorksheetPart)()
             Dim cell = Function(ref As String, value As String, type As CellValues) New Cell(New CellValue(value)) With {.CellReference = ref, .DataType = type}
             sheet.Worksheet = New Worksheet(New SheetData(
-                New Row(cell("A1", "Name", CellValues.String), cell("B1", "Código", CellValues.String)) With {.RowIndex = 1UI},
-                New Row(cell("A2", "0", CellValues.SharedString), cell("B2", "7", CellValues.Number)) With {.RowIndex = 2UI},
-                New Row(cell("A3", "Luis", CellValues.String), cell("C3", "lost", CellValues.String)) With {.RowIndex = 3UI}))
+                New Row(cell("A1", "Name", CellValues.String), cell("B1", "Código", CellValues.String), cell("C1", "Precio", CellValues.String)) With {.RowIndex = 1UI},
+                New Row(cell("A2", "0", CellValues.SharedString), cell("B2", "7", CellValues.Number), New Cell(New CellValue("12.5")) With {.CellReference = "C2", .StyleIndex = 1UI}) With {.RowIndex = 2UI},
+                New Row(cell("A3", "Luis", CellValues.String), cell("D3", "lost", CellValues.String)) With {.RowIndex = 3UI}))
             book.Workbook.AppendChild(New Sheets(New Sheet() With {.Id = book.GetIdOfPart(sheet), .SheetId = 1UI, .Name = "Hoja 1"}))
         End Using
     End Sub
@@ -49,7 +51,7 @@ Public Class ImportTests
         Database.Execute("INSERT INTO SysImports (ImportId, ProcessId, FileName, SuccessDeleteFile) VALUES (@p0, @p0, '/tmp/template.xlsx', 1)", id)
         Dim ret As ProcessManager.ProcessHelper = Run("GetImportSettings", New KeyValuePairs("ImportId", id), New KeyValuePairs("FileName", file))
         Assert.True(ret.Success, If(ret.LastException Is Nothing, "", ret.LastException.ToString()))
-        Assert.Equal("{""Hoja1"":[{""Name"":""Ana"",""Codigo"":""7""},{""Name"":""Luis"",""Codigo"":null}]}", ret.JSCode)
+        Assert.Equal("{""Hoja1"":[{""Name"":""Ana"",""Codigo"":""7"",""Precio"":""12.5""},{""Name"":""Luis"",""Codigo"":null,""Precio"":null}]}", ret.JSCode)
         Assert.False(IO.Directory.Exists(folder))
         Assert.Equal("1 " & file, Database.Scalar("SELECT CONCAT(Success, ' ', FileName) FROM SysImportsLog WHERE ImportId = @p0 AND UserId = @p1", id, "00000000-0000-0000-0000-000000000001"))
 

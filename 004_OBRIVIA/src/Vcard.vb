@@ -183,7 +183,7 @@ Public Class VCard
         tmp.AppendLine("EMAIL;TYPE=INTERNET,PREF:" & strEmail)
 
         tmp.AppendLine("UID:" + strGuid)
-        tmp.AppendLine("ADR;TYPE=INTL,PARCEL,HOME:" & strStreetAddress & ";" & strCity + "," & strZip & ";" & strCountryName)
+        tmp.AppendLine("ADR;TYPE=INTL,PARCEL,HOME:;;" & strStreetAddress & ";" & strCity & ";;" & strZip & ";" & strCountryName)
         ' The photo is written only when image bytes are present, as one base64 line followed by
         ' an empty line.
         If Not Utilities.General.Util.IsBlank(Image) Then

@@ -104,6 +104,7 @@ Public Class QueueTests
         Dim card As String = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(Part(mail, "filename=vCardBook.vcf").Replace(vbCrLf, "")))
         Assert.Contains("FN:Ann Doe", card)
         Assert.Contains("EMAIL;TYPE=INTERNET,PREF:ann@example.org", card)
+        Assert.Contains("ADR;TYPE=INTL,PARCEL,HOME:;;Main St 1;Madrid;;28001;Spain", card)
         Assert.DoesNotContain("<p>", Part(mail, "content-type: text/plain" & vbCrLf))
     End Sub
 

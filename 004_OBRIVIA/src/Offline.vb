@@ -109,9 +109,8 @@ Public Class Offline
                         _dsFALLBACKLogo = Convert.ToBase64String(New IO.BinaryReader(fs).ReadBytes(fs.Length))
                         fs.Close()
                     End Using
+                    Ret.Data(él.eTableMobileConfig)(0)(él.eFallBackLogo) = _dsFALLBACKLogo
                 End If
-
-                Ret.Data(él.eTableMobileConfig)(0)(él.eFallBackLogo) += _dsFALLBACKLogo
             End If
 
 

@@ -76,7 +76,9 @@ Public Class OfflineTests
     <Fact>
     Public Sub AnAppGetsItsConfiguration()
         Dim app As String = Database.Mark("app" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Database.Execute("INSERT INTO sysOfflineApps (AppName) VALUES (@p0)", app)
+        Dim logo As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllBytes(logo, {1, 2, 3})
+        Database.Execute("INSERT INTO sysOfflineApps (AppName, FallBackLogo) VALUES (@p0, @p1)", app, logo)
         Database.Execute("INSERT INTO sysOfflineForms (AppName, Form, Title, FormOrder, ResourceName, IsGlobalCall) VALUES (@p0, 'f2', 'Second', 2, 'r2', 0), (@p0, 'f1', 'First', 1, 'r1', 1)", app)
         Database.Execute("INSERT INTO sysOfflineImagesConfig (AppName, ObjectName) VALUES (@p0, 'Customers')", app)
         Dim ret As ProcessManager.ProcessHelper = New ProcessManager(OfflineProcess("GetAppConfig"), OBRIVIA.Web.GlobalVars.CreateConfToken("admin")).run(Nothing, {New KeyValuePairs("AppName", app)}, True)
@@ -84,6 +86,8 @@ Public Class OfflineTests
         Assert.Equal({"f1", "f2"}, CType(ret.Data("FormOrder"), List(Of BaseCollection)).Select(Function(f) CStr(f("Form"))).ToArray())
         Assert.Equal("r1", CType(ret.Data("GlobalCall"), List(Of BaseCollection)).Single()("ResourceName"))
         Assert.Equal("Customers", CType(ret.Data("MobileImageConfig"), DataTable).Rows.Cast(Of DataRow)().Single()("ObjectName"))
+        Assert.Equal("AQID", ret.Data.Values.OfType(Of List(Of BaseCollection)).SelectMany(Function(rows) rows).Single(Function(row) row.ContainsKey("FallBackLogo"))("FallBackLogo"))
+        IO.File.Delete(logo)
     End Sub
 
     <Fact>

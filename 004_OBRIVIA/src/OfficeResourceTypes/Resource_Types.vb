@@ -33,7 +33,7 @@ Namespace OfficeResourceTypes
 
     <System.Serializable()> _
     Public Class OnlineMeetingInfo
-        Public Property onferenceId As String
+        Public Property conferenceId As String
         Public Property joinUrl As String
         ''' <summary>
         ''' Stays Nothing until a list is assigned, so check before iterating.

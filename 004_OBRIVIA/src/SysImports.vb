@@ -192,8 +192,10 @@ Public Class SysImports
                 Dim formatId As UInt32
                 formatId = TryCast(doc.WorkbookPart.WorkbookStylesPart.Stylesheet.CellFormats.ChildElements.Item(Integer.Parse(excelCell.StyleIndex.InnerText)), CellFormat).NumberFormatId.Value
                 ' A custom format (164 onward) is a date only when its code, without quoted text and bracketed parts, holds day, month, year or time letters.
-                Dim customFormat As NumberingFormat = If(doc.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats Is Nothing, Nothing, doc.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats.Elements(Of NumberingFormat)().FirstOrDefault(Function(n) n.NumberFormatId.Value = formatId))
-                If formatId >= 164 AndAlso customFormat IsNot Nothing AndAlso Not Regex.IsMatch(Regex.Replace(customFormat.FormatCode.Value, """[^""]*""|\[[^\]]*\]", ""), "[dmyhs]", RegexOptions.IgnoreCase) Then Return value
+                If formatId >= 164 Then
+                    Dim customFormat As NumberingFormat = doc.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats?.Elements(Of NumberingFormat)().FirstOrDefault(Function(n) n.NumberFormatId.Value = formatId)
+                    If customFormat IsNot Nothing AndAlso Not Regex.IsMatch(Regex.Replace(customFormat.FormatCode.Value, """[^""]*""|\[[^\]]*\]", ""), "[dmyhs]", RegexOptions.IgnoreCase) Then Return value
+                End If
 
                 Select Case formatId
                     ' These are the built-in date/time format ids plus custom date ids from 164 onward.

@@ -64,6 +64,7 @@ Public Class DataManagerTests
         Assert.Equal(4, dm.InsertRowAndReturnIdentity(table, "INSERT INTO " & table & " (Name) VALUES ('d')"))
         dm.BeginTrans()
         dm.ExecuteSql("DELETE FROM " & table)
+        Assert.True(dm.canConnect())
         dm.RollbackTrans()
         Assert.Equal(4, dm.RecordCount("SELECT * FROM " & table))
         dm.BeginTrans()

@@ -439,15 +439,16 @@ Namespace OBRIVIA.Data
             Dim adoCmdObj As Common.DbCommand = _connector.GetDbCommand()
             Try
                 ' Outside a transaction and KeepOpen, this gives a new, closed connection and
-                ' disposes the previous shared one.
+                ' disposes the previous shared one. Inside them, it gives the shared one, which
+                ' may be open already and stays open.
                 adoCmdObj.Connection = OpenConnection(False)
-                adoCmdObj.Connection.Open()
+                If adoCmdObj.Connection.State = ConnectionState.Closed Then adoCmdObj.Connection.Open()
                 Return True
             Catch ex As Exception
                 _lastError = ex
                 Return False
             Finally
-                If adoCmdObj.Connection IsNot Nothing Then adoCmdObj.Connection.Close()
+                If adoCmdObj.Connection IsNot Nothing AndAlso Not InTrans AndAlso Not KeepOpen Then adoCmdObj.Connection.Close()
                 adoCmdObj.Dispose()
             End Try
         End Function

@@ -475,7 +475,7 @@ Public Class Google
 
         Dim calendarID As String = ConstGoogle.EmptyText
 
-        GetCalendarId(userId, Ret, calendarID)
+        If Not GetCalendarId(userId, Ret, calendarID) Then Return False
         header = New HeaderApi With {.Name = ConstGoogle.ContentType, .Value = ConstGoogle.UrlEncodedBatch}
         Headers.Add(header)
 
@@ -509,17 +509,18 @@ Public Class Google
 
   ''' <summary>
   ''' Builds one multipart batch body for the calendar. Each event gets a DELETE part when it is
-  ''' being removed, a POST part when it has no id, and a PATCH part when it has an id.
+  ''' being removed, a POST part when it has no id, and a PATCH part when it has an id. An event
+  ''' without an id has nothing to remove, so it gets no part when events are being removed.
   ''' </summary>
   Public Shared Function GetEventBody(Events As List(Of GoogleResourceTypes.GoogleEvent), calendarId As String, Optional deleteEvent As Boolean = False) As Object
 
     Dim eventsBody As String = ConstGoogle.EmptyText
-    ' Parts are numbered from 1 in list order, one per event, whichever branch builds them.
+    ' Parts are numbered from 1 in list order, one per event that gets a part, whichever branch
+    ' builds it.
     Dim ContNum As Integer = 1
     Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
     For Each item As GoogleResourceTypes.GoogleEvent In Events
-      ' In delete mode an event without an id is not skipped. It falls to the branch below and is
-      ' sent as a new event.
+      If deleteEvent AndAlso General.Util.IsBlank(item.id) Then Continue For
       If deleteEvent And Not General.Util.IsBlank(item.id) Then
 
         eventsBody = eventsBody & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &

@@ -8,17 +8,25 @@ Public Class GoogleTests
     Inherits ProgramTest
 
     ''' <summary>A request of the application at http://127.0.0.1:8080/app, for the consent's redirect address.</summary>
-    Private Class AppContext
+    ''' <summary>A request of the application /app on the server at address (the program's own unless given).</summary>
+    Friend Class AppContext
         Inherits Web.HttpContextBase
 
         Private Class AppRequest
             Inherits Web.HttpRequestBase
-            Public Overrides ReadOnly Property Url As Uri = New Uri("http://127.0.0.1:8080/app/Default.aspx")
+            Public Sub New(address As String)
+                Url = New Uri(address & "/app/Default.aspx")
+            End Sub
+            Public Overrides ReadOnly Property Url As Uri
             Public Overrides ReadOnly Property UrlReferrer As Uri = Nothing
             Public Overrides ReadOnly Property ApplicationPath As String = "/app"
         End Class
 
-        Public Overrides ReadOnly Property Request As Web.HttpRequestBase = New AppRequest()
+        Public Sub New(Optional address As String = "http://127.0.0.1:8080")
+            Request = New AppRequest(address)
+        End Sub
+
+        Public Overrides ReadOnly Property Request As Web.HttpRequestBase
     End Class
 
     Private Shared Function Run(process As String, token As OBRIVIA.Configuration.Tokens.ConfToken, ParamArray nameValues As Object()) As ProcessManager.ProcessHelper
@@ -94,6 +102,10 @@ Public Class GoogleTests
         Dim calendar As ProcessManager.ProcessHelper = Run("GetGoogleCalendar", token, "userId", id)
         Assert.Equal("Budget review", CStr(Shown(calendar)("items")(0)("summary")))
         Assert.Contains("""start"":{""dateTime"":""2026-03-02T10:00:00", calendar.JSCode)
+        Dim removed As New GoogleEvent With {.id = CStr(Shown(calendar)("items")(0)("id"))}
+        Run("SendEventsToGoogleApi", token, "Events", New List(Of GoogleEvent) From {removed, New GoogleEvent With {.summary = "Budget review",
+            .start = New StartEvent With {.dateTime = "2026-03-02 10:00"}, .end = New EndEvent With {.dateTime = "2026-03-02 11:00"}}}, "userId", "", "isdelete", True)
+        Assert.Empty(Shown(Run("GetGoogleCalendar", token, "userId", id))("items"))
     End Sub
 
 End Class

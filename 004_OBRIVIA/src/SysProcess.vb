@@ -1191,7 +1191,7 @@ Public Class SysProcess
                 request.GetResponse()
                 Ret.Data.Add(OBRIVIA_APP_MESSAGES.APP_PARAMETER_USER_SERVER_IS_ON, True)
             Catch ex As System.Net.WebException
-                If CType(ex.Response, System.Net.HttpWebResponse).StatusCode <> System.Net.HttpStatusCode.NotFound Then
+                If ex.Response IsNot Nothing AndAlso CType(ex.Response, System.Net.HttpWebResponse).StatusCode <> System.Net.HttpStatusCode.NotFound Then
                     Ret.Data = New BaseCollection
                     Ret.Data.Add(OBRIVIA_APP_MESSAGES.APP_PARAMETER_USER_SERVER_IS_ON, True)
                 Else

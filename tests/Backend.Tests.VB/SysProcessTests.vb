@@ -228,7 +228,12 @@ Public Class SysProcessTests
             Assert.True(ret.Success, Failure(ret))
             Assert.Equal("UserServerIsOnSetting", ret.SuccessMessage)
             Assert.Equal("1", Database.Scalar("SELECT Value1 FROM SysSettings WHERE SettingName = 'WebApiEnabled'"))
+            OBRIVIA.Web.HttpContextManager.SetCurrentContext(New GoogleTests.AppContext("http://127.0.0.1:1"), "admin")
+            ret = Run("WebApiIsEnabled", Nothing, token)
+            Assert.True(ret.Success, Failure(ret))
+            Assert.False(CBool(ret.Data("UserServerIsOn")))
         Finally
+            OBRIVIA.Web.HttpContextManager.SetCurrentContext(Nothing, "admin")
             Assert.True(Run("EnableWebApi", Nothing, token, "Enable", False, "RefreshApplication", False).Success)
         End Try
         Assert.Equal("0", Database.Scalar("SELECT Value1 FROM SysSettings WHERE SettingName = 'WebApiEnabled'"))

@@ -112,9 +112,12 @@ Public Class Page
     ''' </summary>
     Public Sub loadBundles()
         ' The path includes the version and the user mode, with GetString409 when the mode is
-        ' blank. This gives each version and mode its own CSS bundle URL.
-        jscssnocache = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.CachedText238() + IIf(Util.IsBlank(GlobalVars.ConfToken.UserSecurity.Mode), StringTable.GetString409(), GlobalVars.ConfToken.UserSecurity.Mode).ToString + StringTable.GetString410())
-        jsnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
+        ' blank. This gives each version and mode its own CSS bundle URL. The skin and the scripts
+        ' come from the active interface, and the culture script from the user's culture, so both
+        ' are in the paths of those bundles: the BundleTable is shared by every user.
+        Dim bundleKey As String = StringTable.CachedText238() + GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface.InterfaceName
+        jscssnocache = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + bundleKey + StringTable.CachedText238() + IIf(Util.IsBlank(GlobalVars.ConfToken.UserSecurity.Mode), StringTable.GetString409(), GlobalVars.ConfToken.UserSecurity.Mode).ToString + StringTable.GetString410())
+        jsnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + bundleKey + StringTable.CachedText238() + Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
         jsNotOptimized = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString413())
         jsplgnnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
 
@@ -231,12 +234,14 @@ Public Class Page
 
 
         'Ensure all elements of bundles are being used
-        BundleTable.Bundles.Add(jsNotOptimized)
         ' Bundles are registered in the application-wide BundleTable, not on this page, so every
-        ' request adds them there.
-        BundleTable.Bundles.Add(jsplgnnocache)
-        BundleTable.Bundles.Add(jscssnocache)
-        BundleTable.Bundles.Add(jsnocache)
+        ' request adds them there, one request at a time.
+        SyncLock BundleTable.Bundles
+            BundleTable.Bundles.Add(jsNotOptimized)
+            BundleTable.Bundles.Add(jsplgnnocache)
+            BundleTable.Bundles.Add(jscssnocache)
+            BundleTable.Bundles.Add(jsnocache)
+        End SyncLock
 
         'Disable some transform
         jsnocache.Transforms.Clear()

@@ -8,7 +8,7 @@ Public Class StructuresObjects
     ''' <summary>
     ''' Walks dependency links depth-first and appends each structure not already listed to
     ''' structuresToInstall, which is changed in place and also returned. A failure at any level
-    ''' yields Nothing instead of the list.
+    ''' is thrown to the caller, so no partial list is installed.
     ''' </summary>
     Public Shared Function AddStrucutresRelations(ByVal StructureId As String, ByVal structuresToInstall As List(Of String)) As List(Of String)
         ' Each recursion level opens its own connection, and the Finally block closes it.
@@ -34,7 +34,7 @@ Public Class StructuresObjects
         Catch ex As Exception
 
 
-            Return Nothing
+            Throw
         Finally
             If dm IsNot Nothing Then
                 dm.Close()

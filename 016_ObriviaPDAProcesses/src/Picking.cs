@@ -377,7 +377,7 @@ namespace ObriviaPDA_Processes
         {
             try
             {
-                DataTable dt = dm.DataTable("SELECT ISNULL(COUNT(TAD.IdBulto),0) " +
+                DataTable dt = dm.DataTable("SELECT ISNULL(TAD.IdBulto,0) " +
                     "FROM Trabajos_Almacen_Detalle TAD " +
                     "INNER JOIN Trabajos_Almacen TA ON TAD.IdTrabajoAlm = TA.IdTrabajoAlm " +
                     "INNER JOIN Trabajos_Almacen TAH ON TA.IdTrabajoAlm = TAH.IdTrabajoPadre " +

@@ -42,6 +42,7 @@ Public Class EncryptionTests
             Dim key As String = If(alg = eEncryptAlgorithm.Rijndael, "0123456789abcdef", "01234567")
             Assert.Equal("hello world", enc.DeCrypt(enc.Encrypt("hello world", key), key))
         Next
+        Assert.Equal("hello world", New Encryption(eEncryptAlgorithm.Rijndael).DeCrypt(New Encryption(eEncryptAlgorithm.Rijndael).Encrypt("hello world")))
     End Sub
 
     <Fact>

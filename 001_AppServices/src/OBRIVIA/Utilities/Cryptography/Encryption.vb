@@ -126,7 +126,7 @@ Public Class Encryption
         oCryptoService.Key = System.Text.Encoding.UTF8.GetBytes(Me.mKey)
         oCryptoService.Mode = System.Security.Cryptography.CipherMode.CBC
         If Not Me.mVector = StringTable.GetString8() Then
-            oCryptoService.IV = System.Text.Encoding.UTF8.GetBytes(Me.mVector)
+            oCryptoService.IV = System.Text.Encoding.UTF8.GetBytes(Me.mVector.PadRight(oCryptoService.BlockSize \ 8))
         End If
         Me.mVector = System.Text.Encoding.UTF8.GetString(oCryptoService.IV)
 
@@ -162,7 +162,7 @@ Public Class Encryption
         End Select
         oCryptoService.Mode = System.Security.Cryptography.CipherMode.CBC
 
-        Return oCryptoService.CreateDecryptor(System.Text.Encoding.UTF8.GetBytes(Me.mKey), System.Text.Encoding.UTF8.GetBytes(Me.mVector))
+        Return oCryptoService.CreateDecryptor(System.Text.Encoding.UTF8.GetBytes(Me.mKey), System.Text.Encoding.UTF8.GetBytes(Me.mVector.PadRight(oCryptoService.BlockSize \ 8)))
 
     End Function
 

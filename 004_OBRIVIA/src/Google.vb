@@ -521,7 +521,7 @@ Public Class Google
     Dim tmpEventsSer As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore}
     For Each item As GoogleResourceTypes.GoogleEvent In Events
       If deleteEvent AndAlso General.Util.IsBlank(item.id) Then Continue For
-      If deleteEvent And Not General.Util.IsBlank(item.id) Then
+      If deleteEvent Then
 
         eventsBody = eventsBody & ConstGoogle.GoogleEventsApiPartLines & String.Format(ConstGoogle.GoogleEventsApiPartContentId, ContNum, calendarId) &
         ConstGoogle.SaltoLinea & String.Format(ConstGoogle.GoogleEventsApiPartDeleteItem, calendarId, item.id) & ConstGoogle.SaltoLinea

@@ -7,8 +7,8 @@ Imports OBRIVIA.Utilities.General
 Public Class GoogleTests
     Inherits ProgramTest
 
-    ''' <summary>A request of the application at http://127.0.0.1:8080/app, for the consent's redirect address.</summary>
-    ''' <summary>A request of the application /app on the server at address (the program's own unless given).</summary>
+    ''' <summary>A request of the application /app on the server at address: the program's own
+    ''' (http://127.0.0.1:8080) unless given, for the consent's redirect address.</summary>
     Friend Class AppContext
         Inherits Web.HttpContextBase
 

@@ -116,8 +116,10 @@ Public Class Page
         ' come from the active interface, and the culture script from the user's culture, so both
         ' are in the paths of those bundles: the BundleTable is shared by every user.
         Dim bundleKey As String = StringTable.CachedText238() + GlobalVars.ConfToken.UserSecurity.Profile.ActiveInterface.InterfaceName
+        ' Each read of the culture looks the user up, so it is read once here.
+        Dim cultureId As String = Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId
         jscssnocache = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + bundleKey + StringTable.CachedText238() + IIf(Util.IsBlank(GlobalVars.ConfToken.UserSecurity.Mode), StringTable.GetString409(), GlobalVars.ConfToken.UserSecurity.Mode).ToString + StringTable.GetString410())
-        jsnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + bundleKey + StringTable.CachedText238() + Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
+        jsnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + bundleKey + StringTable.CachedText238() + cultureId + IIf(GlobalVars.ConfToken.UserSecurity.IsDesigner, StringTable.GetString411(), StringTable.CachedText56()).ToString + StringTable.GetString412())
         jsNotOptimized = New LessBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString413())
         jsplgnnocache = New ScriptBundle(StringTable.GetString408() + GlobalVars.VersionStr + StringTable.GetString414())
 
@@ -226,9 +228,9 @@ Public Class Page
 
         ' The culture script is added only when the clean culture id differs from GetString423 and
         ' its file exists. A missing culture file is skipped silently.
-        If Not Util.IsBlank(Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCultureId) AndAlso Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId <> StringTable.GetString423() Then
-            If IO.File.Exists(MapPath(String.Format(StringTable.GetString424(), Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))) Then
-                jsnocache.Include(String.Format(StringTable.GetString424(), Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCleanCultureId))
+        If Not Util.IsBlank(Global.OBRIVIA.Utilities.General.Security.getIdentity(HttpContextManager.Current.User).GetCultureId) AndAlso cultureId <> StringTable.GetString423() Then
+            If IO.File.Exists(MapPath(String.Format(StringTable.GetString424(), cultureId))) Then
+                jsnocache.Include(String.Format(StringTable.GetString424(), cultureId))
             End If
         End If
 

@@ -40,7 +40,7 @@ Public Class SecurityTests
         Database.Execute("INSERT INTO SecurityPages VALUES ('Role', @p0, @p1, 0)", roleId, "PageA" & tag)
         Database.Execute("INSERT INTO SecurityReports VALUES ('System', '', @p0, 0)", "Rep" & tag)
         Database.Execute("INSERT INTO SecurityMasterTables VALUES ('Role', @p0, @p1, 1, 0, 1, 1, 1)", roleId, "Countries" & tag)
-        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView, ViewFilter) VALUES ('Role', @p0, @p1, 1, 'UserName = ''I{currentUserLogin}I''')", roleId, "Users" & tag)
+        Database.Execute("INSERT INTO SecurityObjects (PrincipalType, PrincipalId, ObjectName, CanView, ViewFilter, CanPrint) VALUES ('Role', @p0, @p1, 1, 'UserName = ''I{currentUserLogin}I''', 0)", roleId, "Users" & tag)
         Database.Execute("INSERT INTO SecurityProcesses VALUES ('Role', @p0, @p1, 'Reset', 0, NULL)", roleId, "Users" & tag)
         Dim user As UserSecurityConfig = Load(name)
         Assert.Equal(roleId, user.RoleId)
@@ -54,9 +54,31 @@ Public Class SecurityTests
         Dim users As New TableObject With {.ObjectName = "Users" & tag, .TableName = "AspNetUsers"}
         Assert.True(user.CanViewObject(users, "UserName = '" & name & "'", Nothing))
         Assert.False(user.CanViewObject(users, "UserName = 'admin'", Nothing))
+        Assert.False(user.CanPrintObject(users))
         Assert.False(user.CanRunProcess(users, "Reset"))
         Assert.True(user.CanRunProcess(users, "Other"))
     End Sub
+
+    <Fact>
+    Public Sub AUserConfigurationSurvivesSerialization()
+        Dim roleId As String = Nothing
+        Dim name As String = NewUser(roleId)
+        Database.Execute("INSERT INTO SecurityPages VALUES ('Role', @p0, @p1, 0)", roleId, "Page" & name)
+        Dim info As New Runtime.Serialization.SerializationInfo(GetType(UserSecurityConfig), New Runtime.Serialization.FormatterConverter())
+        Dim context As New Runtime.Serialization.StreamingContext(Runtime.Serialization.StreamingContextStates.All)
+        Load(name).GetObjectData(info, context)
+        Dim back As New RestoredUser(info, context)
+        Assert.Equal(roleId, back.RoleId)
+        Assert.False(back.CanViewPage("Page" & name))
+    End Sub
+
+    ''' <summary>A user configuration read back through its deserialization constructor.</summary>
+    Private Class RestoredUser
+        Inherits UserSecurityConfig
+        Public Sub New(info As Runtime.Serialization.SerializationInfo, context As Runtime.Serialization.StreamingContext)
+            MyBase.New(info, context)
+        End Sub
+    End Class
 
     <Fact>
     Public Sub AnAdministratorSetsAPermission()

@@ -69,6 +69,7 @@ Namespace Security
 
         Public Overridable Shadows Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
             'Public properties
+            info.AddValue(StringTable.GetString321(), _userId)
             info.AddValue(StringTable.GetString15(), _userName)
             info.AddValue(StringTable.GetString16(), _roleId)
             info.AddValue(StringTable.GetString17(), _roleName)
@@ -104,6 +105,7 @@ Namespace Security
             info.AddValue(StringTable.GetString44(), _moduleSecurityLoaded)
             info.AddValue(StringTable.GetString45(), _filterPropertySecurityLoaded)
             info.AddValue(StringTable.GetString46(), _moduleSecurity)
+            info.AddValue(StringTable.GetString55(), _filterPropertySecurity)
             info.AddValue(StringTable.GetString47(), _pageSecurityLoaded)
             info.AddValue(StringTable.GetString48(), _pageSecurity)
 
@@ -120,6 +122,7 @@ Namespace Security
                        ByVal context As System.Runtime.Serialization.StreamingContext)
 
             'Public properties
+            _userId = info.GetString(StringTable.GetString321())
             _userName = info.GetString(StringTable.GetString15())
             _roleId = info.GetString(StringTable.GetString16())
             _roleName = info.GetString(StringTable.GetString53())
@@ -161,7 +164,7 @@ Namespace Security
 
             'Used to Connect to the database
             _connectionString = info.GetString(StringTable.GetString49())
-            _dbType = CInt(info.GetValue(StringTable.GetString50(), GetType(eDBType)))
+            _dbType = CInt(info.GetValue(StringTable.GetString50(), GetType(Integer)))
 
             'Used for mail messages
             EmailAccountSettings = CType(info.GetValue(StringTable.GetString51(), GetType(EmailAccount)), EmailAccount)
@@ -1389,7 +1392,7 @@ Namespace Security
 
                             End If
 
-                            If Not lObjectDone AndAlso CBool(lRow.Item(StringTable.GetString110())) Then
+                            If Not lObjectDone AndAlso CBool(lRow.Item(StringTable.GetString118())) Then
 
                                 lLastRoleViewCollection = True
                                 lObjectDone = True

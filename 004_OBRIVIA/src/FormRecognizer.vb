@@ -530,7 +530,7 @@ Public Class FormRecognizer
 
             BodyParams.Add(BodyParam)
 
-            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/{0}/analyze", ModelId), Headers, BodyParams, "POST")
+            Response = APIActions(EndPoint + String.Format("/formrecognizer/v2.1-preview.2/custom/models/{0}/analyze", ModelId), Headers, BodyParams, "POST")
 
         End If
 

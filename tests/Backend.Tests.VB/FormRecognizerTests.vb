@@ -47,6 +47,9 @@ Public Class FormRecognizerTests
             Assert.Equal("ready", CStr(model("status")))
             Dim custom As ProcessManager.ProcessHelper = Run("FormRecognizerAnalyse", New KeyValuePairs("Files", files.Replace(Pdf("Invoice No: " & tag, "Total: 9.50"), Pdf("Customer: Bob " & tag, "Total: 2.50"))), New KeyValuePairs("ModelId", CStr(model("modelId"))))
             Assert.Contains("\""valueString\"": \""Bob " & tag & "\""", custom.JSCode)
+            Dim preview As IRestResponse = Nothing
+            Assert.True(OBRIVIA.FormRecognizer.ReadDocumentWithModelId(s("Endpoint"), s("SubscriptionKey"), sas, CStr(model("modelId")), preview, "v2.1-preview.2"))
+            Assert.Contains("""valueString"": ""Ann""", preview.Content)
 
             Dim invoice As IRestResponse = Nothing
             Assert.True(OBRIVIA.FormRecognizer.ReadDocumentTypeInvoice(Nothing, New ProcessManager.ProcessHelper(), s("Endpoint"), s("SubscriptionKey"), sas, invoice, Nothing))

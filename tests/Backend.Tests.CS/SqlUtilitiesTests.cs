@@ -1,4 +1,5 @@
 using System.Data;
+using System.Linq;
 using System.Web;
 using OBRIVIA.Utilities;
 using OBRIVIA.Utilities.SQL;
@@ -55,6 +56,44 @@ namespace Backend.Tests
             Download back = Download.GetDocumentFromToken(token);
             Assert.Equal("/files/a b.pdf", back.Path);
             Assert.True(back.DeleteAfterDownload);
+        }
+
+        [Fact]
+        public void RowsBecomeTypedObjectsAndColumnsWithoutAPropertyAreLeftOut()
+        {
+            var dt = new DataTable();
+            dt.Columns.Add("Name");
+            dt.Columns.Add("Other");
+            dt.Rows.Add("a", "x");
+            Assert.Equal("a", SQLUtilities.DataTableToTypedList<Named>(dt)[0].Name);
+        }
+
+        [Fact]
+        public void ALogLevelKeepsItsEntriesAndTheGraverOnes()
+        {
+            string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.Guid.NewGuid().ToString("N"));
+            string level = OBRIVIA.Utilities.General.Util.LogLevel;
+            System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + folder);
+            try
+            {
+                OBRIVIA.Utilities.General.Util.LogLevel = "warning";
+                OBRIVIA.Utilities.General.Util.LogError("failed " + folder, "BackendTests");
+                OBRIVIA.Utilities.General.Util.LogInformation("started " + folder, "BackendTests");
+                string logged = string.Concat(System.IO.Directory.GetFiles(folder, "*", System.IO.SearchOption.AllDirectories).Select(System.IO.File.ReadAllText));
+                Assert.Contains("failed " + folder, logged);
+                Assert.DoesNotContain("started " + folder, logged);
+            }
+            finally
+            {
+                System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", null);
+                OBRIVIA.Utilities.General.Util.LogLevel = level;
+                if (System.IO.Directory.Exists(folder)) System.IO.Directory.Delete(folder, true);
+            }
+        }
+
+        private class Named
+        {
+            public string Name { get; set; }
         }
 
         private static string Squeeze(string s) => System.Text.RegularExpressions.Regex.Replace(s, @"\s+", " ").Trim();

@@ -91,10 +91,10 @@ namespace OBRIVIA.Utilities.General
                     CanLog = true;
                     break;
                 case "info":
-                    CanLog = type == EventLogEntryType.Information;
+                    CanLog = type == EventLogEntryType.Information || type == EventLogEntryType.Warning || type == EventLogEntryType.Error;
                     break;
                 case "warning":
-                    CanLog = type == EventLogEntryType.Warning;
+                    CanLog = type == EventLogEntryType.Warning || type == EventLogEntryType.Error;
                     break;
                 case "error":
                     CanLog = type == EventLogEntryType.Error;

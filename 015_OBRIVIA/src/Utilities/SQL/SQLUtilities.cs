@@ -442,7 +442,7 @@ namespace OBRIVIA.Utilities.SQL
                             mapDictionary.Add(dc.ColumnName, propertyInfo);
                         }
 
-                        if (!dr[dc].Equals(DBNull.Value))
+                        if (mapDictionary[dc.ColumnName] != null && !dr[dc].Equals(DBNull.Value))
                         {
                             mapDictionary[dc.ColumnName].SetValue(Objeto, dr[dc]);
                         }

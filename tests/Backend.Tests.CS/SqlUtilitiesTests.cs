@@ -1,7 +1,10 @@
+using System;
 using System.Data;
+using System.IO;
 using System.Linq;
 using System.Web;
 using OBRIVIA.Utilities;
+using OBRIVIA.Utilities.General;
 using OBRIVIA.Utilities.SQL;
 using Xunit;
 
@@ -71,23 +74,23 @@ namespace Backend.Tests
         [Fact]
         public void ALogLevelKeepsItsEntriesAndTheGraverOnes()
         {
-            string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.Guid.NewGuid().ToString("N"));
-            string level = OBRIVIA.Utilities.General.Util.LogLevel;
-            System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + folder);
+            string folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
+            string level = Util.LogLevel;
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + folder);
             try
             {
-                OBRIVIA.Utilities.General.Util.LogLevel = "warning";
-                OBRIVIA.Utilities.General.Util.LogError("failed " + folder, "BackendTests");
-                OBRIVIA.Utilities.General.Util.LogInformation("started " + folder, "BackendTests");
-                string logged = string.Concat(System.IO.Directory.GetFiles(folder, "*", System.IO.SearchOption.AllDirectories).Select(System.IO.File.ReadAllText));
+                Util.LogLevel = "warning";
+                Util.LogError("failed " + folder, "BackendTests");
+                Util.LogInformation("started " + folder, "BackendTests");
+                string logged = string.Concat(Directory.GetFiles(folder, "*", SearchOption.AllDirectories).Select(File.ReadAllText));
                 Assert.Contains("failed " + folder, logged);
                 Assert.DoesNotContain("started " + folder, logged);
             }
             finally
             {
-                System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", null);
-                OBRIVIA.Utilities.General.Util.LogLevel = level;
-                if (System.IO.Directory.Exists(folder)) System.IO.Directory.Delete(folder, true);
+                Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", null);
+                Util.LogLevel = level;
+                if (Directory.Exists(folder)) Directory.Delete(folder, true);
             }
         }
 
